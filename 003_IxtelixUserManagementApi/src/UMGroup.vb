@@ -1,0 +1,10 @@
+Imports Ixtelix.Data
+
+''' <summary>
+''' Partial Class for Tabel UMGroups
+''' </summary>
+<EntityClassMetadata(TableName:="tblUMGroups", DataTableName:="UMGroups")>
+Partial Public Class UMGroup
+    Inherits RowEncryption(Of UserMngmtManager)
+
+End Class

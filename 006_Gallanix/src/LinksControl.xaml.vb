@@ -1,0 +1,6 @@
+Imports System.Windows.Controls
+
+Partial Public Class LinksControl
+    Inherits UserControl
+
+End Class

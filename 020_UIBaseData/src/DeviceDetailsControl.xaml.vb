@@ -1,0 +1,8 @@
+Imports System.Windows.Controls
+
+Public Class DeviceDetailsControl
+    Private Sub TextBox_TextChanged(ByVal sender As Object, ByVal e As TextChangedEventArgs)
+        ' Counter reads used/maximum, e.g. 12 characters with MaxLength 255 shows (12/255).
+        LbMaxLengthDeviceDesc.Content = $"({txtDeviceDesc.Text.Length}/{txtDeviceDesc.MaxLength})"
+    End Sub
+End Class

@@ -1,0 +1,15 @@
+''' <summary>
+''' Die Applikationstypen
+''' </summary>
+Public Enum AppType
+  ''' <summary>
+  ''' The values are explicit and not consecutive. Keep each number unchanged when adding members.
+  ''' </summary>
+  Overall = 0
+  Gallanix = 1
+  LicManager = 2
+  Obolus = 21
+  Columna = 25
+  DBInterface = 31
+  ReportServer = 99
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' Code-behind holds no logic; the layout is defined in XAML.
+''' </summary>
+Public Class InfoDetailsControl
+
+End Class

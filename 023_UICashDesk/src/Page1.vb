@@ -1,0 +1,6 @@
+''' <summary>
+''' Declared Friend, so it is visible only inside this assembly.
+''' </summary>
+Friend Class Page1
+
+End Class

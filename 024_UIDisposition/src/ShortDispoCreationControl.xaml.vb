@@ -1,0 +1,6 @@
+''' <summary>
+''' Layout only; ShortDispoMainControl reaches its named fields directly.
+''' </summary>
+Public Class ShortDispoCreationControl
+
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Interaction logic for PartsDispoControl.xaml
+''' </summary>
+Partial Public Class PartsDispoControl
+End Class

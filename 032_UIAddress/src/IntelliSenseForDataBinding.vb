@@ -1,0 +1,5 @@
+Imports Api.ContainersCleaning
+Public Class IntelliSenseForDataBinding
+
+
+End Class

@@ -1,0 +1,79 @@
+#ExternalChecksum("..\..\Controls\ImportSettingsControl.xaml","{ff1816ec-aa5e-4d10-87f7-6f4963833460}","CC8649CBB183A18F34E214D2A11DB34FBD76671D")
+Option Strict Off
+Option Explicit On
+
+Imports System
+Imports System.Diagnostics
+Imports System.Windows
+Imports System.Windows.Automation
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Ink
+Imports System.Windows.Markup
+Imports System.Windows.Media.Animation
+Imports System.Windows.Media.Effects
+Imports System.Windows.Media.Media3D
+Imports System.Windows.Media.TextFormatting
+Imports System.Windows.Shell
+
+
+'''<summary>
+'''ImportSettingsControl
+'''</summary>
+<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>  _
+Partial Public Class ImportSettingsControl
+    Inherits System.Windows.Controls.UserControl
+    Implements System.Windows.Markup.IComponentConnector
+    
+    
+    #ExternalSource("..\..\Controls\ImportSettingsControl.xaml",55)
+    <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
+    Friend WithEvents chbNewClient As System.Windows.Controls.RadioButton
+    
+    #End ExternalSource
+    
+    
+    #ExternalSource("..\..\Controls\ImportSettingsControl.xaml",76)
+    <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
+    Friend WithEvents chbOverwriteClient As System.Windows.Controls.RadioButton
+    
+    #End ExternalSource
+    
+    Private _contentLoaded As Boolean
+    
+    '''<summary>
+    '''InitializeComponent
+    '''</summary>
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0")>  _
+    Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = true
+        Dim resourceLocater As System.Uri = New System.Uri("/UI.ExportImport;component/controls/importsettingscontrol.xaml", System.UriKind.Relative)
+        
+        #ExternalSource("..\..\Controls\ImportSettingsControl.xaml",1)
+        System.Windows.Application.LoadComponent(Me, resourceLocater)
+        
+        #End ExternalSource
+    End Sub
+    
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never),  _
+     System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Design", "CA1033:InterfaceMethodsShouldBeCallableByChildTypes"),  _
+     System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Maintainability", "CA1502:AvoidExcessiveComplexity"),  _
+     System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1800:DoNotCastUnnecessarily")>  _
+    Public Sub Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        If (connectionId = 1) Then
+            Me.chbNewClient = CType(target,System.Windows.Controls.RadioButton)
+            Return
+        End If
+        If (connectionId = 2) Then
+            Me.chbOverwriteClient = CType(target,System.Windows.Controls.RadioButton)
+            Return
+        End If
+        Me._contentLoaded = true
+    End Sub
+End Class

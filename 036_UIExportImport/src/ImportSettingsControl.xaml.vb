@@ -1,0 +1,5 @@
+''' <summary>
+''' No code-behind logic; everything this control shows comes from its XAML.
+''' </summary>
+Public Class ImportSettingsControl
+End Class

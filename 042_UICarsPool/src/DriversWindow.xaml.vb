@@ -1,0 +1,3 @@
+Partial Class DriversWindow
+
+End Class

@@ -1,0 +1,4 @@
+Imports Api.CarsPool
+Partial Class VehiclesWindow
+
+End Class

@@ -1,0 +1,10 @@
+''' <summary>
+''' None is 0, the default of an unassigned ExecutionMode.
+''' </summary>
+Public Enum ExecutionMode As Integer
+    None
+    ErrorMode
+    ReadOnlyMode
+    NormalMode
+    DemoMode
+End Enum

@@ -1,0 +1,68 @@
+<Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "18.0.0.0"),  _
+ Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+Public Class GlobalStrings
+    
+    Private Shared resourceMan As Global.System.Resources.ResourceManager
+    
+    Private Shared resourceCulture As Global.System.Globalization.CultureInfo
+    
+    <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>  _
+    Friend Sub New()
+        MyBase.New
+    End Sub
+    
+    '<summary>
+    '  Returns the cached ResourceManager instance used by this class.
+    '</summary>
+    <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+        Get
+            If Object.ReferenceEquals(resourceMan, Nothing) Then
+                Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Ixtelix.Tasks.Wpf.GlobalStrings", GetType(GlobalStrings).Assembly)
+                resourceMan = temp
+            End If
+            Return resourceMan
+        End Get
+    End Property
+    
+    '<summary>
+    '  Overrides the current thread's CurrentUICulture property for all
+    '  resource lookups using this strongly typed resource class.
+    '</summary>
+    <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Shared Property Culture() As Global.System.Globalization.CultureInfo
+        Get
+            Return resourceCulture
+        End Get
+        Set
+            resourceCulture = value
+        End Set
+    End Property
+    
+    '<summary>
+    '  Looks up a localized string similar to Cancel.
+    '</summary>
+    Public Shared ReadOnly Property BtnCancel() As String
+        Get
+            Return ResourceManager.GetString("BtnCancel", resourceCulture)
+        End Get
+    End Property
+    
+    '<summary>
+    '  Looks up a localized string similar to There is no logger available!.
+    '</summary>
+    Public Shared ReadOnly Property ExErrMsgNoLoggerInstance() As String
+        Get
+            Return ResourceManager.GetString("ExErrMsgNoLoggerInstance", resourceCulture)
+        End Get
+    End Property
+    
+    '<summary>
+    '  Looks up a localized string similar to Record {0} of {1} processed....
+    '</summary>
+    Public Shared ReadOnly Property RecordXofYprocessed() As String
+        Get
+            Return ResourceManager.GetString("RecordXofYprocessed", resourceCulture)
+        End Get
+    End Property
+End Class

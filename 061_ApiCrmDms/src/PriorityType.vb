@@ -1,0 +1,12 @@
+Imports System
+Imports Ixtelix
+Imports Ixtelix.Data
+
+''' <summary>
+''' Scope of a priority; a missing scope reads as Both (0).
+''' </summary>
+Public Enum PriorityType
+  Both = 0
+  Note = 1
+  Crm = 2
+End Enum

@@ -1,0 +1,37 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports System.ComponentModel
+Imports Ixtelix.ReportServer.Api
+Imports Ixtelix.Core
+Imports Ixtelix.DBExpImp.Api
+Imports Ixtelix.Data.Core.Utility
+Imports System.Linq.Expressions
+
+
+''' <summary>
+''' Interaction logic for ReportDefinitionControl.xaml
+''' </summary>
+Partial Friend Class ReportDefinitionControl
+
+    Sub New()
+        ' The theme is applied before InitializeComponent, so the child elements are created with
+        ' it already in place.
+        ThemeSelector.ApplyTheme(Me, ReportServerManager.StyleTemplateNr)
+        InitializeComponent()
+    End Sub
+
+    Private ReadOnly Property Report As Report
+        Get
+            ' Nothing when the DataContext is unset or holds anything other than a Report.
+            Return TryCast(DataContext, Report)
+        End Get
+    End Property
+
+    Private Sub CtrlEditButtons_SaveButtonClick(sender As Object, e As RoutedEventArgs) Handles CtrlEditButtons.SaveButtonClick
+        ' With no bound report, the info panel is left unchanged.
+        If Report Is Nothing Then Exit Sub
+        ctrlEditInfo.UpdateInfos()
+    End Sub
+
+End Class

@@ -1,0 +1,32 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports Ixtelix.ReportServer.Api
+
+Partial Class SqlStatementControl
+    Sub New()
+        Me.ApplyTheme(ReportServerManager.StyleTemplateNr)
+        InitializeComponent()
+    End Sub
+
+    Private Sub SqlStatementControl_DataContextChanged(sender As Object, e As System.Windows.DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        ' Any DataContext that is not a Parameter, including Nothing, leaves the editor, grid and
+        ' error text as they were.
+        Dim param = TryCast(e.NewValue, Parameter)
+        If param IsNot Nothing Then
+            ' The SQL text is set before the query runs, so it stays visible when the query fails.
+            Dim sqlstring = param.CreateSqlString(True)
+            txtSqlStatement.Text = sqlstring
+            Try
+                dgSqlResult.ItemsSource = param.GetItemsSource.DefaultView
+            Catch ex As Exception
+                tbErrorInfo.Visibility = Visibility.Visible
+                ' Only the inner exception's message is shown as the SQL error.
+                If ex.InnerException IsNot Nothing Then
+                    tbErrorInfo.Text &= "Es ist folgender SQL Fehler aufgetreten:" & vbNewLine
+                    tbErrorInfo.Text &= ex.InnerException.Message
+                End If
+            End Try
+
+        End If
+    End Sub
+End Class

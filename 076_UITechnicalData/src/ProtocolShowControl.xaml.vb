@@ -1,0 +1,5 @@
+''' <summary>
+''' Button bar bound to the view model's PrintCommand and CloseCommand.
+''' </summary>
+Public Class ProtocolShowControl
+End Class

@@ -1,0 +1,6 @@
+Imports System.Activities
+
+Partial Public Class CheckDBShema
+    Inherits Activity
+
+End Class

@@ -1,0 +1,30 @@
+''' <summary>
+''' Reinigungsrechnungsarten.
+''' </summary>
+Public Enum CleaningInvoice
+
+    ''' <summary>
+    ''' Unbekannt.
+    ''' </summary>
+    <ComponentModel.Description("Unbekannt")>
+    None = 0
+
+    ''' <summary>
+    ''' Rechnungsart: Nur Austausch der Porduktverbände.
+    ''' </summary>
+    <ComponentModel.Description("nur Wertstoffe/Austausch")>
+    OnlyReplacementCleaning = 1 << 0 ' 001
+
+    ''' <summary>
+    ''' Rechnungsart: Nur Reinigung der Produktverbände.
+    ''' </summary>
+    <ComponentModel.Description("nur Reinigung")>
+    OnlyCleaning = 1 << 1 ' 010
+
+    ''' <summary>
+    ''' Rechnungsart Beides.
+    ''' </summary>
+    <ComponentModel.Description("beide")>
+    Both = 3 ' 011
+
+End Enum
