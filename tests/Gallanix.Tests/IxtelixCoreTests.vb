@@ -1,0 +1,64 @@
+Imports Ixtelix.Core
+Imports Xunit
+
+Public Class IxtelixCoreTests
+
+    <Fact>
+    Public Sub DateExtensions_GivePeriodDates()
+        Dim d As New Date(2024, 3, 10) ' a Sunday
+        Assert.Equal(New Date(2024, 3, 4), d.GetWeekBeginDate())
+        Assert.Equal(New Date(2024, 2, 29), d.GetLastHalfTrimesterEndDate())
+        Assert.Equal(New Date(2023, 10, 1), d.GetLastQuarterBeginDate())
+        Assert.Equal(New Date(2024, 8, 31), d.GetNextTrimesterEndDate())
+        Assert.Equal(New Date(2024, 6, 30), d.GetSemesterEndDate())
+        Assert.Equal(4, d.GetFinancialQuarter())
+    End Sub
+
+    <Fact>
+    Public Sub CmdArgsAnalyzer_SplitsSwitchesValuesAndInvalidArgs()
+        Dim analyzer As New CmdArgsAnalyzer("mode", "v")
+        analyzer.AnalyzeArgs({"-mode:C:\tmp", "/V", "dump.dbdmp", "-bogus", "second"})
+        Assert.Equal("C:\tmp", analyzer.ArgValues("mode"))
+        Assert.Equal(True, analyzer.ArgValues("V"))
+        Assert.Equal("dump.dbdmp", analyzer.ArgValues(CmdArgsAnalyzer.NoArgName & "1"))
+        Assert.Equal("second", analyzer.ArgValues(CmdArgsAnalyzer.NoArgName & "2"))
+        Assert.Equal({"bogus"}, analyzer.InvalidArgs)
+    End Sub
+
+    Private Class Item
+        Inherits EditableObjectExtended
+        Public Property Name As String
+    End Class
+
+    Private Class Items
+        Inherits EditableObjectsExtended(Of Item)
+    End Class
+
+    <Fact>
+    Public Sub EditableObjectsExtended_TracksSortsAndRejectsChanges()
+        Dim first As New Item With {.Name = "B"}, second As New Item With {.Name = "A"}
+        Dim list As New Items()
+        list.Add(first)
+        list.Add(second)
+        Assert.True(list.HasChanges)
+        list.AcceptChanges()
+        Assert.False(list.HasChanges)
+
+        list.Sort = "Name"
+        Assert.Same(second, list(0))
+        Assert.False(list.HasChanges)
+
+        list.Remove(second)
+        Assert.True(list.HasChanges)
+        list.RejectChanges()
+        Assert.False(list.HasChanges)
+        Assert.Equal(2, list.Count)
+        Assert.Same(second, list(0))
+
+        first.SetHasChanges()
+        Assert.True(list.HasChanges)
+        first.AcceptChanges()
+        Assert.False(list.HasChanges)
+    End Sub
+
+End Class
