@@ -146,6 +146,7 @@ Public Module DbProviderExtensions
     ''' <param name="provider">Provider, über welches die Verbindung vorgenommen werden soll.</param>
     ''' <param name="connectionString">Eine Zeichenfolge, die verwendet wird, um eine Verbindung zum Server herzustellen.</param>
     ''' <returns>Gibt ein DbConnection-Objekt in Bezug auf das Provider und ConnectionString zurück.</returns>
+    <Extension()>
     Public Function CreateDbConnection(ByVal provider As ProviderName, ByVal connectionString As String) As DbConnection
 
         ' Returns Nothing rather than throwing for None or a blank connection string, so callers
@@ -226,6 +227,7 @@ Public Module DbProviderExtensions
     ''' <param name="provider">Provider, für welche ein DbCommand erstellt werden soll.</param>
     ''' <param name="connection">Die DbConnection, für die das Command gebaut werden soll.</param>
     ''' <returns>Gibt ein DbCommand in Bezug auf das Provider zurück. Oder wirft ein Fehler, wenn etwas schief gegangen sein sollte.</returns>
+    <Extension()>
     Public Function CreateDbCommand(ByVal provider As ProviderName, connection As DbConnection) As DbCommand
 
         If String.IsNullOrWhiteSpace(GetProviderName(provider)) Then Return Nothing
@@ -256,6 +258,7 @@ Public Module DbProviderExtensions
     ''' <param name="connection">Die DbConnection, für die das Command gebaut werden soll.</param>
     ''' <param name="cmdTimeout">Die Wartezeit (in Sekunden), bevor der Versuch, der die Ausführung des Befehls beendet und ein Fehler generiert wird. Der Standardwert ist 30 Sekunden.</param>
     ''' <returns>Gibt ein DbCommand in Bezug auf das Provider zurück. Oder wirft ein Fehler, wenn etwas schief gegangen sein sollte.</returns>
+    <Extension()>
     Public Function CreateDbCommand(ByVal provider As ProviderName, connection As DbConnection, cmdTimeout As Integer) As DbCommand
         If String.IsNullOrWhiteSpace(GetProviderName(provider)) Then Return Nothing
         If connection Is Nothing Then Return Nothing
@@ -275,6 +278,7 @@ Public Module DbProviderExtensions
     ''' </summary>
     ''' <param name="provider">Provider, für welches ein DbDataAdapter erstellt werden soll.</param>
     ''' <returns>Gibt ein DbDataAdapter in Bezug auf das Provider zurück. Oder wirft ein Fehler, wenn etwas schief gegangen sein sollte.</returns>
+    <Extension()>
     Public Function CreateDbDataAdapter(ByVal provider As ProviderName) As DbDataAdapter
         If String.IsNullOrWhiteSpace(GetProviderName(provider)) Then Return Nothing
 
@@ -322,6 +326,7 @@ Public Module DbProviderExtensions
     ''' </summary>
     ''' <param name="provider">Provider, für welches ein DbParameter erstellt werden soll.</param>
     ''' <returns>Gibt ein neues DbParameter in Bezug auf das Provider zurück. Oder wirft ein Fehler, wenn etwas schief gegangen sein sollte.</returns>
+    <Extension()>
     Public Function CreateDbParameter(ByVal provider As ProviderName) As DbParameter
         If String.IsNullOrWhiteSpace(GetProviderName(provider)) Then Return Nothing
 
@@ -406,6 +411,7 @@ Public Module DbProviderExtensions
     ''' <param name="parameters">Eine IEnumerable von SQL-Parametern oder Nothin.</param>
     ''' <returns>Objekt der ersten Zeile</returns>
     <MethodImpl(MethodImplOptions.Synchronized)>
+    <Extension()>
     Public Function ExecuteScalar(provider As ProviderName, sqlStr As String, conn As DbConnection, tx As DbTransaction, Optional commandTimeout As Integer = 30, Optional parameters As IEnumerable(Of DbParameter) = Nothing) As Object
         If sqlStr Is Nothing OrElse String.IsNullOrWhiteSpace(sqlStr) Then Throw New ArgumentException("Es wurde keinen SQL-Statemant angegeben!", NameOf(sqlStr))
         If conn Is Nothing Then Throw New ArgumentNullException(NameOf(conn))
@@ -517,6 +523,7 @@ Public Module DbProviderExtensions
     ''' <param name="reader">The DataReader</param>
     ''' <param name="ordinal">Spaltenindex des zu holenden Wertes.</param>
     ''' <returns>Der Wert der aktuellen Zeile</returns>
+    <Extension()>
     Public Function GetSqlInt32(reader As DbDataReader, ordinal As Integer) As Integer
         If reader Is Nothing Then Throw New ArgumentNullException(NameOf(reader))
 
@@ -542,6 +549,7 @@ Public Module DbProviderExtensions
     ''' <param name="reader">The DataReader</param>
     ''' <param name="ordinal">Spaltenindex des zu holenden Wertes.</param>
     ''' <returns>Der Wert der aktuellen Zeile</returns>
+    <Extension()>
     Public Function GetSqlString(reader As DbDataReader, ordinal As Integer) As String
         If reader Is Nothing Then Throw New ArgumentNullException(NameOf(reader))
 
