@@ -15,7 +15,7 @@ Public Class SRCategoryAttribute
     End Sub
 
     Protected Overrides Function GetLocalizedString(value As String) As String
-        Return SRResources.GetString(_resourceSource, value)
+        Return SRHelper.Get(_resourceSource, value)
     End Function
 
 End Class

@@ -18,7 +18,7 @@ Public Class SRDescriptionAttribute
     Public Overrides ReadOnly Property Description As String
         Get
             If Not _loaded Then
-                DescriptionValue = SRResources.GetString(_resourceSource, DescriptionValue)
+                DescriptionValue = SRHelper.Get(_resourceSource, DescriptionValue)
                 _loaded = True
             End If
             Return DescriptionValue

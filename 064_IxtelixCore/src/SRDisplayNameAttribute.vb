@@ -18,7 +18,7 @@ Public Class SRDisplayNameAttribute
     Public Overrides ReadOnly Property DisplayName As String
         Get
             If Not _loaded Then
-                DisplayNameValue = SRResources.GetString(_resourceSource, DisplayNameValue)
+                DisplayNameValue = SRHelper.Get(_resourceSource, DisplayNameValue)
                 _loaded = True
             End If
             Return DisplayNameValue

@@ -25,6 +25,14 @@ Public Class IxtelixCoreTests
         Assert.Equal({"bogus"}, analyzer.InvalidArgs)
     End Sub
 
+    <Fact>
+    Public Sub SRDescription_ReadsTheTextFromTheResourceClassOfTheGivenType()
+        ' A designer class (Friend, Shared ResourceManager) as the enum descriptions of 035 use it.
+        Dim resourceClass As Type = GetType(Ixtelix.Core.Logging.SimpleLogger).Assembly.GetType("Ixtelix.Core.Logging.LoggerStrings")
+        Assert.Equal("Fehler", New SRDescriptionAttribute(resourceClass, "LogLevelNameError").Description)
+        Assert.Equal("NoSuchKey", New SRDescriptionAttribute(resourceClass, "NoSuchKey").Description)
+    End Sub
+
     Private Class Item
         Inherits EditableObjectExtended
         Public Property Name As String

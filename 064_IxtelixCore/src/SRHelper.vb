@@ -2,16 +2,16 @@ Imports System.Reflection
 Imports System.Resources
 
 ''' <summary>
-''' Liest die Texte der SR*-Attribute aus den Ressourcen eines Typs.
+''' Liest Texte (z.B. der SR*-Attribute) aus den Ressourcen eines Typs.
 ''' </summary>
 ''' <remarks>Ein Typ mit einer statischen Eigenschaft ResourceManager (Designer-Klasse einer .resx) oder
 ''' Manager (Modul ResMngr) liefert seinen eigenen ResourceManager; sonst wird die eingebettete Ressource
 ''' mit dem vollen Namen des Typs gelesen. Ein fehlender Eintrag gibt den Schlüssel zurück.</remarks>
-Friend Module SRResources
+Public Module SRHelper
 
     Private Const PropFlags As BindingFlags = BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
 
-    Friend Function GetString(resourceSource As Type, resourceName As String) As String
+    Public Function [Get](resourceSource As Type, resourceName As String) As String
         If resourceSource Is Nothing OrElse String.IsNullOrEmpty(resourceName) Then Return resourceName
         Dim rm As ResourceManager = Nothing
         For Each propName As String In {"ResourceManager", "Manager"}
