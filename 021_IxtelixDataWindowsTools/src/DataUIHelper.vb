@@ -287,15 +287,15 @@ Public Module DataUIHelper
 					Return False
 				End If
 			Else
-				Dim notAllowedInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.DoNotAllowDelete)
-				Dim setEmptyInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.SetEmpty)
-				' When deletion is refused, SetEmpty dependencies are listed together with
-				' DoNotAllowDelete ones as places where the entry is still used.
+				Dim notAllowedInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.CanNotDelete)
+				Dim setEmptyInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.KeepAll)
+				' When deletion is refused, KeepAll dependencies are listed together with
+				' CanNotDelete ones as places where the entry is still used.
 				If notAllowedInfos.Count + setEmptyInfos.Count > 0 Then
 					msg = String.Format("Der Eintrag ""{0}"" kann nicht gelöscht werden, weil dieser noch in folgenden Bereichen verwendet wird:", data.ToString())
 					msg &= vbCrLf & vbCrLf
 					msg &= DependencyInfosToText(notAllowedInfos)
-					' This newline follows the last DoNotAllowDelete line. It only separates
+					' This newline follows the last CanNotDelete line. It only separates
 					' the two lists when both have entries; otherwise it trails.
 					msg &= vbCrLf
 					msg &= DependencyInfosToText(setEmptyInfos)

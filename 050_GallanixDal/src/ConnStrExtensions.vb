@@ -69,7 +69,7 @@ Public Module ConnStrExtensions
             If regkey IsNot Nothing Then
                 ' An absent value defaults to SqlClient. Parsing ignores case, so "sqlclient" also
                 ' matches.
-                Dim dval As String = CType(regkey.GetValue(constProviderValueName, ProviderName.SqlClient.ToString), String)
+                Dim dval As String = CType(regkey.GetValue(constProviderValueName, ProviderName.Sql.ToString), String)
                 If System.Enum.TryParse(dval, True, newProvider) Then
                     Return newProvider
                 Else
@@ -140,7 +140,7 @@ Public Module ConnStrExtensions
         Using regkey As RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(constAppRegKeyPath)
             Dim newProvider As ProviderName = Nothing
             If regkey IsNot Nothing Then
-                Dim dval As String = CType(regkey.GetValue(constRepSrvProviderValueName, ProviderName.SqlClient.ToString), String)
+                Dim dval As String = CType(regkey.GetValue(constRepSrvProviderValueName, ProviderName.Sql.ToString), String)
                 If System.Enum.TryParse(dval, True, newProvider) Then
                     Return newProvider
                 Else

@@ -1,0 +1,435 @@
+using System;
+using System.Collections.Generic;
+using System.Collections.Specialized;
+using System.ComponentModel;
+using System.Data;
+using System.Linq;
+using System.Runtime.CompilerServices;
+using Ixtelix.Core;
+
+namespace Ixtelix.Data
+{
+    /// <summary>
+    /// An entity row: its properties read and write the columns of a data row (GetRowValue,
+    /// SetRowValue), it keeps its related objects and child lists (GetRelObject, SetRelObject),
+    /// tracks its changes and saves, deletes and cancels them through its table's data set.
+    /// A row created on its own keeps its values until a table takes it in (AddNew, Add).
+    /// </summary>
+    public abstract class DataRowObject : IDataRowObject, INotifyPropertyChanged, INotifyPropertyChanging, IEditableObject, IDataErrorInfo
+    {
+        private DataRow _row;
+        private Dictionary<string, object> _pending;
+        private ITableOwner _table;
+        private readonly Dictionary<string, object> _relObjects = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+        private readonly Dictionary<string, string> _errors = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+        private bool _collectingErrors;
+
+        public event PropertyChangedEventHandler PropertyChanged;
+        public event PropertyChangingEventHandler PropertyChanging;
+        public event EventHandler<SavingCancelEventArgs> BeforeSaving;
+        public event EventHandler<SavingEventArgs> AfterSaving;
+        public event EventHandler<SavingCancelEventArgs> BeforeCancelling;
+        public event EventHandler<SavingEventArgs> AfterCancelling;
+        public event EventHandler<RelCollectionChangedEventArgs> RelCollectionChanged;
+
+        protected DataRowObject()
+        {
+        }
+
+        #region Row binding
+
+        internal DataRow Row => _row;
+
+        internal ITableOwner Owner => _table;
+
+        /// <summary>Binds the object to its row in a table; values set before are written into the row.</summary>
+        internal void Attach(ITableOwner table, DataRow row)
+        {
+            _table = table;
+            _row = row;
+            if (_pending != null)
+            {
+                foreach (var kvp in _pending)
+                {
+                    DataColumn col = row.Table.Columns[kvp.Key];
+                    if (col != null) row[col] = ValueConverter.ToColumn(kvp.Value, col);
+                }
+                _pending = null;
+            }
+            SetManagerObject(table.ManagerObject);
+        }
+
+        internal virtual void SetManagerObject(object manager)
+        {
+        }
+
+        /// <summary>Schema of the row's table; Nothing lets the data set read it from its resources or the database.</summary>
+        protected virtual DataTable TableSchema => null;
+
+        internal DataTable GetTableSchema() => TableSchema;
+
+        /// <summary>The data set of the table holding this row; Nothing for a row not yet in a table.</summary>
+        public BaseDataSet DataSet => _table?.DataSet;
+
+        #endregion
+
+        #region Values
+
+        internal object GetStoredValue(string fieldName)
+        {
+            if (_row == null)
+                return _pending != null && _pending.TryGetValue(fieldName, out object v) ? v : null;
+            DataColumn col = _row.Table.Columns[fieldName];
+            if (col == null) return null;
+            if (_row.RowState == DataRowState.Deleted)
+                return _row.HasVersion(DataRowVersion.Original) ? _row[col, DataRowVersion.Original] : null;
+            if (_row.RowState == DataRowState.Detached && !_row.HasVersion(DataRowVersion.Default))
+                return null;
+            return _row[col];
+        }
+
+        /// <summary>The column's value in the property's type; the type's default when it is empty.</summary>
+        protected T GetRowValue<T>(string fieldName)
+        {
+            return GetRowValue(fieldName, default(T));
+        }
+
+        /// <summary>The column's value in the property's type; defaultValue when it is empty.</summary>
+        protected T GetRowValue<T>(string fieldName, T defaultValue)
+        {
+            return ValueConverter.To(GetStoredValue(fieldName), defaultValue);
+        }
+
+        /// <summary>
+        /// Writes a column when the value differs and notifies the property of that name. A cached
+        /// related object named by relPropertyName (the row the column refers to) is dropped and
+        /// notified as well.
+        /// </summary>
+        protected virtual void SetRowValue<T>(string fieldName, T value, string relPropertyName = null)
+        {
+            object current = ValueConverter.ToType(GetStoredValue(fieldName), typeof(T));
+            if (Equals(current, value) || (current == null && value is Guid g && g == Guid.Empty)) return;
+
+            OnPropertyChanging(fieldName);
+            if (_row == null)
+            {
+                if (_pending == null) _pending = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+                _pending[fieldName] = value;
+            }
+            else
+            {
+                DataColumn col = _row.Table.Columns[fieldName] ?? throw new ArgumentException(string.Format("Die Spalte \"{0}\" gibt es in der Tabelle \"{1}\" nicht.", fieldName, _row.Table.TableName), nameof(fieldName));
+                _row[col] = ValueConverter.ToColumn(value, col);
+            }
+            if (!string.IsNullOrEmpty(relPropertyName))
+            {
+                RemoveRelObject(relPropertyName);
+                OnPropertyChanged(relPropertyName);
+            }
+            OnPropertyChanged(fieldName);
+        }
+
+        /// <summary>Reads a binary column, e.g. a logo; Nothing when empty.</summary>
+        public byte[] ReadBinaryData(string fieldName)
+        {
+            return GetStoredValue(fieldName) as byte[];
+        }
+
+        /// <summary>Writes a binary column; the change is stored with the next Save.</summary>
+        public bool WriteBinaryData(string fieldName, byte[] data)
+        {
+            SetRowValue(fieldName, data);
+            return true;
+        }
+
+        /// <summary>Primary key fields with their (original) values.</summary>
+        public Dictionary<string, object> GetPkValuesWithFldName()
+        {
+            var result = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+            IEnumerable<string> keys = _row != null && _row.Table.PrimaryKey.Length > 0
+                ? _row.Table.PrimaryKey.Select(c => c.ColumnName)
+                : EntityInfo.Get(GetType()).PrimaryKeys;
+            foreach (string key in keys) result.Add(key, GetStoredValue(key));
+            return result;
+        }
+
+        #endregion
+
+        #region Related objects
+
+        /// <summary>A cached related object; the name defaults to the calling property's name.</summary>
+        protected T GetRelObject<T>([CallerMemberName] string name = null)
+        {
+            return _relObjects.TryGetValue(name, out object obj) && obj is T typed ? typed : default(T);
+        }
+
+        protected object GetRelObject(string name)
+        {
+            return _relObjects.TryGetValue(name, out object obj) ? obj : null;
+        }
+
+        /// <summary>Caches a related object; changes of a cached collection are raised as RelCollectionChanged.</summary>
+        protected void SetRelObject<T>(string name, T obj)
+        {
+            SetRelObject(name, (object)obj);
+        }
+
+        protected void SetRelObject(string name, object obj)
+        {
+            RemoveRelObject(name);
+            if (obj == null) return;
+            _relObjects[name] = obj;
+            if (obj is INotifyCollectionChanged coll) coll.CollectionChanged += OnRelCollectionChanged;
+        }
+
+        /// <summary>Drops a cached related object; with dispose, a disposable one is disposed.</summary>
+        protected void RemoveRelObject(string name, bool dispose = false)
+        {
+            if (_relObjects.TryGetValue(name, out object old))
+            {
+                if (old is INotifyCollectionChanged coll) coll.CollectionChanged -= OnRelCollectionChanged;
+                _relObjects.Remove(name);
+                if (dispose && old is IDisposable disposable) disposable.Dispose();
+            }
+        }
+
+        private void OnRelCollectionChanged(object sender, NotifyCollectionChangedEventArgs e)
+        {
+            string name = _relObjects.FirstOrDefault(kvp => ReferenceEquals(kvp.Value, sender)).Key;
+            if (name != null) RelCollectionChanged?.Invoke(this, new RelCollectionChangedEventArgs(name, e));
+        }
+
+        #endregion
+
+        #region State
+
+        /// <summary>True for a row not yet stored.</summary>
+        public bool IsNew => _row == null || _row.RowState == DataRowState.Added;
+
+        public bool IsDeleted => _row != null && _row.RowState == DataRowState.Deleted;
+
+        public bool HasChanges
+        {
+            get
+            {
+                if (_row == null) return true;
+                if (_row.RowState == DataRowState.Detached) return false;
+                return _row.RowState != DataRowState.Unchanged || _row.HasVersion(DataRowVersion.Proposed);
+            }
+        }
+
+        /// <summary>A new row with no value in any column but its keys.</summary>
+        public bool IsEmptyRow
+        {
+            get
+            {
+                if (!IsNew) return false;
+                var info = EntityInfo.Get(GetType());
+                var keys = new HashSet<string>(info.Members.Where(m => m.IsPrimaryKey || m.IsForeignKey).Select(m => m.FieldName), StringComparer.OrdinalIgnoreCase);
+                IEnumerable<KeyValuePair<string, object>> values = _row == null
+                    ? (IEnumerable<KeyValuePair<string, object>>)_pending ?? new KeyValuePair<string, object>[0]
+                    : _row.Table.Columns.Cast<DataColumn>().Select(c => new KeyValuePair<string, object>(c.ColumnName, _row[c]));
+                return values.Where(kvp => !keys.Contains(kvp.Key))
+                             .All(kvp => kvp.Value == null || kvp.Value is DBNull || (kvp.Value is string s && s.Length == 0));
+            }
+        }
+
+        #endregion
+
+        #region Save, delete, cancel
+
+        /// <summary>
+        /// Stores the row's changes: BeforeSaving, then Validating (or DeleteReferenceData for a
+        /// deleted row), the row itself and SaveReferenceData, in one transaction. False when a
+        /// handler cancels or a check fails; the errors are in GetRelErrorMsgs.
+        /// </summary>
+        public virtual bool Save(bool enableRefCollectionUpdater = false)
+        {
+            if (!HasChanges) return true;
+            if (_table == null) throw new InvalidOperationException("Der Datensatz gehört zu keiner Tabelle und kann nicht gespeichert werden.");
+            return RowStore.Save(new[] { this });
+        }
+
+        /// <summary>Marks the row deleted and takes it out of its table; Save removes it from the database.</summary>
+        public virtual bool Delete()
+        {
+            if (IsDeleted) return true;
+            if (_row == null)
+            {
+                _pending = null;
+                return true;
+            }
+            bool wasNew = _row.RowState == DataRowState.Added;
+            if (_row.HasVersion(DataRowVersion.Proposed)) _row.CancelEdit();
+            _row.Delete();
+            _table?.OnRowDeleted(this, wasNew);
+            OnPropertyChanged(nameof(IsDeleted));
+            return true;
+        }
+
+        /// <summary>Discards the changes since the last save; a new row leaves its table.</summary>
+        public virtual bool Cancel()
+        {
+            var args = new SavingCancelEventArgs();
+            BeforeCancelling?.Invoke(this, args);
+            if (args.Cancel) return false;
+
+            bool wasNew = IsNew;
+            bool wasDeleted = IsDeleted;
+            if (_row == null) _pending = null;
+            else if (_row.RowState != DataRowState.Detached)
+            {
+                if (_row.HasVersion(DataRowVersion.Proposed)) _row.CancelEdit();
+                _row.RejectChanges();
+            }
+            _table?.OnRowCancelled(this, wasNew, wasDeleted);
+            foreach (string name in _relObjects.Where(kvp => !(kvp.Value is INotifyCollectionChanged)).Select(kvp => kvp.Key).ToList())
+                RemoveRelObject(name);
+            ClearErrors();
+            OnPropertyChanged(string.Empty);
+            OnAfterCancellingCore();
+            return true;
+        }
+
+        protected virtual void OnAfterCancellingCore()
+        {
+            AfterCancelling?.Invoke(this, new SavingEventArgs());
+        }
+
+        protected virtual void OnBeforeSaving(SavingCancelEventArgs savingCancelEventArgs)
+        {
+            BeforeSaving?.Invoke(this, savingCancelEventArgs);
+        }
+
+        internal void RaiseBeforeSaving(SavingCancelEventArgs e) => OnBeforeSaving(e);
+
+        internal void RaiseAfterSaving() => AfterSaving?.Invoke(this, new SavingEventArgs());
+
+        internal bool RunValidating() => Validating();
+
+        internal bool RunSaveReferenceData() => SaveReferenceData();
+
+        internal bool RunDeleteReferenceData() => DeleteReferenceData();
+
+        /// <summary>Checks the row before it is stored; failures are reported with SetColumnError.</summary>
+        protected abstract bool Validating();
+
+        /// <summary>Stores dependent data after the row was stored.</summary>
+        protected abstract bool SaveReferenceData();
+
+        /// <summary>Removes dependent data before the row is deleted.</summary>
+        protected abstract bool DeleteReferenceData();
+
+        #endregion
+
+        #region Errors
+
+        protected void SetColumnError(string errorMessage, string fieldName)
+        {
+            _errors[fieldName ?? string.Empty] = errorMessage;
+            if (_row != null && fieldName != null && _row.Table.Columns.Contains(fieldName) && _row.RowState != DataRowState.Deleted)
+                _row.SetColumnError(fieldName, errorMessage);
+        }
+
+        internal void ClearErrors()
+        {
+            _errors.Clear();
+            if (_row != null && _row.RowState != DataRowState.Detached) _row.ClearErrors();
+        }
+
+        /// <summary>
+        /// Errors of this row (checked again when it has changes) and of its cached child lists.
+        /// </summary>
+        public ErrorMsgDictionary GetRelErrorMsgs()
+        {
+            var result = new ErrorMsgDictionary();
+            if (_collectingErrors) return result;
+            _collectingErrors = true;
+            try
+            {
+                if (HasChanges && !IsDeleted)
+                {
+                    ClearErrors();
+                    Validating();
+                }
+                var info = EntityInfo.Get(GetType());
+                PropertyDescriptorCollection props = TypeDescriptor.GetProperties(this);
+                foreach (var kvp in _errors)
+                {
+                    string propName = info.GetProperty(GetType(), kvp.Key)?.Name ?? kvp.Key;
+                    result[GetType().Name + "." + kvp.Key] = new ErrorMsg(GetType(), props[propName], kvp.Value);
+                }
+                foreach (object rel in _relObjects.Values.ToList())
+                {
+                    if (rel is IDataTableObject table) result.AddRange(table.GetRelErrorMsgs());
+                }
+            }
+            finally
+            {
+                _collectingErrors = false;
+            }
+            return result;
+        }
+
+        string IDataErrorInfo.Error => string.Join(Environment.NewLine, _errors.Values);
+
+        string IDataErrorInfo.this[string columnName]
+        {
+            get
+            {
+                if (_errors.TryGetValue(columnName, out string msg)) return msg;
+                var prop = EntityInfo.Get(GetType()).Members.FirstOrDefault(m => string.Equals(EntityInfo.Get(GetType()).GetProperty(GetType(), m.FieldName)?.Name, columnName, StringComparison.OrdinalIgnoreCase));
+                return prop != null && _errors.TryGetValue(prop.FieldName, out msg) ? msg : null;
+            }
+        }
+
+        #endregion
+
+        #region Editing and notification
+
+        public virtual void BeginEdit()
+        {
+            if (_row != null && (_row.RowState == DataRowState.Added || _row.RowState == DataRowState.Modified || _row.RowState == DataRowState.Unchanged))
+                _row.BeginEdit();
+        }
+
+        public virtual void EndEdit()
+        {
+            if (_row != null && _row.HasVersion(DataRowVersion.Proposed)) _row.EndEdit();
+        }
+
+        public virtual void CancelEdit()
+        {
+            if (_row != null && _row.HasVersion(DataRowVersion.Proposed)) _row.CancelEdit();
+        }
+
+        protected virtual void OnPropertyChanged(string propertyName)
+        {
+            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
+        }
+
+        protected virtual void OnPropertyChanging(string propertyName)
+        {
+            PropertyChanging?.Invoke(this, new PropertyChangingEventArgs(propertyName));
+        }
+
+        #endregion
+    }
+
+    /// <summary>An entity row that knows the manager of its table.</summary>
+    public abstract class DataRowObject<TManager> : DataRowObject
+    {
+        private TManager _manager;
+
+        protected DataRowObject()
+        {
+        }
+
+        public TManager Manager => _manager;
+
+        internal override void SetManagerObject(object manager)
+        {
+            if (manager is TManager typed) _manager = typed;
+        }
+    }
+}

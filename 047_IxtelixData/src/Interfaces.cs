@@ -1,0 +1,36 @@
+using System;
+using System.Collections.Generic;
+using Ixtelix.Core;
+
+namespace Ixtelix.Data
+{
+    /// <summary>A row object of a table.</summary>
+    public interface IDataRowObject
+    {
+        BaseDataSet DataSet { get; }
+        bool HasChanges { get; }
+        bool IsNew { get; }
+        bool IsDeleted { get; }
+        bool IsEmptyRow { get; }
+        bool Save(bool enableRefCollectionUpdater = false);
+        bool Cancel();
+        bool Delete();
+        ErrorMsgDictionary GetRelErrorMsgs();
+        Dictionary<string, object> GetPkValuesWithFldName();
+    }
+
+    /// <summary>A table of row objects.</summary>
+    public interface IDataTableObject
+    {
+        int Count { get; }
+        IDataRowObject this[int index] { get; }
+        bool HasChanges { get; }
+        Type ItemType { get; }
+        string Filter { get; set; }
+        string Sort { get; set; }
+        bool Save(bool enableRefCollectionUpdater = false);
+        bool Cancel();
+        void Requery();
+        ErrorMsgDictionary GetRelErrorMsgs();
+    }
+}

@@ -1,0 +1,89 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+
+namespace Ixtelix.Data
+{
+    /// <summary>The table side that a row object reports to.</summary>
+    internal interface ITableOwner
+    {
+        BaseDataSet DataSet { get; }
+        object ManagerObject { get; }
+        void OnRowDeleted(DataRowObject row, bool wasNew);
+        void OnRowCancelled(DataRowObject row, bool wasNew, bool wasDeleted);
+        void OnRowStored(DataRowObject row, bool wasDeleted);
+    }
+
+    /// <summary>Saving of a set of rows, shared by rows and tables.</summary>
+    internal static class RowStore
+    {
+        /// <summary>
+        /// Runs the hooks of every changed row (BeforeSaving; Validating or DeleteReferenceData),
+        /// stores the rows per table and runs SaveReferenceData, all in one transaction. The rows
+        /// are accepted once the transaction is committed.
+        /// </summary>
+        public static bool Save(IEnumerable<DataRowObject> rows)
+        {
+            List<DataRowObject> changed = rows.Where(r => r != null && r.HasChanges && r.Owner != null).Distinct().ToList();
+            if (changed.Count == 0) return true;
+
+            foreach (DataRowObject row in changed)
+            {
+                row.EndEdit();
+                var args = new SavingCancelEventArgs();
+                row.RaiseBeforeSaving(args);
+                if (args.Cancel) return false;
+            }
+            bool valid = true;
+            foreach (DataRowObject row in changed.Where(r => !r.IsDeleted))
+            {
+                row.ClearErrors();
+                if (!row.RunValidating()) valid = false;
+            }
+            if (!valid) return false;
+
+            BaseDataSet ds = changed[0].DataSet;
+            var deleted = changed.Where(r => r.IsDeleted).ToList();
+            ds.BeginTransaction();
+            try
+            {
+                if (deleted.Any(r => !r.RunDeleteReferenceData()))
+                {
+                    ds.RollbackTransaction();
+                    return false;
+                }
+                foreach (var group in changed.Where(r => r.Row.RowState != DataRowState.Detached && r.Row.RowState != DataRowState.Unchanged).GroupBy(r => r.Row.Table))
+                {
+                    Type type = group.First().GetType();
+                    var meta = EntityInfo.Get(type).ClassMetadata;
+                    if (!ds.StoreRows(group.Key, group.Select(r => r.Row).ToList(), type.GetDBTableName(), meta?.ConflictOption ?? ConflictOption.OverwriteChanges))
+                    {
+                        ds.RollbackTransaction();
+                        return false;
+                    }
+                }
+                if (changed.Where(r => !deleted.Contains(r)).Any(r => !r.RunSaveReferenceData()))
+                {
+                    ds.RollbackTransaction();
+                    return false;
+                }
+                ds.CommitTransaction();
+            }
+            catch
+            {
+                ds.RollbackTransaction();
+                throw;
+            }
+
+            foreach (DataRowObject row in changed)
+            {
+                bool wasDeleted = deleted.Contains(row);
+                if (row.Row.RowState != DataRowState.Detached) row.Row.AcceptChanges();
+                row.Owner.OnRowStored(row, wasDeleted);
+                row.RaiseAfterSaving();
+            }
+            return true;
+        }
+    }
+}
