@@ -478,7 +478,7 @@ Public Class ObjectItem
   ''' <summary>Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1></summary>
   <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.SystemField, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   Public ReadOnly Property Key As Guid
@@ -651,7 +651,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10></summary>
   <DisplayName("Identifikationstyp"), Description("Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10>")>
   <Display(Name:="Identifikationstyp", Description:="Key to objectitemtypes", ShortName:="Identifikationstyp", Prompt:="Typ der Identifikation, z.B. RFID", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ObjectIdentifier", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ObjectIdentifier", Usage:=Usage.Mandatory, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ObjectIdentifierKey As Guid
@@ -665,7 +665,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10></summary>
   <DisplayName("Identifikationstyp"), Description("Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10>")>
   <Display(Name:="Identifikationstyp", Description:="Key to objectitemtypes", ShortName:="Identifikationstyp", Prompt:="Typ der Identifikation, z.B. RFID", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ObjectIdentifier", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ObjectIdentifier", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ObjectIdentifier As ObjectIdentifier
@@ -812,7 +812,7 @@ Public Class ObjectItem
   ''' <summary>Feld: IncomeAccKey. Income Account NBR <caption=Erlöskonto> <fielduse=dd> <prompt=Erlöskonto> <sort=20></summary>
   <DisplayName("Erlöskonto"), Description("Feld: IncomeAccKey. Income Account NBR <caption=Erlöskonto> <fielduse=dd> <prompt=Erlöskonto> <sort=20>")>
   <Display(Name:="Erlöskonto", Description:="Income Account NBR", ShortName:="Erlöskonto", Prompt:="Erlöskonto", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property IncomeAccKey As Guid?
@@ -826,7 +826,7 @@ Public Class ObjectItem
   ''' <summary>Feld: IncomeAccKey. Income Account NBR <caption=Erlöskonto> <fielduse=dd> <prompt=Erlöskonto> <sort=20></summary>
   <DisplayName("Erlöskonto"), Description("Feld: IncomeAccKey. Income Account NBR <caption=Erlöskonto> <fielduse=dd> <prompt=Erlöskonto> <sort=20>")>
   <Display(Name:="Erlöskonto", Description:="Income Account NBR", ShortName:="Erlöskonto", Prompt:="Erlöskonto", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property IncomeAcc As Api.Financial.Account
@@ -849,7 +849,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ExpenseAccKey. Account NBR for expense <caption=Aufwandskonto> <fielduse=dd> <prompt=Aufwanskonto> <sort=21></summary>
   <DisplayName("Aufwandskonto"), Description("Feld: ExpenseAccKey. Account NBR for expense <caption=Aufwandskonto> <fielduse=dd> <prompt=Aufwanskonto> <sort=21>")>
   <Display(Name:="Aufwandskonto", Description:="Account NBR for expense", ShortName:="Aufwandskonto", Prompt:="Aufwanskonto", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ExpenseAccKey As Guid?
@@ -863,7 +863,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ExpenseAccKey. Account NBR for expense <caption=Aufwandskonto> <fielduse=dd> <prompt=Aufwanskonto> <sort=21></summary>
   <DisplayName("Aufwandskonto"), Description("Feld: ExpenseAccKey. Account NBR for expense <caption=Aufwandskonto> <fielduse=dd> <prompt=Aufwanskonto> <sort=21>")>
   <Display(Name:="Aufwandskonto", Description:="Account NBR for expense", ShortName:="Aufwandskonto", Prompt:="Aufwanskonto", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ExpenseAcc As Api.Financial.Account
@@ -880,7 +880,7 @@ Public Class ObjectItem
   ''' <summary>Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=dd> <prompt=Kostenstelle> <sort=22></summary>
   <DisplayName("Kostenstelle"), Description("Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=dd> <prompt=Kostenstelle> <sort=22>")>
   <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property CostCenterKey As Guid?
@@ -894,7 +894,7 @@ Public Class ObjectItem
   ''' <summary>Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=dd> <prompt=Kostenstelle> <sort=22></summary>
   <DisplayName("Kostenstelle"), Description("Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=dd> <prompt=Kostenstelle> <sort=22>")>
   <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property CostCenter As Api.Financial.Account
@@ -911,7 +911,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=dd> <prompt=Kostenträger> <sort=23></summary>
   <DisplayName("Kostenträger"), Description("Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=dd> <prompt=Kostenträger> <sort=23>")>
   <Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ProfitCenterKey As Guid?
@@ -925,7 +925,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=dd> <prompt=Kostenträger> <sort=23></summary>
   <DisplayName("Kostenträger"), Description("Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=dd> <prompt=Kostenträger> <sort=23>")>
   <Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ProfitCenter As Api.Financial.Account
@@ -1233,7 +1233,7 @@ Public Class ObjectItem
   ''' <summary>Feld: SupKey. Adresskey to supplier <caption=Lieferant> <fielduse=dd> <prompt=Lieferantenadresse> <sort=38></summary>
   <DisplayName("Lieferant"), Description("Feld: SupKey. Adresskey to supplier <caption=Lieferant> <fielduse=dd> <prompt=Lieferantenadresse> <sort=38>")>
   <Display(Name:="Lieferant", Description:="Adresskey to supplier", ShortName:="Lieferant", Prompt:="Lieferantenadresse", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="SupKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="SupKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property SupKey As Guid?
@@ -1248,7 +1248,7 @@ Public Class ObjectItem
   ''' <summary>Feld: SupKey. Adresskey to supplier <caption=Lieferant> <fielduse=dd> <prompt=Lieferantenadresse> <sort=38></summary>
   <DisplayName("Lieferant"), Description("Feld: SupKey. Adresskey to supplier <caption=Lieferant> <fielduse=dd> <prompt=Lieferantenadresse> <sort=38>")>
   <Display(Name:="Lieferant", Description:="Adresskey to supplier", ShortName:="Lieferant", Prompt:="Lieferantenadresse", Order:=38, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="SupKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="SupKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property Sup As Api.Address.Address
@@ -1265,7 +1265,7 @@ Public Class ObjectItem
   ''' <summary>Feld: SupContactKey. Contactkey to supplier <caption=Lieferantenkontak> <fielduse=dd> <prompt=Kontakperson des Lieferanten> <sort=39></summary>
   <DisplayName("Lieferantenkontak"), Description("Feld: SupContactKey. Contactkey to supplier <caption=Lieferantenkontak> <fielduse=dd> <prompt=Kontakperson des Lieferanten> <sort=39>")>
   <Display(Name:="Lieferantenkontak", Description:="Contactkey to supplier", ShortName:="Lieferantenkontak", Prompt:="Kontakperson des Lieferanten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="SupContactKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="SupContactKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property SupContactKey As Guid?
@@ -1279,7 +1279,7 @@ Public Class ObjectItem
   ''' <summary>Feld: SupContactKey. Contactkey to supplier <caption=Lieferantenkontak> <fielduse=dd> <prompt=Kontakperson des Lieferanten> <sort=39></summary>
   <DisplayName("Lieferantenkontak"), Description("Feld: SupContactKey. Contactkey to supplier <caption=Lieferantenkontak> <fielduse=dd> <prompt=Kontakperson des Lieferanten> <sort=39>")>
   <Display(Name:="Lieferantenkontak", Description:="Contactkey to supplier", ShortName:="Lieferantenkontak", Prompt:="Kontakperson des Lieferanten", Order:=39, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="SupContactKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="SupContactKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property SupContact As Contact
@@ -1626,7 +1626,7 @@ Public Class ObjectItem
   ''' <summary>Feld: IdentDocHdrNbr. Invoce with install fee <caption=Rechnung mit Montagegebühr> <fielduse=hidden> <prompt=Rechnung in der der Chip verrechnet wurde> <sort=61></summary>
   <DisplayName("Rechnung mit Montagegebühr"), Description("Feld: IdentDocHdrNbr. Invoce with install fee <caption=Rechnung mit Montagegebühr> <fielduse=hidden> <prompt=Rechnung in der der Chip verrechnet wurde> <sort=61>")>
   <Display(Name:="Rechnung mit Montagegebühr", Description:="Invoce with install fee", ShortName:="Rechnung mit Montagegebühr", Prompt:="Rechnung in der der Chip verrechnet wurde", Order:=61, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="IdentDocHdrNbr", Usage:=Usage.SystemField, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="IdentDocHdrNbr", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public Property IdentDocHdrNbr As String

@@ -56,7 +56,7 @@ Public Class ObjectItemType
     <ComponentModel.DisplayName("Behältertyp"),
     ComponentModel.Description("Feld: ObItemDesc. Description like Einzelbehälter; Kleiner Behälter, Umleerer, etc. <caption=Behältertyp> <fielduse=mand> <prompt=Typ des Behälters> <sort=2>")>
     <ComponentModel.DataAnnotations.Display(Name:="Behältertyp", ShortName:="Behältertyp", Description:="Description like Einzelbehälter; Kleiner Behälter, Umleerer, etc.", Prompt:="Typ des Behälters", Order:=2, AutoGenerateFilter:=True, AutoGenerateField:=True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="ObItemDesc", Usage:=Ixtelix.Data.Usage.[String], MaxLength:=50)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="ObItemDesc", Usage:=Ixtelix.Data.Usage.Mandatory, MaxLength:=50)>
     <ComponentModel.DataAnnotations.Editable(True)>
     <ComponentModel.DataAnnotations.Required>
     <ComponentModel.Browsable(True)>

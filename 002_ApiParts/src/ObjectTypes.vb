@@ -61,7 +61,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Key")> _
      <Global.System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1>")> _
      <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Global.Ixtelix.Data.Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Global.Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
      <Editable(True)> _
      <Browsable(False)> _
      Public ReadOnly Property Key() As System.Guid
@@ -82,7 +82,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Behältertyp")> _
      <Global.System.ComponentModel.Description("Feld: DesType. Descrption like m3 Mulde, 30m3 Presscontainer, Bio250G, etc. <caption=Behältertyp> <fielduse=edit> <prompt=Typ des behälters> <sort=2>")> _
      <Display(Name:="Behältertyp", Description:="Descrption like m3 Mulde, 30m3 Presscontainer, Bio250G, etc.", ShortName:="Behältertyp", Prompt:="Typ des behälters", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DesType", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=25)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DesType", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=25)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property DesType() As String
@@ -101,7 +101,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Behälterbeschreibung")> _
      <Global.System.ComponentModel.Description("Feld: Desc. Bio Grün am Strassenrand, etc. <caption=Behälterbeschreibung> <fielduse=edit> <prompt=Beschreibung des Behälters> <sort=3>")> _
      <Display(Name:="Behälterbeschreibung", Description:="Bio Grün am Strassenrand, etc.", ShortName:="Behälterbeschreibung", Prompt:="Beschreibung des Behälters", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Desc", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=500)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Desc", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=500)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property Desc() As String
@@ -120,7 +120,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Behälterbeschreibung F")> _
     <Global.System.ComponentModel.Description("Feld: DescF. Bio Grün am Strassenrand, etc. <caption=Behälterbeschreibung F> <fielduse=edit> <prompt=Beschreibung des Behälters> <sort=4>")> _
     <Display(Name:="Behälterbeschreibung F", Description:="Bio Grün am Strassenrand, etc.", ShortName:="Behälterbeschreibung F", Prompt:="Beschreibung des Behälters", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DescF", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=500)> _
+    <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DescF", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=500)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property DescF() As String
@@ -135,7 +135,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Behälterbeschreibung I")> _
     <Global.System.ComponentModel.Description("Feld: DescI. Bio Grün am Strassenrand, etc. <caption=Behälterbeschreibung I> <fielduse=edit> <prompt=Beschreibung des Behälters> <sort=5>")> _
     <Display(Name:="Behälterbeschreibung I", Description:="Bio Grün am Strassenrand, etc.", ShortName:="Behälterbeschreibung I", Prompt:="Beschreibung des Behälters", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DescI", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=500)> _
+    <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DescI", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=500)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property DescI() As String
@@ -150,7 +150,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Behälterbeschreibung E")> _
     <Global.System.ComponentModel.Description("Feld: DescE. Bio Grün am Strassenrand, etc. <caption=Behälterbeschreibung E> <fielduse=edit> <prompt=Beschreibung des Behälters> <sort=6>")> _
     <Display(Name:="Behälterbeschreibung E", Description:="Bio Grün am Strassenrand, etc.", ShortName:="Behälterbeschreibung E", Prompt:="Beschreibung des Behälters", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DescE", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=500)> _
+    <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DescE", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=500)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property DescE() As String
@@ -165,7 +165,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Bemerkungen")> _
      <Global.System.ComponentModel.Description("Feld: Notes. Possible comments <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen> <sort=7>")> _
      <Display(Name:="Bemerkungen", Description:="Possible comments", ShortName:="Bemerkungen", Prompt:="Bemerkungen", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Notes", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=2000)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Notes", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=2000)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property Notes() As String
@@ -183,7 +183,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("ID Grösse")> _
      <Global.System.ComponentModel.Description("Feld: IDType. Used from Balance for ID Typ big or small for pricing <caption=ID Grösse> <fielduse=edit> <prompt=Chipgrösse für Verrechnung> <sort=8>")> _
      <Display(Name:="ID Grösse", Description:="Used from Balance for ID Typ big or small for pricing", ShortName:="ID Grösse", Prompt:="Chipgrösse für Verrechnung", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="IDType", Usage:=Global.Ixtelix.Data.Usage.Assignable)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="IDType", Usage:=Global.Ixtelix.Data.Usage.Edit)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property IDType() As Integer?
@@ -206,7 +206,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Mutationsdatum")> _
      <Global.System.ComponentModel.Description("Feld: DateEdited. <caption=Mutationsdatum> <fielduse=hidden> <prompt=> <sort=10>")> _
      <Display(Name:="Mutationsdatum", ShortName:="Mutationsdatum", Order:=10, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Global.Ixtelix.Data.Usage.Key, NoSearch:=True, NoFilter:=True)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Global.Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public ReadOnly Property DateEdited() As DateTime
@@ -222,7 +222,7 @@ Partial Public Class ObjectType
      <Global.System.ComponentModel.DisplayName("Erfasser")> _
      <Global.System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=hidden> <prompt=Erfasser> <sort=11>")> _
      <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=11, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UserEdited", Usage:=Global.Ixtelix.Data.Usage.Key, MaxLength:=25, NoSearch:=True, NoFilter:=True)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UserEdited", Usage:=Global.Ixtelix.Data.Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public ReadOnly Property UserEdited() As String
@@ -408,7 +408,7 @@ Partial Public Class ObjectUse
      <Global.System.ComponentModel.DisplayName("Key")> _
      <Global.System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
      <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Global.Ixtelix.Data.Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Global.Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
      <Editable(True)> _
      <Browsable(False)> _
      Public ReadOnly Property Key() As System.Guid
@@ -428,7 +428,7 @@ Partial Public Class ObjectUse
      <Global.System.ComponentModel.DisplayName("Code")> _
      <Global.System.ComponentModel.Description("Feld: UseCode. <caption=Code> <fielduse=edit> <promptkurzbezeichnung=> <sort=2>")> _
      <Display(Name:="Code", ShortName:="Code", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UseCode", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=10)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UseCode", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=10)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property UseCode() As String
@@ -444,7 +444,7 @@ Partial Public Class ObjectUse
      <Global.System.ComponentModel.DisplayName("Beschreibung")> _
      <Global.System.ComponentModel.Description("Feld: UseDesc. <caption=Beschreibung> <fielduse=edit> <prompt=Gebrauchsbeschreibung> <sort=3>")> _
      <Display(Name:="Beschreibung", ShortName:="Beschreibung", Prompt:="Gebrauchsbeschreibung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UseDesc", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=250)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UseDesc", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=250)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property UseDesc() As String
@@ -466,7 +466,7 @@ Partial Public Class ObjectUse
      <Global.System.ComponentModel.DisplayName("Aenderungsdatum")> _
      <Global.System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")> _
      <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Global.Ixtelix.Data.Usage.ReadOnly)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Global.Ixtelix.Data.Usage.View)> _
      <Editable(False)> _
      <Browsable(True)> _
      Public ReadOnly Property DateEdited() As DateTime
@@ -479,7 +479,7 @@ Partial Public Class ObjectUse
      <Global.System.ComponentModel.DisplayName("Erfasser")> _
      <Global.System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")> _
      <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UserEdited", Usage:=Global.Ixtelix.Data.Usage.ReadOnly, MaxLength:=25)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UserEdited", Usage:=Global.Ixtelix.Data.Usage.View, MaxLength:=25)> _
      <Editable(False)> _
      <Browsable(True)> _
      Public ReadOnly Property UserEdited() As String
@@ -613,7 +613,7 @@ Partial Public Class OrderType
      <Global.System.ComponentModel.DisplayName("Key")> _
      <Global.System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
      <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Global.Ixtelix.Data.Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Global.Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
      <Editable(True)> _
      <Browsable(False)> _
      Public ReadOnly Property Key() As System.Guid
@@ -650,7 +650,7 @@ Partial Public Class OrderType
      <Global.System.ComponentModel.DisplayName("Beschreibung")> _
      <Global.System.ComponentModel.Description("Feld: Desc. Description oif ordertype <caption=Beschreibung> <fielduse=edit> <prompt=Notizen / Beschreibung> <sort=3>")> _
      <Display(Name:="Beschreibung", Description:="Description oif ordertype", ShortName:="Beschreibung", Prompt:="Notizen / Beschreibung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Desc", Usage:=Global.Ixtelix.Data.Usage.Assignable, MaxLength:=255)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="Desc", Usage:=Global.Ixtelix.Data.Usage.Edit, MaxLength:=255)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property Desc() As String
@@ -669,7 +669,7 @@ Partial Public Class OrderType
      <Global.System.ComponentModel.DisplayName("Aktiv")> _
      <Global.System.ComponentModel.Description("Feld: IsActiv. <caption=Aktiv> <fielduse=edit> <prompt=Bestelltypus aktiv> <sort=4>")> _
      <Display(Name:="Aktiv", ShortName:="Aktiv", Prompt:="Bestelltypus aktiv", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="IsActiv", Usage:=Global.Ixtelix.Data.Usage.Assignable)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="IsActiv", Usage:=Global.Ixtelix.Data.Usage.Edit)> _
      <Editable(True)> _
      <Browsable(True)> _
      Public Property IsActiv() As Boolean
@@ -691,7 +691,7 @@ Partial Public Class OrderType
      <Global.System.ComponentModel.DisplayName("Aenderungsdatum")> _
      <Global.System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=6>")> _
      <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Global.Ixtelix.Data.Usage.ReadOnly)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Global.Ixtelix.Data.Usage.View)> _
      <Editable(False)> _
      <Browsable(True)> _
      Public ReadOnly Property DateEdited() As Global.System.Nullable(Of DateTime)
@@ -703,7 +703,7 @@ Partial Public Class OrderType
      <Global.System.ComponentModel.DisplayName("Erfasser")> _
      <Global.System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=7>")> _
      <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UserEdited", Usage:=Global.Ixtelix.Data.Usage.ReadOnly, MaxLength:=25)> _
+     <Global.Ixtelix.Data.EntityMemberMetadataAttribute(FieldName:="UserEdited", Usage:=Global.Ixtelix.Data.Usage.View, MaxLength:=25)> _
      <Editable(False)> _
      <Browsable(True)> _
      Public ReadOnly Property UserEdited() As String

@@ -997,7 +997,7 @@ Public Class Part
   <DisplayName("MwSt. Verkauf")>
   <Description("Feld: TaxCodeER. VAT Code income Sales price   Sollte via dropdown aus tabelle geladen werden <caption=MwSt. Verkauf> <fielduse=dd> <prompt=Merwertsteuercode> <sort=33>")>
   <Display(Name:="MwSt. Verkauf", Description:="VAT Code income Sales price  Sollte via dropdown aus tabelle geladen werden", ShortName:="MwSt. Verkauf", Prompt:="Merwertsteuercode", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="TaxCodeER", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="TaxCodeER", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property TaxCodeER As Guid?
@@ -1012,7 +1012,7 @@ Public Class Part
   <DisplayName("MwSt. Verkauf")>
   <Description("Feld: TaxCodeER. VAT Code income Sales price   Sollte via dropdown aus tabelle geladen werden <caption=MwSt. Verkauf> <fielduse=dd> <prompt=Merwertsteuercode> <sort=33>")>
   <Display(Name:="MwSt. Verkauf", Description:="VAT Code income Sales price  Sollte via dropdown aus tabelle geladen werden", ShortName:="MwSt. Verkauf", Prompt:="Merwertsteuercode", Order:=33, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TaxCodeER", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="TaxCodeER", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property TaxCodeERObj As DataRowObject
@@ -1032,7 +1032,7 @@ Public Class Part
   <DisplayName("MwSt. Einkauf")>
   <Description("Feld: TaxCodeA. VAT Code purchase   Sollte via dropdown aus tabelle geladen werden <caption=MwSt. Einkauf> <fielduse=dd> <prompt=Merwertsteuercode für Einkauf> <sort=34>")>
   <Display(Name:="MwSt. Einkauf", Description:="VAT Code purchase  Sollte via dropdown aus tabelle geladen werden", ShortName:="MwSt. Einkauf", Prompt:="Merwertsteuercode für Einkauf", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="TaxCodeA", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="TaxCodeA", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property TaxCodeA As Guid?
@@ -1047,7 +1047,7 @@ Public Class Part
   <DisplayName("MwSt. Einkauf")>
   <Description("Feld: TaxCodeA. VAT Code purchase   Sollte via dropdown aus tabelle geladen werden <caption=MwSt. Einkauf> <fielduse=dd> <prompt=Merwertsteuercode für Einkauf> <sort=34>")>
   <Display(Name:="MwSt. Einkauf", Description:="VAT Code purchase  Sollte via dropdown aus tabelle geladen werden", ShortName:="MwSt. Einkauf", Prompt:="Merwertsteuercode für Einkauf", Order:=34, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TaxCodeA", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="TaxCodeA", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property TaxCodeAObj As DataRowObject
@@ -1161,7 +1161,7 @@ Public Class Part
   <DisplayName("Erlöskonto")>
   <Description("Feld: IncomeAccKey. account nbr for debit invoice   , sollte auf Kontotabelle übernommen werden <caption=Erlöskonto> <fielduse=dd> <prompt=Bitte Erlöskonto auswählen..> <sort=40>")>
   <Display(Name:="Erlöskonto", Description:="account nbr for debit invoice  , sollte auf Kontotabelle übernommen werden", ShortName:="Erlöskonto", Prompt:="Bitte Erlöskonto auswählen..", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property IncomeAccKey As Guid?
@@ -1176,7 +1176,7 @@ Public Class Part
   <DisplayName("Erlöskonto")>
   <Description("Feld: IncomeAccKey. account nbr for debit invoice   , sollte auf Kontotabelle übernommen werden <caption=Erlöskonto> <fielduse=dd> <prompt=Bitte Erlöskonto auswählen..> <sort=40>")>
   <Display(Name:="Erlöskonto", Description:="account nbr for debit invoice  , sollte auf Kontotabelle übernommen werden", ShortName:="Erlöskonto", Prompt:="Bitte Erlöskonto auswählen..", Order:=40, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="IncomeAccKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property IncomeAcc As DataRowObject
@@ -1196,7 +1196,7 @@ Public Class Part
   <DisplayName("Aufwandskonto")>
   <Description("Feld: ExpenseAccKey. account nbr for credit invoice   , sollte auf Kontotabelle übernommen werden <caption=Aufwandskonto> <fielduse=dd> <prompt=Bitte Einkaufskonto auswählen..> <sort=41>")>
   <Display(Name:="Aufwandskonto", Description:="account nbr for credit invoice  , sollte auf Kontotabelle übernommen werden", ShortName:="Aufwandskonto", Prompt:="Bitte Einkaufskonto auswählen..", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ExpenseAccKey As Guid?
@@ -1211,7 +1211,7 @@ Public Class Part
   <DisplayName("Aufwandskonto")>
   <Description("Feld: ExpenseAccKey. account nbr for credit invoice   , sollte auf Kontotabelle übernommen werden <caption=Aufwandskonto> <fielduse=dd> <prompt=Bitte Einkaufskonto auswählen..> <sort=41>")>
   <Display(Name:="Aufwandskonto", Description:="account nbr for credit invoice  , sollte auf Kontotabelle übernommen werden", ShortName:="Aufwandskonto", Prompt:="Bitte Einkaufskonto auswählen..", Order:=41, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ExpenseAccKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ExpenseAcc As DataRowObject
@@ -1230,7 +1230,7 @@ Public Class Part
   <DisplayName("Kostenstelle")>
   <Description("Feld: CostCenterKey. account nbr for cost center   , sollte auf Kontotabelle übernommen werden <caption=Kostenstelle> <fielduse=dd> <prompt=Bitte Kostenstelle auswählen..> <sort=42>")>
   <Display(Name:="Kostenstelle", Description:="account nbr for cost center  , sollte auf Kontotabelle übernommen werden", ShortName:="Kostenstelle", Prompt:="Bitte Kostenstelle auswählen..", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property CostCenterKey As Guid?
@@ -1245,7 +1245,7 @@ Public Class Part
   <DisplayName("Kostenstelle")>
   <Description("Feld: CostCenterKey. account nbr for cost center   , sollte auf Kontotabelle übernommen werden <caption=Kostenstelle> <fielduse=dd> <prompt=Bitte Kostenstelle auswählen..> <sort=42>")>
   <Display(Name:="Kostenstelle", Description:="account nbr for cost center  , sollte auf Kontotabelle übernommen werden", ShortName:="Kostenstelle", Prompt:="Bitte Kostenstelle auswählen..", Order:=42, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property CostCenter As DataRowObject
@@ -1264,7 +1264,7 @@ Public Class Part
   <DisplayName("Kostenträger")>
   <Description("Feld: ProfitCenterKey. account nbr for Proficenter   , sollte auf Kontotabelle übernommen werden <caption=Kostenträger> <fielduse=dd> <prompt=Bitte Kostenträger auswählen..> <sort=43>")>
   <Display(Name:="Kostenträger", Description:="account nbr for Proficenter  , sollte auf Kontotabelle übernommen werden", ShortName:="Kostenträger", Prompt:="Bitte Kostenträger auswählen..", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ProfitCenterKey As Guid?
@@ -1279,7 +1279,7 @@ Public Class Part
   <DisplayName("Kostenträger")>
   <Description("Feld: ProfitCenterKey. account nbr for Proficenter   , sollte auf Kontotabelle übernommen werden <caption=Kostenträger> <fielduse=dd> <prompt=Bitte Kostenträger auswählen..> <sort=43>")>
   <Display(Name:="Kostenträger", Description:="account nbr for Proficenter  , sollte auf Kontotabelle übernommen werden", ShortName:="Kostenträger", Prompt:="Bitte Kostenträger auswählen..", Order:=43, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ProfitCenter As DataRowObject
@@ -1328,7 +1328,7 @@ Public Class Part
   <DisplayName("Standardlieferant")>
   <Description("Feld: DefSupplierKey. Standardlieferant aus Adressen <caption=Standardlieferant> <fielduse=dd> <prompt=> <sort=46>")>
   <Display(Name:="Standardlieferant", Description:="Standardlieferant aus Adressen", ShortName:="Standardlieferant", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="DefSupplierKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DefSupplierKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property DefSupplierKey As Guid?
@@ -1343,7 +1343,7 @@ Public Class Part
   <DisplayName("Standardlieferant")>
   <Description("Feld: DefSupplierKey. Standardlieferant aus Adressen <caption=Standardlieferant> <fielduse=dd> <prompt=> <sort=46>")>
   <Display(Name:="Standardlieferant", Description:="Standardlieferant aus Adressen", ShortName:="Standardlieferant", Order:=46, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DefSupplierKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DefSupplierKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property DefSupplier As DataRowObject

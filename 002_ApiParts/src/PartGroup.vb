@@ -71,7 +71,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1>")>
 	<Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Invisible, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 	<Editable(True)>
 	<System.ComponentModel.Browsable(False)>
 	Public ReadOnly Property Key() As System.Guid
@@ -114,7 +114,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Beschreibung")>
 	<Description("Feld: PartGrpDesc. Group description <caption=Beschreibung> <fielduse=edit> <prompt=Gruppenbeschreibung> <sort=3>")>
 	<Display(Name:="Beschreibung", Description:="Group description", ShortName:="Beschreibung", Prompt:="Gruppenbeschreibung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="PartGrpDesc", Usage:=Usage.Editing, MaxLength:=50)>
+	<EntityMemberMetadata(FieldName:="PartGrpDesc", Usage:=Usage.Edit, MaxLength:=50)>
 	<Editable(True)>
 	<System.ComponentModel.Browsable(True)>
 	Public Property PartGrpDesc() As String
@@ -136,7 +136,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Gruppenlevel")>
 	<Description("Feld: Level. Level des eingenen Eintrages <caption=Gruppenlevel> <fielduse=hidden> <prompt=...g> <sort=4>")>
 	<Display(Name:="Gruppenlevel", Description:="Level des eingenen Eintrages", ShortName:="Gruppenlevel", Prompt:="...g", Order:=4, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Level", Usage:=Usage.Invisible, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="Level", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<System.ComponentModel.Browsable(True)>
 	Public Property Level() As Integer?
@@ -158,7 +158,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Vaternode")>
 	<Description("Feld: ParentNode. Uebergeordneter Knoten <caption=Vaternode> <fielduse=hidden> <prompt=Vaternode> <sort=5>")>
 	<Display(Name:="Vaternode", Description:="Uebergeordneter Knoten", ShortName:="Vaternode", Prompt:="Vaternode", Order:=5, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="ParentNode", Usage:=Usage.Invisible, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="ParentNode", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<System.ComponentModel.Browsable(True)>
 	Public Property ParentNode() As Integer?
@@ -178,7 +178,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Topnode")>
 	<Description("Feld: TopNode. <caption=Topnode> <fielduse=hidden> <prompt=Topnode> <sort=6>")>
 	<Display(Name:="Topnode", ShortName:="Topnode", Prompt:="Topnode", Order:=6, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="TopNode", Usage:=Usage.Invisible, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="TopNode", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<System.ComponentModel.Browsable(True)>
 	Public Property TopNode() As Integer?
@@ -198,7 +198,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Erfassungsdatumn")>
 	<Description("Feld: DateEdited. <caption=Erfassungsdatumn> <fielduse=view> <prompt=> <sort=8>")>
 	<Display(Name:="Erfassungsdatumn", ShortName:="Erfassungsdatumn", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
 	<Editable(False)>
 	<System.ComponentModel.Browsable(True)>
 	Public ReadOnly Property DateEdited() As System.DateTime
@@ -218,7 +218,7 @@ Public Class PartGroup
 	<System.ComponentModel.DisplayName("Erfasser")>
 	<Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=> <sort=9>")>
 	<Display(Name:="Erfasser", ShortName:="Erfasser", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
 	<Editable(False)>
 	<System.ComponentModel.Browsable(True)>
 	Public ReadOnly Property UserEdited() As String

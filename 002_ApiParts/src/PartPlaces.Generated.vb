@@ -34,7 +34,7 @@ Public Class PartPlace
   <DisplayName("Key")> _
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1>")> _
   <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
   <Editable(True)> _
   <Browsable(False)> _
   Public ReadOnly Property Key As Guid
@@ -68,7 +68,7 @@ Public Class PartPlace
   <DisplayName("Erfassungsdatum")> _
   <Description("Feld: DateEdited. <caption=Erfassungsdatum> <fielduse=view> <prompt=Erfassungsdatum> <sort=4>")> _
   <Display(Name:="Erfassungsdatum", ShortName:="Erfassungsdatum", Prompt:="Erfassungsdatum", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.Record)> _
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public ReadOnly Property DateEdited As DateTime
@@ -80,7 +80,7 @@ Public Class PartPlace
   <DisplayName("Erfasser")> _
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=> <sort=5>")> _
   <Display(Name:="Erfasser", ShortName:="Erfasser", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.Record, MaxLength:=25)> _
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public ReadOnly Property UserEdited As String

@@ -38,7 +38,7 @@ Public Class VeVaCode
   <DisplayName("Key")> _
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
   <Editable(True)> _
   <Browsable(False)> _
   Public ReadOnly Property Key As Guid
@@ -136,7 +136,7 @@ Public Class VeVaCode
   <DisplayName("Aenderungsdatum")> _
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=7>")> _
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.Record)> _
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public ReadOnly Property DateEdited As DateTime
@@ -150,7 +150,7 @@ Public Class VeVaCode
   <DisplayName("Erfasser")> _
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=8>")> _
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.Record, MaxLength:=25)> _
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public ReadOnly Property UserEdited As String

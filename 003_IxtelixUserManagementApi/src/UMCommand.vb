@@ -49,7 +49,7 @@ Public Class UMCommand
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateFilter:=False, AutoGenerateField:=False)>
     <EntityMemberMetadata(FieldName:="Key",
-                            Usage:=Usage.Key,
+                            Usage:=Usage.Hidden,
                         NoSearch:=True,
                         NoFilter:=True,
                       IsPrimaryKey:=True)>
@@ -76,7 +76,7 @@ Public Class UMCommand
     <Description("Feld: cmdName. Name of the command <caption=Befehlsname> <fielduse=edit> <prompt=Name des Befehls> <sort=2>")>
     <Display(Name:="Befehlsname", Description:="Name of the command", ShortName:="Befehlsname", Prompt:="Name des Befehls", Order:=2, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="cmdName",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=150)>
     <Editable(True)>
     <Browsable(True)>
@@ -101,7 +101,7 @@ Public Class UMCommand
     <Description("Feld: GroupName. Name der Gruppe <caption=Gruppenname> <fielduse=edit> <prompt=Bemerkungen zur Gruppe> <nosearch> <nofilter> <sort=3>")>
     <Display(Name:="Gruppenname", Description:="Name der Gruppe", ShortName:="Gruppenname", Prompt:="Bemerkungen zur Gruppe", Order:=3, AutoGenerateFilter:=False, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="GroupName",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=150,
                          NoSearch:=True,
                          NoFilter:=True)>
@@ -127,7 +127,7 @@ Public Class UMCommand
     <Description("Feld: WindowTitle. Fenster Title <caption=Fenstertitle> <fielduse=edit> <prompt=Der Title des Fensters> <sort=4>")>
     <Display(Name:="Fenstertitle", Description:="Fenster Title", ShortName:="Fenstertitle", Prompt:="Der Title des Fensters", Order:=4, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="WindowTitle",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=250)>
     <Editable(True)>
     <Browsable(True)>
@@ -150,7 +150,7 @@ Public Class UMCommand
     <Description("Feld: DisplayName. Anzeigenname <caption=Anzeigename> <fielduse=edit> <prompt=Anzeigename> <sort=5>")>
     <Display(Name:="Anzeigename", Description:="Anzeigenname", ShortName:="Anzeigename", Prompt:="Anzeigename", Order:=5, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="DisplayName",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=200)>
     <Editable(True)>
     <Browsable(True)>
@@ -175,7 +175,7 @@ Public Class UMCommand
     <Description("Feld: cmdDisplayName. Befehl Name Anzeigen <caption=Befehl Anzeigename> <fielduse=hidden> <prompt=Befehl Anzeigename> <sort=6>")>
     <Display(Name:="Befehl Anzeigename", Description:="Befehl Name Anzeigen", ShortName:="Befehl Anzeigename", Prompt:="Befehl Anzeigename", Order:=6, AutoGenerateFilter:=False, AutoGenerateField:=False)>
     <EntityMemberMetadata(FieldName:="cmdDisplayName",
-                            Usage:=Usage.Key,
+                            Usage:=Usage.Hidden,
                         MaxLength:=200,
                          NoSearch:=True,
                          NoFilter:=True)>
@@ -200,7 +200,7 @@ Public Class UMCommand
     <Description("Feld: ViewModelName. ViewModel Name <caption=ViewModelName> <fielduse=edit> <prompt=Name des ViewModel> <sort=7>")>
     <Display(Name:="ViewModelName", Description:="ViewModel Name", ShortName:="ViewModelName", Prompt:="Name des ViewModel", Order:=7, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="ViewModelName",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=200)>
     <Editable(True)>
     <Browsable(True)>
@@ -223,7 +223,7 @@ Public Class UMCommand
     <Description("Feld: WindowName. Fenster Name <caption=Fenster-Name> <fielduse=edit> <prompt=Name des Fensters> <sort=8>")>
     <Display(Name:="Fenster-Name", Description:="Fenster Name", ShortName:="Fenster-Name", Prompt:="Name des Fensters", Order:=8, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="WindowName",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=250)>
     <Editable(True)>
     <Browsable(True)>
@@ -246,7 +246,7 @@ Public Class UMCommand
     <Description("Feld: TabName. Tab Name <caption=Tab Name> <fielduse=edit> <prompt=Tab Name> <sort=9>")>
     <Display(Name:="Tab Name", Description:="Tab Name", ShortName:="Tab Name", Prompt:="Tab Name", Order:=9, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="TabName",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         MaxLength:=150)>
     <Editable(True)>
     <Browsable(True)>
@@ -269,7 +269,7 @@ Public Class UMCommand
     <Description("Feld: SortOrderMenu. Menü Sortierung <caption=Menü Sortierung> <fielduse=edit> <prompt=Menü Sortierung> <sort=10>")>
     <Display(Name:="Menü Sortierung", Description:="Menü Sortierung", ShortName:="Menü Sortierung", Prompt:="Menü Sortierung", Order:=10, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="SortOrderMenu",
-                            Usage:=Usage.Openly)>
+                            Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property SortOrderMenu As System.Nullable(Of Integer)
@@ -293,7 +293,7 @@ Public Class UMCommand
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=11>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=11, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="DateEdited",
-                            Usage:=Usage.ClientUp)>
+                            Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public Property DateEdited As System.DateTime
@@ -316,7 +316,7 @@ Public Class UMCommand
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=12>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=12, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="UserEdited",
-                            Usage:=Usage.ClientUp,
+                            Usage:=Usage.View,
                         MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>

@@ -42,7 +42,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Primary, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     Public Property Key As Guid
         Get
             Return GetRowValue(Of System.Guid)("Key")
@@ -62,7 +62,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("AD aktiv"), Description("Feld: IsADLogin. <caption=AD aktiv> <fielduse=edit> <prompt=Ist im AD definiert> <sort=2>")>
     <DataAnnotations.Display(Name:="AD aktiv", ShortName:="AD aktiv", Prompt:="Ist im AD definiert", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsADLogin", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="IsADLogin", Usage:=Usage.Edit)>
     Public Property IsADLogin As Boolean
         Get
             ' A missing value reads as False, so a user counts as having no directory login unless
@@ -84,7 +84,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("AD Login"), Description("Feld: ADLogin. <caption=AD Login> <fielduse=edit> <prompt=Loginname aus AD> <sort=3>")>
     <DataAnnotations.Display(Name:="AD Login", ShortName:="AD Login", Prompt:="Loginname aus AD", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ADLogin", Usage:=Usage.Normal, MaxLength:=100)>
+    <EntityMemberMetadata(FieldName:="ADLogin", Usage:=Usage.Edit, MaxLength:=100)>
     Public Property ADLogin As String
         Get
             Return GetRowValue(Of String)("ADLogin")
@@ -104,7 +104,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Login"), Description("Feld: Login. <caption=Login> <fielduse=edit> <prompt=Lognin Name> <sort=4>")>
     <DataAnnotations.Display(Name:="Login", ShortName:="Login", Prompt:="Lognin Name", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Login", Usage:=Usage.Normal, MaxLength:=50, IsUnique:=True)>
+    <EntityMemberMetadata(FieldName:="Login", Usage:=Usage.Edit, MaxLength:=50, IsUnique:=True)>
     Public Property Login As String
         Get
             ' Defaults to an empty string, so callers of Login do not need to guard against
@@ -126,7 +126,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Passwort"), Description("Feld: Password. Pasword should be crypted <caption=Passwort> <fielduse=hidden> <prompt=Passwort eingeben> <sort=5>")>
     <DataAnnotations.Display(Name:="Passwort", Description:="Pasword should be crypted", ShortName:="Passwort", Prompt:="Passwort eingeben", Order:=5, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Password", Usage:=Usage.Primary, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="Password", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
     Public Property [Password] As String
         Get
             Return GetRowValue(Of String)("Password")
@@ -146,7 +146,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Mitarbeiter"), Description("Feld: EmployeeKey. <caption=Mitarbeiter> <fielduse=hidden> <prompt=> <sort=6>")>
     <DataAnnotations.Display(Name:="Mitarbeiter", ShortName:="Mitarbeiter", Order:=6, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="EmployeeKey", Usage:=Usage.Primary, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="EmployeeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property EmployeeKey As Global.System.Nullable(Of Guid)
         Get
             Return GetRowValue(Of System.Guid?)("EmployeeKey")
@@ -166,7 +166,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Notes"), Description("Feld: Notes. <caption=Notes> <fielduse=Edit> <prompt=Bemerkungen> <sort=7>")>
     <DataAnnotations.Display(Name:="Notes", ShortName:="Notes", Prompt:="Bemerkungen", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Normal, MaxLength:=2000)>
+    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=2000)>
     Public Property Notes As String
         Get
             Return GetRowValue(Of String)("Notes")
@@ -186,7 +186,7 @@ Public Class UMUser
     <Browsable(False)>
     <DisplayName("Zugriffsgruppe"), Description("Feld: GroupKey. Key to groups <caption=Zugriffsgruppe> <fielduse=edit> <prompt=Gruppenname für Zugriffsberechtigungen> <sort=8>")>
     <DataAnnotations.Display(Name:="Zugriffsgruppe", Description:="Key to groups", ShortName:="Zugriffsgruppe", Prompt:="Gruppenname für Zugriffsberechtigungen", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="GroupKey", Usage:=Usage.Normal, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUMGroups", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="GroupKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUMGroups", PkFieldName:="Key")>
     Public Property GroupKey As Guid
         Get
             Return GetRowValue(Of System.Guid)("GroupKey")
@@ -203,7 +203,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Zugriffsgruppe"), Description("Feld: GroupKey. Key to groups <caption=Zugriffsgruppe> <fielduse=edit> <prompt=Gruppenname für Zugriffsberechtigungen> <sort=8>")>
     <DataAnnotations.Display(Name:="Zugriffsgruppe", Description:="Key to groups", ShortName:="Zugriffsgruppe", Prompt:="Gruppenname für Zugriffsberechtigungen", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="GroupKey", Usage:=Usage.Normal, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUMGroups", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="GroupKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUMGroups", PkFieldName:="Key")>
     Public ReadOnly Property Group As UMGroup
         Get
             ' The lookup runs only while the cached group is Nothing, so a key with no matching
@@ -229,7 +229,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Aktiv"), Description("Feld: IsInactiv. Flag if active <caption=Aktiv> <fielduse=Edit> <prompt=Aktiv oder Inaktif> <sort=9>")>
     <DataAnnotations.Display(Name:="Aktiv", Description:="Flag if active", ShortName:="Aktiv", Prompt:="Aktiv oder Inaktif", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsInactiv", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="IsInactiv", Usage:=Usage.Edit)>
     Public Property IsInactiv As Boolean
         Get
             ' A missing value reads as False, so a user without this flag counts as active.
@@ -250,7 +250,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Mandantenselektion"), Description("Feld: IsMandant. Selektiv für Mandanten <caption=Mandantenselektion> <fielduse=Edit> <prompt=Aktiv falls selektiv für Mandanten> <sort=10>")>
     <DataAnnotations.Display(Name:="Mandantenselektion", Description:="Selektiv für Mandanten", ShortName:="Mandantenselektion", Prompt:="Aktiv falls selektiv für Mandanten", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsMandant", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="IsMandant", Usage:=Usage.Edit)>
     Public Property IsMandant As Global.System.Nullable(Of Boolean)
         Get
             ' The property is nullable, yet False is given as the default, and the constructor
@@ -272,7 +272,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=11>")>
     <DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.System)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     Public Property DateEdited As Date
         Get
             ' 1900-01-01 00:00 is returned when no date is held, so code testing for "never
@@ -294,7 +294,7 @@ Public Class UMUser
     <Browsable(True)>
     <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=12>")>
     <DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.System, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     Public Property UserEdited As String
         Get
             Return GetRowValue(Of String)("UserEdited", "")
@@ -549,7 +549,7 @@ Public Class UMCompaniesToUser
     <Browsable(True)>
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Primary, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     Public Property Key As Guid
         Get
             Return GetRowValue(Of System.Guid)("Key")
@@ -569,7 +569,7 @@ Public Class UMCompaniesToUser
     <Browsable(False)>
     <DisplayName("Userkey"), Description("Feld: Userkey. <caption=> <fielduse=edit> <prompt=Key zu Benutzer> <sort=2>")>
     <DataAnnotations.Display(Prompt:="Key zu Benutzer", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Userkey", Usage:=Usage.Normal, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUMUsers", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="Userkey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUMUsers", PkFieldName:="Key")>
     Public Property Userkey As Guid
         Get
             Return GetRowValue(Of Guid)("Userkey")
@@ -586,7 +586,7 @@ Public Class UMCompaniesToUser
     <Browsable(True)>
     <DisplayName("Userkey"), Description("Feld: Userkey. <caption=> <fielduse=edit> <prompt=Key zu Benutzer> <sort=2>")>
     <DataAnnotations.Display(Prompt:="Key zu Benutzer", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Userkey", Usage:=Usage.Normal, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUMUsers", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="Userkey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUMUsers", PkFieldName:="Key")>
     Public ReadOnly Property User As UMUser
         Get
             ' The lookup runs only while the cached user is Nothing, so an unknown Userkey is
@@ -612,7 +612,7 @@ Public Class UMCompaniesToUser
     <Browsable(True)>
     <DisplayName("Companykey"), Description("Feld: Companykey. <caption=> <fielduse=edit> <prompt=Key zur Firma> <sort=3>")>
     <DataAnnotations.Display(Prompt:="Key zur Firma", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Companykey", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Companykey", Usage:=Usage.Edit)>
     Public Property Companykey As Guid
         Get
             Return GetRowValue(Of System.Guid)("Companykey")
@@ -632,7 +632,7 @@ Public Class UMCompaniesToUser
     <Browsable(True)>
     <DisplayName("Zugriff"), Description("Feld: Accessallowed. <caption=Zugriff> <fielduse=edit> <prompt=1 = Zugriff erlaubt> <sort=4>")>
     <DataAnnotations.Display(Name:="Zugriff", ShortName:="Zugriff", Prompt:="1 = Zugriff erlaubt", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Accessallowed", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Accessallowed", Usage:=Usage.Edit)>
     Public Property Accessallowed As Boolean
         Get
             ' A missing value reads as False, so access to a company counts as denied unless set.
@@ -653,7 +653,7 @@ Public Class UMCompaniesToUser
     <Browsable(True)>
     <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")>
     <DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.System)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     Public Property DateEdited As Date
         Get
             ' 1900-01-01 00:00 stands in when no date is held.
@@ -674,7 +674,7 @@ Public Class UMCompaniesToUser
     <Browsable(True)>
     <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")>
     <DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.System, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     Public Property UserEdited As String
         Get
             Return GetRowValue(Of String)("UserEdited", "")

@@ -57,7 +57,7 @@ Public Class UMGroup
     <DisplayName("Gruppenname")>
     <Description("Feld: Groupname. Name of the Group <caption=Gruppenname> <fielduse=edit> <prompt=Name der Gruppe> <sort=2>")>
     <Display(Name:="Gruppenname", Description:="Name of the Group", ShortName:="Gruppenname", Prompt:="Name der Gruppe", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EditableAttribute(True), Browsable(True)>
-    <EntityMemberMetadata(FieldName:="Groupname", usage:=Usage.ExplicitlyEditable, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Groupname", usage:=Usage.Edit, MaxLength:=25)>
     Public Property Groupname As String
         Get
             ' An unset name is read as "", not Nothing.
@@ -73,7 +73,7 @@ Public Class UMGroup
     <DisplayName("Bemerkungen")>
     <Description("Feld: GroupRemarks. Renakrks the Group <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen zur Gruppe> <nosearch> <nofilter> <sort=3>")>
     <Display(Name:="Bemerkungen", Description:="Renakrks the Group", ShortName:="Bemerkungen", Prompt:="Bemerkungen zur Gruppe", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=False), EditableAttribute(True), Browsable(True)>
-    <EntityMemberMetadata(FieldName:="GroupRemarks", usage:=Usage.ExplicitlyEditable, MaxLength:=2000, NoFilter:=True, NoSearch:=True)>
+    <EntityMemberMetadata(FieldName:="GroupRemarks", usage:=Usage.Edit, MaxLength:=2000, NoFilter:=True, NoSearch:=True)>
     Public Property GroupRemarks As String
         Get
             Return GetRowValue(Of String)("GroupRemarks")
@@ -88,7 +88,7 @@ Public Class UMGroup
     <DisplayName("GruppenStandard")>
     <Description("Feld: IsGroupDefault. Die Standardgruppe andgeben <caption=GruppenStandard> <fielduse=edit> <prompt=Geben sie die standardgruppe> <sort=4>")>
     <Display(Name:="GruppenStandard", Description:="Die Standardgruppe andgeben", ShortName:="GruppenStandard", Prompt:="Geben sie die standardgruppe", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EditableAttribute(True), Browsable(True)>
-    <EntityMemberMetadata(FieldName:="IsGroupDefault", usage:=Usage.ExplicitlyEditable)>
+    <EntityMemberMetadata(FieldName:="IsGroupDefault", usage:=Usage.Edit)>
     Public Property IsGroupDefault As Boolean?
         Get
             ' The column is nullable, but the getter passes False as the fallback value.
@@ -134,7 +134,7 @@ Public Class UMGroup
     <DisplayName("Aenderungsdatum")>
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=7>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True), EditableAttribute(False), Browsable(True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", usage:=Usage.ReadOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", usage:=Usage.View)>
     Public Property DateEdited As Date
         Get
             ' An unset date is reported as 1 January 1900, not as Date.MinValue.
@@ -150,7 +150,7 @@ Public Class UMGroup
     <DisplayName("Erfasser")>
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=8>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True), EditableAttribute(False), Browsable(True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", usage:=Usage.ReadOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", usage:=Usage.View, MaxLength:=25)>
     Public Property UserEdited As String
         Get
             Return GetRowValue(Of String)("UserEdited", "")

@@ -27,7 +27,7 @@ Public Class UMLCProof
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1,
              AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Key As Guid
@@ -52,7 +52,7 @@ Public Class UMLCProof
     <Display(Name:="Systemname", ShortName:="Systemname",
              Prompt:="Name des Arbeitsplatzes", Order:=2,
              AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Name of the device")>
-    <EntityMemberMetadata(FieldName:="DeviceName", Usage:=(Usage.Required), MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeviceName", Usage:=Usage.Mandatory, MaxLength:=50)>
     <Editable(True)>
     <Required()>
     <Browsable(True)>
@@ -76,7 +76,7 @@ Public Class UMLCProof
     <Display(Name:="System-ID", ShortName:="System-ID", Description:="ID of the device",
              Prompt:="ID des Arbeitsplatzes", Order:=3,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeviceID", Usage:=(Usage.Required), MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeviceID", Usage:=Usage.Mandatory, MaxLength:=50)>
     <Editable(True)>
     <Required()>
     <Browsable(True)>
@@ -98,7 +98,7 @@ Public Class UMLCProof
     <Display(Name:="Windows Login", ShortName:="Windows Login", Description:="Name of the deviceWindows Login",
              Prompt:="Name des Windows Login", Order:=4,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="WindowsLogin", Usage:=(Usage.Required), MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="WindowsLogin", Usage:=Usage.Mandatory, MaxLength:=50)>
     <Editable(True)>
     <Required()>
     <Browsable(True)>
@@ -119,7 +119,7 @@ Public Class UMLCProof
     <Description("Feld: APPLogin. Name of the Application Login if available <caption=Applikationslogin> <fielduse=edit> <prompt=Name des Appliaktionslogin> <sort=5>")>
     <Display(Name:="Applikationslogin", ShortName:="Applikationslogin", Prompt:="Name des Appliaktionslogin", Description:="Name of the Application Login if available",
              Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="APPLogin", Usage:=Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="APPLogin", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property APPLogin As String
@@ -141,7 +141,7 @@ Public Class UMLCProof
     <Description("Feld: IP4Adress. IP 4 adress of pc <caption=IP4-Adressen> <fielduse=edit> <prompt=IP4 Adresse> <sort=6>")>
     <Display(Name:="IP4-Adressen", ShortName:="IP4-Adressen", Description:="IP 4 adress of pc", Prompt:="IP4 Adresse", Order:=6,
             AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IP4Adress", Usage:=Usage.None, MaxLength:=15)>
+    <EntityMemberMetadata(FieldName:="IP4Adress", Usage:=Usage.Edit, MaxLength:=15)>
     <Editable(True)>
     <Browsable(True)>
     Public Property IP4Adress As String
@@ -161,7 +161,7 @@ Public Class UMLCProof
     <Description("Feld: IP6Adress. IP 6 adress of pc <caption=IP6-Adressen> <fielduse=edit> <prompt=IP6 Adresse> <sort=7>")>
     <Display(Name:="IP6-Adressen", ShortName:="IP6-Adressen", Description:="IP 6 adress of pc", Prompt:="IP6 Adresse", Order:=7,
             AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IP6Adress", Usage:=Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="IP6Adress", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property IP6Adress As String
@@ -183,7 +183,7 @@ Public Class UMLCProof
     <Description("Feld: SignOnOff. true sign on; false sign off <caption=Sign On/off> <fielduse=edit> <prompt=True für Einlogen - False für Ausloggen> <sort=8>")>
     <Display(Name:="Sign On/off", ShortName:="Sign On/off", Prompt:="True für Einlogen - False für Ausloggen", Description:="true sign on; false sign off",
              Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SignOnOff", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="SignOnOff", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property SignOnOff As Boolean
@@ -206,7 +206,7 @@ Public Class UMLCProof
     <Description("Feld: SignOnOffTime. sign on/off time IP 4 adress of pc <caption=An/Abmeldezeit> <fielduse=edit> <prompt=An- Abmeldezeit> <sort=9>")>
     <Display(Name:="An/Abmeldezeit", ShortName:="An/Abmeldezeit", Prompt:="An- Abmeldezeit", Description:="sign on/off time IP 4 adress of pc",
              Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SignOnOffTime", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="SignOnOffTime", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property SignOnOffTime As Date?
@@ -228,7 +228,7 @@ Public Class UMLCProof
     <Description("Feld: LicenseAppCode. Number of License App <caption=Lizenzmodulnummer> <fielduse=edit> <prompt=Numemr des Lizenzapp> <sort=10>")>
     <Display(Name:="Lizenzmodulnummer", ShortName:="Lizenzmodulnummer", Prompt:="Numemr des Lizenzapp", Description:="Number of License App",
              Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="LicenseAppCode", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="LicenseAppCode", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property LicenseAppCode As Integer?
@@ -248,7 +248,7 @@ Public Class UMLCProof
     <Description("Feld: DBProfile. Name of DB Profile <caption=Datenbankprofilname> <fielduse=edit> <prompt=Name des Datenbankprofils> <sort=11>")>
     <Display(Name:="Datenbankprofilname", ShortName:="Datenbankprofilname", Prompt:="Name des Datenbankprofils", Description:="Name of DB Profile",
              Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DBProfile", Usage:=Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DBProfile", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DBProfile As String
@@ -268,7 +268,7 @@ Public Class UMLCProof
     <Description("Feld: DBName. Name of Database <caption=Datenbankname> <fielduse=edit> <prompt=Name der Datenbank> <sort=12>")>
     <Display(Name:="Datenbankname", ShortName:="Datenbankname", Prompt:="Name der Datenbank", Description:="Name of Database",
              Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DBName", Usage:=Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DBName", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DBName As String
@@ -288,7 +288,7 @@ Public Class UMLCProof
     <Description("Feld: DBServerName. Name of Database server <caption=Datenbanknameservername> <fielduse=edit> <prompt=Name des Datenbankservers> <sort=13>")>
     <Display(Name:="Datenbanknameservername", ShortName:="Datenbanknameservername", Prompt:="Name des Datenbankservers", Description:="Name of Database server",
              Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DBServerName", Usage:=Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DBServerName", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DBServerName As String
@@ -308,7 +308,7 @@ Public Class UMLCProof
     <Description("Feld: EntryType. type of entry <caption=Eintragungstyp> <fielduse=edit> <prompt=Type des Eintrage 1=Normal; 2=Info; 3=Warnung; 4=Misbrauch> <sort=14>")>
     <Display(Name:="Eintragungstyp", ShortName:="Eintragungstyp", Prompt:="Type des Eintrage 1=Normal; 2=Info; 3=Warnung; 4=Misbrauch", Description:="type of entry",
              Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EntryType", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="EntryType", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property EntryType As Integer?
@@ -330,7 +330,7 @@ Public Class UMLCProof
     <Description("Feld: CheckingText. text for entry speccially for 2-4 <caption=Protokolltext> <fielduse=edit> <prompt=Text zu Protokolleintrag mit Prüfungsergebnis> <sort=15>")>
     <Display(Name:="Protokolltext", ShortName:="Protokolltext", Prompt:="Text zu Protokolleintrag mit Prüfungsergebnis", Description:="text for entry speccially for 2-4",
              Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="CheckingText", Usage:=Usage.None, MaxLength:=5000)>
+    <EntityMemberMetadata(FieldName:="CheckingText", Usage:=Usage.Edit, MaxLength:=5000)>
     <Editable(True)>
     <Browsable(True)>
     Public Property CheckingText As String

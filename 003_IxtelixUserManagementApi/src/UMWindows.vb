@@ -183,7 +183,7 @@ Public Class UMWindow
     ''' <summary>
     ''' PK-Feld: Key
     ''' </summary>
-    <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="Key", usage:=Usage.Key, noSearch:=True, noFilter:=True, isPrimaryKey:=True), Editable(True), Browsable(True)>
+    <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="Key", usage:=Usage.Hidden, noSearch:=True, noFilter:=True, isPrimaryKey:=True), Editable(True), Browsable(True)>
     Public Property [Key]() As Guid
         Get
             Return Me.GetRowValue(Of Guid)("Key")
@@ -198,7 +198,7 @@ Public Class UMWindow
     ''' <summary>
     ''' Unique, Nullable DB-Field: WindowName, max. length=250
     ''' </summary>
-    <DisplayName("Fenster Name"), Description("Feld: WindowName. <caption=Fenster Name> <fielduse=edit> <prompt=Name des Fensters> <sort=2>"), Display(Name:="Fenster Name", ShortName:="Fenster Name", Prompt:="Name des Fensters", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowName", usage:=Usage.Normal, maxLength:=250, isUnique:=True), Editable(True), Browsable(True)>
+    <DisplayName("Fenster Name"), Description("Feld: WindowName. <caption=Fenster Name> <fielduse=edit> <prompt=Name des Fensters> <sort=2>"), Display(Name:="Fenster Name", ShortName:="Fenster Name", Prompt:="Name des Fensters", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowName", usage:=Usage.Edit, maxLength:=250, isUnique:=True), Editable(True), Browsable(True)>
     Public Property WindowName() As String
         Get
             ' Returns "" instead of Nothing for a null column. ItemByUk, TabItemInfos and
@@ -212,7 +212,7 @@ Public Class UMWindow
     ''' <summary>
     ''' Nullable DB-Field: WindowTitle, max. length=150
     ''' </summary>
-    <DisplayName("Fenster Title"), Description("Feld: WindowTitle. <caption=Fenster Title> <fielduse=edit> <prompt=Title des Fentster> <sort=3>"), Display(Name:="Fenster Title", ShortName:="Fenster Title", Prompt:="Title des Fentster", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowTitle", usage:=Usage.Normal, maxLength:=150), Editable(True), Browsable(True)>
+    <DisplayName("Fenster Title"), Description("Feld: WindowTitle. <caption=Fenster Title> <fielduse=edit> <prompt=Title des Fentster> <sort=3>"), Display(Name:="Fenster Title", ShortName:="Fenster Title", Prompt:="Title des Fentster", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowTitle", usage:=Usage.Edit, maxLength:=150), Editable(True), Browsable(True)>
     Public Property WindowTitle() As String
         Get
             ' There is no fallback here, unlike WindowName, so WindowTitle can be Nothing.
@@ -228,7 +228,7 @@ Public Class UMWindow
     ''' <summary>
     ''' NOT Nullable DB-Field: DateEdited
     ''' </summary>
-    <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=4>"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="DateEdited", usage:=Usage.LastEditTime), Editable(False), Browsable(True)>
+    <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=4>"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="DateEdited", usage:=Usage.View), Editable(False), Browsable(True)>
     Public Property DateEdited() As DateTime
         Get
             ' 1900-01-01 is returned when the column holds no value, so callers compare
@@ -245,7 +245,7 @@ Public Class UMWindow
     ''' <summary>
     ''' Nullable DB-Field: UserEdited, max. length=25
     ''' </summary>
-    <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=5>"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="UserEdited", usage:=Usage.LastEditTime, maxLength:=25), Editable(False), Browsable(True)>
+    <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=5>"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="UserEdited", usage:=Usage.View, maxLength:=25), Editable(False), Browsable(True)>
     Public Property UserEdited() As String
         Get
             Return Me.GetRowValue(Of String)("UserEdited", "")

@@ -199,7 +199,7 @@ Public Class UMWindowsToGroup
     ''' <summary>
     ''' PK-Feld: Key
     ''' </summary>
-    <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="Key", usage:=Usage.Key, noSearch:=True, noFilter:=True, isPrimaryKey:=True), Editable(True), Browsable(True)>
+    <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="Key", usage:=Usage.Hidden, noSearch:=True, noFilter:=True, isPrimaryKey:=True), Editable(True), Browsable(True)>
     Public Property [Key]() As Guid
         Get
             Return Me.GetRowValue(Of Guid)("Key")
@@ -213,7 +213,7 @@ Public Class UMWindowsToGroup
     ''' PFK-Feld: GroupKey
     ''' Die Referenz bezieht sich auf "Group". FieldName ist "Key"
     ''' </summary>
-    <DisplayName("GroupKey"), Description("Feld: GroupKey. <caption=> <fielduse=edit> <prompt=Key zur Gruppe> <sort=2>"), Display(Prompt:="Key zur Gruppe", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="GroupKey", usage:=Usage.Normal, noSearch:=True, noFilter:=True, isForeignKey:=True, pkTableName:="tblUMGroups", pkFieldName:="Key"), Editable(False), Browsable(False)>
+    <DisplayName("GroupKey"), Description("Feld: GroupKey. <caption=> <fielduse=edit> <prompt=Key zur Gruppe> <sort=2>"), Display(Prompt:="Key zur Gruppe", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="GroupKey", usage:=Usage.Edit, noSearch:=True, noFilter:=True, isForeignKey:=True, pkTableName:="tblUMGroups", pkFieldName:="Key"), Editable(False), Browsable(False)>
     Public Property GroupKey() As Guid
         Get
             Return Me.GetRowValue(Of Guid)("GroupKey")
@@ -229,7 +229,7 @@ Public Class UMWindowsToGroup
     ''' Referenzierter Satz in der Eltern-Tabelle: UMGroup (Read only!)
     ''' <para>CodeRelation: Eine-Gruppe (UMGroups) 1 ist Eltern von Mehrere-Gruppenrechte (UMWindowsToGroups) n</para>
     ''' </summary>
-    <DisplayName("GroupKey"), Description("Feld: GroupKey. <caption=> <fielduse=edit> <prompt=Key zur Gruppe> <sort=2>"), Display(Prompt:="Key zur Gruppe", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="GroupKey", usage:=Usage.Normal, noSearch:=True, isForeignKey:=True, pkTableName:="tblUMGroups", pkFieldName:="Key"), Editable(True), Browsable(True)>
+    <DisplayName("GroupKey"), Description("Feld: GroupKey. <caption=> <fielduse=edit> <prompt=Key zur Gruppe> <sort=2>"), Display(Prompt:="Key zur Gruppe", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="GroupKey", usage:=Usage.Edit, noSearch:=True, isForeignKey:=True, pkTableName:="tblUMGroups", pkFieldName:="Key"), Editable(True), Browsable(True)>
     Public ReadOnly Property [Group]() As UMGroup
         Get
             ' The group is resolved lazily from Manager.UMGroups by GroupKey and cached under
@@ -251,7 +251,7 @@ Public Class UMWindowsToGroup
     ''' PFK-Feld: WindowKey
     ''' Die Referenz bezieht sich auf "Window". FieldName ist "Key"
     ''' </summary>
-    <DisplayName("WindowKey"), Description("Feld: WindowKey. <caption=> <fielduse=edit> <prompt=Fenster Key> <sort=3>"), Display(Prompt:="Fenster Key", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="WindowKey", usage:=Usage.Normal, noSearch:=True, noFilter:=True, isForeignKey:=True, pkTableName:="tblUMWindows", pkFieldName:="Key"), Editable(False), Browsable(False)>
+    <DisplayName("WindowKey"), Description("Feld: WindowKey. <caption=> <fielduse=edit> <prompt=Fenster Key> <sort=3>"), Display(Prompt:="Fenster Key", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="WindowKey", usage:=Usage.Edit, noSearch:=True, noFilter:=True, isForeignKey:=True, pkTableName:="tblUMWindows", pkFieldName:="Key"), Editable(False), Browsable(False)>
     Public Property WindowKey() As Guid
         Get
             Return Me.GetRowValue(Of Guid)("WindowKey")
@@ -266,7 +266,7 @@ Public Class UMWindowsToGroup
     ''' Referenzierter Satz in der Eltern-Tabelle: UMWindow (Read only!)
     ''' <para>CodeRelation: Ein-Window (UMWindows) 1 ist Eltern von Mehrere-Gruppenrechte (UMWindowsToGroups) n</para>
     ''' </summary>
-    <DisplayName("WindowKey"), Description("Feld: WindowKey. <caption=> <fielduse=edit> <prompt=Fenster Key> <sort=3>"), Display(Prompt:="Fenster Key", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowKey", usage:=Usage.Normal, noSearch:=True, isForeignKey:=True, pkTableName:="tblUMWindows", pkFieldName:="Key"), Editable(True), Browsable(True)>
+    <DisplayName("WindowKey"), Description("Feld: WindowKey. <caption=> <fielduse=edit> <prompt=Fenster Key> <sort=3>"), Display(Prompt:="Fenster Key", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowKey", usage:=Usage.Edit, noSearch:=True, isForeignKey:=True, pkTableName:="tblUMWindows", pkFieldName:="Key"), Editable(True), Browsable(True)>
     Public ReadOnly Property Window() As UMWindow
         Get
             ' Same lazy lookup as Group, against Manager.UMWindows by WindowKey and cached
@@ -285,7 +285,7 @@ Public Class UMWindowsToGroup
     ''' Nullable PFK-Feld: TabKey
     ''' Die Referenz bezieht sich auf "Tab". FieldName ist "Key"
     ''' </summary>
-    <DisplayName("TabKey"), Description("Feld: TabKey. <caption=> <fielduse=edit> <prompt=Tab Key> <sort=4>"), Display(Prompt:="Tab Key", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="TabKey", usage:=Usage.Normal, noSearch:=True, noFilter:=True, isForeignKey:=True, pkTableName:="tblUMTabs", pkFieldName:="Key"), Editable(False), Browsable(False)>
+    <DisplayName("TabKey"), Description("Feld: TabKey. <caption=> <fielduse=edit> <prompt=Tab Key> <sort=4>"), Display(Prompt:="Tab Key", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(fieldName:="TabKey", usage:=Usage.Edit, noSearch:=True, noFilter:=True, isForeignKey:=True, pkTableName:="tblUMTabs", pkFieldName:="Key"), Editable(False), Browsable(False)>
     Public Property TabKey() As Guid?
         Get
             ' Nullable, so a rights row need not reference a tab, and the getter returns
@@ -302,7 +302,7 @@ Public Class UMWindowsToGroup
     ''' Referenzierter Satz in der Eltern-Tabelle: UMTab (Read only!)
     ''' <para>CodeRelation: Ein-Tab (UMTabs) 1 ist Eltern von Mehrere-Gruppenrechte (UMWindowsToGroups) n</para>
     ''' </summary>
-    <DisplayName("TabKey"), Description("Feld: TabKey. <caption=> <fielduse=edit> <prompt=Tab Key> <sort=4>"), Display(Prompt:="Tab Key", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="TabKey", usage:=Usage.Normal, noSearch:=True, isForeignKey:=True, pkTableName:="tblUMTabs", pkFieldName:="Key"), Editable(True), Browsable(True)>
+    <DisplayName("TabKey"), Description("Feld: TabKey. <caption=> <fielduse=edit> <prompt=Tab Key> <sort=4>"), Display(Prompt:="Tab Key", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="TabKey", usage:=Usage.Edit, noSearch:=True, isForeignKey:=True, pkTableName:="tblUMTabs", pkFieldName:="Key"), Editable(True), Browsable(True)>
     Public ReadOnly Property Tab() As UMTab
         Get
             If Me.GetRelObject(Of UMTab)("Tab") Is Nothing Then
@@ -320,7 +320,7 @@ Public Class UMWindowsToGroup
     ''' <summary>
     ''' Nullable DB-Field: SysModuleNbr
     ''' </summary>
-    <DisplayName("SysModuleNbr"), Description("Feld: SysModuleNbr. <caption=> <fielduse=edit> <prompt=Modulnummer> <sort=5>"), Display(Prompt:="Modulnummer", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="SysModuleNbr", usage:=Usage.Normal), Editable(True), Browsable(True)>
+    <DisplayName("SysModuleNbr"), Description("Feld: SysModuleNbr. <caption=> <fielduse=edit> <prompt=Modulnummer> <sort=5>"), Display(Prompt:="Modulnummer", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="SysModuleNbr", usage:=Usage.Edit), Editable(True), Browsable(True)>
     Public Property SysModuleNbr() As Integer?
         Get
             ' There is no fallback, so a null column yields Nothing.
@@ -334,7 +334,7 @@ Public Class UMWindowsToGroup
     ''' <summary>
     ''' NOT Nullable DB-Field: Access, Default=0
     ''' </summary>
-    <DisplayName("Access"), Description("Feld: Access. 0 = None, 1 = Normal, 2 = View only <sort=6>"), Display(Description:="0 = None, 1 = Normal, 2 = View only", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="Access", usage:=Usage.Normal), Editable(True), Browsable(True)>
+    <DisplayName("Access"), Description("Feld: Access. 0 = None, 1 = Normal, 2 = View only <sort=6>"), Display(Description:="0 = None, 1 = Normal, 2 = View only", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="Access", usage:=Usage.Edit), Editable(True), Browsable(True)>
     Public Property Access() As Integer
         Get
             ' Falls back to 0 for a null column. Per the field description, 0 = None, 1 =
@@ -352,7 +352,7 @@ Public Class UMWindowsToGroup
     ''' <summary>
     ''' NOT Nullable DB-Field: DisableAddDelete, Default=0
     ''' </summary>
-    <DisplayName("DisableAddDelete"), Description("Feld: DisableAddDelete. <sort=7>"), Display(Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="DisableAddDelete", usage:=Usage.Normal), Editable(True), Browsable(True)>
+    <DisplayName("DisableAddDelete"), Description("Feld: DisableAddDelete. <sort=7>"), Display(Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="DisableAddDelete", usage:=Usage.Edit), Editable(True), Browsable(True)>
     Public Property DisableAddDelete() As Integer
         Get
             ' Stored as an Integer, not a Boolean, with 0 for a null column. No range is
@@ -369,7 +369,7 @@ Public Class UMWindowsToGroup
     ''' <summary>
     ''' NOT Nullable DB-Field: DateEdited
     ''' </summary>
-    <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=8>"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="DateEdited", usage:=Usage.LastEditTime), Editable(False), Browsable(True)>
+    <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=8>"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="DateEdited", usage:=Usage.View), Editable(False), Browsable(True)>
     Public Property DateEdited() As DateTime
         Get
             Return Me.GetRowValue(Of DateTime)("DateEdited", New Date(1900, 1, 1))
@@ -384,7 +384,7 @@ Public Class UMWindowsToGroup
     ''' <summary>
     ''' Nullable DB-Field: UserEdited, max. length=25
     ''' </summary>
-    <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=9>"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="UserEdited", usage:=Usage.LastEditTime, maxLength:=25), Editable(False), Browsable(True)>
+    <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=9>"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="UserEdited", usage:=Usage.View, maxLength:=25), Editable(False), Browsable(True)>
     Public Property UserEdited() As String
         Get
             Return Me.GetRowValue(Of String)("UserEdited", "")

@@ -163,7 +163,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Gruppen zu Befehlen key> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Prompt:="Gruppen zu Befehlen key", Order:=1, AutoGenerateFilter:=False, AutoGenerateField:=False)>
     <EntityMemberMetadata(FieldName:="Key",
-                            Usage:=Usage.Key,
+                            Usage:=Usage.Hidden,
                         NoSearch:=True,
                         NoFilter:=True,
                       IsPrimaryKey:=True)>
@@ -188,7 +188,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: CommandKey. <caption=> <fielduse=edit> <prompt=Key Command> <sort=2>")>
     <Display(Prompt:="Key Command", AutoGenerateFilter:=False, AutoGenerateField:=False)>
     <EntityMemberMetadata(FieldName:="CommandKey",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         NoSearch:=True,
                         NoFilter:=True,
                        IsForeignKey:=True,
@@ -217,7 +217,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: CommandKey. <caption=> <fielduse=edit> <prompt=Key Command> <sort=2>")>
     <Display(Prompt:="Key Command", Order:=2, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="CommandKey",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         NoSearch:=True,
                        IsForeignKey:=True,
                           PkTableName:="tblUMCommands",
@@ -251,7 +251,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: GroupKey. <caption=> <fielduse=edit> <prompt=Key Group> <sort=3>")>
     <Display(Prompt:="Key Group", AutoGenerateFilter:=False, AutoGenerateField:=False)>
     <EntityMemberMetadata(FieldName:="GroupKey",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         NoSearch:=True,
                         NoFilter:=True,
                        IsForeignKey:=True,
@@ -280,7 +280,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: GroupKey. <caption=> <fielduse=edit> <prompt=Key Group> <sort=3>")>
     <Display(Prompt:="Key Group", Order:=3, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="GroupKey",
-                            Usage:=Usage.Openly,
+                            Usage:=Usage.Edit,
                         NoSearch:=True,
                        IsForeignKey:=True,
                           PkTableName:="tblUMGroups",
@@ -313,7 +313,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: SysModuleNbr. <caption=> <fielduse=edit> <prompt=Modulnummer> <sort=4>")>
     <Display(Prompt:="Modulnummer", Order:=4, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="SysModuleNbr",
-                            Usage:=Usage.Openly)>
+                            Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property SysModuleNbr As System.Nullable(Of Integer)
@@ -335,7 +335,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: Access. <caption=Access> <fielduse=edit> <prompt=1 = Access> <sort=5>")>
     <Display(Name:="Access", ShortName:="Access", Prompt:="1 = Access", Order:=5, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="Access",
-                            Usage:=Usage.Openly)>
+                            Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Access As Boolean
@@ -358,7 +358,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=6>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=6, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="DateEdited",
-                            Usage:=Usage.ClientUp)>
+                            Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public Property DateEdited As System.DateTime
@@ -381,7 +381,7 @@ Public Class UMGroupsToCommand
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=7>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=7, AutoGenerateFilter:=True, AutoGenerateField:=True)>
     <EntityMemberMetadata(FieldName:="UserEdited",
-                            Usage:=Usage.ClientUp,
+                            Usage:=Usage.View,
                         MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>

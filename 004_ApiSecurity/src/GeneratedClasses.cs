@@ -192,7 +192,7 @@ namespace Api.Security
 		}
 
 
-		[DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), Display(Name = "Key", ShortName = "Key", Order = 1, AutoGenerateField = false, AutoGenerateFilter = false), EntityMemberMetadata(FieldName = "Key", Usage = Ixtelix.Data.Usage.HiddenOnEditFE | Ixtelix.Data.Usage.Key, NoSearch = true, NoFilter = true, IsPrimaryKey = true), Editable(true), Browsable(false)]
+		[DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), Display(Name = "Key", ShortName = "Key", Order = 1, AutoGenerateField = false, AutoGenerateFilter = false), EntityMemberMetadata(FieldName = "Key", Usage = Ixtelix.Data.Usage.Hidden, NoSearch = true, NoFilter = true, IsPrimaryKey = true), Editable(true), Browsable(false)]
 		public System.Guid Key
 		{
 			get
@@ -201,7 +201,7 @@ namespace Api.Security
 			}
 		}
 
-		[DisplayName("Benutzer"), Description("Feld: UserKey. <caption=Benutzer> <fielduse=hidden> <prompt=Benutzer> <sort=2>"), Display(Name = "Benutzer", ShortName = "Benutzer", Prompt = "Benutzer", Order = 2, AutoGenerateField = false, AutoGenerateFilter = false), EntityMemberMetadata(FieldName = "UserKey", Usage = Ixtelix.Data.Usage.HiddenOnEditFE | Ixtelix.Data.Usage.Key, NoSearch = true, NoFilter = true), Editable(true), Browsable(true)]
+		[DisplayName("Benutzer"), Description("Feld: UserKey. <caption=Benutzer> <fielduse=hidden> <prompt=Benutzer> <sort=2>"), Display(Name = "Benutzer", ShortName = "Benutzer", Prompt = "Benutzer", Order = 2, AutoGenerateField = false, AutoGenerateFilter = false), EntityMemberMetadata(FieldName = "UserKey", Usage = Ixtelix.Data.Usage.Hidden, NoSearch = true, NoFilter = true), Editable(true), Browsable(true)]
 		public System.Nullable<System.Guid> UserKey
 		{
 			get
@@ -214,7 +214,7 @@ namespace Api.Security
 			}
 		}
 
-		[DisplayName("Windows-Benutzer"), Description("Feld: WinUserKey. Windows Username or ID <caption=Windows-Benutzer> <fielduse=view> <prompt=Windows-Benutzer> <sort=3>"), Display(Name = "Windows-Benutzer", Description = "Windows Username or ID", ShortName = "Windows-Benutzer", Prompt = "Windows-Benutzer", Order = 3, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "WinUserKey", Usage = Ixtelix.Data.Usage.ViewFE, MaxLength = 100), Editable(false), Browsable(true)]
+		[DisplayName("Windows-Benutzer"), Description("Feld: WinUserKey. Windows Username or ID <caption=Windows-Benutzer> <fielduse=view> <prompt=Windows-Benutzer> <sort=3>"), Display(Name = "Windows-Benutzer", Description = "Windows Username or ID", ShortName = "Windows-Benutzer", Prompt = "Windows-Benutzer", Order = 3, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "WinUserKey", Usage = Ixtelix.Data.Usage.View, MaxLength = 100), Editable(false), Browsable(true)]
 		public string WinUserKey
 		{
 			get
@@ -227,7 +227,7 @@ namespace Api.Security
 			}
 		}
 
-		[DisplayName("Menu"), Description("Feld: MenuItemKey. Identifikation Menuitem <caption=Menu> <fielduse=view> <prompt=Key des Menus> <sort=4>"), Display(Name = "Menu", Description = "Identifikation Menuitem", ShortName = "Menu", Prompt = "Key des Menus", Order = 4, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "MenuItemKey", Usage = Ixtelix.Data.Usage.ViewFE, MaxLength = 100), Editable(false), Browsable(true)]
+		[DisplayName("Menu"), Description("Feld: MenuItemKey. Identifikation Menuitem <caption=Menu> <fielduse=view> <prompt=Key des Menus> <sort=4>"), Display(Name = "Menu", Description = "Identifikation Menuitem", ShortName = "Menu", Prompt = "Key des Menus", Order = 4, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "MenuItemKey", Usage = Ixtelix.Data.Usage.View, MaxLength = 100), Editable(false), Browsable(true)]
 		public string MenuItemKey
 		{
 			get
@@ -240,7 +240,7 @@ namespace Api.Security
 			}
 		}
 
-		[DisplayName("Menuname"), Description("Feld: MenuItemName. ?? Not in use <caption=Menuname> <fielduse=view> <prompt=Name des Menus> <sort=5>"), Display(Name = "Menuname", Description = "?? Not in use", ShortName = "Menuname", Prompt = "Name des Menus", Order = 5, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "MenuItemName", Usage = Ixtelix.Data.Usage.ViewFE, MaxLength = 100), Editable(false), Browsable(true)]
+		[DisplayName("Menuname"), Description("Feld: MenuItemName. ?? Not in use <caption=Menuname> <fielduse=view> <prompt=Name des Menus> <sort=5>"), Display(Name = "Menuname", Description = "?? Not in use", ShortName = "Menuname", Prompt = "Name des Menus", Order = 5, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "MenuItemName", Usage = Ixtelix.Data.Usage.View, MaxLength = 100), Editable(false), Browsable(true)]
 		public string MenuItemName
 		{
 			get
@@ -253,7 +253,7 @@ namespace Api.Security
 			}
 		}
 
-		[DisplayName("Speicherungsdatum"), Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=6>"), Display(Name = "Speicherungsdatum", Description = "Date saved", ShortName = "Speicherungsdatum", Order = 6, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "DateEdited", Usage = Ixtelix.Data.Usage.EditFE), Editable(true), Browsable(true)]
+		[DisplayName("Speicherungsdatum"), Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=6>"), Display(Name = "Speicherungsdatum", Description = "Date saved", ShortName = "Speicherungsdatum", Order = 6, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "DateEdited", Usage = Ixtelix.Data.Usage.Edit), Editable(true), Browsable(true)]
 		public System.DateTime DateEdited
 		{
 			get
@@ -263,7 +263,7 @@ namespace Api.Security
 			}
 		}
 
-		[DisplayName("Benutzer"), Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=7>"), Display(Name = "Benutzer", Description = "User edited", ShortName = "Benutzer", Order = 7, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "UserEdited", Usage = Ixtelix.Data.Usage.EditFE, MaxLength = 25), Editable(true), Browsable(true)]
+		[DisplayName("Benutzer"), Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=7>"), Display(Name = "Benutzer", Description = "User edited", ShortName = "Benutzer", Order = 7, AutoGenerateField = true, AutoGenerateFilter = true), EntityMemberMetadata(FieldName = "UserEdited", Usage = Ixtelix.Data.Usage.Edit, MaxLength = 25), Editable(true), Browsable(true)]
 		public string UserEdited
 		{
 			get

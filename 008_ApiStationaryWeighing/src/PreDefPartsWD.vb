@@ -125,7 +125,7 @@ Public Class PreDefPartsWD
     <DisplayName("Gruppierungsbild")>
     <Description("Feld: PartGrpPic. Picture for grouping <caption=Gruppierungsbild> <fielduse=edit> <prompt=Bild für Gruppeirung> <sort=5>")>
     <Display(Name:="Gruppierungsbild", Description:="Picture for grouping", ShortName:="Gruppierungsbild", Prompt:="Bild für Gruppeirung", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PartGrpPic", Usage:=(Usage.Edit), MaxLength:=-1)>
+    <EntityMemberMetadata(FieldName:="PartGrpPic", Usage:=Usage.Edit, MaxLength:=-1)>
     <Editable(True)>
     <Browsable(True)>
     Public Property PartGrpPic As Byte()

@@ -32,7 +32,7 @@ Public Class WeighingData
 	AutoGenerateFilter:=False,
 	Order:=1)>
 	<EntityMemberMetadata(FieldName:="Key",
-	Usage:=Usage.IsInsertAllowed Or Usage.IsPrimaryKey,
+	Usage:=Usage.Hidden,
 	NoSearch:=True,
 	NoFilter:=True,
 	IsPrimaryKey:=True)>
@@ -58,7 +58,7 @@ Public Class WeighingData
 	AutoGenerateField:=False,
 	AutoGenerateFilter:=False)>
 	<EntityMemberMetadata(FieldName:="WeighingDeviceKey",
-	Usage:=Usage.IsInsertAllowed Or Usage.IsPrimaryKey,
+	Usage:=Usage.Hidden,
 	NoSearch:=True,
 	NoFilter:=True,
 	IsForeignKey:=True,
@@ -114,7 +114,7 @@ Public Class WeighingData
 	AutoGenerateField:=False,
 	AutoGenerateFilter:=False)>
 	<EntityMemberMetadata(FieldName:="WeighingDeviceKey",
-	Usage:=Usage.IsInsertAllowed Or Usage.IsPrimaryKey,
+	Usage:=Usage.Hidden,
 	NoSearch:=True,
 	NoFilter:=True,
 	IsForeignKey:=True,
@@ -142,7 +142,7 @@ Public Class WeighingData
 		   Prompt:="Datum der ersten Eingangswägung",
 		   Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="WeighingDateIncome",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property WeighingDateIncome As Date
@@ -163,7 +163,7 @@ Public Class WeighingData
   Prompt:="Datum der zweiten Augsangswägung",
   Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="WeighingDateOutcome",
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property WeighingDateOutcome As Date
@@ -185,7 +185,7 @@ Usage:=Usage.IsEditAllowed)>
   Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="WeighingDirection",
 MaxLength:=25,
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property WeighingDirection As String
@@ -206,7 +206,7 @@ Usage:=Usage.IsEditAllowed)>
   Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="CarLicenseID",
 MaxLength:=25,
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property CarLicenseID As String
@@ -226,7 +226,7 @@ Usage:=Usage.IsEditAllowed)>
 			ShortName:="Wägeeinheit",
 			Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="WeightUnit",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property WeightUnit As Guid?
@@ -246,7 +246,7 @@ Prompt:="Bruttogewicht erste Wägung",
 ShortName:="Buttogewicht 1",
 Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="GrossWeight1",
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property GrossWeight1 As Single
@@ -268,7 +268,7 @@ Prompt:="Taragewicht erste Wägung",
 ShortName:="Tara 1",
 Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="TarWeight1",
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property TarWeight1 As Single
@@ -288,7 +288,7 @@ Usage:=Usage.IsEditAllowed)>
   ShortName:="Nettogewicht 1",
   Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="NetWeight1",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property NetWeight1 As Single
@@ -309,7 +309,7 @@ Prompt:="Nettogewicht ertse Wägung gerundet",
 ShortName:="Nettogewicht 1 gerundet",
 Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="NetWeightRounded1",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property NetWeightRounded1 As Single
@@ -334,7 +334,7 @@ Prompt:="Wäge-ID bez. Eichung",
 ShortName:="Wäge-ID",
 Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="WeightID1",
-Usage:=Usage.IsReadOnly, MaxLength:=25)>
+Usage:=Usage.View, MaxLength:=25)>
 	<DataAnnotations.Editable(False)>
 	<Browsable(True)>
 	Public Property WeightID1 As String
@@ -354,7 +354,7 @@ Usage:=Usage.IsReadOnly, MaxLength:=25)>
 	ShortName:="Benutzer 1",
 	Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="Editor1Key",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property Editor1Key As Guid?
@@ -375,7 +375,7 @@ Prompt:="Bruttogewicht zweite Wägung",
 ShortName:="Buttogewicht 2",
 Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="GrossWeight2",
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property GrossWeight2 As Single
@@ -395,7 +395,7 @@ Prompt:="Taragewicht zweite Wägung",
 ShortName:="Tara 2",
 Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="TarWeight2",
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property TarWeight2 As Single
@@ -415,7 +415,7 @@ Usage:=Usage.IsEditAllowed)>
   ShortName:="Nettogewicht 2",
   Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="NetWeight2",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property NetWeight2 As Single
@@ -435,7 +435,7 @@ Prompt:="Nettogewicht zweite Wägung gerundet",
 ShortName:="Nettogewicht 2 gerundet",
 Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="NetWeightRounded2",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property NetWeightRounded2 As Single
@@ -459,7 +459,7 @@ Prompt:="Wäge-ID bez. Eichung",
 ShortName:="Wäge-ID",
 Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="WeightID2",
-Usage:=Usage.IsReadOnly, MaxLength:=25)>
+Usage:=Usage.View, MaxLength:=25)>
 	<DataAnnotations.Editable(False)>
 	<Browsable(True)>
 	Public Property WeightID2 As String
@@ -479,7 +479,7 @@ Usage:=Usage.IsReadOnly, MaxLength:=25)>
 	ShortName:="Benutzer 2",
 	Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="Editor2Key",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property Editor2Key As Guid?
@@ -503,7 +503,7 @@ Usage:=Usage.IsReadOnly, MaxLength:=25)>
 	ShortName:="Adressschlüssel",
 	Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="AdressIDKey",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property AdressIDKey As Guid
@@ -523,7 +523,7 @@ Usage:=Usage.IsReadOnly, MaxLength:=25)>
 	ShortName:="Kontaktschlüssel",
 	Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="ContactIDKey",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property ContactIDKey As Guid?
@@ -543,7 +543,7 @@ Usage:=Usage.IsReadOnly, MaxLength:=25)>
 	ShortName:="Artikelschlüssel",
 	Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="PartsNbrKey",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property PartsNbrKey As Guid?
@@ -564,7 +564,7 @@ ShortName:="Behälterkey",
 Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="ObjectId",
 	MaxLength:=25,
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property ObjectId As String
@@ -584,7 +584,7 @@ Prompt:="Schlüssel zu Fahrzeugen",
 ShortName:="Fahrzeugkey",
 Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="CarIDKey",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property CarIDKey As Guid?
@@ -605,7 +605,7 @@ Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 			ShortName:="Barzahlung",
 			Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="PaidbyCash",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property PaidbyCash As Boolean
@@ -625,7 +625,7 @@ Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 			ShortName:="Faktura",
 			Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="PaidbyInvoice",
-	Usage:=Usage.IsEditAllowed)>
+	Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property PaidbyInvoice As Boolean
@@ -646,7 +646,7 @@ ShortName:="Bermerkungen",
 Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="Remarks",
 MaxLength:=5000,
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property Remarks As String
@@ -669,7 +669,7 @@ Usage:=Usage.IsEditAllowed)>
 	Prompt:="Flag ob der Datensatz bereits Fakturiert wurde",
 	Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="Invoiced",
-	Usage:=Usage.IsReadOnly)>
+	Usage:=Usage.View)>
 	<DataAnnotations.Editable(False)>
 	<Browsable(True)>
 	Public Property Invoiced As Boolean
@@ -688,7 +688,7 @@ Usage:=Usage.IsEditAllowed)>
 	Prompt:="Nummer der Faktura",
 	Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="InvoiceNbr",
-		  Usage:=Usage.IsReadOnly,
+		  Usage:=Usage.View,
 		  MaxLength:=25)>
 	<DataAnnotations.Editable(False)>
 	<Browsable(True)>
@@ -708,7 +708,7 @@ Usage:=Usage.IsEditAllowed)>
   Prompt:="Faktura Laufnummer",
   AutoGenerateField:=False, AutoGenerateFilter:=False)>
 	<EntityMemberMetadata(FieldName:="InvoiceRunNbr",
-  Usage:=Usage.IsReadOnly,
+  Usage:=Usage.View,
   NoSearch:=True,
   NoFilter:=True,
 	IsForeignKey:=True,
@@ -739,7 +739,7 @@ Usage:=Usage.IsEditAllowed)>
   Prompt:="Faktura Laufnummer",
   Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="InvoiceRunNbr",
-  Usage:=Usage.IsReadOnly,
+  Usage:=Usage.View,
   NoSearch:=True,
   IsForeignKey:=True,
 	PkTableName:="tblInvoiceRuns",
@@ -771,7 +771,7 @@ Usage:=Usage.IsEditAllowed)>
 	Prompt:="Flag ob der Datensatz bereits abgeschlossen wurde",
 	Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="Closed",
-	Usage:=Usage.IsReadOnly)>
+	Usage:=Usage.View)>
 	<DataAnnotations.Editable(False)>
 	<Browsable(True)>
 	Public Property Closed As Boolean
@@ -790,7 +790,7 @@ Usage:=Usage.IsEditAllowed)>
 	Prompt:="Flag ob der Datensatz bereits exportiert wurde",
 	Order:=32, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="Exported",
-	Usage:=Usage.IsReadOnly)>
+	Usage:=Usage.View)>
 	<DataAnnotations.Editable(False)>
 	<Browsable(True)>
 	Public Property Exported As Boolean
@@ -811,7 +811,7 @@ ShortName:="Waagscheinbemerkungen 1",
 Order:=33, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="ReceiptNote1",
 MaxLength:=2000,
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property ReceiptNote1 As String
@@ -832,7 +832,7 @@ ShortName:="Waagscheinbemerkungen 2",
 Order:=34, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="ReceiptNote2",
 MaxLength:=2000,
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public Property ReceiptNote2 As String
@@ -851,7 +851,7 @@ Usage:=Usage.IsEditAllowed)>
   ShortName:="Speicherungsdatum",
   Order:=36, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="DateEdited",
-Usage:=Usage.IsEditAllowed)>
+Usage:=Usage.Edit)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>
 	Public ReadOnly Property DateEdited As Date
@@ -870,7 +870,7 @@ Usage:=Usage.IsEditAllowed)>
   ShortName:="Benutzer",
   Order:=37, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 	<EntityMemberMetadata(FieldName:="UserEdited",
- Usage:=Usage.IsEditAllowed,
+ Usage:=Usage.Edit,
  MaxLength:=25)>
 	<DataAnnotations.Editable(True)>
 	<Browsable(True)>

@@ -109,7 +109,7 @@ Public Class WeighingDevice
   <DisplayName("Name der Waage"),
    Browsable(True),
    Description("Feld: DeviceName. Devicename <caption=Name der Waage> <fielduse=edit> <prompt=Eindeutiger Waagname> <sort=2>"),
-   EntityMemberMetadata(FieldName:="DeviceName", Usage:=Usage.Default, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="DeviceName", Usage:=Usage.Edit, MaxLength:=25),
    Editable(True),
    Display(Name:="Name der Waage", ShortName:="Name der Waage", Description:="Devicename", Prompt:="Eindeutiger Waagname", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property DeviceName() As String
@@ -126,7 +126,7 @@ Public Class WeighingDevice
   <DisplayName("Waag-ID"),
    Browsable(True),
    Description("Feld: DeviceID. some ID if available <caption=Waag-ID> <fielduse=edit> <prompt=Identifikations-ID der Waage> <sort=3>"),
-   EntityMemberMetadata(FieldName:="DeviceID", Usage:=Usage.Default, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="DeviceID", Usage:=Usage.Edit, MaxLength:=25),
    Editable(True),
    Display(Name:="Waag-ID", ShortName:="Waag-ID", Description:="some ID if available", Prompt:="Identifikations-ID der Waage", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property DeviceID() As String
@@ -144,7 +144,7 @@ Public Class WeighingDevice
   <DisplayName("Verbindungsart zur Waage"),
    Browsable(True),
    Description("Feld: ConnectType. Connection type to wheighing device 1=serial; 2=Ethernet; 4=SQL DB <caption=Verbindungsart zur Waage> <fielduse=edit> <prompt=Verbindungstypen 1=Seriell; 2=Etherent; 3=in SQL DB> <sort=4>"),
-   EntityMemberMetadata(FieldName:="ConnectType", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="ConnectType", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Verbindungsart zur Waage", ShortName:="Verbindungsart zur Waage", Description:="Connection type to wheighing device 1=serial; 2=Ethernet; 4=SQL DB", Prompt:="Verbindungstypen 1=Seriell; 2=Etherent; 3=in SQL DB", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property ConnectType() As Integer?
@@ -159,7 +159,7 @@ Public Class WeighingDevice
   <DisplayName("Com Port"),
    Browsable(True),
    Description("Feld: ComPort. Com Port <caption=Com Port> <fielduse=edit> <prompt=Serial COM Port> <sort=5>"),
-   EntityMemberMetadata(FieldName:="ComPort", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="ComPort", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Com Port", ShortName:="Com Port", Description:="Com Port", Prompt:="Serial COM Port", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property ComPort() As Integer
@@ -176,7 +176,7 @@ Public Class WeighingDevice
   <DisplayName("Baudrate"),
    Browsable(True),
    Description("Feld: Baudrate. Baudrate <caption=Baudrate> <fielduse=edit> <prompt=Baudratet> <sort=6>"),
-   EntityMemberMetadata(FieldName:="Baudrate", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="Baudrate", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Baudrate", ShortName:="Baudrate", Description:="Baudrate", Prompt:="Baudratet", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property Baudrate() As Integer
@@ -191,7 +191,7 @@ Public Class WeighingDevice
   <DisplayName("Kommunilkationsprotokoll"),
    Browsable(True),
    Description("Feld: ComProtocol. communication protocol <caption=Kommunilkationsprotokoll> <fielduse=edit> <prompt=Protokoll der Kommunikation, xon/xoff, etc.> <sort=7>"),
-   EntityMemberMetadata(FieldName:="ComProtocol", Usage:=Usage.Default, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="ComProtocol", Usage:=Usage.Edit, MaxLength:=25),
    Editable(True),
    Display(Name:="Kommunilkationsprotokoll", ShortName:="Kommunilkationsprotokoll", Description:="communication protocol", Prompt:="Protokoll der Kommunikation, xon/xoff, etc.", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property ComProtocol() As String
@@ -206,7 +206,7 @@ Public Class WeighingDevice
   <DisplayName("Start Character"),
    Browsable(True),
    Description("Feld: StartChar. starting character <caption=Start Character> <fielduse=edit> <prompt=Start Character> <sort=8>"),
-   EntityMemberMetadata(FieldName:="StartChar", Usage:=Usage.Default, MaxLength:=5),
+   EntityMemberMetadata(FieldName:="StartChar", Usage:=Usage.Edit, MaxLength:=5),
    Editable(True),
    Display(Name:="Start Character", ShortName:="Start Character", Description:="starting character", Prompt:="Start Character", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property StartChar() As String
@@ -221,7 +221,7 @@ Public Class WeighingDevice
   <DisplayName("End Character"),
    Browsable(True),
    Description("Feld: EndChar. End character <caption=End Character> <fielduse=edit> <prompt=End Character> <sort=9>"),
-   EntityMemberMetadata(FieldName:="EndChar", Usage:=Usage.Default, MaxLength:=5),
+   EntityMemberMetadata(FieldName:="EndChar", Usage:=Usage.Edit, MaxLength:=5),
    Editable(True),
    Display(Name:="End Character", ShortName:="End Character", Description:="End character", Prompt:="End Character", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property EndChar() As String
@@ -236,7 +236,7 @@ Public Class WeighingDevice
   <DisplayName("Checksumme"),
    Browsable(True),
    Description("Feld: CheckSum. Checksum <caption=Checksumme> <fielduse=edit> <prompt=Checksumme> <sort=10>"),
-   EntityMemberMetadata(FieldName:="CheckSum", Usage:=Usage.Default, MaxLength:=5),
+   EntityMemberMetadata(FieldName:="CheckSum", Usage:=Usage.Edit, MaxLength:=5),
    Editable(True),
    Display(Name:="Checksumme", ShortName:="Checksumme", Description:="Checksum", Prompt:="Checksumme", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property CheckSum() As String
@@ -251,7 +251,7 @@ Public Class WeighingDevice
   <DisplayName("Bits"),
    Browsable(True),
    Description("Feld: Bits. Nbr of bits <caption=Bits> <fielduse=edit> <prompt=Anzahl Bits 7/8> <sort=11>"),
-   EntityMemberMetadata(FieldName:="Bits", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="Bits", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Bits", ShortName:="Bits", Description:="Nbr of bits", Prompt:="Anzahl Bits 7/8", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property Bits() As Integer
@@ -266,7 +266,7 @@ Public Class WeighingDevice
   <DisplayName("Parity"),
    Browsable(True),
    Description("Feld: Parity. Parity <caption=Parity> <fielduse=edit> <prompt=Parity on/off> <sort=12>"),
-   EntityMemberMetadata(FieldName:="Parity", Usage:=Usage.Default, MaxLength:=5),
+   EntityMemberMetadata(FieldName:="Parity", Usage:=Usage.Edit, MaxLength:=5),
    Editable(True),
    Display(Name:="Parity", ShortName:="Parity", Description:="Parity", Prompt:="Parity on/off", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property Parity() As String
@@ -281,7 +281,7 @@ Public Class WeighingDevice
   <DisplayName("Stop Bits"),
    Browsable(True),
    Description("Feld: StopBits. Stop bits <caption=Stop Bits> <fielduse=edit> <prompt=Stop Bits> <sort=13>"),
-   EntityMemberMetadata(FieldName:="StopBits", Usage:=Usage.Default, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="StopBits", Usage:=Usage.Edit, MaxLength:=25),
    Editable(True),
    Display(Name:="Stop Bits", ShortName:="Stop Bits", Description:="Stop bits", Prompt:="Stop Bits", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property StopBits() As String
@@ -296,7 +296,7 @@ Public Class WeighingDevice
   <DisplayName("Kommnuikationstyp"),
    Browsable(True),
    Description("Feld: ComType. ComType <caption=Kommnuikationstyp> <fielduse=edit> <prompt=Kommunikationstyp z.B. Serial> <sort=14>"),
-   EntityMemberMetadata(FieldName:="ComType", Usage:=Usage.Default, MaxLength:=5),
+   EntityMemberMetadata(FieldName:="ComType", Usage:=Usage.Edit, MaxLength:=5),
    Editable(True),
    Display(Name:="Kommnuikationstyp", ShortName:="Kommnuikationstyp", Description:="ComType", Prompt:="Kommunikationstyp z.B. Serial", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property ComType() As String
@@ -311,7 +311,7 @@ Public Class WeighingDevice
   <DisplayName("TCP Port"),
    Browsable(True),
    Description("Feld: TcpPort. TCP Port Nbr <caption=TCP Port> <fielduse=edit> <prompt=TCP Port Nummer> <sort=15>"),
-   EntityMemberMetadata(FieldName:="TcpPort", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="TcpPort", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="TCP Port", ShortName:="TCP Port", Description:="TCP Port Nbr", Prompt:="TCP Port Nummer", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property TcpPort() As Integer?
@@ -326,7 +326,7 @@ Public Class WeighingDevice
   <DisplayName("TCP/IP"),
    Browsable(True),
    Description("Feld: TcpIp. TCP/IP <caption=TCP/IP> <fielduse=edit> <prompt=TCP/IP> <sort=16>"),
-   EntityMemberMetadata(FieldName:="TcpIp", Usage:=Usage.Default, MaxLength:=15),
+   EntityMemberMetadata(FieldName:="TcpIp", Usage:=Usage.Edit, MaxLength:=15),
    Editable(True),
    Display(Name:="TCP/IP", ShortName:="TCP/IP", Description:="TCP/IP", Prompt:="TCP/IP", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property TcpIp() As String
@@ -341,7 +341,7 @@ Public Class WeighingDevice
   <DisplayName("TCP/IP Maske"),
    Browsable(True),
    Description("Feld: TcpIpMask. TCP/IP mask   Maske <caption=TCP/IP Maske> <fielduse=edit> <prompt=TCP/IP Maske> <sort=17>"),
-   EntityMemberMetadata(FieldName:="TcpIpMask", Usage:=Usage.Default, MaxLength:=15),
+   EntityMemberMetadata(FieldName:="TcpIpMask", Usage:=Usage.Edit, MaxLength:=15),
    Editable(True),
    Display(Name:="TCP/IP Maske", ShortName:="TCP/IP Maske", Description:="TCP/IP mask  Maske", Prompt:="TCP/IP Maske", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property TcpIpMask() As String
@@ -356,7 +356,7 @@ Public Class WeighingDevice
   <DisplayName("Terminalnummer"),
    Browsable(True),
    Description("Feld: TerminalNbr. Terminal Nbr <caption=Terminalnummer> <fielduse=edit> <promp=Terminalnummer> <sort=18>"),
-   EntityMemberMetadata(FieldName:="TerminalNbr", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="TerminalNbr", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Terminalnummer", ShortName:="Terminalnummer", Description:="Terminal Nbr", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property TerminalNbr() As Integer?
@@ -371,7 +371,7 @@ Public Class WeighingDevice
   <DisplayName("Timeout"),
    Browsable(True),
    Description("Feld: Timeout. Timeout <caption=Timeout> <fielduse=edit> <promp=Timeout in msr> <sort=19>"),
-   EntityMemberMetadata(FieldName:="Timeout", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="Timeout", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Timeout", ShortName:="Timeout", Description:="Timeout", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property Timeout() As Single
@@ -387,7 +387,7 @@ Public Class WeighingDevice
   <DisplayName("SQL Server Name & Instanz"),
    Browsable(True),
    Description("Feld: SQLServerName. SQLServer incl instance name <caption=SQL Server Name & Instanz> <fielduse=edit> <prompt=SQl Server inklusive Instanz> <sort=20>"),
-   EntityMemberMetadata(FieldName:="SQLServerName", Usage:=Usage.Default, MaxLength:=100),
+   EntityMemberMetadata(FieldName:="SQLServerName", Usage:=Usage.Edit, MaxLength:=100),
    Editable(True),
    Display(Name:="SQL Server Name & Instanz", ShortName:="SQL Server Name & Instanz", Description:="SQLServer incl instance name", Prompt:="SQl Server inklusive Instanz", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property SQLServerName() As String
@@ -402,7 +402,7 @@ Public Class WeighingDevice
   <DisplayName("SQL Datenbank"),
    Browsable(True),
    Description("Feld: SQLDbName. SQL Login <caption=SQL Datenbank> <fielduse=edit> <prompt=Name der SQL Datenbank> <sort=21>"),
-   EntityMemberMetadata(FieldName:="SQLDbName", Usage:=Usage.Default, MaxLength:=50),
+   EntityMemberMetadata(FieldName:="SQLDbName", Usage:=Usage.Edit, MaxLength:=50),
    Editable(True),
    Display(Name:="SQL Datenbank", ShortName:="SQL Datenbank", Description:="SQL Login", Prompt:="Name der SQL Datenbank", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property SQLDbName() As String
@@ -417,7 +417,7 @@ Public Class WeighingDevice
   <DisplayName("Trusted Verbindung"),
    Browsable(True),
    Description("Feld: SQLTrustedConn. True if trusted <caption=Trusted Verbindung> <fielduse=edit> <prompt=Aktiv when truted Verbindung> <sort=22>"),
-   EntityMemberMetadata(FieldName:="SQLTrustedConn", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="SQLTrustedConn", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Trusted Verbindung", ShortName:="Trusted Verbindung", Description:="True if trusted", Prompt:="Aktiv when truted Verbindung", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property SQLTrustedConn() As Boolean
@@ -432,7 +432,7 @@ Public Class WeighingDevice
   <DisplayName("SQL Login"),
    Browsable(True),
    Description("Feld: SQLLogin. SQL Login <caption=SQL Login> <fielduse=edit> <prompt=Login für SQL Server> <sort=23>"),
-   EntityMemberMetadata(FieldName:="SQLLogin", Usage:=Usage.Default, MaxLength:=50),
+   EntityMemberMetadata(FieldName:="SQLLogin", Usage:=Usage.Edit, MaxLength:=50),
    Editable(True),
    Display(Name:="SQL Login", ShortName:="SQL Login", Description:="SQL Login", Prompt:="Login für SQL Server", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property SQLLogin() As String
@@ -447,7 +447,7 @@ Public Class WeighingDevice
   <DisplayName("SQL Passwort"),
    Browsable(True),
    Description("Feld: SQLPassword. SQL password <caption=SQL Passwort> <fielduse=edit> <prompt=Passwort für SQL Server> <sort=24>"),
-   EntityMemberMetadata(FieldName:="SQLPassword", Usage:=Usage.Default, MaxLength:=50),
+   EntityMemberMetadata(FieldName:="SQLPassword", Usage:=Usage.Edit, MaxLength:=50),
    Editable(True),
    Display(Name:="SQL Passwort", ShortName:="SQL Passwort", Description:="SQL password", Prompt:="Passwort für SQL Server", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property SQLPassword() As String
@@ -462,7 +462,7 @@ Public Class WeighingDevice
   <DisplayName("SQL Tabelle"),
    Browsable(True),
    Description("Feld: SQLTableName. SQL table name <caption=SQL Tabelle> <fielduse=edit> <prompt=Name der SQl Tabelle> <sort=25>"),
-   EntityMemberMetadata(FieldName:="SQLTableName", Usage:=Usage.Default, MaxLength:=50),
+   EntityMemberMetadata(FieldName:="SQLTableName", Usage:=Usage.Edit, MaxLength:=50),
    Editable(True),
    Display(Name:="SQL Tabelle", ShortName:="SQL Tabelle", Description:="SQL table name", Prompt:="Name der SQl Tabelle", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property SQLTableName() As String
@@ -483,7 +483,7 @@ Public Class WeighingDevice
   <DisplayName("Wiegeeinheit"),
    Browsable(False),
    Description("Feld: UnitMeasurementKey. key to unit measurement <caption=Wiegeeinheit> <fielduse=edit> <promp=Wiegeeinheit z.B. kg/T> <sort=26>"),
-   EntityMemberMetadata(FieldName:="UnitMeasurementKey", Usage:=Usage.Default, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="UnitMeasurementKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
    Editable(False),
    Display(Name:="Wiegeeinheit", ShortName:="Wiegeeinheit", Description:="key to unit measurement", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   Public Property UnitMeasurementKey() As Guid?
@@ -500,7 +500,7 @@ Public Class WeighingDevice
   <DisplayName("Wiegeeinheit"),
    Browsable(True),
    Description("Feld: UnitMeasurementKey. key to unit measurement <caption=Wiegeeinheit> <fielduse=edit> <promp=Wiegeeinheit z.B. kg/T> <sort=26>"),
-   EntityMemberMetadata(FieldName:="UnitMeasurementKey", Usage:=Usage.Default, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="UnitMeasurementKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
    Editable(True),
    Display(Name:="Wiegeeinheit", ShortName:="Wiegeeinheit", Description:="key to unit measurement", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public ReadOnly Property UnitMeasurement() As DataRowObject
@@ -528,7 +528,7 @@ Public Class WeighingDevice
   <DisplayName("Gewichtswarnung"),
    Browsable(True),
    Description("Feld: WeighingLimitWarning. Weighing warning <caption=Gewichtswarnung> <fielduse=edit> <promp=Warnung bei Gewichtsüerschreitung von> <sort=27>"),
-   EntityMemberMetadata(FieldName:="WeighingLimitWarning", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="WeighingLimitWarning", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Gewichtswarnung", ShortName:="Gewichtswarnung", Description:="Weighing warning", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property WeighingLimitWarning() As Single
@@ -543,7 +543,7 @@ Public Class WeighingDevice
   <DisplayName("Demowägung"),
    Browsable(True),
    Description("Feld: DemoWeighing. for demo purposes and simulations <caption=Demowägung> <fielduse=edit> <promp=Zum manuellen auslösen der Fahrzeugwaage> <sort=28>"),
-   EntityMemberMetadata(FieldName:="DemoWeighing", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="DemoWeighing", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Demowägung", ShortName:="Demowägung", Description:="for demo purposes and simulations", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public Property DemoWeighing() As Boolean
@@ -558,7 +558,7 @@ Public Class WeighingDevice
   <DisplayName("Verkaufseinheit"),
    Browsable(False),
    Description("Feld: SalesUnitKey. Verkaufseinheit <caption=Verkaufseinheit> <fielduse=edit> <prompt=Bitte Verkaufseinheit erfassen...> <sort=29>"),
-   EntityMemberMetadata(FieldName:="SalesUnitKey", Usage:=Usage.Default, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="SalesUnitKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
    Editable(False),
    Display(Name:="Verkaufseinheit", ShortName:="Verkaufseinheit", Description:="Verkaufseinheit", Prompt:="Bitte Verkaufseinheit erfassen...", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   Public Property SalesUnitKey() As Guid?
@@ -573,7 +573,7 @@ Public Class WeighingDevice
   <DisplayName("Verkaufseinheit"),
    Browsable(True),
    Description("Feld: SalesUnitKey. Verkaufseinheit <caption=Verkaufseinheit> <fielduse=edit> <prompt=Bitte Verkaufseinheit erfassen...> <sort=29>"),
-   EntityMemberMetadata(FieldName:="SalesUnitKey", Usage:=Usage.Default, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="SalesUnitKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key"),
    Editable(True),
    Display(Name:="Verkaufseinheit", ShortName:="Verkaufseinheit", Description:="Verkaufseinheit", Prompt:="Bitte Verkaufseinheit erfassen...", Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public ReadOnly Property SalesUnit() As DataRowObject
@@ -598,7 +598,7 @@ Public Class WeighingDevice
   <DisplayName("Lieferantenkey"),
    Browsable(False),
    Description("Feld: SupplierKey. supplier key <caption=Lieferantenkey> <fielduse=edit> <promp=Lieferantenkey> <sort=30>"),
-   EntityMemberMetadata(FieldName:="SupplierKey", Usage:=Usage.Default, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="SupplierKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
    Editable(False),
    Display(Name:="Lieferantenkey", ShortName:="Lieferantenkey", Description:="supplier key", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   Public Property SupplierKey() As Guid?
@@ -613,7 +613,7 @@ Public Class WeighingDevice
   <DisplayName("Lieferantenkey"),
    Browsable(True),
    Description("Feld: SupplierKey. supplier key <caption=Lieferantenkey> <fielduse=edit> <promp=Lieferantenkey> <sort=30>"),
-   EntityMemberMetadata(FieldName:="SupplierKey", Usage:=Usage.Default, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="SupplierKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
    Editable(True),
    Display(Name:="Lieferantenkey", ShortName:="Lieferantenkey", Description:="supplier key", Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public ReadOnly Property Supplier() As DataRowObject
@@ -638,7 +638,7 @@ Public Class WeighingDevice
   <DisplayName("Lieferantenkontak"),
    Browsable(False),
    Description("Feld: SupplierContactKey. Liefernatenkontakkey <caption=Lieferantenkontak> <fielduse=edit> <promp=Lieferantenkontak> <sort=31>"),
-   EntityMemberMetadata(FieldName:="SupplierContactKey", Usage:=Usage.Default, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="SupplierContactKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key"),
    Editable(False),
    Display(Name:="Lieferantenkontak", ShortName:="Lieferantenkontak", Description:="Liefernatenkontakkey", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   Public Property SupplierContactKey() As Guid?
@@ -653,7 +653,7 @@ Public Class WeighingDevice
   <DisplayName("Lieferantenkontak"),
    Browsable(True),
    Description("Feld: SupplierContactKey. Liefernatenkontakkey <caption=Lieferantenkontak> <fielduse=edit> <promp=Lieferantenkontak> <sort=31>"),
-   EntityMemberMetadata(FieldName:="SupplierContactKey", Usage:=Usage.Default, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="SupplierContactKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key"),
    Editable(True),
    Display(Name:="Lieferantenkontak", ShortName:="Lieferantenkontak", Description:="Liefernatenkontakkey", Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public ReadOnly Property SupplierContact() As DataRowObject
@@ -1019,7 +1019,7 @@ Public Class WeighingDevice
   <DisplayName("Waagscheinbemerkungen 1<fielduse=hidden"),
    Browsable(True),
    Description("Feld: ReceiptNote1. Notes on paper printind <caption=Waagscheinbemerkungen 1<fielduse=hidden> <prompt=Bermerkungsaufdruck auf Waagschein> <sort=53>"),
-   EntityMemberMetadata(FieldName:="ReceiptNote1", Usage:=Usage.Default, MaxLength:=2000),
+   EntityMemberMetadata(FieldName:="ReceiptNote1", Usage:=Usage.Hidden, MaxLength:=2000),
    Editable(True),
    Display(Name:="Waagscheinbemerkungen 1<fielduse=hidden", ShortName:="Waagscheinbemerkungen 1<fielduse=hidden", Description:="Notes on paper printind", Prompt:="Bermerkungsaufdruck auf Waagschein", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=53)>
   Public Property ReceiptNote1() As String
@@ -1034,7 +1034,7 @@ Public Class WeighingDevice
   <DisplayName("Waagscheinbemerkungen 2<fielduse=hidden"),
    Browsable(True),
    Description("Feld: ReceiptNote2. Notes on paper printind <caption=Waagscheinbemerkungen 2<fielduse=hidden> <prompt=Bermerkungsaufdruck auf Waagschein> <sort=54>"),
-   EntityMemberMetadata(FieldName:="ReceiptNote2", Usage:=Usage.Default, MaxLength:=2000),
+   EntityMemberMetadata(FieldName:="ReceiptNote2", Usage:=Usage.Hidden, MaxLength:=2000),
    Editable(True),
    Display(Name:="Waagscheinbemerkungen 2<fielduse=hidden", ShortName:="Waagscheinbemerkungen 2<fielduse=hidden", Description:="Notes on paper printind", Prompt:="Bermerkungsaufdruck auf Waagschein", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=54)>
   Public Property ReceiptNote2() As String
@@ -1217,7 +1217,7 @@ Public Class WeighingDevice
   <DisplayName("nur Barzahlung"),
    Browsable(True),
    Description("Feld: CashOnly. option cashonly available <caption=nur Barzahlung> <fielduse=edit> <prompt=nur Barzahlung möglich> <sort=64>"),
-   EntityMemberMetadata(FieldName:="CashOnly", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="CashOnly", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="nur Barzahlung", ShortName:="nur Barzahlung", Description:="option cashonly available", Prompt:="nur Barzahlung möglich", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=64)>
   Public Property CashOnly() As Boolean
@@ -1232,7 +1232,7 @@ Public Class WeighingDevice
   <DisplayName("nur Rechnung"),
    Browsable(True),
    Description("Feld: InvoiceOnly. option invoice available <caption=nur Rechnung> <fielduse=edit> <prompt=nur gegen Rechnung möglich> <sort=65>"),
-   EntityMemberMetadata(FieldName:="InvoiceOnly", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="InvoiceOnly", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="nur Rechnung", ShortName:="nur Rechnung", Description:="option invoice available", Prompt:="nur gegen Rechnung möglich", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=65)>
   Public Property InvoiceOnly() As Boolean
@@ -1247,7 +1247,7 @@ Public Class WeighingDevice
   <DisplayName("Mit Kasse"),
    Browsable(True),
    Description("Feld: WithCashDevice. with conected cash module <caption=Mit Kasse> <fielduse=edit> <prompt=Mit angeschlossener Kasse> <sort=66>"),
-   EntityMemberMetadata(FieldName:="WithCashDevice", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="WithCashDevice", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Mit Kasse", ShortName:="Mit Kasse", Description:="with conected cash module", Prompt:="Mit angeschlossener Kasse", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=66)>
   Public Property WithCashDevice() As Boolean
@@ -1262,7 +1262,7 @@ Public Class WeighingDevice
   <DisplayName("Kasse"),
    Browsable(False),
    Description("Feld: CashDeviceKey. conected cash device <caption=Kasse> <fielduse=edit> <prompt=angeschlossene Kasse> <sort=67>"),
-   EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Default, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key"),
    Editable(False),
    Display(Name:="Kasse", ShortName:="Kasse", Description:="conected cash device", Prompt:="angeschlossene Kasse", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   Public Property CashDeviceKey() As Guid?
@@ -1277,7 +1277,7 @@ Public Class WeighingDevice
   <DisplayName("Kasse"),
    Browsable(True),
    Description("Feld: CashDeviceKey. conected cash device <caption=Kasse> <fielduse=edit> <prompt=angeschlossene Kasse> <sort=67>"),
-   EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Default, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key"),
    Editable(True),
    Display(Name:="Kasse", ShortName:="Kasse", Description:="conected cash device", Prompt:="angeschlossene Kasse", Order:=67, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public ReadOnly Property CashDevice() As DataRowObject
@@ -1303,7 +1303,7 @@ Public Class WeighingDevice
   <DisplayName("Speicherungsdatum"),
    Browsable(True),
    Description("Feld: DateEdited. Date savedr <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=69>"),
-   EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Default),
+   EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Edit),
    Editable(True),
    Display(Name:="Speicherungsdatum", ShortName:="Speicherungsdatum", Description:="Date savedr", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=69)>
   Public ReadOnly Property DateEdited() As Date
@@ -1316,7 +1316,7 @@ Public Class WeighingDevice
   <DisplayName("Benutzer"),
    Browsable(True),
    Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=70>"),
-   EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Default, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25),
    Editable(True),
    Display(Name:="Benutzer", ShortName:="Benutzer", Description:="User edited", Order:=70, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   Public ReadOnly Property UserEdited() As String

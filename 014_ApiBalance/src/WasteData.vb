@@ -22,7 +22,7 @@ Public Class WasteData
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True), Browsable(False)>
   Public ReadOnly Property Key As Guid
     Get
@@ -37,7 +37,7 @@ Public Class WasteData
   <DisplayName("Kehrichtart")>
   <Description("Feld: WasteType. <caption=Kehrichtart> <fielduse=view> <prompt=Art des Kerichts (Grüngut, etc.)> <sort=2>")>
   <Display(Name:="Kehrichtart", ShortName:="Kehrichtart", Prompt:="Art des Kerichts (Grüngut, etc.)", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="WasteType", Usage:=Usage.Field, MaxLength:=5, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="WasteType", Usage:=Usage.View, MaxLength:=5, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblWasteType", PkFieldName:="WasteCode")>
   <Editable(False), Browsable(False)>
   Public Property WasteTypeKey As String
@@ -61,7 +61,7 @@ Public Class WasteData
   <DisplayName("Kehrichtart")>
   <Description("Feld: WasteType. <caption=Kehrichtart> <fielduse=view> <prompt=Art des Kerichts (Grüngut, etc.)> <sort=2>")>
   <Display(Name:="Kehrichtart", ShortName:="Kehrichtart", Prompt:="Art des Kerichts (Grüngut, etc.)", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="WasteType", Usage:=Usage.Field, MaxLength:=5, NoSearch:=True,
+  <EntityMemberMetadata(FieldName:="WasteType", Usage:=Usage.View, MaxLength:=5, NoSearch:=True,
                        IsForeignKey:=True, PkTableName:="tblWasteType", PkFieldName:="WasteCode")>
   <Editable(False), Browsable(True)>
   Public ReadOnly Property WasteType As WasteType
@@ -85,7 +85,7 @@ Public Class WasteData
   <DisplayName("Gebietscode")>
   <Description("Feld: AreaCode. <caption=Gebietscode> <fielduse=view> <prompt=Gemeinde, Gebiets, Stadtkreis-Code etc.> <sort=3>")>
   <Display(Name:="Gebietscode", ShortName:="Gebietscode", Prompt:="Gemeinde, Gebiets, Stadtkreis-Code etc.", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="AreaCode", Usage:=Usage.Field, MaxLength:=5, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="AreaCode", Usage:=Usage.View, MaxLength:=5, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblAreas", PkFieldName:="AreaCode")>
   <Editable(False), Browsable(False)>
   Public Property AreaCode As String
@@ -106,7 +106,7 @@ Public Class WasteData
   <DisplayName("Gebietscode")>
   <Description("Feld: AreaCode. <caption=Gebietscode> <fielduse=view> <prompt=Gemeinde, Gebiets, Stadtkreis-Code etc.> <sort=3>")>
   <Display(Name:="Gebietscode", ShortName:="Gebietscode", Prompt:="Gemeinde, Gebiets, Stadtkreis-Code etc.", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="AreaCode", Usage:=Usage.Field, MaxLength:=5, NoSearch:=True,
+  <EntityMemberMetadata(FieldName:="AreaCode", Usage:=Usage.View, MaxLength:=5, NoSearch:=True,
                         IsForeignKey:=True, PkTableName:="tblAreas", PkFieldName:="AreaCode")>
   <Editable(False), Browsable(True)>
   Public ReadOnly Property AreaCodeObj As DataRowObject
@@ -130,7 +130,7 @@ Public Class WasteData
   <DisplayName("Container Nummer")>
   <Description("Feld: ObjectNbr. <caption=Container Nummer> <fielduse=view> <prompt=Container Nummer 5-stellig> <sort=4>")>
   <Display(Name:="Container Nummer", ShortName:="Container Nummer", Prompt:="Container Nummer 5-stellig", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ObjectNbr", Usage:=Usage.Field, MaxLength:=15)>
+  <EntityMemberMetadata(FieldName:="ObjectNbr", Usage:=Usage.View, MaxLength:=15)>
   <Editable(False), Browsable(True)>
   Public Property ObjectNbr As String
     Get
@@ -148,7 +148,7 @@ Public Class WasteData
   <DisplayName("Containernummer")>
   <Description("Feld: ObjectNbrFull. <caption=Containernummer> <fielduse=hidden> <prompt=ganze Containernummer> <sort=5>")>
   <Display(Name:="Containernummer", ShortName:="Containernummer", Prompt:="ganze Containernummer", Order:=5, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ObjectNbrFull", Usage:=Usage.Label, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="ObjectNbrFull", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
   <Editable(True), Browsable(True)>
   Public Property ObjectNbrFull As String
     Get
@@ -165,7 +165,7 @@ Public Class WasteData
   <DisplayName("Schuettung")>
   <Description("Feld: FillType. <caption=Schuettung> <fielduse=view> <prompt=Schuettungsbezeichnung> <sort=6>")>
   <Display(Name:="Schuettung", ShortName:="Schuettung", Prompt:="Schuettungsbezeichnung", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="FillType", Usage:=Usage.Field, MaxLength:=1)>
+  <EntityMemberMetadata(FieldName:="FillType", Usage:=Usage.View, MaxLength:=1)>
   <Editable(False), Browsable(True)>
   Public Property FillType As String
     Get
@@ -182,7 +182,7 @@ Public Class WasteData
   <DisplayName("Bruttogewicht")>
   <Description("Feld: GrossWheight. <caption=Bruttogewicht> <fielduse=view> <prompt=Bruttogewicht des Containers> <format=N2> <sort=7>")>
   <Display(Name:="Bruttogewicht", ShortName:="Bruttogewicht", Prompt:="Bruttogewicht des Containers", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="GrossWheight", Usage:=Usage.Field, Format:="N2")>
+  <EntityMemberMetadata(FieldName:="GrossWheight", Usage:=Usage.View, Format:="N2")>
   <Editable(False), Browsable(True)>
   Public Property GrossWheight As Single
     Get
@@ -200,7 +200,7 @@ Public Class WasteData
   <DisplayName("Nettogewicht")>
   <Description("Feld: NetWheight. <caption=Nettogewicht> <fielduse=view> <prompt=Nettogewicht des Abfalles> <format=N2> <sort=8>")>
   <Display(Name:="Nettogewicht", ShortName:="Nettogewicht", Prompt:="Nettogewicht des Abfalles", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="NetWheight", Usage:=Usage.Field, Format:="N2")>
+  <EntityMemberMetadata(FieldName:="NetWheight", Usage:=Usage.View, Format:="N2")>
   <Editable(False), Browsable(True)>
   Public Property NetWheight As Single
     Get
@@ -217,7 +217,7 @@ Public Class WasteData
   <DisplayName("Tara")>
   <Description("Feld: TareWheight. <caption=Tara> <fielduse=view> <prompt=Tara Gewicht des Containers> <format=N2> <sort=9>")>
   <Display(Name:="Tara", ShortName:="Tara", Prompt:="Tara Gewicht des Containers", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TareWheight", Usage:=Usage.Field, Format:="N2")>
+  <EntityMemberMetadata(FieldName:="TareWheight", Usage:=Usage.View, Format:="N2")>
   <Editable(False), Browsable(True)>
   Public Property TareWheight As Single
     Get
@@ -234,7 +234,7 @@ Public Class WasteData
   <DisplayName("Netto gerundet")>
   <Description("Feld: NetWheightRnd. <caption=Netto gerundet> <fielduse=view> <prompt=Aktuelles Nettogewicht gerundet gemäss Eichung> <format=N2> <sort=10>")>
   <Display(Name:="Netto gerundet", ShortName:="Netto gerundet", Prompt:="Aktuelles Nettogewicht gerundet gemäss Eichung", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="NetWheightRnd", Usage:=Usage.Field, Format:="N2")>
+  <EntityMemberMetadata(FieldName:="NetWheightRnd", Usage:=Usage.View, Format:="N2")>
   <Editable(False), Browsable(True)>
   Public Property NetWheightRnd As Single
     Get
@@ -253,7 +253,7 @@ Public Class WasteData
   <DisplayName("Datum")>
   <Description("Feld: Date. <caption=Datum> <fielduse=view> <prompt=Datum der Leerung> <format=d> <sort=11>")>
   <Display(Name:="Datum", ShortName:="Datum", Prompt:="Datum der Leerung", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Date", Usage:=Usage.Field, Format:="d")>
+  <EntityMemberMetadata(FieldName:="Date", Usage:=Usage.View, Format:="d")>
   <Editable(False), Browsable(True)>
   Public Property [Date] As Date
     Get
@@ -271,7 +271,7 @@ Public Class WasteData
   <DisplayName("Zeit")>
   <Description("Feld: Time. <caption=Zeit> <fielduse=view> <prompt=Zeit der Leerung> <format=T> <sort=12>")>
   <Display(Name:="Zeit", ShortName:="Zeit", Prompt:="Zeit der Leerung", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Time", Usage:=Usage.Field, Format:="T")>
+  <EntityMemberMetadata(FieldName:="Time", Usage:=Usage.View, Format:="T")>
   <Editable(False), Browsable(True)>
   Public Property Time As Date
     Get
@@ -291,7 +291,7 @@ Public Class WasteData
   <DisplayName("Berechnungsstatus")>
   <Description("Feld: CalcStatus. <caption=Berechnungsstatus> <fielduse=view> <prompt=Berechnungstatus (Normal oder Berechneter Durschnitt oder summierter unbekannter Datensatz)> <sort=13>")>
   <Display(Name:="Berechnungsstatus", ShortName:="Berechnungsstatus", Prompt:="Berechnungstatus (Normal oder Berechneter Durschnitt oder summierter unbekannter Datensatz)", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CalcStatus", Usage:=Usage.Field, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="CalcStatus", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False), Browsable(True)>
   Public Property CalcStatus As String
     Get
@@ -308,7 +308,7 @@ Public Class WasteData
   <DisplayName("Fakturiert")>
   <Description("Feld: Invoiced. <caption=Fakturiert> <fielduse=view> <prompt=Flag ob der Datensatz bereits Fakturiert wurde> <sort=14>")>
   <Display(Name:="Fakturiert", ShortName:="Fakturiert", Prompt:="Flag ob der Datensatz bereits Fakturiert wurde", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Invoiced", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="Invoiced", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property Invoiced As Boolean
     Get
@@ -325,7 +325,7 @@ Public Class WasteData
   <DisplayName("Fakturanummer")>
   <Description("Feld: InvoiceNbr. <caption=Fakturanummer> <fielduse=view> <prompt=Nummer der Faktura> <sort=15>")>
   <Display(Name:="Fakturanummer", ShortName:="Fakturanummer", Prompt:="Nummer der Faktura", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvoiceNbr", Usage:=Usage.Field, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="InvoiceNbr", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False), Browsable(True)>
   Public Property InvoiceNbr As String
     Get
@@ -342,7 +342,7 @@ Public Class WasteData
   <DisplayName("Fakturalaufnummer")>
   <Description("Feld: InvoiceRunNbr. <caption=Fakturalaufnummer> <fielduse=view> <prompt=Faktura Laufnummer> <sort=16>")>
   <Display(Name:="Fakturalaufnummer", ShortName:="Fakturalaufnummer", Prompt:="Faktura Laufnummer", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.Field, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.View, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblInvoiceRuns", PkFieldName:="RunNr")>
   <Editable(False), Browsable(False)>
   Public Property InvoiceRunNbr As Integer?
@@ -361,7 +361,7 @@ Public Class WasteData
   <DisplayName("Fakturalaufnummer")>
   <Description("Feld: InvoiceRunNbr. <caption=Fakturalaufnummer> <fielduse=view> <prompt=Faktura Laufnummer> <sort=16>")>
   <Display(Name:="Fakturalaufnummer", ShortName:="Fakturalaufnummer", Prompt:="Faktura Laufnummer", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.Field, NoSearch:=True,
+  <EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.View, NoSearch:=True,
                         IsForeignKey:=True, PkTableName:="tblInvoiceRuns", PkFieldName:="RunNr")>
   <Editable(False), Browsable(True)>
   Public ReadOnly Property InvoiceRun As DataRowObject
@@ -384,7 +384,7 @@ Public Class WasteData
   <DisplayName("Abgeschlossen")>
   <Description("Feld: Closed. <caption=Abgeschlossen> <fielduse=view> <prompt=Flag ob der Datensatz bereits abgeschlossen wurde> <sort=17>")>
   <Display(Name:="Abgeschlossen", ShortName:="Abgeschlossen", Prompt:="Flag ob der Datensatz bereits abgeschlossen wurde", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Closed", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="Closed", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property Closed As Boolean
     Get
@@ -401,7 +401,7 @@ Public Class WasteData
   <DisplayName("Lesestatus")>
   <Description("Feld: ReadStatus. <caption=Lesestatus> <fielduse=view> <prompt=Status ob record bereits einmal gelesen wurde> <sort=18>")>
   <Display(Name:="Lesestatus", ShortName:="Lesestatus", Prompt:="Status ob record bereits einmal gelesen wurde", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ReadStatus", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="ReadStatus", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property ReadStatus As Boolean
     Get
@@ -418,7 +418,7 @@ Public Class WasteData
   <DisplayName("Berechnungsstatus")>
   <Description("Feld: AVRStatus. <caption=Berechnungsstatus> <fielduse=view> <prompt=Flag ob Leerung für Durchschnittsberechnung berücksichtigt wird> <sort=19>")>
   <Display(Name:="Berechnungsstatus", ShortName:="Berechnungsstatus", Prompt:="Flag ob Leerung für Durchschnittsberechnung berücksichtigt wird", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="AVRStatus", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="AVRStatus", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property AVRStatus As Boolean
     Get
@@ -435,7 +435,7 @@ Public Class WasteData
   <DisplayName("Plausibilität")>
   <Description("Feld: ErrorCode. <caption=Plausibilität> <fielduse=view> <prompt=Plausibilität (Code numerisch)> <sort=20>")>
   <Display(Name:="Plausibilität", ShortName:="Plausibilität", Prompt:="Plausibilität (Code numerisch)", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ErrorCode", Usage:=Usage.Field, MaxLength:=10)>
+  <EntityMemberMetadata(FieldName:="ErrorCode", Usage:=Usage.View, MaxLength:=10)>
   <Editable(False), Browsable(True)>
   Public Property ErrorCode As String
     Get
@@ -452,7 +452,7 @@ Public Class WasteData
   <DisplayName("Originalplausibilität")>
   <Description("Feld: ErrorCodeOri. <caption=Originalplausibilität> <fielduse=view> <prompt=Original Plausibilität (Code numerisch)> <sort=21>")>
   <Display(Name:="Originalplausibilität", ShortName:="Originalplausibilität", Prompt:="Original Plausibilität (Code numerisch)", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ErrorCodeOri", Usage:=Usage.Field, MaxLength:=10)>
+  <EntityMemberMetadata(FieldName:="ErrorCodeOri", Usage:=Usage.View, MaxLength:=10)>
   <Editable(False), Browsable(True)>
   Public Property ErrorCodeOri As String
     Get
@@ -469,7 +469,7 @@ Public Class WasteData
   <DisplayName("Exportiert")>
   <Description("Feld: Exported. <caption=Exportiert> <fielduse=view> <prompt=Flag ob der Datensatz bereits exportiert wurde> <sort=22>")>
   <Display(Name:="Exportiert", ShortName:="Exportiert", Prompt:="Flag ob der Datensatz bereits exportiert wurde", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Exported", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="Exported", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property Exported As Boolean
     Get
@@ -486,7 +486,7 @@ Public Class WasteData
   <DisplayName("Startzeit")>
   <Description("Feld: StartTime. <caption=Startzeit> <fielduse=view> <prompt=Startzeit der Leerung> <sort=23>")>
   <Display(Name:="Startzeit", ShortName:="Startzeit", Prompt:="Startzeit der Leerung", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="StartTime", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="StartTime", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property StartTime As Date?
     Get
@@ -505,7 +505,7 @@ Public Class WasteData
   <DisplayName("km Start")>
   <Description("Feld: KmStart. <caption=km Start> <fielduse=view> <prompt=km beim Start> <sort=24>")>
   <Display(Name:="km Start", ShortName:="km Start", Prompt:="km beim Start", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="KmStart", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="KmStart", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property KmStart As Double
     Get
@@ -522,7 +522,7 @@ Public Class WasteData
   <DisplayName("km Ende")>
   <Description("Feld: KmEnd. <caption=km Ende> <fielduse=view> <prompt=km bei Ende> <sort=25>")>
   <Display(Name:="km Ende", ShortName:="km Ende", Prompt:="km bei Ende", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="KmEnd", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="KmEnd", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property KmEnd As Double
     Get
@@ -539,7 +539,7 @@ Public Class WasteData
   <DisplayName("GeoPos")>
   <Description("Feld: GeoPos. <caption=GeoPos> <fielduse=view> <prompt=Geo Position> <sort=26>")>
   <Display(Name:="GeoPos", ShortName:="GeoPos", Prompt:="Geo Position", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="GeoPos", Usage:=Usage.Field, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="GeoPos", Usage:=Usage.View, MaxLength:=50)>
   <Editable(False), Browsable(True)>
   Public Property GeoPos As String
     Get
@@ -556,7 +556,7 @@ Public Class WasteData
   <DisplayName("GPS-datum")>
   <Description("Feld: GPSDate. <caption=GPS-datum> <fielduse=view> <prompt=Datum des GPS> <sort=27>")>
   <Display(Name:="GPS-datum", ShortName:="GPS-datum", Prompt:="Datum des GPS", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="GPSDate", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="GPSDate", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property GPSDate As Date?
     Get
@@ -573,7 +573,7 @@ Public Class WasteData
   <DisplayName("Versendungsdatum")>
   <Description("Feld: SentOnlineDate. <caption=Versendungsdatum> <fielduse=view> <prompt=Datum der Versendung> <sort=28>")>
   <Display(Name:="Versendungsdatum", ShortName:="Versendungsdatum", Prompt:="Datum der Versendung", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="SentOnlineDate", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="SentOnlineDate", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property SentOnlineDate As Date?
     Get
@@ -590,7 +590,7 @@ Public Class WasteData
   <DisplayName("Kollymode")>
   <Description("Feld: KollyMode. <caption=Kollymode> <fielduse=view> <prompt=Mode von Kolly> <sort=29>")>
   <Display(Name:="Kollymode", ShortName:="Kollymode", Prompt:="Mode von Kolly", Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="KollyMode", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="KollyMode", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property KollyMode As Integer?
     Get
@@ -607,7 +607,7 @@ Public Class WasteData
   <DisplayName("Kollyflag")>
   <Description("Feld: KollyFlag. <caption=Kollyflag> <fielduse=view> <prompt=Flag von Kolly> <sort=30>")>
   <Display(Name:="Kollyflag", ShortName:="Kollyflag", Prompt:="Flag von Kolly", Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="KollyFlag", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="KollyFlag", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property KollyFlag As Integer?
     Get
@@ -624,7 +624,7 @@ Public Class WasteData
   <DisplayName("Wägenotiz")>
   <Description("Feld: KollyNotice. <caption=Wägenotiz> <fielduse=view> <prompt=Wägenotiz von Kolly> <sort=31>")>
   <Display(Name:="Wägenotiz", ShortName:="Wägenotiz", Prompt:="Wägenotiz von Kolly", Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="KollyNotice", Usage:=Usage.Field, MaxLength:=250)>
+  <EntityMemberMetadata(FieldName:="KollyNotice", Usage:=Usage.View, MaxLength:=250)>
   <Editable(False), Browsable(True)>
   Public Property KollyNotice As String
     Get
@@ -644,7 +644,7 @@ Public Class WasteData
   <Description("Feld: ObjectItemKey. ObjectNbrFull <caption=Behälternummer> <fielduse=hidden> <prompt=Gesamte zusammengesetzte Containernummer> <sort=32>")>
   <Display(Name:="Behälternummer", Description:="ObjectNbrFull", ShortName:="Behälternummer", Prompt:="Gesamte zusammengesetzte Containernummer",
            AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property ObjectItemKey As Guid?
@@ -665,7 +665,7 @@ Public Class WasteData
   <Description("Feld: ObjectItemKey. ObjectNbrFull <caption=Behälternummer> <fielduse=hidden> <prompt=Gesamte zusammengesetzte Containernummer> <sort=32>")>
   <Display(Name:="Behälternummer", Description:="ObjectNbrFull", ShortName:="Behälternummer", Prompt:="Gesamte zusammengesetzte Containernummer",
            Order:=32, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property ObjectItem As DataRowObject
@@ -691,7 +691,7 @@ Public Class WasteData
   <DisplayName("Tour")>
   <Description("Feld: TourKey. <caption=Tour> <fielduse=hidden> <prompt=Bezeichnung der Abfalltourour> <sort=33>")>
   <Display(Name:="Tour", ShortName:="Tour", Prompt:="Bezeichnung der Abfalltourour", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="TourKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="TourKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblTours", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property TourKey As Guid?
@@ -710,7 +710,7 @@ Public Class WasteData
   <DisplayName("Tour")>
   <Description("Feld: TourKey. <caption=Tour> <fielduse=hidden> <prompt=Bezeichnung der Abfalltourour> <sort=33>")>
   <Display(Name:="Tour", ShortName:="Tour", Prompt:="Bezeichnung der Abfalltourour", Order:=33, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="TourKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="TourKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblTours", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property Tour As DataRowObject
@@ -733,7 +733,7 @@ Public Class WasteData
   <DisplayName("Fahrzeug")>
   <Description("Feld: CarKey. <caption=Fahrzeug> <fielduse=hidden> <prompt=Wagennummer der Kehrichttour> <sort=34>")>
   <Display(Name:="Fahrzeug", ShortName:="Fahrzeug", Prompt:="Wagennummer der Kehrichttour", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
    IsForeignKey:=True, PkTableName:="tblVehicles", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property CarKey As Guid?
@@ -752,7 +752,7 @@ Public Class WasteData
   <DisplayName("Fahrzeug")>
   <Description("Feld: CarKey. <caption=Fahrzeug> <fielduse=hidden> <prompt=Wagennummer der Kehrichttour> <sort=34>")>
   <Display(Name:="Fahrzeug", ShortName:="Fahrzeug", Prompt:="Wagennummer der Kehrichttour", Order:=34, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblVehicles", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property Car As DataRowObject
@@ -778,7 +778,7 @@ Public Class WasteData
   <DisplayName("Rechnungsadresse")>
   <Description("Feld: InvAdressKey. <caption=Rechnungsadresse> <fielduse=hidden> <prompt=Rechnungsadresse des Behälters> <sort=35>")>
   <Display(Name:="Rechnungsadresse", ShortName:="Rechnungsadresse", Prompt:="Rechnungsadresse des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="InvAdressKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="InvAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property InvAdressKey As Guid?
@@ -798,7 +798,7 @@ Public Class WasteData
   <DisplayName("Rechnungsadresse")>
   <Description("Feld: InvAdressKey. <caption=Rechnungsadresse> <fielduse=hidden> <prompt=Rechnungsadresse des Behälters> <sort=35>")>
   <Display(Name:="Rechnungsadresse", ShortName:="Rechnungsadresse", Prompt:="Rechnungsadresse des Behälters", Order:=35, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="InvAdressKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="InvAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property InvAdress As DataRowObject
@@ -821,7 +821,7 @@ Public Class WasteData
   <DisplayName("Kontakt zu Rechnungsadresse")>
   <Description("Feld: InvAdressContactKey. <caption=Kontakt zu Rechnungsadresse> <fielduse=hidden> <prompt=Kontakt der Adresse des Behälters> <sort=36>")>
   <Display(Name:="Kontakt zu Rechnungsadresse", ShortName:="Kontakt zu Rechnungsadresse", Prompt:="Kontakt der Adresse des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="InvAdressContactKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="InvAdressContactKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property InvAdressContactKey As Guid?
@@ -841,7 +841,7 @@ Public Class WasteData
   <DisplayName("Kontakt zu Rechnungsadresse")>
   <Description("Feld: InvAdressContactKey. <caption=Kontakt zu Rechnungsadresse> <fielduse=hidden> <prompt=Kontakt der Adresse des Behälters> <sort=36>")>
   <Display(Name:="Kontakt zu Rechnungsadresse", ShortName:="Kontakt zu Rechnungsadresse", Prompt:="Kontakt der Adresse des Behälters", Order:=36, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="InvAdressContactKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="InvAdressContactKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property InvAdressContact As DataRowObject
@@ -865,7 +865,7 @@ Public Class WasteData
   <DisplayName("Rechnungsadresse")>
   <Description("Feld: InvAdressText. <caption=Rechnungsadresse> <fielduse=view> <prompt=Rechnungsadresse> <sort=37>")>
   <Display(Name:="Rechnungsadresse", ShortName:="Rechnungsadresse", Prompt:="Rechnungsadresse", Order:=37, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdressText", Usage:=Usage.Field, MaxLength:=500)>
+  <EntityMemberMetadata(FieldName:="InvAdressText", Usage:=Usage.View, MaxLength:=500)>
   <Editable(False), Browsable(True)>
   Public Property InvAdressText As String
     Get
@@ -886,7 +886,7 @@ Public Class WasteData
   <DisplayName("Standortadresse")>
   <Description("Feld: PlaceAdressKey. <caption=Standortadresse> <fielduse=hidden> <prompt=Standortadresse des Behälters> <sort=38>")>
   <Display(Name:="Standortadresse", ShortName:="Standortadresse", Prompt:="Standortadresse des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="PlaceAdressKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="PlaceAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property PlaceAdressKey As Guid?
@@ -907,7 +907,7 @@ Public Class WasteData
   <DisplayName("Standortadresse")>
   <Description("Feld: PlaceAdressKey. <caption=Standortadresse> <fielduse=hidden> <prompt=Standortadresse des Behälters> <sort=38>")>
   <Display(Name:="Standortadresse", ShortName:="Standortadresse", Prompt:="Standortadresse des Behälters", Order:=38, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="PlaceAdressKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="PlaceAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property PlaceAdress As DataRowObject
@@ -929,7 +929,7 @@ Public Class WasteData
   <DisplayName("Kontakt zu Standortadresse")>
   <Description("Feld: PlaceAdressContactKey. <caption=Kontakt zu Standortadresse> <fielduse=hidden> <prompt=Kontakt der Adresse des Behälters> <sort=39>")>
   <Display(Name:="Kontakt zu Standortadresse", ShortName:="Kontakt zu Standortadresse", Prompt:="Kontakt der Adresse des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="PlaceAdressContactKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="PlaceAdressContactKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property PlaceAdressContactKey As Guid?
@@ -949,7 +949,7 @@ Public Class WasteData
   <DisplayName("Kontakt zu Standortadresse")>
   <Description("Feld: PlaceAdressContactKey. <caption=Kontakt zu Standortadresse> <fielduse=hidden> <prompt=Kontakt der Adresse des Behälters> <sort=39>")>
   <Display(Name:="Kontakt zu Standortadresse", ShortName:="Kontakt zu Standortadresse", Prompt:="Kontakt der Adresse des Behälters", Order:=39, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="PlaceAdressContactKey", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True,
+  <EntityMemberMetadata(FieldName:="PlaceAdressContactKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
                         IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property PlaceAdressContact As DataRowObject
@@ -972,7 +972,7 @@ Public Class WasteData
   <DisplayName("Standortadresse")>
   <Description("Feld: PlaceAdressText. <caption=Standortadresse> <fielduse=view> <prompt=Standortadresse> <sort=40>")>
   <Display(Name:="Standortadresse", ShortName:="Standortadresse", Prompt:="Standortadresse", Order:=40, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="PlaceAdressText", Usage:=Usage.Field, MaxLength:=500)>
+  <EntityMemberMetadata(FieldName:="PlaceAdressText", Usage:=Usage.View, MaxLength:=500)>
   <Editable(False), Browsable(True)>
   Public Property PlaceAdressText As String
     Get
@@ -993,7 +993,7 @@ Public Class WasteData
   <DisplayName("Gelöscht")>
   <Description("Feld: Deleted. <caption=Gelöscht> <fielduse=hidden> <prompt=Status ob gelöscht> <sort=41>")>
   <Display(Name:="Gelöscht", ShortName:="Gelöscht", Prompt:="Status ob gelöscht", Order:=41, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Deleted", Usage:=Usage.Label, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="Deleted", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <Editable(True), Browsable(True)>
   Public Property Deleted As Boolean
     Get
@@ -1010,7 +1010,7 @@ Public Class WasteData
   <DisplayName("Original Containernummer")>
   <Description("Feld: ObjectNbrFullDeleted. <caption=Original Containernummer> <fielduse=view> <prompt=Nummer des Ursprungscontainers> <sort=42>")>
   <Display(Name:="Original Containernummer", ShortName:="Original Containernummer", Prompt:="Nummer des Ursprungscontainers", Order:=42, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ObjectNbrFullDeleted", Usage:=Usage.Field, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="ObjectNbrFullDeleted", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False), Browsable(True)>
   Public Property ObjectNbrFullDeleted As String
     Get
@@ -1027,7 +1027,7 @@ Public Class WasteData
   <DisplayName("Löschdatum")>
   <Description("Feld: DelDate. <caption=Löschdatum> <fielduse=view> <prompt=Datum der Löschung> <sort=43>")>
   <Display(Name:="Löschdatum", ShortName:="Löschdatum", Prompt:="Datum der Löschung", Order:=43, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DelDate", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="DelDate", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public Property DelDate As Date?
     Get
@@ -1044,7 +1044,7 @@ Public Class WasteData
   <DisplayName("Mutationstext")>
   <Description("Feld: ChangeNotice. <caption=Mutationstext> <fielduse=view> <prompt=Mutationstext für Bemerkungen zu Neurfassungen, Löschen, und eventl zukünftig mutieren> <sort=44>")>
   <Display(Name:="Mutationstext", ShortName:="Mutationstext", Prompt:="Mutationstext für Bemerkungen zu Neurfassungen, Löschen, und eventl zukünftig mutieren", Order:=44, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ChangeNotice", Usage:=Usage.Field, MaxLength:=500)>
+  <EntityMemberMetadata(FieldName:="ChangeNotice", Usage:=Usage.View, MaxLength:=500)>
   <Editable(False), Browsable(True)>
   Public Property ChangeNotice As String
     Get
@@ -1061,7 +1061,7 @@ Public Class WasteData
   <DisplayName("Quersumme")>
   <Description("Feld: CheckSum. <caption=Quersumme> <fielduse=hidden> <prompt=Quersumme für Doppelprüfung> <sort=45>")>
   <Display(Name:="Quersumme", ShortName:="Quersumme", Prompt:="Quersumme für Doppelprüfung", Order:=45, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="CheckSum", Usage:=Usage.Label, MaxLength:=50, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="CheckSum", Usage:=Usage.Hidden, MaxLength:=50, NoSearch:=True, NoFilter:=True)>
   <Editable(True), Browsable(True)>
   Public Property CheckSum As String
     Get
@@ -1079,7 +1079,7 @@ Public Class WasteData
   <DisplayName("Hashcode")>
   <Description("Feld: HashCode. key to check uniqnes as example for suppres doubled saving <caption=Hashcode> <fielduse=hidden> <prompt=Eindeutiger Key des Records> <sort=46>")>
   <Display(Name:="Hashcode", Description:="key to check uniqnes as example for suppres doubled saving", ShortName:="Hashcode", Prompt:="Eindeutiger Key des Records", Order:=46, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="HashCode", Usage:=Usage.Label, MaxLength:=1000, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="HashCode", Usage:=Usage.Hidden, MaxLength:=1000, NoSearch:=True, NoFilter:=True)>
   <Editable(True), Browsable(True)>
   Public Property HashCode As String
     Get
@@ -1096,7 +1096,7 @@ Public Class WasteData
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=48>")>
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=48, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <Editable(False), Browsable(True)>
   Public ReadOnly Property DateEdited As Date
     Get
@@ -1112,7 +1112,7 @@ Public Class WasteData
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=49>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=49, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Field, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False), Browsable(True)>
   Public ReadOnly Property UserEdited As String
     Get
@@ -1152,7 +1152,7 @@ Public Class WasteData
   <DisplayName("Container Aktiv")>
   <Description("Feld: IsContainerActive. <caption=Key> <fielduse=hidden> <prompt=> <sort=4>")>
   <Display(Name:="Key", ShortName:="Container Aktiv", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="IsContainerActive", Usage:=Usage.Field)>
+  <EntityMemberMetadata(FieldName:="IsContainerActive", Usage:=Usage.Hidden)>
   <Editable(False), Browsable(True)>
   Public ReadOnly Property IsContainerActive As Boolean
     Get

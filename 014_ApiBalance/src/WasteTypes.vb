@@ -112,7 +112,7 @@ Public Class WasteType
   <ComponentModel.DisplayName("Key")>
   <ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <ComponentModel.DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.IsPrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <ComponentModel.DataAnnotations.Editable(True)>
   <ComponentModel.Browsable(False)>
   Public ReadOnly Property Key As Guid
@@ -128,7 +128,7 @@ Public Class WasteType
   <ComponentModel.DisplayName("Kehrichtcode")>
   <ComponentModel.Description("Feld: WasteCode. short code of Wastetype <caption=Kehrichtcode> <fielduse=edit> <prompt=Code der Kehrichtart> <sort=2>")>
   <ComponentModel.DataAnnotations.Display(Name:="Kehrichtcode", Description:="short code of Wastetype", ShortName:="Kehrichtcode", Prompt:="Code der Kehrichtart", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="WasteCode", Usage:=Ixtelix.Data.Usage.ReadWrite, MaxLength:=5, IsUnique:=True)>
+  <EntityMemberMetadata(FieldName:="WasteCode", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=5, IsUnique:=True)>
   <ComponentModel.DataAnnotations.Editable(True)>
   <ComponentModel.Browsable(True)>
   Public Property WasteCode As String
@@ -143,7 +143,7 @@ Public Class WasteType
   <ComponentModel.DisplayName("Kehrichtart")>
   <ComponentModel.Description("Feld: WasteDesc. Description of Wastetype <caption=Kehrichtart> <fielduse=edit> <prompt=Beschreibung> <sort=3>")>
   <ComponentModel.DataAnnotations.Display(Name:="Kehrichtart", Description:="Description of Wastetype", ShortName:="Kehrichtart", Prompt:="Beschreibung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="WasteDesc", Usage:=Ixtelix.Data.Usage.ReadWrite, MaxLength:=250)>
+  <EntityMemberMetadata(FieldName:="WasteDesc", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=250)>
   <ComponentModel.DataAnnotations.Editable(True)>
   <ComponentModel.Browsable(True)>
   Public Property WasteDesc As String
@@ -158,7 +158,7 @@ Public Class WasteType
   <ComponentModel.DisplayName("Aenderungsdatum")>
   <ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")>
   <ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.ReadOnly)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)>
   <ComponentModel.DataAnnotations.Editable(False)>
   <ComponentModel.Browsable(True)>
   Public ReadOnly Property DateEdited As Date
@@ -170,7 +170,7 @@ Public Class WasteType
   <ComponentModel.DisplayName("Erfasser")>
   <ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")>
   <ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.ReadOnly, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)>
   <ComponentModel.DataAnnotations.Editable(False)>
   <ComponentModel.Browsable(True)>
   Public ReadOnly Property UserEdited As String

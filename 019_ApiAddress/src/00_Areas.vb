@@ -92,7 +92,7 @@ Public Class Area
   ''' <remarks>
   ''' Feld: Key. 
   ''' </remarks>
-  <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.MandHidden)> _
+  <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.Hidden)> _
   <Editable(True)>
   <DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateFilter:=False, AutoGenerateField:=False)> _
   <DisplayName("Key")>
@@ -112,7 +112,7 @@ Public Class Area
   ''' <remarks>
   ''' Feld: AreaCode. Area code like 1C for Regensdorf
   ''' </remarks>
-  <EntityMemberMetadata(FieldName:="AreaCode", IsUnique:=True, MaxLength:=5, Usage:=Usage.Mand)> _
+  <EntityMemberMetadata(FieldName:="AreaCode", IsUnique:=True, MaxLength:=5, Usage:=Usage.Mandatory)> _
   <Editable(True)> _
   <Required()>
   <DataAnnotations.Display(Name:="Gebietscode", ShortName:="Gebietscode", Description:="Area code like 1C for Regensdorf", Prompt:="Gebietscode", Order:=2, AutoGenerateFilter:=True, AutoGenerateField:=True)> _

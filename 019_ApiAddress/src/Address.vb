@@ -72,7 +72,7 @@ Public Class Address
     End Property
 
     <Display(Name:="Rechnungskontakt", ShortName:="Rechnungskontakt", Prompt:="Rechnungskontakt", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="", Usage:=Usage.DateViewOnly, MaxLength:=150)>
+    <EntityMemberMetadata(FieldName:="", Usage:=Usage.View, MaxLength:=150)>
     Public ReadOnly Property InvContactFullName As String
         Get
             ' InvContact only gates the result, and the name itself comes from the manager's
@@ -90,7 +90,7 @@ Public Class Address
     End Property
 
     <Display(Name:="Standortkontakt", ShortName:="Standortkontakt", Prompt:="Standortkontakt", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="", Usage:=Usage.DateViewOnly, MaxLength:=150)>
+    <EntityMemberMetadata(FieldName:="", Usage:=Usage.View, MaxLength:=150)>
     Public ReadOnly Property LocContactFullName As String
         Get
             ' Same rule as InvContactFullName, for the location contact and its dictionary.
@@ -486,7 +486,7 @@ Public Class Address
     <DisplayName("Key"),
     System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"),
    Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False),
-    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True),
+    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True),
     Editable(True),
     Browsable(False)>
     Public ReadOnly Property Key As Guid
@@ -500,7 +500,7 @@ Public Class Address
     <DisplayName("Firmenname"),
      System.ComponentModel.Description("Feld: Name1. Firmenname 1 <caption=Firmenname> <fielduse=edit> <prompt=Firmenname> <sort=2>"),
      Display(Name:="Firmenname", Description:="Firmenname 1", ShortName:="Firmenname", Prompt:="Firmenname", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Name1", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="Name1", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property Name1 As String
@@ -518,7 +518,7 @@ Public Class Address
     <DisplayName("Firmenname"),
      System.ComponentModel.Description("Feld: Name2. Firmenname 2 <caption=Firmenname> <fielduse=edit> <prompt=Firmenname> <sort=3>"),
      Display(Name:="Firmenname", Description:="Firmenname 2", ShortName:="Firmenname", Prompt:="Firmenname", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Name2", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="Name2", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property Name2 As String
@@ -533,7 +533,7 @@ Public Class Address
     <DisplayName("Firmenname"),
      System.ComponentModel.Description("Feld: Name3. Firmenname 2 <caption=Firmenname> <fielduse=edit> <prompt=Firmenname> <sort=4>"),
      Display(Name:="Firmenname", Description:="Firmenname 2", ShortName:="Firmenname", Prompt:="Firmenname", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Name3", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="Name3", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property Name3 As String
@@ -548,7 +548,7 @@ Public Class Address
     <DisplayName("Strasse"),
      System.ComponentModel.Description("Feld: Street. <caption=Strasse> <fielduse=edit> <prompt=Strasse> <sort=5>"),
      Display(Name:="Strasse", ShortName:="Strasse", Prompt:="Strasse", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Street", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="Street", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property Street As String
@@ -563,7 +563,7 @@ Public Class Address
     <DisplayName("Postfach"),
      System.ComponentModel.Description("Feld: POBox. <caption=Postfach> <fielduse=edit> <prompt=Postfach eingeben...> <sort=6>"),
      Display(Name:="Postfach", ShortName:="Postfach", Prompt:="Postfach eingeben...", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="POBox", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="POBox", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property POBox As String
@@ -583,7 +583,7 @@ Public Class Address
     <DisplayName("Land kurz"),
      System.ComponentModel.Description("Feld: CountryKey. <caption=Land kurz> <fielduse=dd> <prompt=Land kurz> <sort=7>"),
      Display(Name:="Land kurz", ShortName:="Land kurz", Prompt:="Land kurz", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="CountryKey", Usage:=Usage.DateSearchAndView, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="CountryKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property CountryKey As Guid?
@@ -600,7 +600,7 @@ Public Class Address
     <DisplayName("Land kurz"),
      System.ComponentModel.Description("Feld: CountryKey. <caption=Land kurz> <fielduse=dd> <prompt=Land kurz> <sort=7>"),
      Display(Name:="Land kurz", ShortName:="Land kurz", Prompt:="Land kurz", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="CountryKey", Usage:=Usage.DateSearchAndView, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="CountryKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property Country As DataRowObject
@@ -628,7 +628,7 @@ Public Class Address
     <DisplayName("Land"),
      System.ComponentModel.Description("Feld: CountryFull. <caption=Land> <fielduse=view> <prompt=Land> <sort=8>"),
      Display(Name:="Land", ShortName:="Land", Prompt:="Land", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="CountryFull", Usage:=Usage.DateViewOnly, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="CountryFull", Usage:=Usage.View, MaxLength:=50),
      Editable(False),
      Browsable(True)>
     Public Property CountryFull As String
@@ -643,7 +643,7 @@ Public Class Address
     <DisplayName("Postleitzahl"),
      System.ComponentModel.Description("Feld: Zip. <caption=Postleitzahl> <fielduse=edit> <prompt=Postleitzahl eingeben> <sort=9>"),
      Display(Name:="Postleitzahl", ShortName:="Postleitzahl", Prompt:="Postleitzahl eingeben", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Zip", Usage:=Usage.DateSearchAndView, MaxLength:=10),
+     EntityMemberMetadata(FieldName:="Zip", Usage:=Usage.Edit, MaxLength:=10),
      Editable(True),
      Browsable(True)>
     Public Property Zip As String
@@ -658,7 +658,7 @@ Public Class Address
     <DisplayName("Ort"),
      System.ComponentModel.Description("Feld: Place. <caption=Ort> <fielduse=view> <prompt=Ort> <sort=10>"),
      Display(Name:="Ort", ShortName:="Ort", Prompt:="Ort", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Place", Usage:=Usage.DateViewOnly, MaxLength:=65),
+     EntityMemberMetadata(FieldName:="Place", Usage:=Usage.View, MaxLength:=65),
      Editable(False),
      Browsable(True)>
     Public Property Place As String
@@ -673,7 +673,7 @@ Public Class Address
     <DisplayName("GEO Position"),
      System.ComponentModel.Description("Feld: GeoPos. Geo Position der Adresse <caption=GEO Position> <fielduse=view> <prompt=Geografische Position> <sort=11>"),
      Display(Name:="GEO Position", Description:="Geo Position der Adresse", ShortName:="GEO Position", Prompt:="Geografische Position", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="GeoPos", Usage:=Usage.DateViewOnly, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="GeoPos", Usage:=Usage.View, MaxLength:=50),
      Editable(False),
      Browsable(True)>
     Public Property GeoPos As String
@@ -688,7 +688,7 @@ Public Class Address
     <DisplayName("Telefon 1"),
      System.ComponentModel.Description("Feld: Phone1. <caption=Telefon 1> <fielduse=edit> <prompt=erstes Telefon> <sort=12>"),
      Display(Name:="Telefon 1", ShortName:="Telefon 1", Prompt:="erstes Telefon", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Phone1", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Phone1", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Phone1 As String
@@ -703,7 +703,7 @@ Public Class Address
     <DisplayName("Telefon 2"),
      System.ComponentModel.Description("Feld: Phone2. <caption=Telefon 2> <fielduse=edit> <prompt=zweites Telefon> <sort=13>"),
      Display(Name:="Telefon 2", ShortName:="Telefon 2", Prompt:="zweites Telefon", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Phone2", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Phone2", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Phone2 As String
@@ -718,7 +718,7 @@ Public Class Address
     <DisplayName("Telefon 3"),
      System.ComponentModel.Description("Feld: Phone3. <caption=Telefon 3> <fielduse=edit> <prompt=drittes Telefon> <sort=14>"),
      Display(Name:="Telefon 3", ShortName:="Telefon 3", Prompt:="drittes Telefon", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Phone3", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Phone3", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Phone3 As String
@@ -733,7 +733,7 @@ Public Class Address
     <DisplayName("Fax 1"),
      System.ComponentModel.Description("Feld: Fax1. <caption=Fax 1> <fielduse=edit> <prompt=erster Fax> <sort=15>"),
      Display(Name:="Fax 1", ShortName:="Fax 1", Prompt:="erster Fax", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Fax1", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Fax1", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Fax1 As String
@@ -748,7 +748,7 @@ Public Class Address
     <DisplayName("Fax 2"),
      System.ComponentModel.Description("Feld: Fax2. <caption=Fax 2> <fielduse=edit> <prompt=zweiter Fax> <sort=16>"),
      Display(Name:="Fax 2", ShortName:="Fax 2", Prompt:="zweiter Fax", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Fax2", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Fax2", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Fax2 As String
@@ -763,7 +763,7 @@ Public Class Address
     <DisplayName("Mobiltelefon 1"),
      System.ComponentModel.Description("Feld: Mobile1. <caption=Mobiltelefon 1> <fielduse=edit> <prompt=erstes Mobiltelefon> <sort=17>"),
      Display(Name:="Mobiltelefon 1", ShortName:="Mobiltelefon 1", Prompt:="erstes Mobiltelefon", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Mobile1", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Mobile1", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Mobile1 As String
@@ -778,7 +778,7 @@ Public Class Address
     <DisplayName("Mobiltelefon 2"),
      System.ComponentModel.Description("Feld: Mobile2. <caption=Mobiltelefon 2> <fielduse=edit> <prompt=zweites Mobiltelefon> <sort=18>"),
      Display(Name:="Mobiltelefon 2", ShortName:="Mobiltelefon 2", Prompt:="zweites Mobiltelefon", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Mobile2", Usage:=Usage.DateSearchAndView, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="Mobile2", Usage:=Usage.Edit, MaxLength:=25),
      Editable(True),
      Browsable(True)>
     Public Property Mobile2 As String
@@ -793,7 +793,7 @@ Public Class Address
     <DisplayName("Firmen E-Mail"),
      System.ComponentModel.Description("Feld: Email. Firmen E-Mail <caption=Firmen E-Mail> <fielduse=edit> <prompt=E-Mailadresse der Firma> <sort=19>"),
      Display(Name:="Firmen E-Mail", Description:="Firmen E-Mail", ShortName:="Firmen E-Mail", Prompt:="E-Mailadresse der Firma", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Email", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="Email", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property Email As String
@@ -808,7 +808,7 @@ Public Class Address
     <DisplayName("Homepage"),
      System.ComponentModel.Description("Feld: WebSite. Internetadresse <caption=Homepage> <fielduse=edit> <prompt=Hompegae der Firma> <sort=20>"),
      Display(Name:="Homepage", Description:="Internetadresse", ShortName:="Homepage", Prompt:="Hompegae der Firma", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="WebSite", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="WebSite", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property WebSite As String
@@ -823,7 +823,7 @@ Public Class Address
     <DisplayName("Kundennummer"),
      System.ComponentModel.Description("Feld: CustNr. Kundennummer bzw. Referenz <caption=Kundennummer> <fielduse=edit> <prompt=Kundennummer> <sort=21>"),
      Display(Name:="Kundennummer", Description:="Kundennummer bzw. Referenz", ShortName:="Kundennummer", Prompt:="Kundennummer", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="CustNr", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="CustNr", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property CustNr As String
@@ -838,7 +838,7 @@ Public Class Address
     <DisplayName("Kundennummer2"),
      System.ComponentModel.Description("Feld: CustNrRewe. Second Custnr as example in Rewe <caption=Kundennummer2> <fielduse=edit> <prompt=Kundennummer Fibu> <sort=22>"),
      Display(Name:="Kundennummer2", Description:="Second Custnr as example in Rewe", ShortName:="Kundennummer2", Prompt:="Kundennummer Fibu", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="CustNrRewe", Usage:=Usage.DateSearchAndView, MaxLength:=50),
+     EntityMemberMetadata(FieldName:="CustNrRewe", Usage:=Usage.Edit, MaxLength:=50),
      Editable(True),
      Browsable(True)>
     Public Property CustNrRewe As String
@@ -853,7 +853,7 @@ Public Class Address
     <DisplayName("Sprache"),
      System.ComponentModel.Description("Feld: LanguageKey. language key from table tblLangCodes <caption=Sprache> <fielduse=edit> <prompt=Sprache für Rechnung, Lieferschein usw.> <sort=23>"),
      Display(Name:="Sprache", Description:="language key from table tblLangCodes", ShortName:="Sprache", Prompt:="Sprache für Rechnung, Lieferschein usw.", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.DateSearchAndView, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property LanguageKey As Guid?
@@ -869,7 +869,7 @@ Public Class Address
     <DisplayName("Sprache"),
      System.ComponentModel.Description("Feld: LanguageKey. language key from table tblLangCodes <caption=Sprache> <fielduse=edit> <prompt=Sprache für Rechnung, Lieferschein usw.> <sort=23>"),
      Display(Name:="Sprache", Description:="language key from table tblLangCodes", ShortName:="Sprache", Prompt:="Sprache für Rechnung, Lieferschein usw.", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.DateSearchAndView, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property Language As DataRowObject
@@ -890,7 +890,7 @@ Public Class Address
     <DisplayName("Aktiv"),
      System.ComponentModel.Description("Feld: Active. Adresse aktiv <caption=Aktiv> <fielduse=edit> <prompt=Ist Adress aktiviert> <sort=24>"),
      Display(Name:="Aktiv", Description:="Adresse aktiv", ShortName:="Aktiv", Prompt:="Ist Adress aktiviert", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="Active", Usage:=Usage.DateSearchAndView),
+     EntityMemberMetadata(FieldName:="Active", Usage:=Usage.Edit),
      Editable(True),
      Browsable(True)>
     Public Property Active As Boolean
@@ -907,7 +907,7 @@ Public Class Address
     <DisplayName("Adresstyp 1"),
      System.ComponentModel.Description("Feld: AdrTypeCode. Adresstypencode (Kunde, Lieferant, Influencer, etc.) <caption=Adresstyp 1> <fielduse=hidden> <prompt=Typ der Adresse auswählen> <sort=25>"),
      Display(Name:="Adresstyp 1", Description:="Adresstypencode (Kunde, Lieferant, Influencer, etc.)", ShortName:="Adresstyp 1", Prompt:="Typ der Adresse auswählen", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="AdrTypeCode", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressTypes", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="AdrTypeCode", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressTypes", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property AdrTypeCodeKey As Guid?
@@ -925,7 +925,7 @@ Public Class Address
     <DisplayName("Adresstyp 1"),
      System.ComponentModel.Description("Feld: AdrTypeCode. Adresstypencode (Kunde, Lieferant, Influencer, etc.) <caption=Adresstyp 1> <fielduse=hidden> <prompt=Typ der Adresse auswählen> <sort=25>"),
      Display(Name:="Adresstyp 1", Description:="Adresstypencode (Kunde, Lieferant, Influencer, etc.)", ShortName:="Adresstyp 1", Prompt:="Typ der Adresse auswählen", Order:=25, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="AdrTypeCode", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressTypes", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="AdrTypeCode", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressTypes", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property AdrTypeCode As AddressType
@@ -944,7 +944,7 @@ Public Class Address
     <DisplayName("Adressherkunft"),
      System.ComponentModel.Description("Feld: AdrOriginKey. <caption=Adressherkunft> <fielduse=hidden> <prompt=Herkunft der Adresse> <sort=26>"),
      Display(Name:="Adressherkunft", ShortName:="Adressherkunft", Prompt:="Herkunft der Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="AdrOriginKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAdrOrigin", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="AdrOriginKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAdrOrigin", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property AdrOriginKey As Guid?
@@ -959,7 +959,7 @@ Public Class Address
     <DisplayName("Adressherkunft"),
      System.ComponentModel.Description("Feld: AdrOriginKey. <caption=Adressherkunft> <fielduse=hidden> <prompt=Herkunft der Adresse> <sort=26>"),
      Display(Name:="Adressherkunft", ShortName:="Adressherkunft", Prompt:="Herkunft der Adresse", Order:=26, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="AdrOriginKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAdrOrigin", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="AdrOriginKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAdrOrigin", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property AdrOrigin As AdrOrigin
@@ -977,7 +977,7 @@ Public Class Address
     <DisplayName("Adressliefeant"),
      System.ComponentModel.Description("Feld: AdrOwnerKey. Eigentümer der Adresse bzw. Adresslieferant <caption=Adressliefeant> <fielduse=hidden> <prompt=Eigentümer der Adresse> <sort=27>"),
      Display(Name:="Adressliefeant", Description:="Eigentümer der Adresse bzw. Adresslieferant", ShortName:="Adressliefeant", Prompt:="Eigentümer der Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="AdrOwnerKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressOwners", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="AdrOwnerKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressOwners", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property AdrOwnerKey As Guid?
@@ -992,7 +992,7 @@ Public Class Address
     <DisplayName("Adressliefeant"),
      System.ComponentModel.Description("Feld: AdrOwnerKey. Eigentümer der Adresse bzw. Adresslieferant <caption=Adressliefeant> <fielduse=hidden> <prompt=Eigentümer der Adresse> <sort=27>"),
      Display(Name:="Adressliefeant", Description:="Eigentümer der Adresse bzw. Adresslieferant", ShortName:="Adressliefeant", Prompt:="Eigentümer der Adresse", Order:=27, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="AdrOwnerKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressOwners", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="AdrOwnerKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddressOwners", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property AdrOwner As AddressOwner
@@ -1010,7 +1010,7 @@ Public Class Address
     <DisplayName("Erfassungsart"),
      System.ComponentModel.Description("Feld: AquisitionType. Erfassungsart nicht mutierbar (M = Manuell , I = Importiert) <caption=Erfassungsart> <fielduse=view> <prompt=Erfassungsart> <sort=28>"),
      Display(Name:="Erfassungsart", Description:="Erfassungsart nicht mutierbar (M = Manuell , I = Importiert)", ShortName:="Erfassungsart", Prompt:="Erfassungsart", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="AquisitionType", Usage:=Usage.DateViewOnly, MaxLength:=1),
+     EntityMemberMetadata(FieldName:="AquisitionType", Usage:=Usage.View, MaxLength:=1),
      Editable(False),
      Browsable(True)>
     Public Property AquisitionType As String
@@ -1027,7 +1027,7 @@ Public Class Address
     <DisplayName("Notizen"),
      System.ComponentModel.Description("Feld: Desc. Memofeld <caption=Notizen> <fielduse=hidden> <prompt=Bemerkungen zur Adresse> <sort=29>"),
      Display(Name:="Notizen", Description:="Memofeld", ShortName:="Notizen", Prompt:="Bemerkungen zur Adresse", Order:=29, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.NoUsage, MaxLength:=2000, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Hidden, MaxLength:=2000, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property Desc As String
@@ -1042,7 +1042,7 @@ Public Class Address
     <DisplayName("Reserverfeld 1"),
      System.ComponentModel.Description("Feld: Reserve1. <caption=Reserverfeld 1> <fielduse=hidden> <prompt=Reservefeld> <sort=30>"),
      Display(Name:="Reserverfeld 1", ShortName:="Reserverfeld 1", Prompt:="Reservefeld", Order:=30, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="Reserve1", Usage:=Usage.NoUsage, MaxLength:=50, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="Reserve1", Usage:=Usage.Hidden, MaxLength:=50, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property Reserve1 As String
@@ -1057,7 +1057,7 @@ Public Class Address
     <DisplayName("Reserverfeld 2"),
      System.ComponentModel.Description("Feld: Reserve2. <caption=Reserverfeld 2> <fielduse=hidden> <prompt=Reservefeld> <sort=31>"),
      Display(Name:="Reserverfeld 2", ShortName:="Reserverfeld 2", Prompt:="Reservefeld", Order:=31, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="Reserve2", Usage:=Usage.NoUsage, MaxLength:=50, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="Reserve2", Usage:=Usage.Hidden, MaxLength:=50, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property Reserve2 As String
@@ -1072,7 +1072,7 @@ Public Class Address
     <DisplayName("Reserverfeld 3"),
      System.ComponentModel.Description("Feld: Reserve3. <caption=Reserverfeld 3> <fielduse=hidden> <prompt=Reservefeld> <sort=32>"),
      Display(Name:="Reserverfeld 3", ShortName:="Reserverfeld 3", Prompt:="Reservefeld", Order:=32, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="Reserve3", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="Reserve3", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property Reserve3 As String
@@ -1087,7 +1087,7 @@ Public Class Address
     <DisplayName("Reserverfeld 4"),
      System.ComponentModel.Description("Feld: Reserve4. <caption=Reserverfeld 4> <fielduse=hidden> <prompt=Reservefeld> <sort=33>"),
      Display(Name:="Reserverfeld 4", ShortName:="Reserverfeld 4", Prompt:="Reservefeld", Order:=33, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="Reserve4", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="Reserve4", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property Reserve4 As String
@@ -1102,7 +1102,7 @@ Public Class Address
     <DisplayName("Reserverfeld 5"),
      System.ComponentModel.Description("Feld: Reserve5. <caption=Reserverfeld 5> <fielduse=hidden> <prompt=Reservefeld> <sort=34>"),
      Display(Name:="Reserverfeld 5", ShortName:="Reserverfeld 5", Prompt:="Reservefeld", Order:=34, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="Reserve5", Usage:=Usage.NoUsage, MaxLength:=2000, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="Reserve5", Usage:=Usage.Hidden, MaxLength:=2000, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property Reserve5 As String
@@ -1118,7 +1118,7 @@ Public Class Address
     <DisplayName("Fakturierungstext oben aktiv"),
      System.ComponentModel.Description("Feld: InvTxtTopActive. <caption=Fakturierungstext oben aktiv> <fielduse=hidden> <prompt=Fakturierungstext oben aktiv> <sort=35>"),
      Display(Name:="Fakturierungstext oben aktiv", ShortName:="Fakturierungstext oben aktiv", Prompt:="Fakturierungstext oben aktiv", Order:=35, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvTxtTopActive", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvTxtTopActive", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvTxtTopActive As Boolean
@@ -1133,7 +1133,7 @@ Public Class Address
     <DisplayName("Fakturierungstext oben 1"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxT1. Individual Textlines on Invoice per adress at the top 1-4 <caption=Fakturierungstext oben 1> <fielduse=hidden> <prompt=Ind. Text oben> <sort=36>"),
      Display(Name:="Fakturierungstext oben 1", Description:="Individual Textlines on Invoice per adress at the top 1-4", ShortName:="Fakturierungstext oben 1", Prompt:="Ind. Text oben", Order:=36, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT1", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT1", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxT1 As String
@@ -1148,7 +1148,7 @@ Public Class Address
     <DisplayName("Fakturierungstext oben 2"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxT2. Individual Textlines on Invoice per adress at the top 1-4 <caption=Fakturierungstext oben 2> <fielduse=hidden> <prompt=Ind. Text oben> <sort=37>"),
      Display(Name:="Fakturierungstext oben 2", Description:="Individual Textlines on Invoice per adress at the top 1-4", ShortName:="Fakturierungstext oben 2", Prompt:="Ind. Text oben", Order:=37, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT2", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT2", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxT2 As String
@@ -1163,7 +1163,7 @@ Public Class Address
     <DisplayName("Fakturierungstext oben 3"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxT3. Individual Textlines on Invoice per adress at the top 1-4 <caption=Fakturierungstext oben 3> <fielduse=hidden> <prompt=Ind. Text oben> <sort=38>"),
      Display(Name:="Fakturierungstext oben 3", Description:="Individual Textlines on Invoice per adress at the top 1-4", ShortName:="Fakturierungstext oben 3", Prompt:="Ind. Text oben", Order:=38, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT3", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT3", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxT3 As String
@@ -1178,7 +1178,7 @@ Public Class Address
     <DisplayName("Fakturierungstext oben 4"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxT4. Individual Textlines on Invoice per adress at the top 1-4 <caption=Fakturierungstext oben 4> <fielduse=hidden> <prompt=Ind. Text oben> <sort=39>"),
      Display(Name:="Fakturierungstext oben 4", Description:="Individual Textlines on Invoice per adress at the top 1-4", ShortName:="Fakturierungstext oben 4", Prompt:="Ind. Text oben", Order:=39, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT4", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxT4", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxT4 As String
@@ -1193,7 +1193,7 @@ Public Class Address
     <DisplayName("Fakturierungstext unten aktiv"),
      System.ComponentModel.Description("Feld: InvTxtBelowActive. <caption=Fakturierungstext unten aktiv> <fielduse=hidden> <prompt=Fakturierungstext unten aktiv> <sort=40>"),
      Display(Name:="Fakturierungstext unten aktiv", ShortName:="Fakturierungstext unten aktiv", Prompt:="Fakturierungstext unten aktiv", Order:=40, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvTxtBelowActive", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvTxtBelowActive", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvTxtBelowActive As Boolean
@@ -1208,7 +1208,7 @@ Public Class Address
     <DisplayName("Fakturierungstext unten 1"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxB1. Individual Textlines on Invoice per adress at the bottom 1-4 <caption=Fakturierungstext unten 1> <fielduse=hidden> <prompt=Ind. Text unten> <sort=41>"),
      Display(Name:="Fakturierungstext unten 1", Description:="Individual Textlines on Invoice per adress at the bottom 1-4", ShortName:="Fakturierungstext unten 1", Prompt:="Ind. Text unten", Order:=41, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB1", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB1", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxB1 As String
@@ -1223,7 +1223,7 @@ Public Class Address
     <DisplayName("Fakturierungstext unten 2"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxB2. Individual Textlines on Invoice per adress at the bottom 1-4 <caption=Fakturierungstext unten 2> <fielduse=hidden> <prompt=Ind. Text unten> <sort=42>"),
      Display(Name:="Fakturierungstext unten 2", Description:="Individual Textlines on Invoice per adress at the bottom 1-4", ShortName:="Fakturierungstext unten 2", Prompt:="Ind. Text unten", Order:=42, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB2", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB2", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxB2 As String
@@ -1238,7 +1238,7 @@ Public Class Address
     <DisplayName("Fakturierungstext unten 3"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxB3. Individual Textlines on Invoice per adress at the bottom 1-4 <caption=Fakturierungstext unten 3> <fielduse=hidden> <prompt=Ind. Text unten> <sort=43>"),
      Display(Name:="Fakturierungstext unten 3", Description:="Individual Textlines on Invoice per adress at the bottom 1-4", ShortName:="Fakturierungstext unten 3", Prompt:="Ind. Text unten", Order:=43, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB3", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB3", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxB3 As String
@@ -1253,7 +1253,7 @@ Public Class Address
     <DisplayName("Fakturierungstext unten 4"),
      System.ComponentModel.Description("Feld: IndInvoiceTxtxB4. Individual Textlines on Invoice per adress at the bottom 1-4 <caption=Fakturierungstext unten 4> <fielduse=hidden> <prompt=Ind. Text unten> <sort=44>"),
      Display(Name:="Fakturierungstext unten 4", Description:="Individual Textlines on Invoice per adress at the bottom 1-4", ShortName:="Fakturierungstext unten 4", Prompt:="Ind. Text unten", Order:=44, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB4", Usage:=Usage.NoUsage, MaxLength:=250, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndInvoiceTxtxB4", Usage:=Usage.Hidden, MaxLength:=250, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndInvoiceTxtxB4 As String
@@ -1268,7 +1268,7 @@ Public Class Address
     <DisplayName("Ind. Fakturagebühr aktiv"),
      System.ComponentModel.Description("Feld: IndPricingActive. <caption=Ind. Fakturagebühr aktiv> <fielduse=hidden> <prompt=Ind. Fakturagebühr aktiv> <sort=45>"),
      Display(Name:="Ind. Fakturagebühr aktiv", ShortName:="Ind. Fakturagebühr aktiv", Prompt:="Ind. Fakturagebühr aktiv", Order:=45, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndPricingActive", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndPricingActive", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndPricingActive As Boolean
@@ -1283,7 +1283,7 @@ Public Class Address
     <DisplayName("Ind. Fakturagebühr CHF"),
      System.ComponentModel.Description("Feld: IndPricingAmt. Individual pricing ammount on a custromers invoice <caption=Ind. Fakturagebühr CHF> <fielduse=hidden> <prompt=Ind. in Fakturagebühr CHF> <sort=46>"),
      Display(Name:="Ind. Fakturagebühr CHF", Description:="Individual pricing ammount on a custromers invoice", ShortName:="Ind. Fakturagebühr CHF", Prompt:="Ind. in Fakturagebühr CHF", Order:=46, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndPricingAmt", Usage:=Usage.NoUsage, MaxLength:=19, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndPricingAmt", Usage:=Usage.Hidden, MaxLength:=19, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndPricingAmt As Decimal
@@ -1298,7 +1298,7 @@ Public Class Address
     <DisplayName("Ind. Fakturagebühr %"),
      System.ComponentModel.Description("Feld: IndPricingPct. Individual pricing percentage on a custromers invoice <caption=Ind. Fakturagebühr %> <fielduse=hidden> <prompt=Ind. in Fakturagebühr %> <sort=47>"),
      Display(Name:="Ind. Fakturagebühr %", Description:="Individual pricing percentage on a custromers invoice", ShortName:="Ind. Fakturagebühr %", Prompt:="Ind. in Fakturagebühr %", Order:=47, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndPricingPct", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="IndPricingPct", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property IndPricingPct As Single
@@ -1313,7 +1313,7 @@ Public Class Address
     <DisplayName("Ind. Fakturagebühr Textcode"),
      System.ComponentModel.Description("Feld: IndPricingTextCodeKey. Individual text code on a custromers invoice <caption=Ind. Fakturagebühr Textcode> <fielduse=hidden> <prompt=Ind. Fakturagebühr Textcode> <sort=48>"),
      Display(Name:="Ind. Fakturagebühr Textcode", Description:="Individual text code on a custromers invoice", ShortName:="Ind. Fakturagebühr Textcode", Prompt:="Ind. Fakturagebühr Textcode", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndPricingTextCodeKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="IndPricingTextCodeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property IndPricingTextCodeKey As Guid?
@@ -1328,7 +1328,7 @@ Public Class Address
     <DisplayName("Ind. Fakturagebühr Textcode"),
      System.ComponentModel.Description("Feld: IndPricingTextCodeKey. Individual text code on a custromers invoice <caption=Ind. Fakturagebühr Textcode> <fielduse=hidden> <prompt=Ind. Fakturagebühr Textcode> <sort=48>"),
      Display(Name:="Ind. Fakturagebühr Textcode", Description:="Individual text code on a custromers invoice", ShortName:="Ind. Fakturagebühr Textcode", Prompt:="Ind. Fakturagebühr Textcode", Order:=48, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="IndPricingTextCodeKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="IndPricingTextCodeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property IndPricingTextCode As Ixtelix.Data.DataRowObject
@@ -1348,7 +1348,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Wertstoffe"),
      System.ComponentModel.Description("Feld: InvCollectiveValueMaterial. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Wertstoffe> <fielduse=hidden> <prompt=Rechnungsart für Wertstoffe> <sort=49>"),
      Display(Name:="Rechnungstyp Wertstoffe", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Wertstoffe", Prompt:="Rechnungsart für Wertstoffe", Order:=49, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveValueMaterial", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveValueMaterial", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveValueMaterial As InvCollective
@@ -1365,7 +1365,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Waage"),
      System.ComponentModel.Description("Feld: InvCollectiveStatWeighing. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Waage> <fielduse=hidden> <prompt=Rechnungsart für alle stat. Waagtypen> <sort=50>"),
      Display(Name:="Rechnungstyp Waage", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Waage", Prompt:="Rechnungsart für alle stat. Waagtypen", Order:=50, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveStatWeighing", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveStatWeighing", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveStatWeighing As InvCollective
@@ -1380,7 +1380,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Reinigung"),
      System.ComponentModel.Description("Feld: InvCollectiveCleaning. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Reinigung> <fielduse=hidden> <prompt=Rechnungsart für Containerreinigungen> <sort=51>"),
      Display(Name:="Rechnungstyp Reinigung", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Reinigung", Prompt:="Rechnungsart für Containerreinigungen", Order:=51, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveCleaning", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveCleaning", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveCleaning As InvCollective
@@ -1395,7 +1395,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Mieten"),
      System.ComponentModel.Description("Feld: InvCollectiveRent. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Mieten> <fielduse=hidden> <prompt=Rechnungsart für Mieten> <sort=52>"),
      Display(Name:="Rechnungstyp Mieten", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Mieten", Prompt:="Rechnungsart für Mieten", Order:=52, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveRent", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveRent", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveRent As InvCollective
@@ -1410,7 +1410,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Transportaufträge"),
      System.ComponentModel.Description("Feld: InvCollectiveDispoTransport. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Transportaufträge> <fielduse=hidden> <prompt=Rechnungsart für Transportaufträge> <sort=53>"),
      Display(Name:="Rechnungstyp Transportaufträge", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Transportaufträge", Prompt:="Rechnungsart für Transportaufträge", Order:=53, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveDispoTransport", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveDispoTransport", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveDispoTransport As InvCollective
@@ -1425,7 +1425,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Dispofür Behälter"),
      System.ComponentModel.Description("Feld: InvCollectiveDispoObjects. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Dispofür Behälter> <fielduse=hidden> <prompt=Rechnungsart für Disposition von Behälterleerungen> <sort=54>"),
      Display(Name:="Rechnungstyp Dispofür Behälter", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Dispofür Behälter", Prompt:="Rechnungsart für Disposition von Behälterleerungen", Order:=54, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveDispoObjects", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveDispoObjects", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveDispoObjects As InvCollective
@@ -1440,7 +1440,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Kehricht"),
      System.ComponentModel.Description("Feld: InvCollectiveRubbish. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Kehricht> <fielduse=hidden> <prompt=Rechnungsart für Graugut/Kehricht> <sort=55>"),
      Display(Name:="Rechnungstyp Kehricht", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Kehricht", Prompt:="Rechnungsart für Graugut/Kehricht", Order:=55, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveRubbish", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveRubbish", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveRubbish As InvCollective
@@ -1455,7 +1455,7 @@ Public Class Address
     <DisplayName("Rechnungstyp Ind. Rechnungen"),
      System.ComponentModel.Description("Feld: InvCollectiveIndividual. 1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse <caption=Rechnungstyp Ind. Rechnungen> <fielduse=hidden> <prompt=Rechnungsart für individuelle/manuelle Rechnungen> <sort=56>"),
      Display(Name:="Rechnungstyp Ind. Rechnungen", Description:="1=Einzelrechnung;2=Sammelrechnung;3=Rechnung pro Rechnungsadresse", ShortName:="Rechnungstyp Ind. Rechnungen", Prompt:="Rechnungsart für individuelle/manuelle Rechnungen", Order:=56, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvCollectiveIndividual", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvCollectiveIndividual", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvCollectiveIndividual As InvCollective
@@ -1470,7 +1470,7 @@ Public Class Address
     <DisplayName("Barcode-ID"),
      System.ComponentModel.Description("Feld: PlaceID. ID for the Adressplace like Barcode Individual pricing percentage on a custromers invoice <caption=Barcode-ID> <fielduse=hidden> <prompt=Barcode des Standort> <sort=57>"),
      Display(Name:="Barcode-ID", Description:="ID for the Adressplace like Barcode Individual pricing percentage on a custromers invoice", ShortName:="Barcode-ID", Prompt:="Barcode des Standort", Order:=57, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="PlaceID", Usage:=Usage.NoUsage, MaxLength:=25, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="PlaceID", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property PlaceID As String
@@ -1485,7 +1485,7 @@ Public Class Address
     <DisplayName("Mnd Rechnungsbetrag Aktiv"),
      System.ComponentModel.Description("Feld: InvMinAmountActive. <caption=Mnd Rechnungsbetrag Aktiv> <fielduse=hidden> <prompt=Mnd Rechnungsbetrag Aktiv> <sort=58>"),
      Display(Name:="Mnd Rechnungsbetrag Aktiv", ShortName:="Mnd Rechnungsbetrag Aktiv", Prompt:="Mnd Rechnungsbetrag Aktiv", Order:=58, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvMinAmountActive", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvMinAmountActive", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvMinAmountActive As Boolean
@@ -1500,7 +1500,7 @@ Public Class Address
     <DisplayName("Mindest Rechnungsbetrag"),
      System.ComponentModel.Description("Feld: InvMinAmount. <caption=Mindest Rechnungsbetrag> <fielduse=hidden> <prompt=Fakturagenerierung ab CHF> <sort=59>"),
      Display(Name:="Mindest Rechnungsbetrag", ShortName:="Mindest Rechnungsbetrag", Prompt:="Fakturagenerierung ab CHF", Order:=59, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvMinAmount", Usage:=Usage.NoUsage, MaxLength:=19, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvMinAmount", Usage:=Usage.Hidden, MaxLength:=19, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvMinAmount As Decimal
@@ -1516,7 +1516,7 @@ Public Class Address
     <DisplayName("Pauschaler Rabattsatz Aktiv"),
      System.ComponentModel.Description("Feld: InvDiscountActive. <caption=Pauschaler Rabattsatz Aktiv> <fielduse=hidden> <prompt=Pauschaler Rabattsatz Aktiv> <sort=60>"),
      Display(Name:="Pauschaler Rabattsatz Aktiv", ShortName:="Pauschaler Rabattsatz Aktiv", Prompt:="Pauschaler Rabattsatz Aktiv", Order:=60, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvDiscountActive", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvDiscountActive", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvDiscountActive As Boolean
@@ -1531,7 +1531,7 @@ Public Class Address
     <DisplayName("Pauschaler Rabattsatz %"),
      System.ComponentModel.Description("Feld: InvDiscountPct. <caption=Pauschaler Rabattsatz %> <fielduse=hidden> <prompt=Rabatt in % des Fakturabetrags> <sort=61>"),
      Display(Name:="Pauschaler Rabattsatz %", ShortName:="Pauschaler Rabattsatz %", Prompt:="Rabatt in % des Fakturabetrags", Order:=61, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvDiscountPct", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvDiscountPct", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvDiscountPct As Single
@@ -1546,7 +1546,7 @@ Public Class Address
     <DisplayName("Inkl. MwSt."),
      System.ComponentModel.Description("Feld: VatIncluded. <caption=Inkl. MwSt.> <fielduse=hidden> <prompt=Rechnung inklusive MwSt.> <sort=62>"),
      Display(Name:="Inkl. MwSt.", ShortName:="Inkl. MwSt.", Prompt:="Rechnung inklusive MwSt.", Order:=62, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="VatIncluded", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="VatIncluded", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property VatIncluded As Boolean
@@ -1561,7 +1561,7 @@ Public Class Address
     <DisplayName("Rechnung per E-Mail"),
      System.ComponentModel.Description("Feld: BillingPathMail. 1=E-Mail, 0=Postversand Invoice sent by mail <caption=Rechnung per E-Mail> <fielduse=edit> <prompt=Rechnungsversand per Mail> <sort=63>"),
      Display(Name:="Rechnung per E-Mail", Description:="1=E-Mail, 0=Postversand Invoice sent by mail", ShortName:="Rechnung per E-Mail", Prompt:="Rechnungsversand per Mail", Order:=63, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="BillingPathMail", Usage:=Usage.DateSearchAndView),
+     EntityMemberMetadata(FieldName:="BillingPathMail", Usage:=Usage.Edit),
      Editable(True),
      Browsable(True)>
     Public Property BillingPathMail As Boolean
@@ -1576,7 +1576,7 @@ Public Class Address
     <DisplayName("Faktura E-Mailadressen"),
      System.ComponentModel.Description("Feld: InvMailAdresse. <caption=Faktura E-Mailadressen> <fielduse=edit> <prompt=Mailadressen für Fakturaversand semikolon getrennt> <sort=64>"),
      Display(Name:="Faktura E-Mailadressen", ShortName:="Faktura E-Mailadressen", Prompt:="Mailadressen für Fakturaversand semikolon getrennt", Order:=64, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="InvMailAdresse", Usage:=Usage.DateSearchAndView, MaxLength:=400),
+     EntityMemberMetadata(FieldName:="InvMailAdresse", Usage:=Usage.Edit, MaxLength:=400),
      Editable(True),
      Browsable(True)>
     Public Property InvMailAdresse As String
@@ -1593,7 +1593,7 @@ Public Class Address
     <DisplayName("Rechnungslieferungsadresse"),
      System.ComponentModel.Description("Feld: InvDeliveryAdressKey. Delivery adress for invoice <caption=Rechnungslieferungsadresse> <fielduse=hidden> <prompt=Lieferadresse für Rechnung> <nosearch> <nofilter> <sort=65>"),
      Display(Name:="Rechnungslieferungsadresse", Description:="Delivery adress for invoice", ShortName:="Rechnungslieferungsadresse", Prompt:="Lieferadresse für Rechnung", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvDeliveryAdressKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="InvDeliveryAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property InvDeliveryAdressKey As Guid?
@@ -1610,7 +1610,7 @@ Public Class Address
     <DisplayName("Rechnungslieferungsadresse"),
      System.ComponentModel.Description("Feld: InvDeliveryAdressKey. Delivery adress for invoice <caption=Rechnungslieferungsadresse> <fielduse=hidden> <prompt=Lieferadresse für Rechnung> <nosearch> <nofilter> <sort=65>"),
      Display(Name:="Rechnungslieferungsadresse", Description:="Delivery adress for invoice", ShortName:="Rechnungslieferungsadresse", Prompt:="Lieferadresse für Rechnung", Order:=65, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvDeliveryAdressKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="InvDeliveryAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property InvDeliveryAdress As Address
@@ -1628,7 +1628,7 @@ Public Class Address
     <DisplayName("Bemerkung"),
      System.ComponentModel.Description("Feld: InvDeliverAdressNotes. Notes to the delivery adress <caption=Bemerkung> <fielduse=hidden> <prompt=Bemerkungen zur Lieferadresse> <nosearch> <nofilter> <sort=66>"),
      Display(Name:="Bemerkung", Description:="Notes to the delivery adress", ShortName:="Bemerkung", Prompt:="Bemerkungen zur Lieferadresse", Order:=66, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="InvDeliverAdressNotes", Usage:=Usage.NoUsage, MaxLength:=1000, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="InvDeliverAdressNotes", Usage:=Usage.Hidden, MaxLength:=1000, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property InvDeliverAdressNotes As String
@@ -1643,7 +1643,7 @@ Public Class Address
     <DisplayName("Uebergeordnete Adresse"),
      System.ComponentModel.Description("Feld: SuperiorAdressKey. Key to superior adress <caption=Uebergeordnete Adresse> <fielduse=hidden> <prompt=Verknüpfung zu übergeordneter Adresse> <nosearch> <nofilter> <sort=67>"),
      Display(Name:="Uebergeordnete Adresse", Description:="Key to superior adress", ShortName:="Uebergeordnete Adresse", Prompt:="Verknüpfung zu übergeordneter Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="SuperiorAdressKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="SuperiorAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
      Editable(False),
      Browsable(False)>
     Public Property SuperiorAdressKey As Guid?
@@ -1660,7 +1660,7 @@ Public Class Address
     <DisplayName("Uebergeordnete Adresse"),
      System.ComponentModel.Description("Feld: SuperiorAdressKey. Key to superior adress <caption=Uebergeordnete Adresse> <fielduse=hidden> <prompt=Verknüpfung zu übergeordneter Adresse> <nosearch> <nofilter> <sort=67>"),
      Display(Name:="Uebergeordnete Adresse", Description:="Key to superior adress", ShortName:="Uebergeordnete Adresse", Prompt:="Verknüpfung zu übergeordneter Adresse", Order:=67, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="SuperiorAdressKey", Usage:=Usage.NoUsage, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
+     EntityMemberMetadata(FieldName:="SuperiorAdressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key"),
      Editable(True),
      Browsable(True)>
     Public ReadOnly Property SuperiorAdress As Address
@@ -1678,7 +1678,7 @@ Public Class Address
     <DisplayName("Bemerkung"),
      System.ComponentModel.Description("Feld: SuperiorAdressNote. Notes to the delivery adress <caption=Bemerkung> <fielduse=hidden> <prompt=Bemerkungen zur übergeordneten Adresse> <nosearch> <nofilter> <sort=68>"),
      Display(Name:="Bemerkung", Description:="Notes to the delivery adress", ShortName:="Bemerkung", Prompt:="Bemerkungen zur übergeordneten Adresse", Order:=68, AutoGenerateField:=False, AutoGenerateFilter:=False),
-     EntityMemberMetadata(FieldName:="SuperiorAdressNote", Usage:=Usage.NoUsage, MaxLength:=1000, NoSearch:=True, NoFilter:=True),
+     EntityMemberMetadata(FieldName:="SuperiorAdressNote", Usage:=Usage.Hidden, MaxLength:=1000, NoSearch:=True, NoFilter:=True),
      Editable(True),
      Browsable(True)>
     Public Property SuperiorAdressNote As String
@@ -1695,7 +1695,7 @@ Public Class Address
     <DisplayName("Adressnummer"),
      System.ComponentModel.Description("Feld: AutoAdressNbr. Autonumber for Adress read only <caption=Adressnummer> <fielduse=view> <prompt=Automat. Adressnummer> <sort=69>"),
      Display(Name:="Adressnummer", Description:="Autonumber for Adress read only", ShortName:="Adressnummer", Prompt:="Automat. Adressnummer", Order:=69, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="AutoAdressNbr", Usage:=Usage.DateViewOnly, IsUnique:=True),
+     EntityMemberMetadata(FieldName:="AutoAdressNbr", Usage:=Usage.View, IsUnique:=True),
      Editable(False),
      Browsable(True)>
     Public Property AutoAdressNbr As Integer
@@ -1713,7 +1713,7 @@ Public Class Address
     <DisplayName("Aenderungsdatum"),
      System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=71>"),
       Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=71, AutoGenerateField:=True, AutoGenerateFilter:=True),
-    EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.DateViewOnly),
+    EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View),
     Editable(False),
     Browsable(True)>
     Public ReadOnly Property DateEdited As DateTime
@@ -1726,7 +1726,7 @@ Public Class Address
     <DisplayName("Erfasser"),
      System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=72>"),
      Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=72, AutoGenerateField:=True, AutoGenerateFilter:=True),
-     EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.DateViewOnly, MaxLength:=25),
+     EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25),
      Editable(False),
      Browsable(True)>
     Public ReadOnly Property UserEdited As String

@@ -122,7 +122,7 @@ Public Class AddressType
   <DisplayName("Typenbezeichnung")>
   <Description("Feld: Desc. Description of type <caption=Typenbezeichnung> <fielduse=edit> <prompt=Beschreibung des Typs> <sort=3>")>
   <DataAnnotations.Display(Name:="Typenbezeichnung", Description:="Description of type", ShortName:="Typenbezeichnung", Prompt:="Beschreibung des Typs", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Editable, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=35)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Desc As String
@@ -137,7 +137,7 @@ Public Class AddressType
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")>
   <DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited As DateTime
@@ -150,7 +150,7 @@ Public Class AddressType
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")>
   <DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited As String

@@ -99,7 +99,7 @@ Public Class AddressOwner
   <DisplayName("Name 2")>
   <Description("Feld: AdrOwnerDesc2. <caption=Name 2> <fielduse=edit> <prompt=Name des Eigentümers> <sort=3>")>
   <DataAnnotations.Display(Name:="Name 2", ShortName:="Name 2", Prompt:="Name des Eigentümers", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="AdrOwnerDesc2", Usage:=Usage.Editable, MaxLength:=40)>
+  <EntityMemberMetadata(FieldName:="AdrOwnerDesc2", Usage:=Usage.Edit, MaxLength:=40)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property AdrOwnerDesc2 As String
@@ -114,7 +114,7 @@ Public Class AddressOwner
   <DisplayName("Strasse")>
   <Description("Feld: Street. <caption=Strasse> <fielduse=edit> <prompt=Strasse eingeben> <sort=4>")>
   <DataAnnotations.Display(Name:="Strasse", ShortName:="Strasse", Prompt:="Strasse eingeben", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Street", Usage:=Usage.Editable, MaxLength:=40)>
+  <EntityMemberMetadata(FieldName:="Street", Usage:=Usage.Edit, MaxLength:=40)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Street As String
@@ -129,7 +129,7 @@ Public Class AddressOwner
   <DisplayName("Postleitzahl")>
   <Description("Feld: Zipcode. <caption=Postleitzahl> <fielduse=edit> <prompt=Postleitzahl auswählen> <sort=5>")>
   <DataAnnotations.Display(Name:="Postleitzahl", ShortName:="Postleitzahl", Prompt:="Postleitzahl auswählen", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Zipcode", Usage:=Usage.Editable, MaxLength:=6)>
+  <EntityMemberMetadata(FieldName:="Zipcode", Usage:=Usage.Edit, MaxLength:=6)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Zipcode As String
@@ -144,7 +144,7 @@ Public Class AddressOwner
   <DisplayName("Ortschaft")>
   <Description("Feld: Place. <caption=Ortschaft> <fielduse=edit> <prompt=Ortschaft> <sort=6>")>
   <DataAnnotations.Display(Name:="Ortschaft", ShortName:="Ortschaft", Prompt:="Ortschaft", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Place", Usage:=Usage.Editable, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="Place", Usage:=Usage.Edit, MaxLength:=35)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Place As String
@@ -159,7 +159,7 @@ Public Class AddressOwner
   <DisplayName("Kontakt")>
   <Description("Feld: Contact. Contact of the community <caption=Kontakt> <fielduse=edit> <prompt=Name des Kontaktes> <sort=7>")>
   <DataAnnotations.Display(Name:="Kontakt", Description:="Contact of the community", ShortName:="Kontakt", Prompt:="Name des Kontaktes", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Contact", Usage:=Usage.Editable, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="Contact", Usage:=Usage.Edit, MaxLength:=35)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Contact As String
@@ -174,7 +174,7 @@ Public Class AddressOwner
   <DisplayName("Mailadresse")>
   <Description("Feld: Contactmail. <caption=Mailadresse> <fielduse=edit> <prompt=Mailadresse des Kontakts> <sort=8>")>
   <DataAnnotations.Display(Name:="Mailadresse", ShortName:="Mailadresse", Prompt:="Mailadresse des Kontakts", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Contactmail", Usage:=Usage.Editable, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="Contactmail", Usage:=Usage.Edit, MaxLength:=35)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Contactmail As String
@@ -189,7 +189,7 @@ Public Class AddressOwner
   <DisplayName("Telefon")>
   <Description("Feld: Teldirect. <caption=Telefon> <fielduse=edit> <prompt=Telefon Direktwahl> <sort=9>")>
   <DataAnnotations.Display(Name:="Telefon", ShortName:="Telefon", Prompt:="Telefon Direktwahl", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Teldirect", Usage:=Usage.Editable, MaxLength:=20)>
+  <EntityMemberMetadata(FieldName:="Teldirect", Usage:=Usage.Edit, MaxLength:=20)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Teldirect As String
@@ -204,7 +204,7 @@ Public Class AddressOwner
   <DisplayName("Mobiltelefon")>
   <Description("Feld: Mobiledirect. <caption=Mobiltelefon> <fielduse=edit> <prompt=Mobiltelefon direkt> <sort=10>")>
   <DataAnnotations.Display(Name:="Mobiltelefon", ShortName:="Mobiltelefon", Prompt:="Mobiltelefon direkt", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Mobiledirect", Usage:=Usage.Editable, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="Mobiledirect", Usage:=Usage.Edit, MaxLength:=25)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Mobiledirect As String
@@ -239,7 +239,7 @@ Public Class AddressOwner
   <DisplayName("Bemerkungen")>
   <Description("Feld: Notes. Bemerkungen <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen> <sort=12>")>
   <DataAnnotations.Display(Name:="Bemerkungen", Description:="Bemerkungen", ShortName:="Bemerkungen", Prompt:="Bemerkungen", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Editable, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=50)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property Notes As String
@@ -259,7 +259,7 @@ Public Class AddressOwner
   <DisplayName("Gebietscode")>
   <Description("Feld: AreaCodeKey. Gebietscode (Balance) <caption=Gebietscode> <fielduse=edit> <prompt=Gebietscode (Balance)> <sort=13>")>
   <DataAnnotations.Display(Name:="Gebietscode", Description:="Gebietscode (Balance)", ShortName:="Gebietscode", Prompt:="Gebietscode (Balance)", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="AreaCodeKey", Usage:=Usage.Editable, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAreas", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="AreaCodeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAreas", PkFieldName:="Key")>
   <DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property AreaCodeKey As Guid?
@@ -276,7 +276,7 @@ Public Class AddressOwner
   <DisplayName("Gebietscode")>
   <Description("Feld: AreaCodeKey. Gebietscode (Balance) <caption=Gebietscode> <fielduse=edit> <prompt=Gebietscode (Balance)> <sort=13>")>
   <DataAnnotations.Display(Name:="Gebietscode", Description:="Gebietscode (Balance)", ShortName:="Gebietscode", Prompt:="Gebietscode (Balance)", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="AreaCodeKey", Usage:=Usage.Editable, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAreas", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="AreaCodeKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAreas", PkFieldName:="Key")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property AreaCode As Area
@@ -295,7 +295,7 @@ Public Class AddressOwner
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=15>")>
   <DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited As DateTime
@@ -309,7 +309,7 @@ Public Class AddressOwner
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=16>")>
   <DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited As String

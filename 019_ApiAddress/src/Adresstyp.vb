@@ -70,7 +70,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Key"), _
     System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="Key", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), _
+    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), _
     System.ComponentModel.DataAnnotations.Editable(True), _
     System.ComponentModel.Browsable(False)> _
   Public ReadOnly Property Key() As System.Guid
@@ -83,7 +83,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Adresse"), _
     System.ComponentModel.Description("Feld: AdrKey. <caption=Adresse> <fielduse=hidden> <prompt=> <sort=2>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Adresse", ShortName:="Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
+    EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(False)> _
   Public Property AdrKey() As System.Guid
@@ -101,7 +101,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Adresse"), _
     System.ComponentModel.Description("Feld: AdrKey. <caption=Adresse> <fielduse=hidden> <prompt=> <sort=2>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Adresse", ShortName:="Adresse", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
+    EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
     System.ComponentModel.DataAnnotations.Editable(True), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property Adr() As Address
@@ -122,7 +122,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Kategoriecode"), _
     System.ComponentModel.Description("Feld: AdrCatKey. <caption=Kategoriecode> <fielduse=hidden> <prompt=> <sort=3>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Kategoriecode", ShortName:="Kategoriecode", AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrCatKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrCategories"), _
+    EntityMemberMetadata(FieldName:="AdrCatKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrCategories"), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(False)> _
   Public Property AdrCatKey() As System.Guid
@@ -140,7 +140,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Kategoriecode"), _
     System.ComponentModel.Description("Feld: AdrCatKey. <caption=Kategoriecode> <fielduse=hidden> <prompt=> <sort=3>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Kategoriecode", ShortName:="Kategoriecode", Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrCatKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrCategories"), _
+    EntityMemberMetadata(FieldName:="AdrCatKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrCategories"), _
     System.ComponentModel.DataAnnotations.Editable(True), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property AdrCat() As AdrCategory
@@ -159,7 +159,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Aenderungsdatum"), _
     System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Order:=5, Prompt:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True), _
-    EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.SysAdmin), _
+    EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property DateEdited() As System.DateTime
@@ -174,7 +174,7 @@ Public Class AdrToAdrCat
   <System.ComponentModel.DisplayName("Erfasser"), _
     System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Order:=6, Prompt:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True), _
-    EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.SysAdmin, MaxLength:=25), _
+    EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property UserEdited() As String
@@ -417,7 +417,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Key"), _
     System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="Key", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), _
+    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), _
     System.ComponentModel.DataAnnotations.Editable(True), _
     System.ComponentModel.Browsable(False)> _
   Public ReadOnly Property Key() As System.Guid
@@ -430,7 +430,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Adresse"), _
     System.ComponentModel.Description("Feld: AdrKey. <caption=Adresse> <fielduse=hidden> <prompt=> <sort=2>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Adresse", ShortName:="Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
+    EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(False)> _
   Public Property AdrKey() As System.Guid
@@ -448,7 +448,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Adresse"), _
     System.ComponentModel.Description("Feld: AdrKey. <caption=Adresse> <fielduse=hidden> <prompt=> <sort=2>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Adresse", ShortName:="Adresse", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
+    EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAddresses"), _
     System.ComponentModel.DataAnnotations.Editable(True), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property Adr() As Address
@@ -467,7 +467,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Gruppe"), _
     System.ComponentModel.Description("Feld: AdrGrpKey. <caption=Gruppe> <fielduse=hidden> <prompt=> <sort=3>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Gruppe", ShortName:="Gruppe", AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrGrpKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrGroups"), _
+    EntityMemberMetadata(FieldName:="AdrGrpKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrGroups"), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(False)> _
   Public Property AdrGrpKey() As System.Guid
@@ -485,7 +485,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Gruppe"), _
     System.ComponentModel.Description("Feld: AdrGrpKey. <caption=Gruppe> <fielduse=hidden> <prompt=> <sort=3>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Gruppe", ShortName:="Gruppe", Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False), _
-    EntityMemberMetadata(FieldName:="AdrGrpKey", Usage:=(Usage.DbKey Or Usage.Required), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrGroups"), _
+    EntityMemberMetadata(FieldName:="AdrGrpKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkFieldName:="Key", PkTableName:="tblAdrGroups"), _
     System.ComponentModel.DataAnnotations.Editable(True), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property AdrGrp() As AdrGroup
@@ -504,7 +504,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Aenderungsdatum"), _
     System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Order:=5, Prompt:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True), _
-    EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.SysAdmin), _
+    EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property DateEdited() As System.DateTime
@@ -518,7 +518,7 @@ Public Class AdrToGroup
   <System.ComponentModel.DisplayName("Erfasser"), _
     System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>"), _
     System.ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Order:=6, Prompt:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True), _
-    EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.SysAdmin, MaxLength:=25), _
+    EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25), _
     System.ComponentModel.DataAnnotations.Editable(False), _
     System.ComponentModel.Browsable(True)> _
   Public ReadOnly Property UserEdited() As String

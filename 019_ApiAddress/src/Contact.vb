@@ -19,7 +19,7 @@ Public Class Contact
     ''' FieldName is empty and Usage is ViewOnly, so this is not a column of tblContacts. The
     ''' value is computed from the manager.
     ''' </summary>
-    <EntityMemberMetadata(FieldName:="", Usage:=Usage.ViewOnly, MaxLength:=100)>
+    <EntityMemberMetadata(FieldName:="", Usage:=Usage.View, MaxLength:=100)>
     <Display(Name:="Firma", ShortName:="Firma", Prompt:="Firma", Order:=1, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     Public ReadOnly Property CompanyName As String
         Get
@@ -182,7 +182,7 @@ Public Class Contact
     '<remarks>
     'Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Key")>
     <Editable(True)>
@@ -198,7 +198,7 @@ Public Class Contact
     '<remarks>
     'Feld: AdrKey. Key zur Adresse <caption=Adresse> <fielduse=hidden> <prompt=Adresse> <sort=2>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Display(Name:="Adresse", Description:="Key zur Adresse", ShortName:="Adresse", Prompt:="Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Adresse")>
     <Editable(False)>
@@ -218,7 +218,7 @@ Public Class Contact
     '<remarks>
     'Feld: AdrKey. Key zur Adresse <caption=Adresse> <fielduse=hidden> <prompt=Adresse> <sort=2>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Display(Name:="Adresse", Description:="Key zur Adresse", ShortName:="Adresse", Prompt:="Adresse", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Adresse")>
     <Editable(True)>
@@ -241,7 +241,7 @@ Public Class Contact
     '<remarks>
     'Feld: SalutCode. <caption=Anrede> <fielduse=edit> <prompt=Anredecode> <sort=3>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="SalutCode", Usage:=Usage.Fieldvalue, MaxLength:=3, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblSalutCodes", PkFieldName:="SCode")>
+    <EntityMemberMetadata(FieldName:="SalutCode", Usage:=Usage.Edit, MaxLength:=3, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblSalutCodes", PkFieldName:="SCode")>
     <Display(Name:="Anrede", ShortName:="Anrede", Prompt:="Anredecode", AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Anrede")>
     <Editable(False)>
@@ -260,7 +260,7 @@ Public Class Contact
     '<remarks>
     'Feld: SalutCode. <caption=Anrede> <fielduse=edit> <prompt=Anredecode> <sort=3>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="SalutCode", Usage:=Usage.Fieldvalue, MaxLength:=3, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblSalutCodes", PkFieldName:="SCode")>
+    <EntityMemberMetadata(FieldName:="SalutCode", Usage:=Usage.Edit, MaxLength:=3, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblSalutCodes", PkFieldName:="SCode")>
     <Display(Name:="Anrede", ShortName:="Anrede", Prompt:="Anredecode", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Anrede")>
     <Editable(True)>
@@ -281,7 +281,7 @@ Public Class Contact
     '<remarks>
     'Feld: Title. Titel <caption=Titel> <fielduse=edit> <prompt=Titel> <sort=4>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Title", Usage:=Usage.Fieldvalue, MaxLength:=40)>
+    <EntityMemberMetadata(FieldName:="Title", Usage:=Usage.Edit, MaxLength:=40)>
     <Display(Name:="Titel", Description:="Titel", ShortName:="Titel", Prompt:="Titel", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Titel")>
     <Editable(True)>
@@ -299,7 +299,7 @@ Public Class Contact
     '<remarks>
     'Feld: Surname. <caption=Nachname> <fielduse=edit> <prompt=Nachname> <sort=5>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Surname", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Surname", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="Nachname", ShortName:="Nachname", Prompt:="Nachname", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Nachname")>
     <Editable(True)>
@@ -317,7 +317,7 @@ Public Class Contact
     '<remarks>
     'Feld: Name. <caption=Vorname> <fielduse=edit> <prompt=Vorname> <sort=6>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="Vorname", ShortName:="Vorname", Prompt:="Vorname", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Vorname")>
     <Editable(True)>
@@ -335,7 +335,7 @@ Public Class Contact
     '<remarks>
     'Feld: ShortSign. Kurzzeichen <caption=Kurzzeichen> <fielduse=edit> <prompt=Kurzzeichen des Kontaktes> <sort=7>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="ShortSign", Usage:=Usage.Fieldvalue, MaxLength:=3)>
+    <EntityMemberMetadata(FieldName:="ShortSign", Usage:=Usage.Edit, MaxLength:=3)>
     <Display(Name:="Kurzzeichen", Description:="Kurzzeichen", ShortName:="Kurzzeichen", Prompt:="Kurzzeichen des Kontaktes", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Kurzzeichen")>
     <Editable(True)>
@@ -353,7 +353,7 @@ Public Class Contact
     '<remarks>
     'Feld: AdditionalField. <caption=Zusatzfeld> <fielduse=edit> <prompt=Zusatzfeld> <sort=8>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="AdditionalField", Usage:=Usage.Fieldvalue, MaxLength:=40)>
+    <EntityMemberMetadata(FieldName:="AdditionalField", Usage:=Usage.Edit, MaxLength:=40)>
     <Display(Name:="Zusatzfeld", ShortName:="Zusatzfeld", Prompt:="Zusatzfeld", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Zusatzfeld")>
     <Editable(True)>
@@ -371,7 +371,7 @@ Public Class Contact
     '<remarks>
     'Feld: FunctionKey. <caption=Funktion> <fielduse=edit> <prompt=Funktion des Kontaktes> <sort=9>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="FunctionKey", Usage:=Usage.Fieldvalue, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContactFunctions", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="FunctionKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContactFunctions", PkFieldName:="Key")>
     <Display(Name:="Funktion", ShortName:="Funktion", Prompt:="Funktion des Kontaktes", AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Funktion")>
     <Editable(False)>
@@ -390,7 +390,7 @@ Public Class Contact
     '<remarks>
     'Feld: FunctionKey. <caption=Funktion> <fielduse=edit> <prompt=Funktion des Kontaktes> <sort=9>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="FunctionKey", Usage:=Usage.Fieldvalue, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContactFunctions", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="FunctionKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContactFunctions", PkFieldName:="Key")>
     <Display(Name:="Funktion", ShortName:="Funktion", Prompt:="Funktion des Kontaktes", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Funktion")>
     <Editable(True)>
@@ -411,7 +411,7 @@ Public Class Contact
     '<remarks>
     'Feld: ShortNote. field for short note <caption=Kurznotiz> <fielduse=hidden> <prompt=Kurze Notiz> <sort=10>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="ShortNote", Usage:=Usage.PrimaryKey, MaxLength:=40, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="ShortNote", Usage:=Usage.Hidden, MaxLength:=40, NoSearch:=True, NoFilter:=True)>
     <Display(Name:="Kurznotiz", Description:="field for short note", ShortName:="Kurznotiz", Prompt:="Kurze Notiz", Order:=10, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Kurznotiz")>
     <Editable(True)>
@@ -429,7 +429,7 @@ Public Class Contact
     '<remarks>
     'Feld: Departement. <caption=Abteilung> <fielduse=edit> <prompt=Abteilung> <sort=11>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Departement", Usage:=Usage.Fieldvalue, MaxLength:=40)>
+    <EntityMemberMetadata(FieldName:="Departement", Usage:=Usage.Edit, MaxLength:=40)>
     <Display(Name:="Abteilung", ShortName:="Abteilung", Prompt:="Abteilung", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Abteilung")>
     <Editable(True)>
@@ -447,7 +447,7 @@ Public Class Contact
     '<remarks>
     'Feld: Birthdate. <caption=Geburtstag> <fielduse=edit> <prompt=Geburtstag des Kontaktes> <sort=12>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Birthdate", Usage:=Usage.Fieldvalue)>
+    <EntityMemberMetadata(FieldName:="Birthdate", Usage:=Usage.Edit)>
     <Display(Name:="Geburtstag", ShortName:="Geburtstag", Prompt:="Geburtstag des Kontaktes", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Geburtstag")>
     <Editable(True)>
@@ -465,7 +465,7 @@ Public Class Contact
     '<remarks>
     'Feld: Phone1. <caption=Telefon 1> <fielduse=edit> <prompt=Erste Tefonnummer> <sort=13>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Phone1", Usage:=Usage.Fieldvalue, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Phone1", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="Telefon 1", ShortName:="Telefon 1", Prompt:="Erste Tefonnummer", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Telefon 1")>
     <Editable(True)>
@@ -483,7 +483,7 @@ Public Class Contact
     '<remarks>
     'Feld: Phone2. <caption=Telefon 2> <fielduse=edit> <prompt=ZweiteTefonnummer> <sort=14>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Phone2", Usage:=Usage.Fieldvalue, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Phone2", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="Telefon 2", ShortName:="Telefon 2", Prompt:="ZweiteTefonnummer", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Telefon 2")>
     <Editable(True)>
@@ -501,7 +501,7 @@ Public Class Contact
     '<remarks>
     'Feld: Phone3. <caption=Telefon 3> <fielduse=edit> <prompt=Dritte Tefonnummer> <sort=15>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Phone3", Usage:=Usage.Fieldvalue, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Phone3", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="Telefon 3", ShortName:="Telefon 3", Prompt:="Dritte Tefonnummer", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Telefon 3")>
     <Editable(True)>
@@ -519,7 +519,7 @@ Public Class Contact
     '<remarks>
     'Feld: Mobile1. <caption=Mobilnummer 1> <fielduse=edit> <prompt=Erste Mobilnummer> <sort=16>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Mobile1", Usage:=Usage.Fieldvalue, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Mobile1", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="Mobilnummer 1", ShortName:="Mobilnummer 1", Prompt:="Erste Mobilnummer", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Mobilnummer 1")>
     <Editable(True)>
@@ -537,7 +537,7 @@ Public Class Contact
     '<remarks>
     'Feld: Mobile2. <caption=Mobilnummer 2> <fielduse=edit> <prompt=ZweiteMobilnummer> <sort=17>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Mobile2", Usage:=Usage.Fieldvalue, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Mobile2", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="Mobilnummer 2", ShortName:="Mobilnummer 2", Prompt:="ZweiteMobilnummer", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Mobilnummer 2")>
     <Editable(True)>
@@ -555,7 +555,7 @@ Public Class Contact
     '<remarks>
     'Feld: Email. <caption=E-Mail> <fielduse=edit> <prompt=E-Mail Adresse> <sort=18>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Email", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Email", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="E-Mail", ShortName:="E-Mail", Prompt:="E-Mail Adresse", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("E-Mail")>
     <Editable(True)>
@@ -573,7 +573,7 @@ Public Class Contact
     '<remarks>
     'Feld: Twitter. <caption=Twitter> <fielduse=edit> <prompt=Twitter> <sort=19>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Twitter", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Twitter", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="Twitter", ShortName:="Twitter", Prompt:="Twitter", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Twitter")>
     <Editable(True)>
@@ -591,7 +591,7 @@ Public Class Contact
     '<remarks>
     'Feld: Facebook. <caption=Facebook> <fielduse=edit> <prompt=Facebook> <sort=20>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Facebook", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Facebook", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="Facebook", ShortName:="Facebook", Prompt:="Facebook", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Facebook")>
     <Editable(True)>
@@ -609,7 +609,7 @@ Public Class Contact
     '<remarks>
     'Feld: Whatsapp. <caption=WhatsApp> <fielduse=edit> <prompt=WhatsApp> <sort=21>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Whatsapp", Usage:=Usage.Fieldvalue, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Whatsapp", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="WhatsApp", ShortName:="WhatsApp", Prompt:="WhatsApp", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("WhatsApp")>
     <Editable(True)>
@@ -627,7 +627,7 @@ Public Class Contact
     '<remarks>
     'Feld: Linkedin. <caption=Linkedin> <fielduse=edit> <prompt=LinkDin> <sort=22>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Linkedin", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Linkedin", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="Linkedin", ShortName:="Linkedin", Prompt:="LinkDin", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Linkedin")>
     <Editable(True)>
@@ -645,7 +645,7 @@ Public Class Contact
     '<remarks>
     'Feld: Xing. <caption=XING> <fielduse=edit> <prompt=XING> <sort=23>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Xing", Usage:=Usage.Fieldvalue, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Xing", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="XING", ShortName:="XING", Prompt:="XING", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("XING")>
     <Editable(True)>
@@ -663,7 +663,7 @@ Public Class Contact
     '<remarks>
     'Feld: Desc. <caption=Notizen> <fielduse=edit> <prompt=Beschreibung> <sort=24>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Fieldvalue, MaxLength:=2000)>
+    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=2000)>
     <Display(Name:="Notizen", ShortName:="Notizen", Prompt:="Beschreibung", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Notizen")>
     <Editable(True)>
@@ -681,7 +681,7 @@ Public Class Contact
     '<remarks>
     'Feld: LanguageKey. language key from table tblLangCodes <caption=Sprache> <fielduse=edit> <prompt=Sprache für Rechnung, Lieferschein usw.> <sort=25>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.Fieldvalue, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key")>
     <Display(Name:="Sprache", Description:="language key from table tblLangCodes", ShortName:="Sprache", Prompt:="Sprache für Rechnung, Lieferschein usw.", AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Sprache")>
     <Editable(False)>
@@ -700,7 +700,7 @@ Public Class Contact
     '<remarks>
     'Feld: LanguageKey. language key from table tblLangCodes <caption=Sprache> <fielduse=edit> <prompt=Sprache für Rechnung, Lieferschein usw.> <sort=25>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.Fieldvalue, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="LanguageKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Key")>
     <Display(Name:="Sprache", Description:="language key from table tblLangCodes", ShortName:="Sprache", Prompt:="Sprache für Rechnung, Lieferschein usw.", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Sprache")>
     <Editable(True)>
@@ -726,7 +726,7 @@ Public Class Contact
     '<remarks>
     'Feld: IsInvoiceContact. is contact for invoice <caption=Rechnungskontakt> <fielduse=edit> <prompt=Kontakt für Rechnung> <sort=26>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="IsInvoiceContact", Usage:=Usage.Fieldvalue)>
+    <EntityMemberMetadata(FieldName:="IsInvoiceContact", Usage:=Usage.Edit)>
     <Display(Name:="Rechnungskontakt", Description:="is contact for invoice", ShortName:="Rechnungskontakt", Prompt:="Kontakt für Rechnung", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Rechnungskontakt")>
     <Editable(True)>
@@ -745,7 +745,7 @@ Public Class Contact
     '<remarks>
     'Feld: IsLocationContact. is a location for invoice <caption=Standortabrechnung> <fielduse=edit> <prompt=Rechnungsstandort> <sort=27>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="IsLocationContact", Usage:=Usage.Fieldvalue)>
+    <EntityMemberMetadata(FieldName:="IsLocationContact", Usage:=Usage.Edit)>
     <Display(Name:="Standortabrechnung", Description:="is a location for invoice", ShortName:="Standortabrechnung", Prompt:="Rechnungsstandort", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Standortabrechnung")>
     <Editable(True)>
@@ -764,7 +764,7 @@ Public Class Contact
     '<remarks>
     'Feld: Active. 1=aktiv ; 0=inaktiv <caption=Aktiv> <fielduse=edit> <prompt=Aktiv J/N> <sort=28>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="Active", Usage:=Usage.Fieldvalue)>
+    <EntityMemberMetadata(FieldName:="Active", Usage:=Usage.Edit)>
     <Display(Name:="Aktiv", Description:="1=aktiv ; 0=inaktiv", ShortName:="Aktiv", Prompt:="Aktiv J/N", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Aktiv")>
     <Editable(True)>
@@ -783,7 +783,7 @@ Public Class Contact
     '<remarks>
     'Feld: SourceKey. <caption=Kontaktherkunft> <fielduse=dd> <prompt=Kontaktherkunft> <sort=29>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="SourceKey", Usage:=Usage.Fieldvalue, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContactSource", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="SourceKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContactSource", PkFieldName:="Key")>
     <Display(Name:="Kontaktherkunft", ShortName:="Kontaktherkunft", Prompt:="Kontaktherkunft", AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <DisplayName("Kontaktherkunft")>
     <Editable(False)>
@@ -802,7 +802,7 @@ Public Class Contact
     '<remarks>
     'Feld: SourceKey. <caption=Kontaktherkunft> <fielduse=dd> <prompt=Kontaktherkunft> <sort=29>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="SourceKey", Usage:=Usage.Fieldvalue, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContactSource", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="SourceKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContactSource", PkFieldName:="Key")>
     <Display(Name:="Kontaktherkunft", ShortName:="Kontaktherkunft", Prompt:="Kontaktherkunft", Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Kontaktherkunft")>
     <Editable(True)>
@@ -822,7 +822,7 @@ Public Class Contact
     '<remarks>
     'Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=31>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Aenderungsdatum")>
     <Editable(False)>
@@ -840,7 +840,7 @@ Public Class Contact
     '<remarks>
     'Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=32>
     '</remarks>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=32, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <DisplayName("Erfasser")>
     <Editable(False)>

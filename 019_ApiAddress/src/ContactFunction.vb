@@ -70,7 +70,7 @@ Public Class ContactFunction
     <DisplayName("Funktion")>
     <Description("Feld: Function. <caption=Funktion> <fielduse=edit> <prompt=Funktion des Kontaktes> <sort=2>")>
     <Display(Name:="Funktion", ShortName:="Funktion", Prompt:="Funktion des Kontaktes", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Function", Usage:=Usage.Editable, MaxLength:=40)>
+    <EntityMemberMetadata(FieldName:="Function", Usage:=Usage.Edit, MaxLength:=40)>
     <Editable(True)>
     <Browsable(True)>
     Public Property [Function]() As String
@@ -85,7 +85,7 @@ Public Class ContactFunction
     <DisplayName("Erfasser")>
     <Description("Feld: DateEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=4>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As DateTime
@@ -98,7 +98,7 @@ Public Class ContactFunction
     <DisplayName("UserEdited")>
     <Description("Feld: UserEdited. <caption=> <fielduse=edit> <prompt=> <sort=5>")>
     <Display(Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Editable, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

@@ -68,7 +68,7 @@ Public Class ContactSource
     <DisplayName("Kontaktherkunft")>
     <Description("Feld: Desc. <caption=Kontaktherkunft> <fielduse=edit> <prompt=Herkunft des Kontaktes> <sort=2>")>
     <Display(Name:="Kontaktherkunft", ShortName:="Kontaktherkunft", Prompt:="Herkunft des Kontaktes", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Editable, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Desc() As String
@@ -85,7 +85,7 @@ Public Class ContactSource
     <DisplayName("Bemerkungen")>
     <Description("Feld: Notes. <caption=Bemerkungen> <fielduse=edit> <prompt=Erläuterungen> <sort=3>")>
     <Display(Name:="Bemerkungen", ShortName:="Bemerkungen", Prompt:="Erläuterungen", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Editable, MaxLength:=2000)>
+    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=2000)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Notes() As String
@@ -101,7 +101,7 @@ Public Class ContactSource
     <DisplayName("Aenderungsdatum")>
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As DateTime
@@ -114,7 +114,7 @@ Public Class ContactSource
     <DisplayName("Erfasser")>
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String
@@ -258,7 +258,7 @@ Public Class ContactToMailcode
     <DisplayName("Kontaktkey")>
     <Description("Feld: ContactKey. <caption=Kontaktkey> <fielduse=mand> <prompt=Key to Kontakt> <sort=2>")>
     <Display(Name:="Kontaktkey", ShortName:="Kontaktkey", Prompt:="Key to Kontakt", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.MustToSetNoSearch, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.Mandatory, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
     <Editable(False)>
     <Required()>
     <Browsable(False)>
@@ -276,7 +276,7 @@ Public Class ContactToMailcode
     <DisplayName("Kontaktkey")>
     <Description("Feld: ContactKey. <caption=Kontaktkey> <fielduse=mand> <prompt=Key to Kontakt> <sort=2>")>
     <Display(Name:="Kontaktkey", ShortName:="Kontaktkey", Prompt:="Key to Kontakt", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.MustToSetNoSearch, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
     <Editable(True)>
     <Required()>
     <Browsable(True)>
@@ -296,7 +296,7 @@ Public Class ContactToMailcode
     <DisplayName("Mailcodekey")>
     <Description("Feld: MailCKey. <caption=Mailcodekey> <fielduse=mand> <prompt=Key to Mailcode> <sort=3>")>
     <Display(Name:="Mailcodekey", ShortName:="Mailcodekey", Prompt:="Key to Mailcode", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="MailCKey", Usage:=Usage.MustToSetNoSearch, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblMailCodes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="MailCKey", Usage:=Usage.Mandatory, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblMailCodes", PkFieldName:="Key")>
     <Editable(False)>
     <Required()>
     <Browsable(False)>
@@ -315,7 +315,7 @@ Public Class ContactToMailcode
     <DisplayName("Mailcodekey")>
     <Description("Feld: MailCKey. <caption=Mailcodekey> <fielduse=mand> <prompt=Key to Mailcode> <sort=3>")>
     <Display(Name:="Mailcodekey", ShortName:="Mailcodekey", Prompt:="Key to Mailcode", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="MailCKey", Usage:=Usage.MustToSetNoSearch, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblMailCodes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="MailCKey", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblMailCodes", PkFieldName:="Key")>
     <Editable(True)>
     <Required()>
     <Browsable(True)>
@@ -334,7 +334,7 @@ Public Class ContactToMailcode
     <DisplayName("Aenderungsdatum")>
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As DateTime
@@ -347,7 +347,7 @@ Public Class ContactToMailcode
     <DisplayName("Erfasser")>
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

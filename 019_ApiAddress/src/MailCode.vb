@@ -73,7 +73,7 @@ Public Class MailCode
     <DisplayName("Key"),
     Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"),
     Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=false, AutoGenerateFilter:=false),
-    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=true, NoFilter:=true, IsPrimaryKey:=true),
+    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=true, NoFilter:=true, IsPrimaryKey:=true),
     Editable(True),
 	Browsable(false)>
     Public ReadOnly Property Key() As System.Guid
@@ -85,7 +85,7 @@ Public Class MailCode
 	<DisplayName("Mailcode"),
 	Description("Feld: Code. <caption=Mailcode> <fielduse=mand> <prompt=Mailcode> <sort=2>"),
 	Display(Name:="Mailcode", ShortName:="Mailcode", Prompt:="Mailcode", Order:=2, AutoGenerateField:=true, AutoGenerateFilter:=true),
-	EntityMemberMetadata(FieldName:="Code", Usage:=Usage.EditOnNew, MaxLength:=3, IsUnique:=true),
+	EntityMemberMetadata(FieldName:="Code", Usage:=Usage.Mandatory, MaxLength:=3, IsUnique:=true),
 	Editable(true),
 	Required,
 	Browsable(true)>

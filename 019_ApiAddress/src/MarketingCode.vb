@@ -73,7 +73,7 @@ Public Class MarketingCode
     <DisplayName("Key"),
     Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"),
     Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=false, AutoGenerateFilter:=false),
-    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=true, NoFilter:=true, IsPrimaryKey:=true),
+    EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=true, NoFilter:=true, IsPrimaryKey:=true),
     Editable(True),
 	Browsable(false)> _
     Public ReadOnly Property Key() As System.Guid
@@ -85,7 +85,7 @@ Public Class MarketingCode
 	<DisplayName("Marketingcode"),
 	Description("Feld: Code. shortcode of marketing <caption=Marketingcode> <fielduse=mand> <prompt=Code für Marketing> <sort=2>"),
 	Display(Name:="Marketingcode", Description:="shortcode of marketing", ShortName:="Marketingcode", Prompt:="Code für Marketing", Order:=2, AutoGenerateField:=true, AutoGenerateFilter:=true),
-	EntityMemberMetadata(FieldName:="Code", Usage:=Usage.EditOnNew, MaxLength:=3),
+	EntityMemberMetadata(FieldName:="Code", Usage:=Usage.Mandatory, MaxLength:=3),
 	Editable(true),
 	Required,
 	Browsable(true)> _

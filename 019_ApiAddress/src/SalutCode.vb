@@ -51,7 +51,7 @@ Public Class SalutCode
     ''' There is no setter, so the key can only be read from the row and never assigned through
     ''' this class.
     ''' </summary>
-    <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.System)>
+    <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.Hidden)>
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <Editable(True)>

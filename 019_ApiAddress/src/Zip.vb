@@ -23,7 +23,7 @@ Public Class Zip
     ''' <summary>
     ''' Read-only primary key. Zips.ItemByPk looks rows up by this value.
     ''' </summary>
-    <EntityMemberMetadata(Usage:=Usage.System,
+    <EntityMemberMetadata(Usage:=Usage.Hidden,
                           NoSearch:=True,
                           NoFilter:=True,
                           IsPrimaryKey:=True,

@@ -436,7 +436,7 @@ Public Class AdrToPriceList
     <System.ComponentModel.Description("Feld: AdrKey. Key to tblAddresses <caption=Adresse> <fielduse=edit> <prompt=Adresse> <sort=2>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Adresse", Description:="Key to tblAddresses",
                                                    ShortName:="Adresse", Prompt:="Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata([FieldName]:="AdrKey", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True,
+    <EntityMemberMetadata([FieldName]:="AdrKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True,
                           IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <System.ComponentModel.DataAnnotations.Editable(False)>
     <System.ComponentModel.Browsable(False)>
@@ -458,7 +458,7 @@ Public Class AdrToPriceList
     <System.ComponentModel.Description("Feld: AdrKey. Key to tblAddresses <caption=Adresse> <fielduse=edit> <prompt=Adresse> <sort=2>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Adresse", Description:="Key to tblAddresses",
                                                    ShortName:="Adresse", Prompt:="Adresse", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata([FieldName]:="AdrKey", Usage:=Usage.Key, NoSearch:=True,
+    <EntityMemberMetadata([FieldName]:="AdrKey", Usage:=Usage.Edit, NoSearch:=True,
                           IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <System.ComponentModel.DataAnnotations.Editable(True)>
     <System.ComponentModel.Browsable(True)>
@@ -485,7 +485,7 @@ Public Class AdrToPriceList
     <System.ComponentModel.Description("Feld: PriceListKey. Key to tblPriceList <caption=Preisliste> <fielduse=edit> <prompt=Preisliste> <sort=3>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Preisliste", Description:="Key to tblPriceList",
                                                    ShortName:="Preisliste", Prompt:="Preisliste", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata([FieldName]:="PriceListKey", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True,
+    <EntityMemberMetadata([FieldName]:="PriceListKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True,
                           IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
     <System.ComponentModel.DataAnnotations.Editable(False)>
     <System.ComponentModel.Browsable(False)>
@@ -507,7 +507,7 @@ Public Class AdrToPriceList
     <System.ComponentModel.Description("Feld: PriceListKey. Key to tblPriceList <caption=Preisliste> <fielduse=edit> <prompt=Preisliste> <sort=3>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Preisliste", Description:="Key to tblPriceList",
                                                    ShortName:="Preisliste", Prompt:="Preisliste", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata([FieldName]:="PriceListKey", Usage:=Usage.Key, NoSearch:=True,
+    <EntityMemberMetadata([FieldName]:="PriceListKey", Usage:=Usage.Edit, NoSearch:=True,
                           IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
     <System.ComponentModel.DataAnnotations.Editable(True)>
     <System.ComponentModel.Browsable(True)>
@@ -544,7 +544,7 @@ Public Class AdrToPriceList
     <System.ComponentModel.Description("Feld: IsActive. PriceList active <caption=Aktiv> <fielduse=edit> <prompt=Aktiv> <sort=4>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Aktiv", Description:="PriceList active",
                                                    ShortName:="Aktiv", Prompt:="Aktiv", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata([FieldName]:="IsActive", Usage:=Usage.Key)>
+    <EntityMemberMetadata([FieldName]:="IsActive", Usage:=Usage.Edit)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
     <System.ComponentModel.Browsable(True)>
     Public Property IsActive As Boolean

@@ -53,7 +53,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <nosearch> <nofilter> <sort=1>")>
 	<Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 	<Editable(True)>
 	<Browsable(False)>
 	Public ReadOnly Property Key As System.Guid
@@ -137,7 +137,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 1")>
 	<Description("Feld: DefCustBut1. key to adress 1 <caption=Adresse 1> <fielduse=hidden> <prompt=erste Adresse> <sort=6>")>
 	<Display(Name:="Adresse 1", Description:="key to adress 1", ShortName:="Adresse 1", Prompt:="erste Adresse", Order:=6, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut1", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut1", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut1 As System.Guid?
@@ -157,7 +157,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 1")>
 	<Description("Feld: DefCustBut1Name. name of button <caption=Name 1> <fielduse=hidden> <prompt=Name des Buttone> <sort=7>")>
 	<Display(Name:="Name 1", Description:="name of button", ShortName:="Name 1", Prompt:="Name des Buttone", Order:=7, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut1Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut1Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut1Name As String
@@ -175,7 +175,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 2")>
 	<Description("Feld: DefCustBut2. key to adress 2 <caption=Adresse 2> <fielduse=hidden> <prompt=erste Adresse> <sort=8>")>
 	<Display(Name:="Adresse 2", Description:="key to adress 2", ShortName:="Adresse 2", Prompt:="erste Adresse", Order:=8, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut2", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut2", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut2 As System.Guid?
@@ -190,7 +190,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 2")>
 	<Description("Feld: DefCustBut2Name. name of button 2 <caption=Name 2> <fielduse=hidden> <prompt=Name des Buttone> <sort=9>")>
 	<Display(Name:="Name 2", Description:="name of button 2", ShortName:="Name 2", Prompt:="Name des Buttone", Order:=9, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut2Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut2Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut2Name As String
@@ -208,7 +208,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 3")>
 	<Description("Feld: DefCustBut3. key to adress 3 <caption=Adresse 3> <fielduse=hidden> <prompt=erste Adresse> <sort=10>")>
 	<Display(Name:="Adresse 3", Description:="key to adress 3", ShortName:="Adresse 3", Prompt:="erste Adresse", Order:=10, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut3", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut3", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut3 As System.Guid?
@@ -223,7 +223,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 3")>
 	<Description("Feld: DefCustBut3Name. name of button 3 <caption=Name 3> <fielduse=hidden> <prompt=Name des Buttone> <sort=11>")>
 	<Display(Name:="Name 3", Description:="name of button 3", ShortName:="Name 3", Prompt:="Name des Buttone", Order:=11, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut3Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut3Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut3Name As String
@@ -241,7 +241,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 4")>
 	<Description("Feld: DefCustBut4. key to adress 4 <caption=Adresse 4> <fielduse=hidden> <prompt=erste Adresse> <sort=12>")>
 	<Display(Name:="Adresse 4", Description:="key to adress 4", ShortName:="Adresse 4", Prompt:="erste Adresse", Order:=12, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut4", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut4", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut4 As System.Guid?
@@ -256,7 +256,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 4")>
 	<Description("Feld: DefCustBut4Name. name of button 4 <caption=Name 4> <fielduse=hidden> <prompt=Name des Buttone> <sort=13>")>
 	<Display(Name:="Name 4", Description:="name of button 4", ShortName:="Name 4", Prompt:="Name des Buttone", Order:=13, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut4Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut4Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut4Name As String
@@ -274,7 +274,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 5")>
 	<Description("Feld: DefCustBut5. key to adress 5 <caption=Adresse 5> <fielduse=hidden> <prompt=erste Adresse> <sort=14>")>
 	<Display(Name:="Adresse 5", Description:="key to adress 5", ShortName:="Adresse 5", Prompt:="erste Adresse", Order:=14, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut5", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut5", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut5 As System.Guid?
@@ -289,7 +289,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 5")>
 	<Description("Feld: DefCustBut5Name. name of button 5 <caption=Name 5> <fielduse=hidden> <prompt=Name des Buttone> <sort=15>")>
 	<Display(Name:="Name 5", Description:="name of button 5", ShortName:="Name 5", Prompt:="Name des Buttone", Order:=15, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut5Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut5Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut5Name As String
@@ -307,7 +307,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 6")>
 	<Description("Feld: DefCustBut6. key to adress 6 <caption=Adresse 6> <fielduse=hidden> <prompt=erste Adresse> <sort=16>")>
 	<Display(Name:="Adresse 6", Description:="key to adress 6", ShortName:="Adresse 6", Prompt:="erste Adresse", Order:=16, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut6", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut6", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut6 As System.Guid?
@@ -322,7 +322,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 6")>
 	<Description("Feld: DefCustBut6Name. name of button 6 <caption=Name 6> <fielduse=hidden> <prompt=Name des Buttone> <sort=17>")>
 	<Display(Name:="Name 6", Description:="name of button 6", ShortName:="Name 6", Prompt:="Name des Buttone", Order:=17, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut6Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut6Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut6Name As String
@@ -340,7 +340,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 7")>
 	<Description("Feld: DefCustBut7. key to adress 7 <caption=Adresse 7> <fielduse=hidden> <prompt=erste Adresse> <sort=18>")>
 	<Display(Name:="Adresse 7", Description:="key to adress 7", ShortName:="Adresse 7", Prompt:="erste Adresse", Order:=18, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut7", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut7", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut7 As System.Guid?
@@ -355,7 +355,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 7")>
 	<Description("Feld: DefCustBut7Name. name of button 7 <caption=Name 7> <fielduse=hidden> <prompt=Name des Buttone> <sort=19>")>
 	<Display(Name:="Name 7", Description:="name of button 7", ShortName:="Name 7", Prompt:="Name des Buttone", Order:=19, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut7Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut7Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut7Name As String
@@ -373,7 +373,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 8")>
 	<Description("Feld: DefCustBut8. key to adress 8 <caption=Adresse 8> <fielduse=hidden> <prompt=erste Adresse> <sort=20>")>
 	<Display(Name:="Adresse 8", Description:="key to adress 8", ShortName:="Adresse 8", Prompt:="erste Adresse", Order:=20, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut8", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut8", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut8 As System.Guid?
@@ -388,7 +388,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 8")>
 	<Description("Feld: DefCustBut8Name. name of button 8 <caption=Name 8> <fielduse=hidden> <prompt=Name des Buttone> <sort=21>")>
 	<Display(Name:="Name 8", Description:="name of button 8", ShortName:="Name 8", Prompt:="Name des Buttone", Order:=21, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut8Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut8Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut8Name As String
@@ -406,7 +406,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 9")>
 	<Description("Feld: DefCustBut9. key to adress 9 <caption=Adresse 9> <fielduse=hidden> <prompt=erste Adresse> <sort=22>")>
 	<Display(Name:="Adresse 9", Description:="key to adress 9", ShortName:="Adresse 9", Prompt:="erste Adresse", Order:=22, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut9", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut9", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut9 As System.Guid?
@@ -421,7 +421,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 9")>
 	<Description("Feld: DefCustBut9Name. name of button 9 <caption=Name 9> <fielduse=hidden> <prompt=Name des Buttone> <sort=23>")>
 	<Display(Name:="Name 9", Description:="name of button 9", ShortName:="Name 9", Prompt:="Name des Buttone", Order:=23, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut9Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut9Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut9Name As String
@@ -439,7 +439,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 10")>
 	<Description("Feld: DefCustBut10. key to adress 10 <caption=Adresse 10> <fielduse=hidden> <prompt=erste Adresse> <sort=24>")>
 	<Display(Name:="Adresse 10", Description:="key to adress 10", ShortName:="Adresse 10", Prompt:="erste Adresse", Order:=24, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut10", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut10", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut10 As System.Guid?
@@ -454,7 +454,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 10")>
 	<Description("Feld: DefCustBut10Name. name of button 10 <caption=Name 10> <fielduse=hidden> <prompt=Name des Buttone> <sort=25>")>
 	<Display(Name:="Name 10", Description:="name of button 10", ShortName:="Name 10", Prompt:="Name des Buttone", Order:=25, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut10Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut10Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut10Name As String
@@ -472,7 +472,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 11")>
 	<Description("Feld: DefCustBut11. key to adress 11 <caption=Adresse 11> <fielduse=hidden> <prompt=erste Adresse> <sort=26>")>
 	<Display(Name:="Adresse 11", Description:="key to adress 11", ShortName:="Adresse 11", Prompt:="erste Adresse", Order:=26, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut11", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut11", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut11 As System.Guid?
@@ -487,7 +487,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 11")>
 	<Description("Feld: DefCustBut11Name. name of button 11 <caption=Name 11> <fielduse=hidden> <prompt=Name des Buttone> <sort=27>")>
 	<Display(Name:="Name 11", Description:="name of button 11", ShortName:="Name 11", Prompt:="Name des Buttone", Order:=27, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut11Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut11Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut11Name As String
@@ -505,7 +505,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Adresse 12")>
 	<Description("Feld: DefCustBut12. key to adress 12 <caption=Adresse 12> <fielduse=hidden> <prompt=erste Adresse> <sort=28>")>
 	<Display(Name:="Adresse 12", Description:="key to adress 12", ShortName:="Adresse 12", Prompt:="erste Adresse", Order:=28, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut12", Usage:=Usage.IsHidden, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut12", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut12 As System.Guid?
@@ -520,7 +520,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Name 12")>
 	<Description("Feld: DefCustBut12Name. name of button 12 <caption=Name 12> <fielduse=hidden> <prompt=Name des Buttone> <sort=29>")>
 	<Display(Name:="Name 12", Description:="name of button 12", ShortName:="Name 12", Prompt:="Name des Buttone", Order:=29, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DefCustBut12Name", Usage:=Usage.IsHidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DefCustBut12Name", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Editable(True)>
 	<Browsable(True)>
 	Public Property DefCustBut12Name As String
@@ -765,7 +765,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Aenderungsdatum")>
 	<Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <sort=46>")>
 	<Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=46, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.IsViewOnly, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, NoSearch:=True, NoFilter:=True)>
 	<Editable(False)>
 	<Browsable(True)>
 	Public ReadOnly Property DateEdited As Date
@@ -779,7 +779,7 @@ Public Class RecStatisticDevice
 	<DisplayName("Erfasser")>
 	<Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=47>")>
 	<Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=47, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.IsViewOnly, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
 	<Editable(False)>
 	<Browsable(True)>
 	Public ReadOnly Property UserEdited As String

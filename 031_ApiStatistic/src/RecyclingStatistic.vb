@@ -94,7 +94,7 @@ Public Class RecyclingStatistic
 #Region "columns"
     <DisplayName("Key")>
     <Description("Feld: Key. <sort=1>")>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.All, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Edit, IsPrimaryKey:=True)>
     <Display(Order:=1, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(False)>
@@ -107,7 +107,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("RecStatisticDeviceKey")>
     <Description("Feld: RecStatisticDeviceKey. <sort=2>")>
-    <EntityMemberMetadata(FieldName:="RecStatisticDeviceKey", Usage:=Usage.All, IsForeignKey:=True, NoSearch:=True, NoFilter:=True, PkTableName:="tblRecStatisticDevice", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="RecStatisticDeviceKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, NoFilter:=True, PkTableName:="tblRecStatisticDevice", PkFieldName:="Key")>
     <Display(AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <Editable(False)>
     <Browsable(False)>
@@ -124,7 +124,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("RecStatisticDeviceKey")>
     <Description("Feld: RecStatisticDeviceKey. <sort=2>")>
-    <EntityMemberMetadata(FieldName:="RecStatisticDeviceKey", Usage:=Usage.All, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblRecStatisticDevice", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="RecStatisticDeviceKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblRecStatisticDevice", PkFieldName:="Key")>
     <Display(Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -142,7 +142,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("JournalDate")>
     <Description("Feld: JournalDate. <sort=3>")>
-    <EntityMemberMetadata(FieldName:="JournalDate", Usage:=Usage.All)>
+    <EntityMemberMetadata(FieldName:="JournalDate", Usage:=Usage.Edit)>
     <Display(Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -159,7 +159,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("AdressKey")>
     <Description("Feld: AdressKey. <sort=4>")>
-    <EntityMemberMetadata(FieldName:="AdressKey", Usage:=Usage.All)>
+    <EntityMemberMetadata(FieldName:="AdressKey", Usage:=Usage.Edit)>
     <Display(Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -174,7 +174,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("Smiley")>
     <Description("Feld: Smiley. <sort=5>")>
-    <EntityMemberMetadata(FieldName:="Smiley", Usage:=Usage.All)>
+    <EntityMemberMetadata(FieldName:="Smiley", Usage:=Usage.Edit)>
     <Display(Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -190,7 +190,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("Notes")>
     <Description("Feld: Notes. <sort=6>")>
-    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.All, MaxLength:=250)>
+    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=250)>
     <Display(Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -206,7 +206,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("DateEdited")>
     <Description("Feld: DateEdited. <sort=8>")>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.All)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Edit)>
     <Display(Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -219,7 +219,7 @@ Public Class RecyclingStatistic
 
     <DisplayName("UserEdited")>
     <Description("Feld: UserEdited. <sort=9>")>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.All, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>

@@ -122,7 +122,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     Public ReadOnly Property Key() As Guid
         Get
             ' Read-only primary key. There is no setter in this class, so the key is never
@@ -141,7 +141,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DeviceName. Identification name of the device <caption=Name> <fielduse=edit> <prompt=Name bzw. ID des Gerätes..> <sort=2>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Name", Description:="Identification name of the device", ShortName:="Name", Prompt:="Name bzw. ID des Gerätes..", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceName", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=25, IsUnique:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceName", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25, IsUnique:=True)>
     Public Property DeviceName() As String
         Get
             ' "" is passed as the fallback, which is what ToString and lists show when the
@@ -163,7 +163,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DeviceId. <caption=Geräte-ID> <fielduse=edit> <prompt=ID des Gerätes> <sort=3>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Geräte-ID", ShortName:="Geräte-ID", Prompt:="ID des Gerätes", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceId", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=15)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceId", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=15)>
     Public Property DeviceId() As String
         Get
             ' Unlike DeviceName, no fallback is passed here, so callers should not assume a
@@ -185,7 +185,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DeviceDesc. <caption=Beschreibung> <fielduse=edit> <prompt=Beschreibung> <sort=4>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Beschreibung", ShortName:="Beschreibung", Prompt:="Beschreibung", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceDesc", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=250)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceDesc", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=250)>
     Public Property DeviceDesc() As String
         Get
             Return GetRowValue(Of String)("DeviceDesc")
@@ -205,7 +205,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: BuyDate. <caption=Kaufdatum> <fielduse=edit> <prompt=Kaufdatum> <format=d> <sort=5>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Kaufdatum", ShortName:="Kaufdatum", Prompt:="Kaufdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="BuyDate", Usage:=Ixtelix.Data.Usage.EditShowAll, Format:="d")>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="BuyDate", Usage:=Ixtelix.Data.Usage.Edit, Format:="d")>
     Public Property BuyDate() As Nullable(Of Date)
         Get
             ' Nullable, so a device with no recorded purchase date stays Nothing instead of
@@ -227,7 +227,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: WarrantyDate. <caption=Garantiedatum> <fielduse=edit> <prompt=Garantie bis> <format=d> <sort=6>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Garantiedatum", ShortName:="Garantiedatum", Prompt:="Garantie bis", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="WarrantyDate", Usage:=Ixtelix.Data.Usage.EditShowAll, Format:="d")>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="WarrantyDate", Usage:=Ixtelix.Data.Usage.Edit, Format:="d")>
     Public Property WarrantyDate() As Nullable(Of Date)
         Get
             ' Nullable like BuyDate. No ordering between the two dates is enforced here.
@@ -248,7 +248,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: SerialNbr. <caption=Serienummer> <fielduse=edit> <prompt=Serienummer> <sort=7>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Serienummer", ShortName:="Serienummer", Prompt:="Serienummer", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="SerialNbr", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=50)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="SerialNbr", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     Public Property SerialNbr() As String
         Get
             Return GetRowValue(Of String)("SerialNbr")
@@ -268,7 +268,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: Supplier. Supplier without relation to adress table <caption=Liefrant> <fielduse=edit> <prompt=Lieferant> <sort=8>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Liefrant", Description:="Supplier without relation to adress table", ShortName:="Liefrant", Prompt:="Lieferant", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Supplier", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=50)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Supplier", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     Public Property Supplier() As String
         Get
             Return GetRowValue(Of String)("Supplier")
@@ -288,7 +288,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DeviceType. <caption=Geräteart> <fielduse=edit> <prompt=Art des Gerätes (z.B. Smartphone)> <sort=9>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Geräteart", ShortName:="Geräteart", Prompt:="Art des Gerätes (z.B. Smartphone)", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceType", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeviceType", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25)>
     Public Property DeviceType() As String
         Get
             Return GetRowValue(Of String)("DeviceType")
@@ -308,7 +308,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DigitalTypeKey. <caption=Digitalart> <fielduse=edit> <prompt=Digitalart des Gerätes (z.. Rfid, Barcode, etc.)> <sort=10>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Digitalart", ShortName:="Digitalart", Prompt:="Digitalart des Gerätes (z.. Rfid, Barcode, etc.)", AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(False)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Ixtelix.Data.Usage.EditShowAll, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDigitalTypes", PkFieldName:="Key")>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDigitalTypes", PkFieldName:="Key")>
     Public Property DigitalTypeKey() As Nullable(Of Guid)
         Get
             ' This is the raw foreign key to tblDigitalTypes.Key. It is hidden and not
@@ -334,7 +334,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DigitalTypeKey. <caption=Digitalart> <fielduse=edit> <prompt=Digitalart des Gerätes (z.. Rfid, Barcode, etc.)> <sort=10>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Digitalart", ShortName:="Digitalart", Prompt:="Digitalart des Gerätes (z.. Rfid, Barcode, etc.)", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Ixtelix.Data.Usage.EditShowAll, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDigitalTypes", PkFieldName:="Key")>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDigitalTypes", PkFieldName:="Key")>
     Public ReadOnly Property DigitalType() As Api.TechnicalData.DigitalType
         Get
             ' The looked-up DigitalType is cached under NameOf(DigitalType). If FindItem finds
@@ -363,7 +363,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: OSType. <caption=Betriebssystem> <fielduse=edit> <prompt=Installiertes Betreibssytsem> <sort=11>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Betriebssystem", ShortName:="Betriebssystem", Prompt:="Installiertes Betreibssytsem", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="OSType", Usage:=Ixtelix.Data.Usage.EditShowAll, MaxLength:=50)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="OSType", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     Public Property OSType() As String
         Get
             Return GetRowValue(Of String)("OSType")
@@ -383,7 +383,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: ActivateMonitoring. Is monitored by the Mobile Monitor <caption=In Mobile Monitor sichtbar> <fielduse=edit> <prompt=Wird vom Mobilemonitor überwacht> <sort=12>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="In Mobile Monitor sichtbar", Description:="Is monitored by the Mobile Monitor", ShortName:="In Mobile Monitor sichtbar", Prompt:="Wird vom Mobilemonitor überwacht", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="ActivateMonitoring", Usage:=Ixtelix.Data.Usage.EditShowAll)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="ActivateMonitoring", Usage:=Ixtelix.Data.Usage.Edit)>
     Public Property ActivateMonitoring() As Boolean
         Get
             ' Falls back to False, so a device is not shown in the Mobile Monitor unless the
@@ -405,7 +405,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DeactivateScanEmptyCont. Deactivate scanning of empty containers <caption=Leere Behälter scannen deaktivieren> <fielduse=hidden> <prompt=Leere Behälter scannen deaktivieren> <sort=13>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Leere Behälter scannen deaktivieren", Description:="Deactivate scanning of empty containers", ShortName:="Leere Behälter scannen deaktivieren", Prompt:="Leere Behälter scannen deaktivieren", Order:=13, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeactivateScanEmptyCont", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeactivateScanEmptyCont", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property DeactivateScanEmptyCont() As Boolean
         Get
             ' Falls back to False, so scanning of empty containers stays enabled unless the
@@ -427,7 +427,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: AllowOverwritingData. Allow overwriting of data <caption=Überschreiben von Daten zulassen> <fielduse=hidden> <prompt=Überschreiben von Daten zulassen> <sort=14>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Überschreiben von Daten zulassen", Description:="Allow overwriting of data", ShortName:="Überschreiben von Daten zulassen", Prompt:="Überschreiben von Daten zulassen", Order:=14, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="AllowOverwritingData", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="AllowOverwritingData", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property AllowOverwritingData() As Boolean
         Get
             ' Falls back to False, so overwriting data is refused unless the flag is set.
@@ -448,7 +448,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: AllowDeleteScanId. Allow delete Scan-ID's <caption=Löschen von Scan-ID's zulassen> <fielduse=hidden> <prompt=Löschen von gescannten Objekten zulassen> <sort=15>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Löschen von Scan-ID's zulassen", Description:="Allow delete Scan-ID's", ShortName:="Löschen von Scan-ID's zulassen", Prompt:="Löschen von gescannten Objekten zulassen", Order:=15, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="AllowDeleteScanId", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="AllowDeleteScanId", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property AllowDeleteScanId() As Boolean
         Get
             ' Falls back to False, so deleting scan IDs is refused unless the flag is set.
@@ -469,7 +469,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: NoReplaceTimelimitLow. Keeps the object number at the place for double scan from time <caption=Nur Inhalt leeren von> <fielduse=hidden> <prompt=SCAN ID belassen und nur Inhalt leeren bei doppelscan Zeit von> <sort=16>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Nur Inhalt leeren von", Description:="Keeps the object number at the place for double scan from time", ShortName:="Nur Inhalt leeren von", Prompt:="SCAN ID belassen und nur Inhalt leeren bei doppelscan Zeit von", Order:=16, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="NoReplaceTimelimitLow", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="NoReplaceTimelimitLow", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property NoReplaceTimelimitLow() As Integer
         Get
             ' The lower bound of the double-scan window falls back to 0. Nothing in this class
@@ -491,7 +491,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: NoReplaceTimelimitHigh. Keeps the object number at the place for double scan to time <caption=Nur Inhalt leeren bis> <fielduse=hidden> <prompt=SCAN ID belassen und nur Inhalt leeren bei doppelscan Zeit bis> <sort=17>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Nur Inhalt leeren bis", Description:="Keeps the object number at the place for double scan to time", ShortName:="Nur Inhalt leeren bis", Prompt:="SCAN ID belassen und nur Inhalt leeren bei doppelscan Zeit bis", Order:=17, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="NoReplaceTimelimitHigh", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="NoReplaceTimelimitHigh", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property NoReplaceTimelimitHigh() As Integer
         Get
             ' The upper bound of the double-scan window also falls back to 0. With both unset,
@@ -513,7 +513,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: ActivateLogFile. Allow write Log File <caption=Logdatei erstellen> <fielduse=hidden> <prompt=Erstellen der Logdatei aktivieren> <sort=18>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Logdatei erstellen", Description:="Allow write Log File", ShortName:="Logdatei erstellen", Prompt:="Erstellen der Logdatei aktivieren", Order:=18, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <System.ComponentModel.DataAnnotations.Editable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="ActivateLogFile", Usage:=Ixtelix.Data.Usage.TechnicalData, NoSearch:=True, NoFilter:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="ActivateLogFile", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     Public Property ActivateLogFile() As Boolean
         Get
             ' Falls back to False, so no log file is written unless the flag is set.
@@ -534,7 +534,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=20>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(False)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.Audit)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)>
     Public ReadOnly Property DateEdited() As Date
         Get
             ' An unset edit date reads as 1 January 1900 rather than failing. Treat that value
@@ -553,7 +553,7 @@ Public Class Device
     <System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=21>")>
     <System.ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <System.ComponentModel.DataAnnotations.Editable(False)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.Audit, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)>
     Public ReadOnly Property UserEdited() As String
         Get
             ' An unset editor reads as "sys". This is a read-only audit field with no setter

@@ -59,7 +59,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Key")>
 	<System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
    <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-   <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.DataKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+   <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(False)>
 	Public ReadOnly Property Key() As System.Guid
@@ -74,7 +74,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Gerät")>
 	<System.ComponentModel.Description("Feld: DeviceKey. <caption=Gerät> <fielduse=edit> <prompt=Mobilegerät> <sort=2>")>
    <Display(Name:="Gerät", ShortName:="Gerät", Prompt:="Mobilegerät", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-   <EntityMemberMetadata(FieldName:="DeviceKey", Usage:=Usage.DataValue, NoSearch:=True, NoFilter:=True,
+   <EntityMemberMetadata(FieldName:="DeviceKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True,
      IsForeignKey:=True, PkTableName:="tblDevices", PkFieldName:="Key")>
    <System.ComponentModel.DataAnnotations.Editable(False)>
    <System.ComponentModel.Browsable(False)>
@@ -94,7 +94,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Gerät")>
 	<System.ComponentModel.Description("Feld: DeviceKey. <caption=Gerät> <fielduse=edit> <prompt=Mobilegerät> <sort=2>")> _
    <Display(Name:="Gerät", ShortName:="Gerät", Prompt:="Mobilegerät", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-   <EntityMemberMetadata(FieldName:="DeviceKey", Usage:=Usage.DataValue, NoSearch:=True,
+   <EntityMemberMetadata(FieldName:="DeviceKey", Usage:=Usage.Edit, NoSearch:=True,
      IsForeignKey:=True, PkTableName:="tblDevices", PkFieldName:="Key")> _
    <System.ComponentModel.DataAnnotations.Editable(True)> _
    <System.ComponentModel.Browsable(True)> _
@@ -123,7 +123,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Dateiname")>
    <System.ComponentModel.Description("Feld: FileName. <caption=Dateiname> <fielduse=edit> <prompt=Name der Datei> <sort=3>")>
    <Display(Name:="Dateiname", ShortName:="Dateiname", Prompt:="Name der Datei", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="FileName", Usage:=Usage.DataValue, MaxLength:=100)>
+   <EntityMemberMetadata(FieldName:="FileName", Usage:=Usage.Edit, MaxLength:=100)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property FileName() As String
@@ -159,7 +159,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Erstelldatum")>
    <System.ComponentModel.Description("Feld: FileCreationDate. <caption=Erstelldatum> <fielduse=edit> <prompt=Erstelldatum der Datei> <sort=5>")>
    <Display(Name:="Erstelldatum", ShortName:="Erstelldatum", Prompt:="Erstelldatum der Datei", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="FileCreationDate", Usage:=Usage.DataValue)>
+   <EntityMemberMetadata(FieldName:="FileCreationDate", Usage:=Usage.Edit)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property FileCreationDate() As System.DateTime
@@ -179,7 +179,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Änderungsdatum")>
    <System.ComponentModel.Description("Feld: FileEditedDate. <caption=Änderungsdatum> <fielduse=edit> <prompt=Änderungsdatum der Datei> <sort=6>")>
    <Display(Name:="Änderungsdatum", ShortName:="Änderungsdatum", Prompt:="Änderungsdatum der Datei", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="FileEditedDate", Usage:=Usage.DataValue)>
+   <EntityMemberMetadata(FieldName:="FileEditedDate", Usage:=Usage.Edit)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property FileEditedDate() As System.DateTime
@@ -198,7 +198,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Dateigrösse")>
    <System.ComponentModel.Description("Feld: FileSize. <caption=Dateigrösse> <fielduse=edit> <prompt=Grösse der Datei> <sort=7>")>
    <Display(Name:="Dateigrösse", ShortName:="Dateigrösse", Prompt:="Grösse der Datei", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="FileSize", Usage:=Usage.DataValue)>
+   <EntityMemberMetadata(FieldName:="FileSize", Usage:=Usage.Edit)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property FileSize() As Integer
@@ -217,7 +217,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("DBtyp")>
    <System.ComponentModel.Description("Feld: FileType. Type of DB 1=SQL lite; 2=tdb <caption=DBtyp> <fielduse=edit> <prompt=Technivcal type of data> <sort=8>")>
    <Display(Name:="DBtyp", ShortName:="DBtyp", Prompt:="Technivcal type of data", Description:="Type of DB 1=SQL lite; 2=tdb", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="FileType", Usage:=Usage.DataValue)>
+   <EntityMemberMetadata(FieldName:="FileType", Usage:=Usage.Edit)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property FileType() As Api.TechnicalData.FileType
@@ -235,7 +235,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Importdatum")>
    <System.ComponentModel.Description("Feld: ImportDate. Dat & time of file was imported <caption=Importdatum> <fielduse=edit> <prompt=Datum an dem die Daten importiert wurden> <sort=9>")>
    <Display(Name:="Importdatum", ShortName:="Importdatum", Prompt:="Datum an dem die Daten importiert wurden", Description:="Dat & time of file was imported", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="ImportDate", Usage:=Usage.DataValue)>
+   <EntityMemberMetadata(FieldName:="ImportDate", Usage:=Usage.Edit)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property ImportDate() As System.Nullable(Of System.DateTime)
@@ -254,7 +254,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Archivdatum")>
    <System.ComponentModel.Description("Feld: ArchiveDate. Dat & time of file added <caption=Archivdatum> <fielduse=edit> <prompt=Datum der archivierung> <sort=10>")>
    <Display(Name:="Archivdatum", ShortName:="Archivdatum", Prompt:="Datum der archivierung", Description:="Dat & time of file added", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="ArchiveDate", Usage:=Usage.DataValue)>
+   <EntityMemberMetadata(FieldName:="ArchiveDate", Usage:=Usage.Edit)>
    <System.ComponentModel.DataAnnotations.Editable(True)>
    <System.ComponentModel.Browsable(True)>
    Public Property ArchiveDate() As System.DateTime
@@ -273,7 +273,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Änderungsdatum")>
    <System.ComponentModel.Description("Feld: DateEdited. <caption=Änderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=12>")>
    <Display(Name:="Änderungsdatum", ShortName:="Änderungsdatum", Prompt:="Aenderungsdatum", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.DataTransfer)>
+   <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
    <System.ComponentModel.DataAnnotations.Editable(False)>
    <System.ComponentModel.Browsable(True)>
    Public ReadOnly Property DateEdited() As System.DateTime
@@ -288,7 +288,7 @@ Public Class DeviceData
    <System.ComponentModel.DisplayName("Erfasser")>
    <System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=13>")>
    <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-   <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.DataTransfer, MaxLength:=25)>
+   <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
    <System.ComponentModel.DataAnnotations.Editable(False)>
    <System.ComponentModel.Browsable(True)>
    Public ReadOnly Property UserEdited() As String

@@ -70,7 +70,7 @@ End Function
   <System.ComponentModel.DisplayName("Key")>
 <System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.DataKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <System.ComponentModel.DataAnnotations.Editable(True)>
   <System.ComponentModel.Browsable(False)>
 Public ReadOnly Property Key() As System.Guid
@@ -84,7 +84,7 @@ Public ReadOnly Property Key() As System.Guid
   <System.ComponentModel.DisplayName("Digitaltyp")>
 <System.ComponentModel.Description("Feld: Desc. <caption=Digitaltyp> <fielduse=mand> <prompt=Bitte geben Sie einen Namen für das digitale System ein...> <sort=2>")>
   <Display(Name:="Digitaltyp", ShortName:="Digitaltyp", Prompt:="Bitte geben Sie einen Namen für das digitale System ein...", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.UserEntry, MaxLength:=100)>
+  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Mandatory, MaxLength:=100)>
   <System.ComponentModel.DataAnnotations.Editable(True)>
   <System.ComponentModel.DataAnnotations.Required()>
   <System.ComponentModel.Browsable(True)>
@@ -104,7 +104,7 @@ Public ReadOnly Property Key() As System.Guid
   <System.ComponentModel.DisplayName("Erfassungsdatum")>
 <System.ComponentModel.Description("Feld: DateEdited. <caption=Erfassungsdatum> <fielduse=hidden> <prompt=> <sort=4>")>
   <Display(Name:="Erfassungsdatum", ShortName:="Erfassungsdatum", Order:=4, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.DataKey, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <System.ComponentModel.DataAnnotations.Editable(True)>
   <System.ComponentModel.Browsable(True)>
   Public ReadOnly Property DateEdited() As System.DateTime
@@ -118,7 +118,7 @@ Public ReadOnly Property Key() As System.Guid
   <System.ComponentModel.DisplayName("Erfasser")>
 <System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=hidden> <prompt=> <sort=5>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Order:=5, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.DataKey, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
   <System.ComponentModel.DataAnnotations.Editable(True)>
   <System.ComponentModel.Browsable(True)>
   Public ReadOnly Property UserEdited() As String

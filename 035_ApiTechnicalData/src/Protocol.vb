@@ -130,7 +130,7 @@ Public Class Protocol
              AutoGenerateField:=False,
              AutoGenerateFilter:=False)>
     <EntityMemberMetadataAttribute(FieldName:="ProtocolTypeCode",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                NoSearch:=True,
                                NoFilter:=True,
                                IsForeignKey:=True,
@@ -164,7 +164,7 @@ Public Class Protocol
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="ProtocolTypeCode",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                NoSearch:=True,
                                IsForeignKey:=True,
                                PkTableName:="tblProtocolTypes",
@@ -199,7 +199,7 @@ Public Class Protocol
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="ProtocolDate",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                Format:="g")>
     <Editable(False)>
     <Browsable(True)>
@@ -227,7 +227,7 @@ Public Class Protocol
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="ProtocolName",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                MaxLength:=100)>
     <Editable(False)>
     <Browsable(True)>
@@ -341,7 +341,7 @@ Public Class Protocol
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="ProtocolSource",
-                               Usage:=Usage.Readonly)>
+                               Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public Property ProtocolSource As Boolean
@@ -367,7 +367,7 @@ Public Class Protocol
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="DateEdited",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                Format:="g")>
     <Editable(False)>
     <Browsable(True)>
@@ -391,7 +391,7 @@ Public Class Protocol
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="UserEdited",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>

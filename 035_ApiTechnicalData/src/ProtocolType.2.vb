@@ -81,7 +81,7 @@ Public Class ProtocolType
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="TypeCode",
-                               Usage:=Usage.Mandantory,
+                               Usage:=Usage.Mandatory,
                                IsUnique:=True)>
     <Editable(True)>
     <Required>
@@ -137,7 +137,7 @@ Public Class ProtocolType
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="ModuleName",
-                               Usage:=Usage.Mandantory,
+                               Usage:=Usage.Mandatory,
                                MaxLength:=51)>
     <Editable(True)>
     <Required>
@@ -165,7 +165,7 @@ Public Class ProtocolType
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="SubModuleName",
-                               Usage:=Usage.Mandantory,
+                               Usage:=Usage.Mandatory,
                                MaxLength:=50)>
     <Editable(True)>
     <Required>
@@ -193,7 +193,7 @@ Public Class ProtocolType
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="DateEdited",
-                               Usage:=Usage.Readonly)>
+                               Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited As Date
@@ -214,7 +214,7 @@ Public Class ProtocolType
              AutoGenerateField:=True,
              AutoGenerateFilter:=True)>
     <EntityMemberMetadataAttribute(FieldName:="UserEdited",
-                               Usage:=Usage.Readonly,
+                               Usage:=Usage.View,
                                MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>

@@ -69,7 +69,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True, Usage:=Usage.SystemInternal),
+  <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True, Usage:=Usage.Hidden),
   Editable(True), DisplayName("Key"), Browsable(False),
   Display(Name:="Key", ShortName:="Key", AutoGenerateField:=False, Order:=1, AutoGenerateFilter:=False),
   Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
@@ -88,7 +88,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Foreign key of the parent object in the property: Tour</remarks>
-  <EntityMemberMetadata(FieldName:="TourKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblTours", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="TourKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblTours", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(False), DisplayName("Tour"), Browsable(False),
   Display(Name:="Tour", ShortName:="Tour", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: TourKey. <caption=Tour> <fielduse=edit> <prompt=> <sort=2>")>
@@ -109,7 +109,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="TourKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTours", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="TourKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTours", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(True), DisplayName("Tour"), Browsable(True),
   Display(Name:="Tour", ShortName:="Tour", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: TourKey. <caption=Tour> <fielduse=edit> <prompt=> <sort=2>")>
@@ -132,7 +132,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>0=None, 1=Empty container loading, 2=Unload empty container, 3=Load container, 4=Location Scan, 5=Unload full container, 6=Cleaning only</remarks>
-  <EntityMemberMetadata(FieldName:="ProcessId", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="ProcessId", Usage:=Usage.Edit),
   Editable(True), DisplayName("Prozess-ID"), Browsable(True),
   Display(Name:="Prozess-ID", ShortName:="Prozess-ID", Prompt:="Scann-Prozess-ID", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="0=None, 1=Empty container loading, 2=Unload empty container, 3=Load container, 4=Location Scan, 5=Unload full container, 6=Cleaning only"),
   Description("Feld: ProcessId. 0=None, 1=Empty container loading, 2=Unload empty container, 3=Load container, 4=Location Scan, 5=Unload full container, 6=Cleaning only <caption=Prozess-ID> <fielduse=edit> <prompt=Scann-Prozess-ID> <sort=3>")>
@@ -153,7 +153,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Gescannter Barcode</remarks>
-  <EntityMemberMetadata(FieldName:="ScanId", MaxLength:=25, Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="ScanId", MaxLength:=25, Usage:=Usage.Edit),
   Editable(True), DisplayName("Barcode"), Browsable(True),
   Display(Name:="Barcode", ShortName:="Barcode", Prompt:="Gescannte ID", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Gescannter Barcode"),
   Description("Feld: ScanId. Gescannter Barcode <caption=Barcode> <fielduse=edit> <prompt=Gescannte ID> <sort=4>")>
@@ -174,7 +174,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>0=None, 1=Replaced on Location, 2=Removed from Location, 3=Added to Location, 4=Not found on Location, 5=Cleaned, 6=emptied out (Double scan)</remarks>
-  <EntityMemberMetadata(FieldName:="Action", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="Action", Usage:=Usage.Edit),
   Editable(True), DisplayName("Aktion"), Browsable(True),
   Display(Name:="Aktion", ShortName:="Aktion", Prompt:="Aktion", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="0=None, 1=Replaced on Location, 2=Removed from Location, 3=Added to Location, 4=Not found on Location, 5=Cleaned, 6=emptied out (Double scan)"),
   Description("Feld: Action. 0=None, 1=Replaced on Location, 2=Removed from Location, 3=Added to Location, 4=Not found on Location, 5=Cleaned, 6=emptied out (Double scan) <caption=Aktion> <fielduse=edit> <prompt=Aktion> <sort=5>")>
@@ -194,7 +194,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Zeitstempel erster Scann</remarks>
-  <EntityMemberMetadata(FieldName:="FirstScanTime", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="FirstScanTime", Usage:=Usage.Edit),
   Editable(True), DisplayName("Zeitstempel erster Scann"), Browsable(True),
   Display(Name:="Zeitstempel erster Scann", ShortName:="Zeitstempel erster Scann", Prompt:="Zeitstempel erster Scann", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Zeitstempel erster Scann"),
   Description("Feld: FirstScanTime. Zeitstempel erster Scann <caption=Zeitstempel erster Scann> <fielduse=edit> <prompt=Zeitstempel erster Scann> <sort=6>")>
@@ -213,7 +213,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Zeitstempel zweiter Scann</remarks>
-  <EntityMemberMetadata(FieldName:="SecondScanTime", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="SecondScanTime", Usage:=Usage.Edit),
   Editable(True), DisplayName("Zeitstempel zweiter Scann"), Browsable(True),
   Display(Name:="Zeitstempel zweiter Scann", ShortName:="Zeitstempel zweiter Scann", Prompt:="Zeitstempel zweiter Scann", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Zeitstempel zweiter Scann"),
   Description("Feld: SecondScanTime. Zeitstempel zweiter Scann <caption=Zeitstempel zweiter Scann> <fielduse=edit> <prompt=Zeitstempel zweiter Scann> <sort=7>")>
@@ -232,7 +232,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Typ des gescannten Behälters; Foreign key of the parent object in the property: ObjectType</remarks>
-  <EntityMemberMetadata(FieldName:="ObjectTypeKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="ObjectTypeKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(False), DisplayName("Behältertyp"), Browsable(False),
   Display(Name:="Behältertyp", ShortName:="Behältertyp", Description:="Typ des gescannten Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: ObjectTypeKey. Typ des gescannten Behälters <caption=Behältertyp> <fielduse=edit> <prompt=> <sort=8>")>
@@ -252,7 +252,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="ObjectTypeKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="ObjectTypeKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(True), DisplayName("Behältertyp"), Browsable(True),
   Display(Name:="Behältertyp", ShortName:="Behältertyp", Description:="Typ des gescannten Behälters", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: ObjectTypeKey. Typ des gescannten Behälters <caption=Behältertyp> <fielduse=edit> <prompt=> <sort=8>")>
@@ -274,7 +274,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Foreign key of the parent object in the property: TourToAdr</remarks>
-  <EntityMemberMetadata(FieldName:="TourToAdrKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="TourToAdrKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(False), DisplayName("Adresse in Tour"), Browsable(False),
   Display(Name:="Adresse in Tour", ShortName:="Adresse in Tour", Prompt:="Adresse in Tour", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: TourToAdrKey. <caption=Adresse in Tour> <fielduse=edit> <prompt=Adresse in Tour> <sort=9>")>
@@ -294,7 +294,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="TourToAdrKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="TourToAdrKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(True), DisplayName("Adresse in Tour"), Browsable(True),
   Display(Name:="Adresse in Tour", ShortName:="Adresse in Tour", Prompt:="Adresse in Tour", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: TourToAdrKey. <caption=Adresse in Tour> <fielduse=edit> <prompt=Adresse in Tour> <sort=9>")>
@@ -315,7 +315,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Foreign key of the parent object in the property: ContToAdrTour</remarks>
-  <EntityMemberMetadata(FieldName:="ContToAdrTourKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="ContToAdrTourKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(False), DisplayName("Adresse/Tour/Container"), Browsable(False),
   Display(Name:="Adresse/Tour/Container", ShortName:="Adresse/Tour/Container", Prompt:="Adresse/Tour/Container", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: ContToAdrTourKey. <caption=Adresse/Tour/Container> <fielduse=edit> <prompt=Adresse/Tour/Container> <sort=10>")>
@@ -336,7 +336,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="ContToAdrTourKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="ContToAdrTourKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(True), DisplayName("Adresse/Tour/Container"), Browsable(True),
   Display(Name:="Adresse/Tour/Container", ShortName:="Adresse/Tour/Container", Prompt:="Adresse/Tour/Container", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: ContToAdrTourKey. <caption=Adresse/Tour/Container> <fielduse=edit> <prompt=Adresse/Tour/Container> <sort=10>")>
@@ -357,7 +357,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Die Scan-ID bevor sie ersetzt wurde</remarks>
-  <EntityMemberMetadata(FieldName:="OldScanId", MaxLength:=25, Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="OldScanId", MaxLength:=25, Usage:=Usage.Edit),
   Editable(True), DisplayName("Vorherige Scan-ID"), Browsable(True),
   Display(Name:="Vorherige Scan-ID", ShortName:="Vorherige Scan-ID", Prompt:="Vorherige Scan-ID", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Die Scan-ID bevor sie ersetzt wurde"),
   Description("Feld: OldScanId. Die Scan-ID bevor sie ersetzt wurde <caption=Vorherige Scan-ID> <fielduse=edit> <prompt=Vorherige Scan-ID> <sort=11>")>
@@ -378,7 +378,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Backup für Rollback in der Mobile-App. true if container is only cleaned on demmand</remarks>
-  <EntityMemberMetadata(FieldName:="CleanOnDemand", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CleanOnDemand", Usage:=Usage.Edit),
   Editable(True), DisplayName("Reinigung bei Anruf"), Browsable(True),
   Display(Name:="Reinigung bei Anruf", ShortName:="Reinigung bei Anruf", Prompt:="Aktiv wenn nur auf Anruf zu reinigen", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Backup für Rollback in der Mobile-App. true if container is only cleaned on demmand"),
   Description("Feld: CleanOnDemand. Backup für Rollback in der Mobile-App. true if container is only cleaned on demmand <caption=Reinigung bei Anruf> <fielduse=edit> <prompt=Aktiv wenn nur auf Anruf zu reinigen> <sort=12>")>
@@ -399,7 +399,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Backup für Rollback in der Mobile-App. True if next toime to clean</remarks>
-  <EntityMemberMetadata(FieldName:="CleanNextTime", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CleanNextTime", Usage:=Usage.Edit),
   Editable(True), DisplayName("Reinigung"), Browsable(True),
   Display(Name:="Reinigung", ShortName:="Reinigung", Prompt:="Nächstes mal Reinigen", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Backup für Rollback in der Mobile-App. True if next toime to clean"),
   Description("Feld: CleanNextTime. Backup für Rollback in der Mobile-App. True if next toime to clean <caption=Reinigung> <fielduse=edit> <prompt=Nächstes mal Reinigen> <sort=13>")>
@@ -420,7 +420,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Backup für Rollback in der Mobile-App. Letztes Stelldatum</remarks>
-  <EntityMemberMetadata(FieldName:="DeputyDate", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="DeputyDate", Usage:=Usage.View),
   Editable(False), DisplayName("Stelldatum"), Browsable(True),
   Display(Name:="Stelldatum", ShortName:="Stelldatum", Prompt:="Letztes Stellungsdatum", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Backup für Rollback in der Mobile-App. Letztes Stelldatum"),
   Description("Feld: DeputyDate. Backup für Rollback in der Mobile-App. Letztes Stelldatum <caption=Stelldatum> <fielduse=view> <prompt=Letztes Stellungsdatum> <sort=14>")>
@@ -441,7 +441,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Backup für Rollback in der Mobile-App. Letztes Leerungsdatum</remarks>
-  <EntityMemberMetadata(FieldName:="LastEmptying", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="LastEmptying", Usage:=Usage.Edit),
   Editable(True), DisplayName("Leerungsdatum"), Browsable(True),
   Display(Name:="Leerungsdatum", ShortName:="Leerungsdatum", Prompt:="Letztes Leerungsdatum", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Backup für Rollback in der Mobile-App. Letztes Leerungsdatum"),
   Description("Feld: LastEmptying. Backup für Rollback in der Mobile-App. Letztes Leerungsdatum <caption=Leerungsdatum> <fielduse=edit> <prompt=Letztes Leerungsdatum> <sort=15>")>
@@ -460,7 +460,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Behälter nur gereinigt und/oder geleert</remarks>
-  <EntityMemberMetadata(FieldName:="CleanedOnly", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CleanedOnly", Usage:=Usage.Edit),
   Editable(True), DisplayName("Gereinigt"), Browsable(True),
   Display(Name:="Gereinigt", ShortName:="Gereinigt", Prompt:="Behälter nur gereinigt", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Behälter nur gereinigt und/oder geleert"),
   Description("Feld: CleanedOnly. Behälter nur gereinigt und/oder geleert <caption=Gereinigt> <fielduse=edit> <prompt=Behälter nur gereinigt> <sort=16>")>
@@ -480,7 +480,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Key des erstellten Cleaneds Eintrages; Foreign key of the parent object in the property: Cleaned</remarks>
-  <EntityMemberMetadata(FieldName:="CleanedKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblCleaned", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CleanedKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblCleaned", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(False), DisplayName("Cleaned"), Browsable(False),
   Display(Name:="Cleaned", ShortName:="Cleaned", Prompt:="Key des Cleaned Eintrages", Description:="Key des erstellten Cleaneds Eintrages", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: CleanedKey. Key des erstellten Cleaneds Eintrages <caption=Cleaned> <fielduse=edit> <prompt=Key des Cleaned Eintrages> <sort=17>")>
@@ -500,7 +500,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="CleanedKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblCleaned", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CleanedKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblCleaned", PkFieldName:="Key", Usage:=Usage.Edit),
   Editable(True), DisplayName("Cleaned"), Browsable(True),
   Display(Name:="Cleaned", ShortName:="Cleaned", Prompt:="Key des Cleaned Eintrages", Description:="Key des erstellten Cleaneds Eintrages", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: CleanedKey. Key des erstellten Cleaneds Eintrages <caption=Cleaned> <fielduse=edit> <prompt=Key des Cleaned Eintrages> <sort=17>")>
@@ -521,7 +521,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>from Table tblVehicles; Foreign key of the parent object in the property: Car</remarks>
-  <EntityMemberMetadata(FieldName:="CarKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblVehicles", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CarKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblVehicles", PkFieldName:="Key", Usage:=Usage.DropDown),
   Editable(False), DisplayName("ID des Fahrzeugs"), Browsable(False),
   Display(Name:="ID des Fahrzeugs", ShortName:="ID des Fahrzeugs", Description:="from Table tblVehicles", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: CarKey. from Table tblVehicles <caption=ID des Fahrzeugs> <fielduse=dd> <prompt=> <sort=18>")>
@@ -541,7 +541,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="CarKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblVehicles", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="CarKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblVehicles", PkFieldName:="Key", Usage:=Usage.DropDown),
   Editable(True), DisplayName("ID des Fahrzeugs"), Browsable(True),
   Display(Name:="ID des Fahrzeugs", ShortName:="ID des Fahrzeugs", Description:="from Table tblVehicles", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: CarKey. from Table tblVehicles <caption=ID des Fahrzeugs> <fielduse=dd> <prompt=> <sort=18>")>
@@ -562,7 +562,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>from tblDrivers first default from tblVehicles; Foreign key of the parent object in the property: Driver</remarks>
-  <EntityMemberMetadata(FieldName:="DriverKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblDrivers", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="DriverKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblDrivers", PkFieldName:="Key", Usage:=Usage.DropDown),
   Editable(False), DisplayName("ID des Fahrers"), Browsable(False),
   Display(Name:="ID des Fahrers", ShortName:="ID des Fahrers", Description:="from tblDrivers first default from tblVehicles", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: DriverKey. from tblDrivers first default from tblVehicles <caption=ID des Fahrers> <fielduse=dd> <prompt=> <sort=19>")>
@@ -582,7 +582,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="DriverKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblDrivers", PkFieldName:="Key", Usage:=Usage.AllExceptKey),
+  <EntityMemberMetadata(FieldName:="DriverKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblDrivers", PkFieldName:="Key", Usage:=Usage.DropDown),
   Editable(True), DisplayName("ID des Fahrers"), Browsable(True),
   Display(Name:="ID des Fahrers", ShortName:="ID des Fahrers", Description:="from tblDrivers first default from tblVehicles", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: DriverKey. from tblDrivers first default from tblVehicles <caption=ID des Fahrers> <fielduse=dd> <prompt=> <sort=19>")>
@@ -602,7 +602,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Datenersteller</remarks>
-  <EntityMemberMetadata(FieldName:="Creator", MaxLength:=25, NoSearch:=True, NoFilter:=True, Usage:=Usage.SystemInternal),
+  <EntityMemberMetadata(FieldName:="Creator", MaxLength:=25, NoSearch:=True, NoFilter:=True, Usage:=Usage.Hidden),
   Editable(True), DisplayName("Ersteller"), Browsable(True),
   Display(Name:="Ersteller", ShortName:="Ersteller", Prompt:="Datenersteller", Order:=20, AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: Creator. <caption=Ersteller> <fielduse=hidden> <prompt=Datenersteller> <sort=20>")>
@@ -621,7 +621,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Foreign key of the parent object in the property: Protocol</remarks>
-  <EntityMemberMetadata(FieldName:="ProtocolKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblProtocols", PkFieldName:="Key", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="ProtocolKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblProtocols", PkFieldName:="Key", Usage:=Usage.View),
   Editable(False), DisplayName("Protokoll"), Browsable(False),
   Display(Name:="Protokoll", ShortName:="Protokoll", Prompt:="Protokoll", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: ProtocolKey. <caption=Protokoll> <fielduse=view> <prompt=Protokoll> <sort=21>")>
@@ -642,7 +642,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="ProtocolKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblProtocols", PkFieldName:="Key", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="ProtocolKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblProtocols", PkFieldName:="Key", Usage:=Usage.View),
   Editable(False), DisplayName("Protokoll"), Browsable(True),
   Display(Name:="Protokoll", ShortName:="Protokoll", Prompt:="Protokoll", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: ProtocolKey. <caption=Protokoll> <fielduse=view> <prompt=Protokoll> <sort=21>")>
@@ -663,7 +663,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Foreign key of the parent object in the property: Device</remarks>
-  <EntityMemberMetadata(FieldName:="DeviceKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblDevices", PkFieldName:="Key", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="DeviceKey", NoSearch:=True, IsForeignKey:=True, NoFilter:=True, PkTableName:="tblDevices", PkFieldName:="Key", Usage:=Usage.View),
   Editable(False), DisplayName("Gerät"), Browsable(False),
   Display(Name:="Gerät", ShortName:="Gerät", Prompt:="Gerät", AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: DeviceKey. <caption=Gerät> <fielduse=view> <prompt=Gerät> <sort=22>")>
@@ -684,7 +684,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  <EntityMemberMetadata(FieldName:="DeviceKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblDevices", PkFieldName:="Key", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="DeviceKey", IsForeignKey:=True, NoSearch:=True, PkTableName:="tblDevices", PkFieldName:="Key", Usage:=Usage.View),
   Editable(False), DisplayName("Gerät"), Browsable(True),
   Display(Name:="Gerät", ShortName:="Gerät", Prompt:="Gerät", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: DeviceKey. <caption=Gerät> <fielduse=view> <prompt=Gerät> <sort=22>")>
@@ -704,7 +704,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>for sorting use</remarks>
-  <EntityMemberMetadata(FieldName:="TourSort", NoSearch:=True, NoFilter:=True, Usage:=Usage.SystemInternal),
+  <EntityMemberMetadata(FieldName:="TourSort", NoSearch:=True, NoFilter:=True, Usage:=Usage.Hidden),
   Editable(True), DisplayName("Sortierung"), Browsable(True),
   Display(Name:="Sortierung", ShortName:="Sortierung", Prompt:="Sortierung pro Tour", Description:="for sorting use", Order:=23, AutoGenerateField:=False, AutoGenerateFilter:=False),
   Description("Feld: TourSort. for sorting use <caption=Sortierung> <fielduse=hidden> <prompt=Sortierung pro Tour> <sort=23>")>
@@ -725,7 +725,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Notes</remarks>
-  <EntityMemberMetadata(FieldName:="ManualNotes", MaxLength:=100, Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="ManualNotes", MaxLength:=100, Usage:=Usage.View),
   Editable(False), DisplayName("Bemerkungen"), Browsable(True),
   Display(Name:="Bemerkungen", ShortName:="Bemerkungen", Description:="Notes", Prompt:="Manueller Eingabetext", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: ManualNotes. Notes <caption=Bemerkungen> <fielduse=view> <prompt=Manueller Eingabetext> <sort=24>")>
@@ -745,7 +745,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Aenderungsdatum Mobile</remarks>
-  <EntityMemberMetadata(FieldName:="DateEditedMobile", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="DateEditedMobile", Usage:=Usage.View),
   Editable(False), DisplayName("Aenderungsdatum Mobile"), Browsable(True),
   Display(Name:="Aenderungsdatum Mobile", ShortName:="Aenderungsdatum Mobile", Prompt:="Aenderungsdatum Mobile", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Aenderungsdatum Mobile"),
   Description("Feld: DateEditedMobile. Aenderungsdatum Mobile <caption=Aenderungsdatum Mobile> <fielduse=view> <prompt=Aenderungsdatum Mobile> <sort=25>")>
@@ -767,7 +767,7 @@ Public Class ScanedObjectItem
   ''' <value>Value</value>
   ''' <returns>Value</returns>
   ''' <remarks>Erfasser Mobile</remarks>
-  <EntityMemberMetadata(FieldName:="UserEditedMobile", MaxLength:=25, Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="UserEditedMobile", MaxLength:=25, Usage:=Usage.View),
   Editable(False), DisplayName("Erfasser Mobile"), Browsable(True),
   Display(Name:="Erfasser Mobile", ShortName:="Erfasser Mobile", Prompt:="Erfasser Mobile", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Erfasser Mobile"),
   Description("Feld: UserEditedMobile. Erfasser Mobile <caption=Erfasser Mobile> <fielduse=view> <prompt=Erfasser Mobile> <sort=26>")>
@@ -788,7 +788,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns>Value</returns>
   ''' <remarks>Backup für Rollback in der Mobile-App.</remarks>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View),
   Editable(False), DisplayName("Aenderungsdatum"), Browsable(True),
   Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Description:="Backup für Rollback in der Mobile-App.", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: DateEdited. Backup für Rollback in der Mobile-App. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=28>")>
@@ -806,7 +806,7 @@ Public Class ScanedObjectItem
   ''' <value></value>
   ''' <returns>Value</returns>
   ''' <remarks>Backup für Rollback in der Mobile-App.</remarks>
-  <EntityMemberMetadata(FieldName:="UserEdited", MaxLength:=25, Usage:=Usage.NoEdition),
+  <EntityMemberMetadata(FieldName:="UserEdited", MaxLength:=25, Usage:=Usage.View),
   Editable(False), DisplayName("Erfasser"), Browsable(True),
   Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Description:="Backup für Rollback in der Mobile-App.", Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True),
   Description("Feld: UserEdited. Backup für Rollback in der Mobile-App. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=29>")>

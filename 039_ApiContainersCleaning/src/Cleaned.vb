@@ -414,7 +414,7 @@ Public Class Cleaned : Inherits DataRowObject(Of ContainersCleaningManager)
 
     <DisplayName("Textcode 1"), Description("Feld: TextCode1Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 1> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=10>")>
     <Display(Name:="Textcode 1", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 1", Prompt:="Texcode für alternativen Text", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Usage.DropDownText, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property TextCode1Key As Guid?
         Get
@@ -427,7 +427,7 @@ Public Class Cleaned : Inherits DataRowObject(Of ContainersCleaningManager)
 
     <DisplayName("Textcode 1"), Description("Feld: TextCode1Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 1> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=10>")>
     <Display(Name:="Textcode 1", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 1", Prompt:="Texcode für alternativen Text", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Usage.DropDownText, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property TextCode1 As DataRowObject
         Get
@@ -458,7 +458,7 @@ Public Class Cleaned : Inherits DataRowObject(Of ContainersCleaningManager)
 
     <DisplayName("Textcode 2"), Description("Feld: TextCode2Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 2> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=12>")>
     <Display(Name:="Textcode 2", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 2", Prompt:="Texcode für alternativen Text", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Usage.DropDownText, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property TextCode2Key As Guid?
         Get
@@ -471,7 +471,7 @@ Public Class Cleaned : Inherits DataRowObject(Of ContainersCleaningManager)
 
     <DisplayName("Textcode 2"), Description("Feld: TextCode2Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 2> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=12>")>
     <Display(Name:="Textcode 2", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 2", Prompt:="Texcode für alternativen Text", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Usage.DropDownText, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property TextCode2 As DataRowObject
         Get

@@ -415,7 +415,7 @@ Public Class CleanedStatistic
     <DisplayName("Behältertyp")>
     <Description("Feld: ObjectTypeKey. Key to objecttypes <caption=Behältertyp> <fielduse=ddmand> <prompt=Behältertyp> <sort=3>")>
     <Display(Name:="Behältertyp", Description:="Key to objecttypes", ShortName:="Behältertyp", Prompt:="Behältertyp", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.DropDownMandatory, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")>
     <Editable(False)>
     <Required>
     <Browsable(False)>
@@ -431,7 +431,7 @@ Public Class CleanedStatistic
     <DisplayName("Behältertyp")>
     <Description("Feld: ObjectTypeKey. Key to objecttypes <caption=Behältertyp> <fielduse=ddmand> <prompt=Behältertyp> <sort=3>")>
     <Display(Name:="Behältertyp", Description:="Key to objecttypes", ShortName:="Behältertyp", Prompt:="Behältertyp", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.DropDownMandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")>
     <Editable(True)>
     <Required>
     <Browsable(True)>

@@ -47,7 +47,7 @@ Partial Public Class ContToAdrTour
   <Browsable(False)> _
   <DisplayName("Key")> _
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(True)> _
   Public ReadOnly Property Key() As Guid
@@ -67,7 +67,7 @@ Partial Public Class ContToAdrTour
   <Browsable(False)> _
   <DisplayName("Touradresse")> _
   <Description("Feld: TourAdrKey. Key to table tblTourToAdr <caption=Touradresse> <fielduse=dd> <prompt=Touradresse> <sort=2>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TourAdrKey", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TourAdrKey", Usage:=Ixtelix.Data.Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key")> _
     <Display(Name:="Touradresse", Description:="Key to table tblTourToAdr", ShortName:="Touradresse", Prompt:="Touradresse", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(False)> _
           Public Property TourAdrKey() As Guid
@@ -90,7 +90,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Touradresse")> _
   <Description("Feld: TourAdrKey. Key to table tblTourToAdr <caption=Touradresse> <fielduse=dd> <prompt=Touradresse> <sort=2>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TourAdrKey", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TourAdrKey", Usage:=Ixtelix.Data.Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key")> _
     <Display(Name:="Touradresse", Description:="Key to table tblTourToAdr", ShortName:="Touradresse", Prompt:="Touradresse", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public ReadOnly Property TourAdr() As ToursAdr
@@ -114,7 +114,7 @@ Partial Public Class ContToAdrTour
   <Browsable(False)> _
   <DisplayName("Behälter")> _
   <Description("Feld: ContTypeKey. Key to ObjectItems <caption=Behälter> <fielduse=dd> <prompt=Behälter> <sort=3>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ContTypeKey", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ContTypeKey", Usage:=Ixtelix.Data.Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
     <Display(Name:="Behälter", Description:="Key to ObjectItems", ShortName:="Behälter", Prompt:="Behälter", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(False)> _
           Public Property ContTypeKey() As Guid?
@@ -139,7 +139,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Behälter")> _
   <Description("Feld: ContTypeKey. Key to ObjectItems <caption=Behälter> <fielduse=dd> <prompt=Behälter> <sort=3>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ContTypeKey", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ContTypeKey", Usage:=Ixtelix.Data.Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
     <Display(Name:="Behälter", Description:="Key to ObjectItems", ShortName:="Behälter", Prompt:="Behälter", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public ReadOnly Property ContType() As DataRowObject
@@ -166,7 +166,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Anz")> _
   <Description("Feld: Amount. <caption=Anz> <fielduse=dd> <prompt=Anzahl Behälter> <sort=4>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Amount", Usage:=Ixtelix.Data.Usage.ddt)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Amount", Usage:=Ixtelix.Data.Usage.DropDown)> _
     <Display(Name:="Anz", ShortName:="Anz", Prompt:="Anzahl Behälter", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property Amount() As Int32?
@@ -236,7 +236,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Reinigung bei Anruf")> _
   <Description("Feld: CleanOnDemand. true if container is only cleaned on demmand <caption=Reinigung bei Anruf> <fielduse=edit> <prompt=Aktiv nur auf Anruf zu reinigen> <sort=7>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CleanOnDemand", Usage:=Ixtelix.Data.Usage.ddt)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CleanOnDemand", Usage:=Ixtelix.Data.Usage.Edit)> _
     <Display(Name:="Reinigung bei Anruf", Description:="true if container is only cleaned on demmand", ShortName:="Reinigung bei Anruf", Prompt:="Aktiv nur auf Anruf zu reinigen", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property CleanOnDemand() As Boolean
@@ -258,7 +258,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Reinigen")> _
   <Description("Feld: CleanNextTime. True if next toime to clean <caption=Reinigen> <fielduse=edit> <prompt=Nächstes mal Reinigen> <sort=8>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CleanNextTime", Usage:=Ixtelix.Data.Usage.ddt)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CleanNextTime", Usage:=Ixtelix.Data.Usage.Edit)> _
     <Display(Name:="Reinigen", Description:="True if next toime to clean", ShortName:="Reinigen", Prompt:="Nächstes mal Reinigen", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property CleanNextTime() As Boolean
@@ -281,7 +281,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Preis 1")> _
   <Description("Feld: Price1. <caption=Preis 1> <fielduse=edit> <prompt=Preis 1> <sort=9>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Price1", Usage:=Ixtelix.Data.Usage.ddt, MaxLength:=19)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Price1", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=19)> _
     <Display(Name:="Preis 1", ShortName:="Preis 1", Prompt:="Preis 1", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property Price1() As Decimal
@@ -303,7 +303,7 @@ Partial Public Class ContToAdrTour
   <Browsable(False)> _
   <DisplayName("Textcode 1")> _
   <Description("Feld: TextCode1Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 1> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=10>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Ixtelix.Data.Usage.DropDownText, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
     <Display(Name:="Textcode 1", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 1", Prompt:="Texcode für alternativen Text", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(False)> _
           Public Property TextCode1Key() As Guid?
@@ -326,7 +326,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Textcode 1")> _
   <Description("Feld: TextCode1Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 1> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=10>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode1Key", Usage:=Ixtelix.Data.Usage.DropDownText, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
     <Display(Name:="Textcode 1", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 1", Prompt:="Texcode für alternativen Text", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public ReadOnly Property TextCode1() As DataRowObject
@@ -352,7 +352,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Preis 2")> _
   <Description("Feld: Price2. <caption=Preis 2> <fielduse=edit> <prompt=Preis 2> <sort=11>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Price2", Usage:=Ixtelix.Data.Usage.ddt, MaxLength:=19)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Price2", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=19)> _
     <Display(Name:="Preis 2", ShortName:="Preis 2", Prompt:="Preis 2", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property Price2() As Decimal
@@ -374,7 +374,7 @@ Partial Public Class ContToAdrTour
   <Browsable(False)> _
   <DisplayName("Textcode 2")> _
   <Description("Feld: TextCode2Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 2> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=12>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Ixtelix.Data.Usage.DropDownText, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
     <Display(Name:="Textcode 2", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 2", Prompt:="Texcode für alternativen Text", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(False)> _
           Public Property TextCode2Key() As Guid?
@@ -396,7 +396,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Textcode 2")> _
   <Description("Feld: TextCode2Key. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode 2> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=12>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Ixtelix.Data.Usage.ddt, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TextCode2Key", Usage:=Ixtelix.Data.Usage.DropDownText, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
     <Display(Name:="Textcode 2", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode 2", Prompt:="Texcode für alternativen Text", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public ReadOnly Property TextCode2() As DataRowObject
@@ -421,7 +421,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Stelldatum")> _
   <Description("Feld: DeputyDate. Letztes Stelldatum <caption=Stelldatum> <fielduse=view> <prompt=Letztes Stellungsdatum> <sort=13>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeputyDate", Usage:=Ixtelix.Data.Usage.view)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeputyDate", Usage:=Ixtelix.Data.Usage.View)> _
     <Display(Name:="Stelldatum", Description:="Letztes Stelldatum", ShortName:="Stelldatum", Prompt:="Letztes Stellungsdatum", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(False)> _
           Public Property DeputyDate() As DateTime?
@@ -444,7 +444,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Leerungsdatum")> _
   <Description("Feld: LastEmptying. Letztes Leerungsdatum <caption=Leerungsdatum> <fielduse=edit> <prompt=Letztes Leerungsdatum> <sort=14>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastEmptying", Usage:=Ixtelix.Data.Usage.ddt)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastEmptying", Usage:=Ixtelix.Data.Usage.Edit)> _
     <Display(Name:="Leerungsdatum", Description:="Letztes Leerungsdatum", ShortName:="Leerungsdatum", Prompt:="Letztes Leerungsdatum", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property LastEmptying() As DateTime?
@@ -466,7 +466,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Scan-ID")> _
   <Description("Feld: ScanId. <caption=Scan-ID> <fielduse=edit> <prompt=Behälter Scan-ID> <sort=15>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ScanId", Usage:=Ixtelix.Data.Usage.ddt, MaxLength:=25)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ScanId", Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25)> _
     <Display(Name:="Scan-ID", ShortName:="Scan-ID", Prompt:="Behälter Scan-ID", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(True)> _
           Public Property ScanId() As String
@@ -491,7 +491,7 @@ Partial Public Class ContToAdrTour
   <Browsable(False)> _
   <DisplayName("Spiegelbehälter")> _
   <Description("Feld: MirrorKey. <caption=Spiegelbehälter> <fielduse=hidden> <prompt=Behälter von anderer Tour> <sort=16>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MirrorKey", Usage:=Ixtelix.Data.Usage.hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MirrorKey", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key")> _
     <Display(Name:="Spiegelbehälter", ShortName:="Spiegelbehälter", Prompt:="Behälter von anderer Tour", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(False)> _
           Public Property MirrorKey() As Guid?
@@ -516,7 +516,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Spiegelbehälter")> _
   <Description("Feld: MirrorKey. <caption=Spiegelbehälter> <fielduse=hidden> <prompt=Behälter von anderer Tour> <sort=16>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MirrorKey", Usage:=Ixtelix.Data.Usage.hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key")> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MirrorKey", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblContToAdrTour", PkFieldName:="Key")> _
     <Display(Name:="Spiegelbehälter", ShortName:="Spiegelbehälter", Prompt:="Behälter von anderer Tour", Order:=16, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(True)> _
           Public ReadOnly Property Mirror() As ContToAdrTour
@@ -540,7 +540,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Temporärbehälter")> _
   <Description("Feld: TempLocated. <caption=Temporärbehälter> <fielduse=hidden> <prompt=Behälter temporär zugeordnet> <sort=17>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TempLocated", Usage:=Ixtelix.Data.Usage.hidden, NoSearch:=True, NoFilter:=True)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TempLocated", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
     <Display(Name:="Temporärbehälter", ShortName:="Temporärbehälter", Prompt:="Behälter temporär zugeordnet", Order:=17, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(True)> _
           Public Property TempLocated() As Boolean
@@ -563,7 +563,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Gelöscht")> _
   <Description("Feld: IsDeleted. Flag if record is no more used instead of deleted <caption=Gelöscht> <fielduse=hidden> <prompt=Flag if record is deleted e.g. nor more in use> <sort=18>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="IsDeleted", Usage:=Ixtelix.Data.Usage.hidden, NoSearch:=True, NoFilter:=True)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="IsDeleted", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
     <Display(Name:="Gelöscht", Description:="Flag if record is no more used instead of deleted", ShortName:="Gelöscht", Prompt:="Flag if record is deleted e.g. nor more in use", Order:=18, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
         <Editable(True)> _
           Public Property IsDeleted() As Boolean
@@ -586,7 +586,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Aenderungsdatum")> _
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=20>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.view)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)> _
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(False)> _
           Public ReadOnly Property DateEdited() As DateTime
@@ -605,7 +605,7 @@ Partial Public Class ContToAdrTour
   <Browsable(True)> _
   <DisplayName("Erfasser")> _
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=21>")> _
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.view, MaxLength:=25)> _
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)> _
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
         <Editable(False)> _
           Public ReadOnly Property UserEdited() As String

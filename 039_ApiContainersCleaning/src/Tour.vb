@@ -63,7 +63,7 @@ Public Class Tour
 
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.HiddenColumn, IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True)>
   <Display(Name:="Key", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=1, ShortName:="Key")>
   <Editable(True)>
   <Browsable(False)>
@@ -75,7 +75,7 @@ Public Class Tour
 
   <DisplayName("Tourcode")>
   <Description("Feld: TourCode. <caption=Tourcode> <fielduse=mand> <prompt=Bitte Tourcode erfassen> <sort=2>")>
-  <EntityMemberMetadata(FieldName:="TourCode", Usage:=Usage.RequiredColumn, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="TourCode", Usage:=Usage.Mandatory, MaxLength:=25)>
   <Display(Name:="Tourcode", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=2, Prompt:="Bitte Tourcode erfassen", ShortName:="Tourcode")>
   <Editable(True)> <Required>
   <Browsable(True)>
@@ -90,7 +90,7 @@ Public Class Tour
 
   <DisplayName("Tourname")>
   <Description("Feld: TourName. <caption=Tourname> <fielduse=edit> <prompt=Bitte Name der Tour erfassen> <sort=3>")>
-  <EntityMemberMetadata(FieldName:="TourName", Usage:=Usage.EditColumn, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="TourName", Usage:=Usage.Edit, MaxLength:=50)>
   <Display(Name:="Tourname", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=3, Prompt:="Bitte Name der Tour erfassen", ShortName:="Tourname")>
   <Editable(True)>
   <Browsable(True)>
@@ -110,7 +110,7 @@ Public Class Tour
   ''' </summary>
   <DisplayName("Tourtyp")>
   <Description("Feld: TourTypeKey. Key to tourtypes <caption=Tourtyp> <fielduse=dd> <prompt=<...> <sort=4>")>
-  <EntityMemberMetadata(FieldName:="TourTypeKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblTourTypes")>
+  <EntityMemberMetadata(FieldName:="TourTypeKey", Usage:=Usage.DropDown, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblTourTypes")>
   <Display(Name:="Tourtyp", Description:="Key to tourtypes", AutoGenerateField:=False, AutoGenerateFilter:=False, ShortName:="Tourtyp", Prompt:="<...")>
   <Editable(False)>
   <Browsable(False)>
@@ -128,7 +128,7 @@ Public Class Tour
 
   <DisplayName("Tourtyp")>
   <Description("Feld: TourTypeKey. Key to tourtypes <caption=Tourtyp> <fielduse=dd> <prompt=<...> <sort=4>")>
-  <EntityMemberMetadata(FieldName:="TourTypeKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblTourTypes")>
+  <EntityMemberMetadata(FieldName:="TourTypeKey", Usage:=Usage.DropDown, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblTourTypes")>
   <Display(Name:="Tourtyp", Description:="Key to tourtypes", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=4, ShortName:="Tourtyp", Prompt:="<...")>
   <Editable(True)>
   <Browsable(True)>
@@ -146,7 +146,7 @@ Public Class Tour
 
   <DisplayName("Tour Aktiv")>
   <Description("Feld: TourActive. <caption=Tour Aktiv> <fielduse=edit> <prompt=> <sort=5>")>
-  <EntityMemberMetadata(FieldName:="TourActive", Usage:=Usage.EditColumn)>
+  <EntityMemberMetadata(FieldName:="TourActive", Usage:=Usage.Edit)>
   <Display(Name:="Tour Aktiv", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=5, ShortName:="Tour Aktiv")>
   <Editable(True)>
   <Browsable(True)>
@@ -163,7 +163,7 @@ Public Class Tour
 
   <DisplayName("Periodizität")>
   <Description("Feld: PeriodKey. Period like daily, weekly, monthly, individual (from tblPeriods) <caption=Periodizität> <fielduse=mand> <prompt=z.B. W, M, J> <sort=6>")>
-  <EntityMemberMetadata(FieldName:="PeriodKey", Usage:=Usage.RequiredColumn, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblPeriods")>
+  <EntityMemberMetadata(FieldName:="PeriodKey", Usage:=Usage.Mandatory, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblPeriods")>
   <Display(Name:="Periodizität", Description:="Period like daily, weekly, monthly, individual (from tblPeriods)", AutoGenerateField:=False, AutoGenerateFilter:=False, ShortName:="Periodizität", Prompt:="z.B. W, M, J")>
   <Editable(False)>
   <Required>
@@ -181,7 +181,7 @@ Public Class Tour
 
   <DisplayName("Periodizität")>
   <Description("Feld: PeriodKey. Period like daily, weekly, monthly, individual (from tblPeriods) <caption=Periodizität> <fielduse=mand> <prompt=z.B. W, M, J> <sort=6>")>
-  <EntityMemberMetadata(FieldName:="PeriodKey", Usage:=Usage.RequiredColumn, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblPeriods")>
+  <EntityMemberMetadata(FieldName:="PeriodKey", Usage:=Usage.Mandatory, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblPeriods")>
   <Display(Name:="Periodizität", Description:="Period like daily, weekly, monthly, individual (from tblPeriods)", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=6, ShortName:="Periodizität", Prompt:="z.B. W, M, J")>
   <Editable(True)>
   <Required>
@@ -202,7 +202,7 @@ Public Class Tour
 
   <DisplayName("Digitale Erfassung")>
   <Description("Feld: Digital. If tour uses digitlal identification with scanning or rfid <caption=Digitale Erfassung> <fielduse=mand> <prompt=Ja, wenn digitale Erfassung gebraucht> <sort=7>")>
-  <EntityMemberMetadata(FieldName:="Digital", Usage:=Usage.RequiredColumn)>
+  <EntityMemberMetadata(FieldName:="Digital", Usage:=Usage.Mandatory)>
   <Display(Name:="Digitale Erfassung", Description:="If tour uses digitlal identification with scanning or rfid", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=7, ShortName:="Digitale Erfassung", Prompt:="Ja, wenn digitale Erfassung gebraucht")>
   <Editable(True)> <Required>
   <Browsable(True)>
@@ -217,7 +217,7 @@ Public Class Tour
 
   <DisplayName("ID des Fahrzeugs")>
   <Description("Feld: CarKey. from Table tblVehicles (optional) <caption=ID des Fahrzeugs> <fielduse=dd> <prompt=> <sort=8>")>
-  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblVehicles")>
+  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.DropDown, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblVehicles")>
   <Display(Name:="ID des Fahrzeugs", Description:="from Table tblVehicles (optional)", AutoGenerateField:=False, AutoGenerateFilter:=False, ShortName:="ID des Fahrzeugs")>
   <Editable(False)>
   <Browsable(False)>
@@ -233,7 +233,7 @@ Public Class Tour
 
   <DisplayName("ID des Fahrzeugs")>
   <Description("Feld: CarKey. from Table tblVehicles (optional) <caption=ID des Fahrzeugs> <fielduse=dd> <prompt=> <sort=8>")>
-  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblVehicles")>
+  <EntityMemberMetadata(FieldName:="CarKey", Usage:=Usage.DropDown, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblVehicles")>
   <Display(Name:="ID des Fahrzeugs", Description:="from Table tblVehicles (optional)", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=8, ShortName:="ID des Fahrzeugs")>
   <Editable(True)>
   <Browsable(True)>
@@ -253,7 +253,7 @@ Public Class Tour
 
   <DisplayName("ID des Fahrers")>
   <Description("Feld: DriverKey. from tblEmployees (Optional) first default from tblVehicles <caption=ID des Fahrers> <fielduse=dd> <prompt=> <sort=9>")>
-  <EntityMemberMetadata(FieldName:="DriverKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDrivers")>
+  <EntityMemberMetadata(FieldName:="DriverKey", Usage:=Usage.DropDown, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDrivers")>
   <Display(Name:="ID des Fahrers", Description:="from tblEmployees (Optional) first default from tblVehicles", AutoGenerateField:=False, AutoGenerateFilter:=False, ShortName:="ID des Fahrers")>
   <Editable(False)>
   <Browsable(False)>
@@ -269,7 +269,7 @@ Public Class Tour
 
   <DisplayName("ID des Fahrers")>
   <Description("Feld: DriverKey. from tblEmployees (Optional) first default from tblVehicles <caption=ID des Fahrers> <fielduse=dd> <prompt=> <sort=9>")>
-  <EntityMemberMetadata(FieldName:="DriverKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDrivers")>
+  <EntityMemberMetadata(FieldName:="DriverKey", Usage:=Usage.DropDown, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDrivers")>
   <Display(Name:="ID des Fahrers", Description:="from tblEmployees (Optional) first default from tblVehicles", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=9, ShortName:="ID des Fahrers")>
   <Editable(True)>
   <Browsable(True)>
@@ -287,7 +287,7 @@ Public Class Tour
 
   <DisplayName("Digitaltyp")>
   <Description("Feld: DigitalTypeKey. type of digital identification liken scanning, RFID, etc. <caption=Digitaltyp> <fielduse=edit> <prompt=z.B. Scan, RFID> <sort=10>")>
-  <EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDigitalTypes")>
+  <EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDigitalTypes")>
   <Display(Name:="Digitaltyp", Description:="type of digital identification liken scanning, RFID, etc.", AutoGenerateField:=False, AutoGenerateFilter:=False, ShortName:="Digitaltyp", Prompt:="z.B. Scan, RFID")>
   <Editable(False)>
   <Browsable(False)>
@@ -304,7 +304,7 @@ Public Class Tour
 
   <DisplayName("Digitaltyp")>
   <Description("Feld: DigitalTypeKey. type of digital identification liken scanning, RFID, etc. <caption=Digitaltyp> <fielduse=edit> <prompt=z.B. Scan, RFID> <sort=10>")>
-  <EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Usage.EditColumn, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDigitalTypes")>
+  <EntityMemberMetadata(FieldName:="DigitalTypeKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDigitalTypes")>
   <Display(Name:="Digitaltyp", Description:="type of digital identification liken scanning, RFID, etc.", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=10, ShortName:="Digitaltyp", Prompt:="z.B. Scan, RFID")>
   <Editable(True)>
   <Browsable(True)>
@@ -322,7 +322,7 @@ Public Class Tour
 
   <DisplayName("Digital ID")>
   <Description("Feld: DigitalIdent. digital identification of tour <caption=Digital ID> <fielduse=edit> <prompt=falls ID benutzt> <sort=11>")>
-  <EntityMemberMetadata(FieldName:="DigitalIdent", Usage:=Usage.EditColumn, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="DigitalIdent", Usage:=Usage.Edit, MaxLength:=25)>
   <Display(Name:="Digital ID", Description:="digital identification of tour", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=11, ShortName:="Digital ID", Prompt:="falls ID benutzt")>
   <Editable(True)>
   <Browsable(True)>
@@ -338,7 +338,7 @@ Public Class Tour
 
   <DisplayName("Sortierung nach Ortschaft")>
   <Description("Feld: SortByPlace. sorting by plac <caption=Sortierung nach Ortschaft> <fielduse=edit> <prompt=Sortierreihenfolgen nach Ortschaft> <sort=12>")>
-  <EntityMemberMetadata(FieldName:="SortByPlace", Usage:=Usage.EditColumn)>
+  <EntityMemberMetadata(FieldName:="SortByPlace", Usage:=Usage.Edit)>
   <Display(Name:="Sortierung nach Ortschaft", Description:="sorting by plac", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=12, ShortName:="Sortierung nach Ortschaft", Prompt:="Sortierreihenfolgen nach Ortschaft")>
   <Editable(True)>
   <Browsable(True)>
@@ -353,7 +353,7 @@ Public Class Tour
 
   <DisplayName("Sammelistandorte erlaubt")>
   <Description("Feld: CollectionSiteMngtAllowed. collection sit emanagement allowed <caption=Sammelistandorte erlaubt> <fielduse=edit> <prompt=Sammelistandortmanagement erlaubt> <sort=13>")>
-  <EntityMemberMetadata(FieldName:="CollectionSiteMngtAllowed", Usage:=Usage.EditColumn)>
+  <EntityMemberMetadata(FieldName:="CollectionSiteMngtAllowed", Usage:=Usage.Edit)>
   <Display(Name:="Sammelistandorte erlaubt", Description:="collection sit emanagement allowed", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=13, ShortName:="Sammelistandorte erlaubt", Prompt:="Sammelistandortmanagement erlaubt")>
   <Editable(True)>
   <Browsable(True)>
@@ -368,7 +368,7 @@ Public Class Tour
 
   <DisplayName("Bemerkungen")>
   <Description("Feld: Desc. <caption=Bemerkungen> <fielduse=edit> <prompt=Bitte Bemerkungen eingeben...> <sort=14>")>
-  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.EditColumn, MaxLength:=2000)>
+  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=2000)>
   <Display(Name:="Bemerkungen", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=14, ShortName:="Bemerkungen", Prompt:="Bitte Bemerkungen eingeben...")>
   <Editable(True)>
   <Browsable(True)>
@@ -386,7 +386,7 @@ Public Class Tour
 
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=16>")>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewColumn)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <Display(Name:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=16, ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum")>
   <Editable(False)>
   <Browsable(True)>
@@ -399,7 +399,7 @@ Public Class Tour
 
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=> <sort=17>")>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewColumn, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <Display(Name:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=17, ShortName:="Erfasser")>
   <Editable(False)>
   <Browsable(True)>

@@ -171,7 +171,7 @@ Public Class TourType
 	<DisplayName("Name"),
 		Description("Feld: Name. Name of type <caption=Name> <fielduse=mand> <prompt=Bitte gene Sie einen Namen für die Tour ein...> <sort=3>"),
 		Display(Name:="Name", Description:="Name of type", ShortName:="Name", AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Bitte gene Sie einen Namen für die Tour ein...", Order:=3),
-		EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Mand, MaxLength:=45),
+		EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Mandatory, MaxLength:=45),
 		Editable(True),
 		Required(),
 		Browsable(True)>

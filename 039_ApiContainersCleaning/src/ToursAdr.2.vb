@@ -66,7 +66,7 @@ Public Class ToursAdr
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <System.ComponentModel.DataAnnotations.Display(name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.HiddenData, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
     Public ReadOnly Property Key As System.Guid
@@ -81,7 +81,7 @@ Public Class ToursAdr
     <DisplayName("Adresskey")>
     <Description("Feld: AdrKey. <caption=Adresskey> <fielduse=hidden> <prompt=> <sort=2>")>
     <System.ComponentModel.DataAnnotations.Display(name:="Adresskey", ShortName:="Adresskey", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.HiddenData,
+    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden,
       NoSearch:=True, NoFilter:=True,
       IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Editable(False)>
@@ -101,7 +101,7 @@ Public Class ToursAdr
     <DisplayName("Adresskey")>
     <Description("Feld: AdrKey. <caption=Adresskey> <fielduse=hidden> <prompt=> <sort=2>")>
     <Display(Name:="Adresskey", ShortName:="Adresskey", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.HiddenData,
+    <EntityMemberMetadata(FieldName:="AdrKey", Usage:=Usage.Hidden,
       NoSearch:=True, NoFilter:=True,
       IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Editable(True)>
@@ -129,7 +129,7 @@ Public Class ToursAdr
     <System.ComponentModel.DataAnnotations.Display(name:="AdressinvoiceKey",
                 ShortName:="AdressinvoiceKey", Description:="Key to adress if invoice adress is different",
                 AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AdrInvKey", usage:=Usage.HiddenData,
+    <EntityMemberMetadata(FieldName:="AdrInvKey", usage:=Usage.Hidden,
       NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
@@ -150,7 +150,7 @@ Public Class ToursAdr
     <System.ComponentModel.DataAnnotations.Display(name:="AdressinvoiceKey",
                 ShortName:="AdressinvoiceKey", Description:="Key to adress if invoice adress is different", Order:=3,
                 AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AdrInvKey", usage:=Usage.HiddenData,
+    <EntityMemberMetadata(FieldName:="AdrInvKey", usage:=Usage.Hidden,
       NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Editable(True)>
     <Browsable(True)>
@@ -173,7 +173,7 @@ Public Class ToursAdr
     <Description("Feld: TourKey. key to the tourdata <caption=Tourschlüssel> <fielduse=hidden> <prompt=> <sort=4>")>
     <Display(Name:="Tourschlüssel", ShortName:="Tourschlüssel", Description:="key to the tourdata",
          AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="TourKey", Usage:=Usage.HiddenData,
+    <EntityMemberMetadata(FieldName:="TourKey", Usage:=Usage.Hidden,
       NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTours", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
@@ -194,7 +194,7 @@ Public Class ToursAdr
   <Display(name:="Tourschlüssel", ShortName:="Tourschlüssel", Description:="key to the tourdata", Order:=4,
     AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <EntityMemberMetadata(FieldName:="TourKey",
-                            Usage:=Usage.HiddenData,
+                            Usage:=Usage.Hidden,
                             NoSearch:=True, NoFilter:=True,
                             IsForeignKey:=True, PkTableName:="tblTours", PkFieldName:="Key")>
   <Editable(True)>
@@ -217,7 +217,7 @@ Public Class ToursAdr
     <Description("Feld: IsActive. <caption=Tour ist activ> <fielduse=edit> <prompt=> <sort=5>")>
     <System.ComponentModel.DataAnnotations.Display(name:="Tour ist activ", ShortName:="Tour ist activ", Order:=5,
          AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsActive", Usage:=Usage.DialogEditData)>
+    <EntityMemberMetadata(FieldName:="IsActive", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
   Public Property IsActive As Boolean
@@ -236,7 +236,7 @@ Public Class ToursAdr
   <Description("Feld: CleaningOnly. <caption=nur Reinigung> <fielduse=edit> <prompt=> <sort=6>")>
   <System.ComponentModel.DataAnnotations.Display(name:="nur Reinigung", ShortName:="nur Reinigung", Order:=6,
        AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CleaningOnly", Usage:=Usage.DialogEditData)>
+  <EntityMemberMetadata(FieldName:="CleaningOnly", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CleaningOnly As Boolean
@@ -256,7 +256,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="Bemerkungen", ShortName:="Bemerkungen", Prompt:="Bemerkungen eingeben",
     Order:=7, AutoGenerateField:=True,
     AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.DialogEditData, MaxLength:=1000)>
+    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=1000)>
   <Editable(True)>
   <Browsable(True)>
   Public Property Desc() As String
@@ -343,7 +343,7 @@ Public Class ToursAdr
                             Description:="Key to collectrionsite adress, Container cannot be entered but are shon from sasmmelstandort",
                             Prompt:="Auswahl Sammelstandort",
                             AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="CollectionSiteKey", Usage:=Usage.DialogEditData,
+    <EntityMemberMetadata(FieldName:="CollectionSiteKey", Usage:=Usage.DropDown,
                             NoSearch:=True, NoFilter:=True,
                             IsForeignKey:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key")>
     <Editable(False)>
@@ -367,7 +367,7 @@ Public Class ToursAdr
                             Prompt:="Auswahl Sammelstandort", Order:=11,
                             AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <EntityMemberMetadata(FieldName:="CollectionSiteKey",
-                            Usage:=Usage.DialogEditData,
+                            Usage:=Usage.DropDown,
                             NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTourToAdr", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
@@ -390,7 +390,7 @@ Public Class ToursAdr
                             Description:="Sacn ID if the place has a identification",
                             Prompt:="Digital ID eingeben", Order:=12, AutoGenerateField:=True,
                             AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ScanId", Usage:=Usage.DialogEditData, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="ScanId", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
   Public Property ScanId() As String
@@ -411,7 +411,7 @@ Public Class ToursAdr
       Prompt:="Ja wenn Distanzpreis",
       Order:=13, AutoGenerateField:=True,
       AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DistancePricing", Usage:=Usage.DialogEditData)>
+  <EntityMemberMetadata(FieldName:="DistancePricing", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DistancePricing() As Boolean
@@ -432,7 +432,7 @@ Public Class ToursAdr
       Prompt:="Distanzpreis falls individuell",
       Order:=14, AutoGenerateField:=True,
       AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DistancePrice", Usage:=Usage.DialogEditData, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="DistancePrice", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DistancePrice() As Decimal
@@ -453,7 +453,7 @@ Public Class ToursAdr
       Description:="for sorting the touritems", Prompt:="Bitte geben Sie Sortierungsnummer ein...",
       Order:=15, AutoGenerateField:=True,
       AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="SortOrder", Usage:=Usage.DialogEditData)>
+  <EntityMemberMetadata(FieldName:="SortOrder", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property SortOrder() As Integer
@@ -474,7 +474,7 @@ Public Class ToursAdr
       Description:="for sorting the touritems", Prompt:="Reihenfolge für Reporte",
       Order:=16, AutoGenerateField:=False,
       AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="SortOrderRpt", Usage:=Usage.HiddenData, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="SortOrderRpt", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public Property SortOrderRpt() As Integer
@@ -494,7 +494,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="Projektnummer", ShortName:="Projektnummer",
                             Description:="used if a project number is needed", Prompt:="Bitte geben Sie die Projektnummer ein",
                             Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ProjectNbr", Usage:=Usage.DialogEditData, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="ProjectNbr", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property ProjectNbr() As String
@@ -514,7 +514,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="Temp. Inaktiv", ShortName:="Temp. Inaktiv",
                             Description:="Active if cleaning is blocked", Prompt:="Temporär inaktiv",
                             Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="BlockingTimeActive", Usage:=Usage.DialogEditData)>
+  <EntityMemberMetadata(FieldName:="BlockingTimeActive", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property BlockingTimeActive As Boolean
@@ -534,7 +534,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="von", ShortName:="von",
       Description:="Gesperrt von", Prompt:="Sperrdatum von",
       Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="BlockingFrom", Usage:=Usage.DialogEditData)>
+  <EntityMemberMetadata(FieldName:="BlockingFrom", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property BlockingFrom As Nullable(Of Date)
@@ -554,7 +554,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="von", ShortName:="von",
       Description:="Gesperrt bis", Prompt:="Sperrdatum bis",
       Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="BlockingTo", Usage:=Usage.DialogEditData)>
+  <EntityMemberMetadata(FieldName:="BlockingTo", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property BlockingTo As Nullable(Of Date)
@@ -574,7 +574,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="Erfassungsdatum", ShortName:="Erfassungsdatum",
     Order:=22, AutoGenerateField:=True,
     AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.DisplayDataOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As Date
@@ -591,7 +591,7 @@ Public Class ToursAdr
   <System.ComponentModel.DataAnnotations.Display(name:="Erfasser", ShortName:="Erfasser",
     Order:=23, AutoGenerateField:=True,
     AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.DisplayDataOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

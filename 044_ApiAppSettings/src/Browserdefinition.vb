@@ -50,7 +50,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
 	<Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key Or Usage.Hidden Or Usage.NoFilter, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
 	<Editable(True), Browsable(False)>
 	Public ReadOnly Property Key() As Guid
 		Get
@@ -65,7 +65,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Name des Browsers & Tab"), Description("Feld: BrowserScrName. <caption=Name des Browsers & Tab> <fielduse=edit> <prompt=Welcher Browser e.g Tabelle> <sort=2>")>
 	<Display(Name:="Name des Browsers & Tab", ShortName:="Name des Browsers & Tab", Prompt:="Welcher Browser e.g Tabelle", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="BrowserScrName", Usage:=Usage.LOV, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="BrowserScrName", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property BrowserScrName() As String
 		Get
@@ -83,7 +83,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Felder anzeigen "",getrennt"""), Description("Feld: FieldsShown. Fields to be shown <caption=Felder anzeigen "",getrennt""> <fielduse=edit> <prompt=Welche Felder angezeigt werden sollen> <sort=3>")>
 	<Display(Name:="Felder anzeigen "",getrennt""", Description:="Fields to be shown", ShortName:="Felder anzeigen "",getrennt""", Prompt:="Welche Felder angezeigt werden sollen", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="FieldsShown", Usage:=Usage.LOV, MaxLength:=2000)>
+	<EntityMemberMetadata(FieldName:="FieldsShown", Usage:=Usage.Edit, MaxLength:=2000)>
 	<Editable(True), Browsable(True)>
 	Public Property FieldsShown() As String
 		Get
@@ -101,7 +101,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Felder nicht anzeigen "",getrennt"""), Description("Feld: FieldsHidden. Fields not to be shown <caption=Felder nicht anzeigen "",getrennt""> <fielduse=edit> <prompt=Welche Felder nicht angezeigt werden sollen> <sort=4>")>
 	<Display(Name:="Felder nicht anzeigen "",getrennt""", Description:="Fields not to be shown", ShortName:="Felder nicht anzeigen "",getrennt""", Prompt:="Welche Felder nicht angezeigt werden sollen", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="FieldsHidden", Usage:=Usage.LOV, MaxLength:=2000)>
+	<EntityMemberMetadata(FieldName:="FieldsHidden", Usage:=Usage.Edit, MaxLength:=2000)>
 	<Editable(True), Browsable(True)>
 	Public Property FieldsHidden() As String
 		Get
@@ -119,7 +119,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("In TAB-Order "",getrennt"""), Description("Feld: FieldTabbed. If field is in the tab order <caption=In TAB-Order "",getrennt""> <fielduse=edit> <prompt=Feld in TAB-Order berücksichtigt> <sort=5>")>
 	<Display(Name:="In TAB-Order "",getrennt""", Description:="If field is in the tab order", ShortName:="In TAB-Order "",getrennt""", Prompt:="Feld in TAB-Order berücksichtigt", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="FieldTabbed", Usage:=Usage.LOV, MaxLength:=2000)>
+	<EntityMemberMetadata(FieldName:="FieldTabbed", Usage:=Usage.Edit, MaxLength:=2000)>
 	<Editable(True), Browsable(True)>
 	Public Property FieldTabbed() As String
 		Get
@@ -137,7 +137,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Ja, wenn default Definition"), Description("Feld: Default. True if default definition <caption=Ja, wenn default Definition> <fielduse=edit> <prompt=Ob Datensatz für Defaultanzeige> <sort=6>")>
 	<Display(Name:="Ja, wenn default Definition", Description:="True if default definition", ShortName:="Ja, wenn default Definition", Prompt:="Ob Datensatz für Defaultanzeige", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="Default", Usage:=Usage.LOV)>
+	<EntityMemberMetadata(FieldName:="Default", Usage:=Usage.Edit)>
 	<Editable(True), Browsable(True)>
 	Public Property [Default]() As Boolean
 		Get
@@ -155,7 +155,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Name of user definition"), Description("Feld: User. Name of user = if 0 then global <caption=Name of user definition> <fielduse=edit> <prompt=Definition für bestimmten Benutzer> <sort=7>")>
 	<Display(Name:="Name of user definition", Description:="Name of user = if 0 then global", ShortName:="Name of user definition", Prompt:="Definition für bestimmten Benutzer", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="User", Usage:=Usage.LOV, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="User", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property [User]() As String
 		Get
@@ -172,7 +172,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=8>")>
 	<Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.None)>
+	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
 	<Editable(False), Browsable(True)>
 	Public ReadOnly Property DateEdited() As Date
 		Get
@@ -187,7 +187,7 @@ Public Class Browserdefinition
 	'''</summary>
 	<DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=9>")>
 	<Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.None, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
 	<Editable(False), Browsable(True)>
 	Public ReadOnly Property UserEdited() As String
 		Get

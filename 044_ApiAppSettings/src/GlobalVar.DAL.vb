@@ -81,7 +81,7 @@ Public Class GlobalVar
     <DisplayName("Key")>
     <Editable(True)>
     <Browsable(False)>
-    <EntityMemberMetadata(FieldName:="Key", NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True, Usage:=Usage.Both)>
+    <EntityMemberMetadata(FieldName:="Key", NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True, Usage:=Usage.Hidden)>
     Public ReadOnly Property Key As Guid
         Get
             ' Primary key; there is no setter here, so the key can only come from the row

@@ -206,7 +206,7 @@ Public Class SystemModule
             AutoGenerateField:=False,
             AutoGenerateFilter:=False),
     EntityMemberMetadata(FieldName:="Key",
-                         Usage:=Usage.NoSearch Or Usage.NoFilter,
+                         Usage:=Usage.Hidden,
                          NoSearch:=True,
                          NoFilter:=True,
                          IsPrimaryKey:=True),
@@ -232,7 +232,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="ModuleNbr",
-                         Usage:=Usage.NoSearch,
+                         Usage:=Usage.View,
                          IsUnique:=True),
     Editable(False), Browsable(True)>
     Public Property ModuleNbr As Integer
@@ -260,7 +260,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="ModulName",
-                         Usage:=Usage.NoSearch,
+                         Usage:=Usage.View,
                          MaxLength:=100),
     Editable(False), Browsable(True)>
     Public Property ModulName As String
@@ -289,7 +289,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="ModuleNotes",
-                         Usage:=Usage.Allways,
+                         Usage:=Usage.Edit,
                          MaxLength:=1000),
     Editable(True), Browsable(True)>
     Public Property ModuleNotes As String
@@ -317,7 +317,7 @@ Public Class SystemModule
             AutoGenerateField:=False,
             AutoGenerateFilter:=False),
     EntityMemberMetadata(FieldName:="ParentModuleNbr",
-                         Usage:=Usage.NoSearch,
+                         Usage:=Usage.View,
                          NoSearch:=True,
                          NoFilter:=True,
                          IsForeignKey:=True,
@@ -348,7 +348,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="ParentModuleNbr",
-                         Usage:=Usage.NoSearch,
+                         Usage:=Usage.View,
                          NoSearch:=True,
                          IsForeignKey:=True,
                          PkTableName:="tblSystemModules",
@@ -385,7 +385,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="InactiveDisposalApp",
-                         Usage:=Usage.Allways),
+                         Usage:=Usage.Edit),
     Editable(True), Browsable(True)>
     Public Property InactiveDisposalApp As Boolean
         Get
@@ -415,7 +415,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="InactiveInvoicingApp",
-                         Usage:=Usage.Allways),
+                         Usage:=Usage.Edit),
     Editable(True), Browsable(True)>
     Public Property InactiveInvoicingApp As Boolean
         Get
@@ -442,7 +442,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="DateEdited",
-                         Usage:=Usage.NoSearch),
+                         Usage:=Usage.View),
     Editable(False), Browsable(True)>
     Public ReadOnly Property DateEdited As DateTime
         Get
@@ -466,7 +466,7 @@ Public Class SystemModule
             AutoGenerateField:=True,
             AutoGenerateFilter:=True),
     EntityMemberMetadata(FieldName:="UserEdited",
-                         Usage:=Usage.NoSearch,
+                         Usage:=Usage.View,
                          MaxLength:=25),
     Editable(False), Browsable(True)>
     Public ReadOnly Property UserEdited() As String

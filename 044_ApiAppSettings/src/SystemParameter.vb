@@ -90,7 +90,7 @@ Public Class SystemParameter
   <DisplayName("Key")> _
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
   <Editable(True)> _
   <Browsable(False)> _
   Public ReadOnly Property Key() As Guid
@@ -102,7 +102,7 @@ Public Class SystemParameter
   <DisplayName("Modulnummer")> _
   <Description("Feld: ModuleNbr. Number of the Module in GALLANIX (see Table description) <caption=Modulnummer> <fielduse=hidden> <prompt=Nummer des Modul> <sort=2>")> _
   <Display(Name:="Modulnummer", Description:="Number of the Module in GALLANIX (see Table description)", ShortName:="Modulnummer", Prompt:="Nummer des Modul", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="ModuleNbr", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblSystemModules", PkFieldName:="ModuleNbr")> _
+  <EntityMemberMetadata(FieldName:="ModuleNbr", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblSystemModules", PkFieldName:="ModuleNbr")> _
   <Editable(False)> _
   <Browsable(False)> _
   Public Property ModuleNbr() As Integer
@@ -117,7 +117,7 @@ Public Class SystemParameter
   <DisplayName("Modulnummer")> _
   <Description("Feld: ModuleNbr. Number of the Module in GALLANIX (see Table description) <caption=Modulnummer> <fielduse=hidden> <prompt=Nummer des Modul> <sort=2>")> _
   <Display(Name:="Modulnummer", Description:="Number of the Module in GALLANIX (see Table description)", ShortName:="Modulnummer", Prompt:="Nummer des Modul", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="ModuleNbr", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblSystemModules", PkFieldName:="ModuleNbr")> _
+  <EntityMemberMetadata(FieldName:="ModuleNbr", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblSystemModules", PkFieldName:="ModuleNbr")> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property [Module]() As SystemModule
@@ -136,7 +136,7 @@ Public Class SystemParameter
   <DisplayName("Sortierreihenfolge")> _
   <Description("Feld: SortNbr. Sortnumber in Screen <caption=Sortierreihenfolge> <fielduse=view> <prompt=Sortiernummer in Grid> <sort=3>")> _
   <Display(Name:="Sortierreihenfolge", Description:="Sortnumber in Screen", ShortName:="Sortierreihenfolge", Prompt:="Sortiernummer in Grid", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="SortNbr", Usage:=Usage.ViewMask)> _
+  <EntityMemberMetadata(FieldName:="SortNbr", Usage:=Usage.View)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public Property SortNbr() As Integer
@@ -151,7 +151,7 @@ Public Class SystemParameter
   <DisplayName("Anzeigetext")> _
   <Description("Feld: DisplayText. Text to display in the screen <caption=Anzeigetext> <fielduse=view> <prompt=Angezeigter Tex> <sort=4>")> _
   <Display(Name:="Anzeigetext", Description:="Text to display in the screen", ShortName:="Anzeigetext", Prompt:="Angezeigter Tex", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="DisplayText", Usage:=Usage.ViewMask, MaxLength:=150)> _
+  <EntityMemberMetadata(FieldName:="DisplayText", Usage:=Usage.View, MaxLength:=150)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public Property DisplayText() As String
@@ -166,7 +166,7 @@ Public Class SystemParameter
   <DisplayName("Bemerkungen")> _
   <Description("Feld: Desc. internal comment to the parameter <caption=Bemerkungen> <fielduse=view> <prompt=Erläuterungen> <sort=5>")> _
   <Display(Name:="Bemerkungen", Description:="internal comment to the parameter", ShortName:="Bemerkungen", Prompt:="Erläuterungen", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.ViewMask, MaxLength:=1000)> _
+  <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.View, MaxLength:=1000)> _
   <Editable(False)> _
   <Browsable(True)> _
   Public Property [Desc]() As String
@@ -181,7 +181,7 @@ Public Class SystemParameter
   <DisplayName("Mandant")> _
   <Description("Feld: CompNbr. if false its DB-wide <caption=Mandant> <fielduse=hidden> <prompt=Mandant> <sort=6>")> _
   <Display(Name:="Mandant", Description:="if false its DB-wide", ShortName:="Mandant", Prompt:="Mandant", Order:=6, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="CompNbr", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="CompNbr", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property CompNbr() As Boolean
@@ -196,7 +196,7 @@ Public Class SystemParameter
   <DisplayName("Geschäftsjahr")> _
   <Description("Feld: BusinessYearNbr. Its false its company wide <caption=Geschäftsjahr> <fielduse=hidden> <prompt=Mandant> <sort=7>")> _
   <Display(Name:="Geschäftsjahr", Description:="Its false its company wide", ShortName:="Geschäftsjahr", Prompt:="Mandant", Order:=7, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="BusinessYearNbr", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="BusinessYearNbr", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property BusinessYearNbr() As Boolean
@@ -211,7 +211,7 @@ Public Class SystemParameter
   <DisplayName("Feldtyp")> _
   <Description("Feld: ValueType. Type of the value to be store; 1=Integer, 2=real,3=Date,4=Datetime,5=bit, 6=varchar <caption=Feldtyp> <fielduse=hidden> <prompt=Datentyp des Feldes> <sort=8>")> _
   <Display(Name:="Feldtyp", Description:="Type of the value to be store; 1=Integer, 2=real,3=Date,4=Datetime,5=bit, 6=varchar", ShortName:="Feldtyp", Prompt:="Datentyp des Feldes", Order:=8, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="ValueType", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="ValueType", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property ValueType() As Integer
@@ -226,7 +226,7 @@ Public Class SystemParameter
   <DisplayName("Standarwert")> _
   <Description("Feld: DefaultValue. Proposed default value <caption=Standarwert> <fielduse=hidden> <prompt=Vorgeschlagener Standardwert> <sort=9>")> _
   <Display(Name:="Standarwert", Description:="Proposed default value", ShortName:="Standarwert", Prompt:="Vorgeschlagener Standardwert", Order:=9, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="DefaultValue", Usage:=Usage.AllKeysMask, MaxLength:=-1, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="DefaultValue", Usage:=Usage.Hidden, MaxLength:=-1, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property DefaultValue() As String
@@ -241,7 +241,7 @@ Public Class SystemParameter
   <DisplayName("Guppierung")> _
   <Description("Feld: GroupingNbr. A number for all field in a group then only one value should be active <caption=Guppierung> <fielduse=hidden> <prompt=Gruppirungsmerkmal> <sort=10>")> _
   <Display(Name:="Guppierung", Description:="A number for all field in a group then only one value should be active", ShortName:="Guppierung", Prompt:="Gruppirungsmerkmal", Order:=10, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="GroupingNbr", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="GroupingNbr", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property GroupingNbr() As Integer
@@ -256,7 +256,7 @@ Public Class SystemParameter
   <DisplayName("Interner Code")> _
   <Description("Feld: InternalCode. Code to be used in the programms <caption=Interner Code> <fielduse=hidden> <prompt=Intern verwendeter Wert> <sort=11>")> _
   <Display(Name:="Interner Code", Description:="Code to be used in the programms", ShortName:="Interner Code", Prompt:="Intern verwendeter Wert", Order:=11, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="InternalCode", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True, IsUnique:=True)> _
+  <EntityMemberMetadata(FieldName:="InternalCode", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsUnique:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property InternalCode() As Integer
@@ -271,7 +271,7 @@ Public Class SystemParameter
   <DisplayName("Funktionsname")> _
   <Description("Feld: InternalFuncName. Function name where used in code. Muss eindeutig sein! <caption=Funktionsname> <fielduse=hidden> <prompt=Funktionsname im Code> <sort=12>")> _
   <Display(Name:="Funktionsname", Description:="Function name where used in code. Muss eindeutig sein!", ShortName:="Funktionsname", Prompt:="Funktionsname im Code", Order:=12, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="InternalFuncName", Usage:=Usage.AllKeysMask, MaxLength:=50, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="InternalFuncName", Usage:=Usage.Hidden, MaxLength:=50, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property InternalFuncName() As String
@@ -286,7 +286,7 @@ Public Class SystemParameter
   <DisplayName("Ordnerdialog")> _
   <Description("Feld: PathDialog. true if a dialog button for path should be displayed <caption=Ordnerdialog> <fielduse=hidden> <prompt=Ordner suchen Dialog anzeige falls true> <sort=13>")> _
   <Display(Name:="Ordnerdialog", Description:="true if a dialog button for path should be displayed", ShortName:="Ordnerdialog", Prompt:="Ordner suchen Dialog anzeige falls true", Order:=13, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="PathDialog", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="PathDialog", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property PathDialog() As Boolean
@@ -301,7 +301,7 @@ Public Class SystemParameter
   <DisplayName("Dateidialog")> _
   <Description("Feld: FileDialog. true if a dialog button for path should be displayed <caption=Dateidialog> <fielduse=hidden> <prompt=Datei suchen Dialog anzeige falls true> <sort=14>")> _
   <Display(Name:="Dateidialog", Description:="true if a dialog button for path should be displayed", ShortName:="Dateidialog", Prompt:="Datei suchen Dialog anzeige falls true", Order:=14, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="FileDialog", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="FileDialog", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property FileDialog() As Boolean
@@ -316,7 +316,7 @@ Public Class SystemParameter
   <DisplayName("Druckerdialog")> _
   <Description("Feld: PrinterDialog. true if a dialog button for printer should be displayed <caption=Druckerdialog> <fielduse=hidden> <prompt=Druckerdialoganzeige falls true> <sort=15>")> _
   <Display(Name:="Druckerdialog", Description:="true if a dialog button for printer should be displayed", ShortName:="Druckerdialog", Prompt:="Druckerdialoganzeige falls true", Order:=15, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="PrinterDialog", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="PrinterDialog", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property PrinterDialog() As Boolean
@@ -331,7 +331,7 @@ Public Class SystemParameter
   <DisplayName("Farbdialog")> _
   <Description("Feld: ColorDialog. true if a dialog button for color should be displayed <caption=Farbdialog> <fielduse=hidden> <prompt=Farbdialoganzeigt falls true> <sort=16>")> _
   <Display(Name:="Farbdialog", Description:="true if a dialog button for color should be displayed", ShortName:="Farbdialog", Prompt:="Farbdialoganzeigt falls true", Order:=16, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="ColorDialog", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="ColorDialog", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property ColorDialog() As Boolean
@@ -346,7 +346,7 @@ Public Class SystemParameter
   <DisplayName("Datumsdialog")> _
   <Description("Feld: DateDialog. true if a dialog button for color should be displayed <caption=Datumsdialog> <fielduse=hidden> <prompt=Datumsdialoganzeigt falls true> <sort=17>")> _
   <Display(Name:="Datumsdialog", Description:="true if a dialog button for color should be displayed", ShortName:="Datumsdialog", Prompt:="Datumsdialoganzeigt falls true", Order:=17, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="DateDialog", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="DateDialog", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property DateDialog() As Boolean
@@ -361,7 +361,7 @@ Public Class SystemParameter
   <DisplayName("Schriftart")> _
   <Description("Feld: FontDialog. true if a dialog button for font should be displayed <caption=Schriftart> <fielduse=hidden> <prompt=Schriftartenanzeige falls true> <sort=18>")> _
   <Display(Name:="Schriftart", Description:="true if a dialog button for font should be displayed", ShortName:="Schriftart", Prompt:="Schriftartenanzeige falls true", Order:=18, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="FontDialog", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="FontDialog", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property FontDialog() As Boolean
@@ -376,7 +376,7 @@ Public Class SystemParameter
   <DisplayName("nicht veränderbar")> _
   <Description("Feld: ViewOnly. true if a dialog button for color should be displayed <caption=nicht veränderbar> <fielduse=hidden> <prompt=Nicht veränderbar wenn true> <sort=19>")> _
   <Display(Name:="nicht veränderbar", Description:="true if a dialog button for color should be displayed", ShortName:="nicht veränderbar", Prompt:="Nicht veränderbar wenn true", Order:=19, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="ViewOnly", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="ViewOnly", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property ViewOnly() As Boolean
@@ -391,7 +391,7 @@ Public Class SystemParameter
   <DisplayName("Verwendungsstatus")> _
   <Description("Feld: IsUsed. True if this parameter is already implemented <caption=Verwendungsstatus> <fielduse=hidden> <prompt=Status der Verwendung> <sort=20>")> _
   <Display(Name:="Verwendungsstatus", Description:="True if this parameter is already implemented", ShortName:="Verwendungsstatus", Prompt:="Status der Verwendung", Order:=20, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="IsUsed", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="IsUsed", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property IsUsed() As Boolean
@@ -406,7 +406,7 @@ Public Class SystemParameter
   <DisplayName("Password")> _
   <Description("Feld: IsPassword. True if this parameter is password <caption=Password> <fielduse=hidden> <prompt=Password> <sort=21>")> _
   <Display(Name:="Password", Description:="True if this parameter is password", ShortName:="Password", Prompt:="Password", Order:=21, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="IsPassword", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="IsPassword", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public Property IsPassword() As Boolean
@@ -421,7 +421,7 @@ Public Class SystemParameter
   <DisplayName("Aenderungsdatum")> _
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=hidden> <prompt=Aenderungsdatum> <sort=22>")> _
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=22, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.AllKeysMask, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property DateEdited() As Date
@@ -433,7 +433,7 @@ Public Class SystemParameter
   <DisplayName("Erfasser")> _
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=hidden> <prompt=Erfasser> <sort=23>")> _
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=23, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.AllKeysMask, MaxLength:=25, NoSearch:=True, NoFilter:=True)> _
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property UserEdited() As String

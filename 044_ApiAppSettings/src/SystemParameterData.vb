@@ -51,7 +51,7 @@ Public Class SystemParameterData
     ''' <summary>
     ''' The primary key is read-only here and hidden from browsing.
     ''' </summary>
-    <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), EntityMemberMetadata(FieldName:="Key", Usage:=Usage.View Or Usage.Edit, nosearch:=True, nofilter:=True, IsPrimaryKey:=True), Editable(True), Browsable(False), Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
+    <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, nosearch:=True, nofilter:=True, IsPrimaryKey:=True), Editable(True), Browsable(False), Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
     Public ReadOnly Property Key() As System.Guid
         Get
             Return MyBase.GetRowValue(Of System.Guid)("Key")
@@ -62,7 +62,7 @@ Public Class SystemParameterData
     ''' Foreign key to tblSystemParameters.Key. The setter passes "Param" so that the cached
     ''' Param object below is tied to this key.
     ''' </summary>
-    <DisplayName("Key to SystemParameters"), Description("Feld: ParamKey. <caption=Key to SystemParameters> <fielduse=hidden> <prompt=Systemparameterskey> <sort=2>"), EntityMemberMetadata(FieldName:="ParamKey", Usage:=Usage.View Or Usage.Edit, nosearch:=True, nofilter:=True, IsForeignKey:=True, PkTableName:="tblSystemParameters", PkFieldName:="Key"), Editable(False), Browsable(False), Display(Name:="Key to SystemParameters", ShortName:="Key to SystemParameters", Prompt:="Systemparameterskey", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
+    <DisplayName("Key to SystemParameters"), Description("Feld: ParamKey. <caption=Key to SystemParameters> <fielduse=hidden> <prompt=Systemparameterskey> <sort=2>"), EntityMemberMetadata(FieldName:="ParamKey", Usage:=Usage.Hidden, nosearch:=True, nofilter:=True, IsForeignKey:=True, PkTableName:="tblSystemParameters", PkFieldName:="Key"), Editable(False), Browsable(False), Display(Name:="Key to SystemParameters", ShortName:="Key to SystemParameters", Prompt:="Systemparameterskey", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
     Public Property ParamKey As System.Guid
         Get
             Return MyBase.GetRowValue(Of System.Guid)("ParamKey")
@@ -76,7 +76,7 @@ Public Class SystemParameterData
     ''' Resolves the parameter lazily from the manager's SystemParameters by Key and caches it.
     ''' If no match is found, nothing is cached and the lookup is repeated on every access.
     ''' </summary>
-    <DisplayName("Key to SystemParameters"), Description("Feld: ParamKey. <caption=Key to SystemParameters> <fielduse=hidden> <prompt=Systemparameterskey> <sort=2>"), EntityMemberMetadata(FieldName:="ParamKey", Usage:=Usage.View Or Usage.Edit, nosearch:=True, nofilter:=True, IsForeignKey:=True, PkTableName:="tblSystemParameters", PkFieldName:="Key"), Editable(True), Browsable(True), Display(Name:="Key to SystemParameters", ShortName:="Key to SystemParameters", Prompt:="Systemparameterskey", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
+    <DisplayName("Key to SystemParameters"), Description("Feld: ParamKey. <caption=Key to SystemParameters> <fielduse=hidden> <prompt=Systemparameterskey> <sort=2>"), EntityMemberMetadata(FieldName:="ParamKey", Usage:=Usage.Hidden, nosearch:=True, nofilter:=True, IsForeignKey:=True, PkTableName:="tblSystemParameters", PkFieldName:="Key"), Editable(True), Browsable(True), Display(Name:="Key to SystemParameters", ShortName:="Key to SystemParameters", Prompt:="Systemparameterskey", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
     Public ReadOnly Property Param As SystemParameter
         Get
             If MyBase.GetRelObject(Of SystemParameter)("Param") Is Nothing Then
@@ -94,7 +94,7 @@ Public Class SystemParameterData
     ''' 0 means the setting applies to every company. Any other number limits it to that
     ''' company.
     ''' </summary>
-    <DisplayName("Mandantennummer"), Description("Feld: CompNbr. Wenn 0 gilt die Einstellung überall, sonst nur für den Mandanten <caption=Mandantennummer> <fielduse=hidden> <prompt=Mandantennummer> <sort=3>"), EntityMemberMetadata(FieldName:="CompNbr", Usage:=Usage.View Or Usage.Edit, nosearch:=True, nofilter:=True), Editable(True), Browsable(True), Display(Name:="Mandantennummer", Description:="Wenn 0 gilt die Einstellung überall, sonst nur für den Mandanten", ShortName:="Mandantennummer", Prompt:="Mandantennummer", Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
+    <DisplayName("Mandantennummer"), Description("Feld: CompNbr. Wenn 0 gilt die Einstellung überall, sonst nur für den Mandanten <caption=Mandantennummer> <fielduse=hidden> <prompt=Mandantennummer> <sort=3>"), EntityMemberMetadata(FieldName:="CompNbr", Usage:=Usage.Hidden, nosearch:=True, nofilter:=True), Editable(True), Browsable(True), Display(Name:="Mandantennummer", Description:="Wenn 0 gilt die Einstellung überall, sonst nur für den Mandanten", ShortName:="Mandantennummer", Prompt:="Mandantennummer", Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
     Public Property CompNbr() As Integer
         Get
             ' Nothing as the Integer default is 0, so a missing value reads as the global
@@ -110,7 +110,7 @@ Public Class SystemParameterData
     ''' 0 means the setting applies to the whole company. Any other number limits it to that
     ''' business year.
     ''' </summary>
-    <DisplayName("Geschäftsjahr-Nr."), Description("Feld: BusinessYearNbr. Wenn 0 gilt die Einstellung pro Mandant, sonst für das Geschäftsjahr <caption=Geschäftsjahr-Nr.> <fielduse=hidden> <prompt=Geschäftsjahr-Nr.> <sort=4>"), EntityMemberMetadata(FieldName:="BusinessYearNbr", Usage:=Usage.View Or Usage.Edit, nosearch:=True, nofilter:=True), Editable(True), Browsable(True), Display(Name:="Geschäftsjahr-Nr.", Description:="Wenn 0 gilt die Einstellung pro Mandant, sonst für das Geschäftsjahr", ShortName:="Geschäftsjahr-Nr.", Prompt:="Geschäftsjahr-Nr.", Order:=4, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
+    <DisplayName("Geschäftsjahr-Nr."), Description("Feld: BusinessYearNbr. Wenn 0 gilt die Einstellung pro Mandant, sonst für das Geschäftsjahr <caption=Geschäftsjahr-Nr.> <fielduse=hidden> <prompt=Geschäftsjahr-Nr.> <sort=4>"), EntityMemberMetadata(FieldName:="BusinessYearNbr", Usage:=Usage.Hidden, nosearch:=True, nofilter:=True), Editable(True), Browsable(True), Display(Name:="Geschäftsjahr-Nr.", Description:="Wenn 0 gilt die Einstellung pro Mandant, sonst für das Geschäftsjahr", ShortName:="Geschäftsjahr-Nr.", Prompt:="Geschäftsjahr-Nr.", Order:=4, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
     Public Property BusinessYearNbr() As Integer
         Get
             Return Me.GetRowValue(Of Integer)("BusinessYearNbr", Nothing)
@@ -120,7 +120,7 @@ Public Class SystemParameterData
         End Set
     End Property
 
-    <DisplayName("Parameterwert"), Description("Feld: Value. <caption=Parameterwert> <fielduse=edit> <prompt=Aktueller Wert des Parameters> <sort=5>"), EntityMemberMetadata(FieldName:="Value", Usage:=Usage.AllNoKey, MaxLength:=-1), Editable(True), Browsable(True), Display(Name:="Parameterwert", ShortName:="Parameterwert", Prompt:="Aktueller Wert des Parameters", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
+    <DisplayName("Parameterwert"), Description("Feld: Value. <caption=Parameterwert> <fielduse=edit> <prompt=Aktueller Wert des Parameters> <sort=5>"), EntityMemberMetadata(FieldName:="Value", Usage:=Usage.Edit, MaxLength:=-1), Editable(True), Browsable(True), Display(Name:="Parameterwert", ShortName:="Parameterwert", Prompt:="Aktueller Wert des Parameters", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
     Public Property Value() As String
         Get
             Return MyBase.GetRowValue(Of String)("Value")

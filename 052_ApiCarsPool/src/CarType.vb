@@ -69,7 +69,7 @@ Public Class CarType
 
     <DisplayName("Key")>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", NoSearch:=True, IsPrimaryKey:=True, NoFilter:=True, Usage:=Usage.ReadOnly Or Usage.Hidden)>
+    <EntityMemberMetadata(FieldName:="Key", NoSearch:=True, IsPrimaryKey:=True, NoFilter:=True, Usage:=Usage.Hidden)>
     <Editable(True)> <System.ComponentModel.Browsable(False)> <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     Public ReadOnly Property Key As Guid
         Get
@@ -80,7 +80,7 @@ Public Class CarType
 
     <DisplayName("Fahrzeugtyp")>
     <Display(Name:="Fahrzeugtyp", Prompt:="Typ des Fahrzeuges", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=2, ShortName:="Fahrzeugtyp")>
-    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Mandatory, MaxLength:=25)>
     <Editable(True)> <System.ComponentModel.Browsable(True)> <Description("Feld: Desc. <caption=Fahrzeugtyp> <fielduse=man> <prompt=Typ des Fahrzeuges> <sort=2>")>
     Public Property Desc As String
         Get
@@ -96,7 +96,7 @@ Public Class CarType
 
     <DisplayName("Bemerkungen")>
     <Display(Name:="Bemerkungen", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=3, ShortName:="Bemerkungen", Prompt:="Bemerkungen")>
-    <EntityMemberMetadata(FieldName:="Notice", Usage:=Usage.None, MaxLength:=2000)>
+    <EntityMemberMetadata(FieldName:="Notice", Usage:=Usage.Edit, MaxLength:=2000)>
     <Editable(True)> <System.ComponentModel.Browsable(True)> <Description("Feld: Notice. <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen> <sort=3>")>
     Public Property Notice As String
         Get
@@ -114,7 +114,7 @@ Public Class CarType
     ''' </summary>
     <DisplayName("Kontonummer")>
     <Display(Name:="Kontonummer", ShortName:="Kontonummer", Prompt:="Kontonummer", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.None, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
+    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
     <Editable(False)> <System.ComponentModel.Browsable(False)> <Description("Feld: AccKey. <caption=Kontonummer> <fielduse=edit> <prompt=Kontonummer> <sort=4>")>
     Public Property AccKey As Guid?
         Get
@@ -127,7 +127,7 @@ Public Class CarType
 
     <DisplayName("Kontonummer")>
     <Display(Name:="Kontonummer", Prompt:="Kontonummer", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True, ShortName:="Kontonummer")>
-    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.None, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
+    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
     <Editable(True)> <System.ComponentModel.Browsable(True)> <Description("Feld: AccKey. <caption=Kontonummer> <fielduse=edit> <prompt=Kontonummer> <sort=4>")>
     Public ReadOnly Property Acc As DataRowObject
         Get
@@ -148,7 +148,7 @@ Public Class CarType
 
     <DisplayName("Kostenstelle")>
     <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.None, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
+    <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
     <Editable(False)> <System.ComponentModel.Browsable(False)> <Description("Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=edit> <prompt=Kostenstelle> <sort=5>")>
     Public Property CostCenterKey As Guid?
         Get
@@ -161,7 +161,7 @@ Public Class CarType
 
     <DisplayName("Kostenstelle")>
     <Display(Name:="Kostenstelle", Prompt:="Kostenstelle", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True, ShortName:="Kostenstelle")>
-    <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.None, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
+    <EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
     <Editable(True)> <System.ComponentModel.Browsable(True)> <Description("Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=edit> <prompt=Kostenstelle> <sort=5>")>
     Public ReadOnly Property CostCenter As DataRowObject
         Get
@@ -180,7 +180,7 @@ Public Class CarType
 
     <DisplayName("Kostenträger")>
     <Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.None, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
+    <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
     <Editable(False)> <System.ComponentModel.Browsable(False)> <Description("Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=edit> <prompt=Kostenträger> <sort=6>")>
     Public Property ProfitCenterKey As Guid?
         Get
@@ -193,7 +193,7 @@ Public Class CarType
 
     <DisplayName("Kostenträger")>
     <Display(Name:="Kostenträger", Prompt:="Kostenträger", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True, ShortName:="Kostenträger")>
-    <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.None, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
+    <EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblAccounts")>
     <Editable(True)> <System.ComponentModel.Browsable(True)> <Description("Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=edit> <prompt=Kostenträger> <sort=6>")>
     Public ReadOnly Property ProfitCenter As DataRowObject
         Get
@@ -211,7 +211,7 @@ Public Class CarType
 
     <DisplayName("Aenderungsdatum")>
     <Display(Name:="Aenderungsdatum", Prompt:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=8, ShortName:="Aenderungsdatum")>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)> <System.ComponentModel.Browsable(True)> <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=8>")>
     Public ReadOnly Property DateEdited As Date
         Get
@@ -224,7 +224,7 @@ Public Class CarType
 
     <DisplayName("Erfasser")>
     <Display(Name:="Erfasser", Prompt:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=9, ShortName:="Erfasser")>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)> <System.ComponentModel.Browsable(True)> <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=9>")>
     Public ReadOnly Property UserEdited As String
         Get

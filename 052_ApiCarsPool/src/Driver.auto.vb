@@ -55,7 +55,7 @@ Imports Api.BaseData
        <Editable(True)>
        <Browsable(False)>
        <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-       <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+       <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
        Public ReadOnly Property Key() As Guid
            Get
                ' Read-only primary key; the value is only ever read from the row.
@@ -393,7 +393,7 @@ Partial Public Class DriverGroup
        <Editable(True)>
        <Browsable(False)>
        <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-       <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+       <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
        Public ReadOnly Property Key() As Guid
            Get
                ' Read-only primary key, read straight from the row.

@@ -95,7 +95,7 @@ Public Class DriverQuali
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.ReadOnly, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
   <EditableAttribute(True)>
   <Browsable(False)>
   Public ReadOnly Property [Key] As System.Guid
@@ -111,7 +111,7 @@ Public Class DriverQuali
   <DisplayName("Qualifikation")>
   <Description("Feld: QualiDesc. <caption=Qualifikation> <fielduse=edit> <prompt=Beschreibung der Qualifikation> <sort=2>")>
   <Display(Prompt:="Beschreibung der Qualifikation", Name:="Qualifikation", ShortName:="Qualifikation", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="QualiDesc", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="QualiDesc", Usage:=Usage.Edit, MaxLength:=50)>
   <EditableAttribute(True)>
   <Browsable(True)>
   Public Property QualiDesc As String
@@ -131,7 +131,7 @@ Public Class DriverQuali
   <DisplayName("Bemerkungen")>
   <Description("Feld: Notes. <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen zur Qualifikation> <sort=3>")>
   <Display(Prompt:="Bemerkungen zur Qualifikation", Name:="Bemerkungen", ShortName:="Bemerkungen", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.DefaultUsage, MaxLength:=2000)>
+  <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=2000)>
   <EditableAttribute(True)>
   <Browsable(True)>
   Public Property Notes As String
@@ -152,7 +152,7 @@ Public Class DriverQuali
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>")>
   <Display(Prompt:="Aenderungsdatum", Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ExposeOnly)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <EditableAttribute(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited As Date
@@ -170,7 +170,7 @@ Public Class DriverQuali
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>")>
   <Display(Prompt:="Erfasser", Name:="Erfasser", ShortName:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ExposeOnly, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <EditableAttribute(False)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited As String

@@ -78,7 +78,7 @@ Public Class DriverStat
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.ReadOnly, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
   <EditableAttribute(True)>
   <Browsable(False)>
   Public ReadOnly Property [Key] As System.Guid
@@ -94,7 +94,7 @@ Public Class DriverStat
   <DisplayName("Intern")>
   <Description("Feld: DescInternal. <caption=Intern> <fielduse=edit> <prompt=Interne Beschreibung> <sort=2>")>
   <Display(Prompt:="Interne Beschreibung", Name:="Intern", ShortName:="Intern", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DescInternal", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DescInternal", Usage:=Usage.Edit, MaxLength:=50)>
   <EditableAttribute(True)>
   <Browsable(True)>
   Public Property DescInternal As String
@@ -114,7 +114,7 @@ Public Class DriverStat
   <DisplayName("Extern")>
   <Description("Feld: DescExternal. <caption=Extern> <fielduse=edit> <prompt=Extern Beschreibung> <sort=3>")>
   <Display(Prompt:="Extern Beschreibung", Name:="Extern", ShortName:="Extern", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DescExternal", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DescExternal", Usage:=Usage.Edit, MaxLength:=50)>
   <EditableAttribute(True)>
   <Browsable(True)>
   Public Property DescExternal As String
@@ -135,7 +135,7 @@ Public Class DriverStat
   <DisplayName("Bemerkungen")>
   <Description("Feld: Notes. <caption=Bemerkungen> <fielduse=edit> <prompt=Notizen> <sort=4>")>
   <Display(Prompt:="Notizen", Name:="Bemerkungen", ShortName:="Bemerkungen", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.DefaultUsage, MaxLength:=2000)>
+  <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=2000)>
   <EditableAttribute(True)>
   <Browsable(True)>
   Public Property Notes As String
@@ -155,7 +155,7 @@ Public Class DriverStat
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=6>")>
   <Display(Prompt:="Aenderungsdatum", Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ExposeOnly)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <EditableAttribute(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited As Date
@@ -172,7 +172,7 @@ Public Class DriverStat
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=7>")>
   <Display(Prompt:="Erfasser", Name:="Erfasser", ShortName:="Erfasser", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ExposeOnly, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <EditableAttribute(False)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited As String

@@ -40,7 +40,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: Carname</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Carname", MaxLength:=25, Usage:=Ixtelix.Data.Usage.NotNull)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Carname", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Mandatory)>
   <System.ComponentModel.DisplayName("Fahrzeugname")>
   <System.ComponentModel.Description("Feld: Carname. <caption=Fahrzeugname> <fielduse=mand> <prompt=Bezeichnung des Fahrzeugs> <sort=2>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeugname", ShortName:="Fahrzeugname", Prompt:="Bezeichnung des Fahrzeugs", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=2)>
@@ -59,7 +59,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: Desc</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Desc", MaxLength:=45, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Desc", MaxLength:=45, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Beschreibung")>
   <System.ComponentModel.Description("Feld: Desc. <caption=Beschreibung> <fielduse=edit> <prompt=Beschreibung> <sort=3>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Beschreibung", ShortName:="Beschreibung", Prompt:="Beschreibung", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=3)>
@@ -75,7 +75,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: NrIntern</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NrIntern", MaxLength:=25, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NrIntern", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Fahrzeugnummer")>
   <System.ComponentModel.Description("Feld: NrIntern. <caption=Fahrzeugnummer> <fielduse=edit> <prompt=Fahrzeugnummer intern> <sort=4>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeugnummer", ShortName:="Fahrzeugnummer", Prompt:="Fahrzeugnummer intern", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=4)>
@@ -91,7 +91,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: CarRegistrationNr</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CarRegistrationNr", MaxLength:=25, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CarRegistrationNr", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Kennzeichen")>
   <System.ComponentModel.Description("Feld: CarRegistrationNr. Kennzeichen <caption=Kennzeichen> <fielduse=edit> <prompt=Kennzeichen des Fahrzeugs> <sort=5>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kennzeichen", Description:="Kennzeichen", ShortName:="Kennzeichen", Prompt:="Kennzeichen des Fahrzeugs", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=5)>
@@ -107,7 +107,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: CarTypeKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CarTypeKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCarTypes", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CarTypeKey", Usage:=Ixtelix.Data.Usage.DropDown, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCarTypes", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Fahrzeugtyp")>
   <System.ComponentModel.Description("Feld: CarTypeKey. Key zu Fahrzeugtyp <caption=Fahrzeugtyp> <fielduse=dd> <prompt=Fahrzeugtyp> <sort=6>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeugtyp", Description:="Key zu Fahrzeugtyp", ShortName:="Fahrzeugtyp", Prompt:="Fahrzeugtyp", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -126,7 +126,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: CarTypeKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CarTypeKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCarTypes", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CarTypeKey", Usage:=Ixtelix.Data.Usage.DropDown, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCarTypes", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Fahrzeugtyp")>
   <System.ComponentModel.Description("Feld: CarTypeKey. Key zu Fahrzeugtyp <caption=Fahrzeugtyp> <fielduse=dd> <prompt=Fahrzeugtyp> <sort=6>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeugtyp", Description:="Key zu Fahrzeugtyp", ShortName:="Fahrzeugtyp", Prompt:="Fahrzeugtyp", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=6)>
@@ -153,7 +153,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: Activ</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Activ", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Activ", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Aktiv")>
   <System.ComponentModel.Description("Feld: Activ. Fahrzeug ist aktiv <caption=Aktiv> <fielduse=edit> <prompt=Dass Fahrzeug ist aktiv> <sort=7>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Aktiv", Description:="Fahrzeug ist aktiv", ShortName:="Aktiv", Prompt:="Dass Fahrzeug ist aktiv", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=7)>
@@ -171,7 +171,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: TopConstruction</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TopConstruction", MaxLength:=50, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TopConstruction", MaxLength:=50, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Fahrzeuaufbau")>
   <System.ComponentModel.Description("Feld: TopConstruction. Typ of constrction on top of the chasis <caption=Fahrzeuaufbau> <fielduse=edit> <prompt=Art des Aufbaus> <sort=8>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeuaufbau", Description:="Typ of constrction on top of the chasis", ShortName:="Fahrzeuaufbau", Prompt:="Art des Aufbaus", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=8)>
@@ -187,7 +187,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: DriverKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDrivers", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDrivers", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Fahrer")>
   <System.ComponentModel.Description("Feld: DriverKey. Relation to driver person (Employee table) <caption=Fahrer> <fielduse=edit> <prompt=Fahrer> <sort=9>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrer", Description:="Relation to driver person (Employee table)", ShortName:="Fahrer", Prompt:="Fahrer", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -204,7 +204,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: DriverKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDrivers", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDrivers", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Fahrer")>
   <System.ComponentModel.Description("Feld: DriverKey. Relation to driver person (Employee table) <caption=Fahrer> <fielduse=edit> <prompt=Fahrer> <sort=9>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrer", Description:="Relation to driver person (Employee table)", ShortName:="Fahrer", Prompt:="Fahrer", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=9)>
@@ -226,7 +226,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: DriverQualiKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverQualiKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDriverQuali", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverQualiKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDriverQuali", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Qualifikation")>
   <System.ComponentModel.Description("Feld: DriverQualiKey. Relation to driver person (Employee table) <caption=Qualifikation> <fielduse=edit> <prompt=Fahrerqualifikation> <sort=10>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Qualifikation", Description:="Relation to driver person (Employee table)", ShortName:="Qualifikation", Prompt:="Fahrerqualifikation", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -244,7 +244,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: DriverQualiKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverQualiKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDriverQuali", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DriverQualiKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDriverQuali", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Qualifikation")>
   <System.ComponentModel.Description("Feld: DriverQualiKey. Relation to driver person (Employee table) <caption=Qualifikation> <fielduse=edit> <prompt=Fahrerqualifikation> <sort=10>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Qualifikation", Description:="Relation to driver person (Employee table)", ShortName:="Qualifikation", Prompt:="Fahrerqualifikation", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=10)>
@@ -266,7 +266,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: MaxPassenger</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MaxPassenger", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MaxPassenger", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Anzahl Passsagiere")>
   <System.ComponentModel.Description("Feld: MaxPassenger. <caption=Anzahl Passsagiere> <fielduse=edit> <prompt=Maximale Anzahl Passagiere> <sort=11>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Anzahl Passsagiere", ShortName:="Anzahl Passsagiere", Prompt:="Maximale Anzahl Passagiere", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=11)>
@@ -282,7 +282,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: Paydate</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Paydate", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Paydate", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Kaufdatum")>
   <System.ComponentModel.Description("Feld: Paydate. Purchasedate <caption=Kaufdatum> <fielduse=edit> <prompt=Datum des Kaufs> <sort=12>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kaufdatum", Description:="Purchasedate", ShortName:="Kaufdatum", Prompt:="Datum des Kaufs", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=12)>
@@ -298,7 +298,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: RegisterDate</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="RegisterDate", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="RegisterDate", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Datum Erstzulassung")>
   <System.ComponentModel.Description("Feld: RegisterDate. First date the car is registered(Erstzulassung) <caption=Datum Erstzulassung> <fielduse=edit> <prompt=Datum der Erstzulassung> <sort2=> <sort=13>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Datum Erstzulassung", Description:="First date the car is registered(Erstzulassung)", ShortName:="Datum Erstzulassung", Prompt:="Datum der Erstzulassung", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=13)>
@@ -314,7 +314,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: ChasisNr</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ChasisNr", MaxLength:=25, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ChasisNr", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Chassisnummer")>
   <System.ComponentModel.Description("Feld: ChasisNr. <caption=Chassisnummer> <fielduse=edit> <prompt=Chassisnummer> <sort=14>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Chassisnummer", ShortName:="Chassisnummer", Prompt:="Chassisnummer", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=14)>
@@ -330,7 +330,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: InsuranceNr</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="InsuranceNr", MaxLength:=25, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="InsuranceNr", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Versicherungsnummer")>
   <System.ComponentModel.Description("Feld: InsuranceNr. <caption=Versicherungsnummer> <fielduse=edit> <prompt=Versicherungsnummer> <sort=15>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Versicherungsnummer", ShortName:="Versicherungsnummer", Prompt:="Versicherungsnummer", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=15)>
@@ -346,7 +346,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: NetWeight</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NetWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NetWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Nettogewicht")>
   <System.ComponentModel.Description("Feld: NetWeight. <caption=Nettogewicht> <fielduse=edit> <prompt=Nettogewicht> <sort=16>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Nettogewicht", ShortName:="Nettogewicht", Prompt:="Nettogewicht", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=16)>
@@ -364,7 +364,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: MaxWeight</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MaxWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="MaxWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Max. Gewicht")>
   <System.ComponentModel.Description("Feld: MaxWeight. <caption=Max. Gewicht> <fielduse=edit> <prompt=Maximumgewicht> <sort=17>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Max. Gewicht", ShortName:="Max. Gewicht", Prompt:="Maximumgewicht", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=17)>
@@ -381,7 +381,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: NrPowerhorses</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NrPowerhorses", MaxLength:=25, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NrPowerhorses", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("PS")>
   <System.ComponentModel.Description("Feld: NrPowerhorses. <caption=PS> <fielduse=edit> <prompt=Anzhal PS> <sort=18>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="PS", ShortName:="PS", Prompt:="Anzhal PS", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=18)>
@@ -397,7 +397,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: LastCheckDate</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastCheckDate", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastCheckDate", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Letztes Vorführungsdatum")>
   <System.ComponentModel.Description("Feld: LastCheckDate. Letztes Vroführdatum <caption=Letztes Vorführungsdatum> <fielduse=edit> <prompt=Letztes Vprführungsdatum> <sort=19>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Letztes Vorführungsdatum", Description:="Letztes Vroführdatum", ShortName:="Letztes Vorführungsdatum", Prompt:="Letztes Vprführungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=19)>
@@ -413,7 +413,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: NextCheckdate</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NextCheckdate", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NextCheckdate", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Nächstest Vorführungsdatum")>
   <System.ComponentModel.Description("Feld: NextCheckdate. nächstes Vorführdatum <caption=Nächstest Vorführungsdatum> <fielduse=edit> <prompt=Nächstes Vprführungsdatum> <sort=20>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Nächstest Vorführungsdatum", Description:="nächstes Vorführdatum", ShortName:="Nächstest Vorführungsdatum", Prompt:="Nächstes Vprführungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=20)>
@@ -429,7 +429,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: AccKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="AccKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="AccKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Kontonummer")>
   <System.ComponentModel.Description("Feld: AccKey. <caption=Kontonummer> <fielduse=edit> <prompt=Kontonummer> <sort=21>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kontonummer", ShortName:="Kontonummer", Prompt:="Kontonummer", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -446,7 +446,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: AccKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="AccKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="AccKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Kontonummer")>
   <System.ComponentModel.Description("Feld: AccKey. <caption=Kontonummer> <fielduse=edit> <prompt=Kontonummer> <sort=21>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kontonummer", ShortName:="Kontonummer", Prompt:="Kontonummer", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=21)>
@@ -479,7 +479,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: CostCenterKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Kostenstelle")>
   <System.ComponentModel.Description("Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=edit> <prompt=Kostenstelle> <sort=22>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -497,7 +497,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: CostCenterKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="CostCenterKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Kostenstelle")>
   <System.ComponentModel.Description("Feld: CostCenterKey. <caption=Kostenstelle> <fielduse=edit> <prompt=Kostenstelle> <sort=22>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=22)>
@@ -525,7 +525,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: ProfitCenterKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Kostenträger")>
   <System.ComponentModel.Description("Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=edit> <prompt=Kostenträger> <sort=23>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -543,7 +543,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: ProfitCenterKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="ProfitCenterKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Kostenträger")>
   <System.ComponentModel.Description("Feld: ProfitCenterKey. <caption=Kostenträger> <fielduse=edit> <prompt=Kostenträger> <sort=23>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=23)>
@@ -571,7 +571,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: NbrRadio</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NbrRadio", MaxLength:=25, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NbrRadio", MaxLength:=25, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Funknummer")>
   <System.ComponentModel.Description("Feld: NbrRadio. <caption=Funknummer> <fielduse=edit> <prompt=Nummer des Funkrufs> <sort=24>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Funknummer", ShortName:="Funknummer", Prompt:="Nummer des Funkrufs", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=24)>
@@ -587,7 +587,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: StatusKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="StatusKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCarStatus", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="StatusKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCarStatus", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Fahrzeugstatus")>
   <System.ComponentModel.Description("Feld: StatusKey. <caption=Fahrzeugstatus> <fielduse=edit> <prompt=Status des Fahrzeugs> <sort=25>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeugstatus", ShortName:="Fahrzeugstatus", Prompt:="Status des Fahrzeugs", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -604,7 +604,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: StatusKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="StatusKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCarStatus", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="StatusKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCarStatus", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Fahrzeugstatus")>
   <System.ComponentModel.Description("Feld: StatusKey. <caption=Fahrzeugstatus> <fielduse=edit> <prompt=Status des Fahrzeugs> <sort=25>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Fahrzeugstatus", ShortName:="Fahrzeugstatus", Prompt:="Status des Fahrzeugs", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=25)>
@@ -626,7 +626,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: Notes</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Notes", MaxLength:=2000, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Notes", MaxLength:=2000, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Bemerkungen")>
   <System.ComponentModel.Description("Feld: Notes. <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen> <sort=26>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Bemerkungen", ShortName:="Bemerkungen", Prompt:="Bemerkungen", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=26)>
@@ -642,7 +642,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: Tare</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Tare", MaxLength:=15, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="Tare", MaxLength:=15, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Leergewicht")>
   <System.ComponentModel.Description("Feld: Tare. <caption=Leergewicht> <fielduse=edit> <prompt=Leergewicht des Fahrzeugs> <sort=27>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Leergewicht", ShortName:="Leergewicht", Prompt:="Leergewicht des Fahrzeugs", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=27)>
@@ -659,7 +659,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: TotalWeight</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TotalWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TotalWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Gesamtgewicht")>
   <System.ComponentModel.Description("Feld: TotalWeight. <caption=Gesamtgewicht> <fielduse=edit> <prompt=Gesamtgewicht des Fahrzeuges> <sort=28>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Gesamtgewicht", ShortName:="Gesamtgewicht", Prompt:="Gesamtgewicht des Fahrzeuges", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=28)>
@@ -676,7 +676,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: TotalTrainWeight</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TotalTrainWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="TotalTrainWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Zugsgewicht")>
   <System.ComponentModel.Description("Feld: TotalTrainWeight. <caption=Zugsgewicht> <fielduse=edit> <prompt=Zugsgewicht des Fahrzeugesgen> <sort=29>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Zugsgewicht", ShortName:="Zugsgewicht", Prompt:="Zugsgewicht des Fahrzeugesgen", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=29)>
@@ -693,7 +693,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: PayLoadWeight</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="PayLoadWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="PayLoadWeight", MaxLength:=15, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Ladegewicht")>
   <System.ComponentModel.Description("Feld: PayLoadWeight. <caption=Ladegewicht> <fielduse=edit> <prompt=Total Ladegewicht des Fahrzeuges> <sort=30>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Ladegewicht", ShortName:="Ladegewicht", Prompt:="Total Ladegewicht des Fahrzeuges", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=30)>
@@ -710,7 +710,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: LastTachoInspectionReportDate</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastTachoInspectionReportDate", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastTachoInspectionReportDate", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Letzer Tachiprüfbericht")>
   <System.ComponentModel.Description("Feld: LastTachoInspectionReportDate. <caption=Letzer Tachiprüfbericht> <fielduse=edit> <prompt=Datum de letzten Tachoprüfberichtes> <sort=31>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Letzer Tachiprüfbericht", ShortName:="Letzer Tachiprüfbericht", Prompt:="Datum de letzten Tachoprüfberichtes", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=31)>
@@ -726,7 +726,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: LastTachoInspectionReport</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastTachoInspectionReport", MaxLength:=1000, Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="LastTachoInspectionReport", MaxLength:=1000, Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Letzer Tachiprüfbericht")>
   <System.ComponentModel.Description("Feld: LastTachoInspectionReport. <caption=Letzer Tachiprüfbericht> <fielduse=edit> <prompt=Letzter Tachoprüfberichtes> <sort=32>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Letzer Tachiprüfbericht", ShortName:="Letzer Tachiprüfbericht", Prompt:="Letzter Tachoprüfberichtes", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=32)>
@@ -742,7 +742,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: NextTachoInspectionReportDate</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NextTachoInspectionReportDate", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="NextTachoInspectionReportDate", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Nächster Tachiprüfbericht")>
   <System.ComponentModel.Description("Feld: NextTachoInspectionReportDate. <caption=Nächster Tachiprüfbericht> <fielduse=edit> <prompt=Datum des nächsten Tachoprüfberichtes> <sort=33>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Nächster Tachiprüfbericht", ShortName:="Nächster Tachiprüfbericht", Prompt:="Datum des nächsten Tachoprüfberichtes", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=33)>
@@ -758,7 +758,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: InternalCar</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="InternalCar", Usage:=Ixtelix.Data.Usage.AllowEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="InternalCar", Usage:=Ixtelix.Data.Usage.Edit)>
   <System.ComponentModel.DisplayName("Ist ein Firmenfahrzeug")>
   <System.ComponentModel.Description("Feld: InternalCar. <caption=Ist ein Firmenfahrzeug> <fielduse=edit> <prompt=Ist ein Firmenfahrzeug> <sort=34>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Ist ein Firmenfahrzeug", ShortName:="Ist ein Firmenfahrzeug", Prompt:="Ist ein Firmenfahrzeug", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=34)>
@@ -775,7 +775,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: RelatedAddressKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="RelatedAddressKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="RelatedAddressKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Zugehörige Adresse")>
   <System.ComponentModel.Description("Feld: RelatedAddressKey. <caption=Zugehörige Adresse> <fielduse=edit> <prompt=Wagen gehört zu Adresse> <sort=35>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Zugehörige Adresse", ShortName:="Zugehörige Adresse", Prompt:="Wagen gehört zu Adresse", AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -793,7 +793,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: RelatedAddressKey</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="RelatedAddressKey", Usage:=Ixtelix.Data.Usage.AllowEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="RelatedAddressKey", Usage:=Ixtelix.Data.Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
   <System.ComponentModel.DisplayName("Zugehörige Adresse")>
   <System.ComponentModel.Description("Feld: RelatedAddressKey. <caption=Zugehörige Adresse> <fielduse=edit> <prompt=Wagen gehört zu Adresse> <sort=35>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Zugehörige Adresse", ShortName:="Zugehörige Adresse", Prompt:="Wagen gehört zu Adresse", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=35)>
@@ -822,7 +822,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: DateEdited</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.NoEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)>
   <System.ComponentModel.DisplayName("Aenderungsdatum")>
   <System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=37>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=37)>
@@ -837,7 +837,7 @@ Public Class Vehicle
   End Property
 
   ''' <summary>Feld: UserEdited</summary>
-  <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", MaxLength:=25, Usage:=Ixtelix.Data.Usage.NoEdit)>
+  <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", MaxLength:=25, Usage:=Ixtelix.Data.Usage.View)>
   <System.ComponentModel.DisplayName("Erfasser")>
   <System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=38>")>
   <System.ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=38)>

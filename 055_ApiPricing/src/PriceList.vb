@@ -90,7 +90,7 @@ Public Class PriceList
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
   <EntityMemberMetadataAttribute(FieldName:="PListName",
-           Usage:=Usage.Editable,
+           Usage:=Usage.Edit,
            MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
@@ -119,7 +119,7 @@ Public Class PriceList
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
   <EntityMemberMetadataAttribute(FieldName:="PriceListDesc",
-           Usage:=Usage.Editable,
+           Usage:=Usage.Edit,
            MaxLength:=500)>
   <Editable(True)>
   <Browsable(True)>
@@ -224,7 +224,7 @@ Public Class PriceList
             Order:=5,
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
-  <EntityMemberMetadataAttribute(FieldName:="IsActiv", Usage:=Usage.Editable)>
+  <EntityMemberMetadataAttribute(FieldName:="IsActiv", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property IsActiv As Boolean
@@ -252,7 +252,7 @@ Public Class PriceList
             Order:=6,
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
-  <EntityMemberMetadataAttribute(FieldName:="DatebyParts", Usage:=Usage.Editable)>
+  <EntityMemberMetadataAttribute(FieldName:="DatebyParts", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DatebyParts As Boolean
@@ -309,7 +309,7 @@ Public Class PriceList
             Order:=8,
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
-  <EntityMemberMetadataAttribute(FieldName:="ValidTo", Usage:=Usage.Editable)>
+  <EntityMemberMetadataAttribute(FieldName:="ValidTo", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property ValidTo As Date?
@@ -367,7 +367,7 @@ Public Class PriceList
             Order:=11,
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
-  <EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Usage.Viewable)>
+  <EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited As DateTime
@@ -393,7 +393,7 @@ Public Class PriceList
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
   <EntityMemberMetadataAttribute(FieldName:="UserEdited",
-           Usage:=Usage.Viewable,
+           Usage:=Usage.View,
            MaxLength:=25)>
   <Editable(False)>
   <Browsable(True)>

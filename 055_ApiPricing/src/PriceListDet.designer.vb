@@ -79,7 +79,7 @@ Public Class PriceListDet
     <DisplayName("Artikel")> _
     <Description("Feld: PartsKey. Key to parts only by priclist parts <caption=Artikel> <fielduse=edit> <prompt=Artikel> <sort=3>")> _
     <Display(Name:="Artikel", Description:="Key to parts only by priclist parts", ShortName:="Artikel", Prompt:="Artikel", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="PartsKey", Usage:=Usage.Editable, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="PartsKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
     <Editable(False)> _
     <Browsable(False)> _
     Public Property PartKey() As System.Nullable(Of System.Guid)
@@ -95,7 +95,7 @@ Public Class PriceListDet
     <DisplayName("Artikel")> _
     <Description("Feld: PartsKey. Key to parts only by priclist parts <caption=Artikel> <fielduse=edit> <prompt=Artikel> <sort=3>")> _
     <Display(Name:="Artikel", Description:="Key to parts only by priclist parts", ShortName:="Artikel", Prompt:="Artikel", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="PartsKey", Usage:=Usage.Editable, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="PartsKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
     <Editable(True)> _
     <Browsable(True)> _
     Public ReadOnly Property Part() As Ixtelix.Data.DataRowObject
@@ -127,7 +127,7 @@ Public Class PriceListDet
     <DisplayName("Behälter")> _
     <Description("Feld: ObjectItemsKey. key to tblObjectItems used by pricelist for objects, docking and Waste <caption=Behälter> <fielduse=edit> <prompt=Behälter wählen> <sort=4>")> _
     <Display(Name:="Behälter", Description:="key to tblObjectItems used by pricelist for objects, docking and Waste", ShortName:="Behälter", Prompt:="Behälter wählen", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="ObjectItemsKey", Usage:=Usage.Editable, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="ObjectItemsKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
     <Editable(False)> _
     <Browsable(False)> _
     Public Property ObjectItemKey() As System.Nullable(Of System.Guid)
@@ -143,7 +143,7 @@ Public Class PriceListDet
     <DisplayName("Behälter")> _
     <Description("Feld: ObjectItemsKey. key to tblObjectItems used by pricelist for objects, docking and Waste <caption=Behälter> <fielduse=edit> <prompt=Behälter wählen> <sort=4>")> _
     <Display(Name:="Behälter", Description:="key to tblObjectItems used by pricelist for objects, docking and Waste", ShortName:="Behälter", Prompt:="Behälter wählen", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="ObjectItemsKey", Usage:=Usage.Editable, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="ObjectItemsKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")> _
     <Editable(True)> _
     <Browsable(True)> _
     Public ReadOnly Property ObjectItem() As Ixtelix.Data.DataRowObject
@@ -175,7 +175,7 @@ Public Class PriceListDet
     <DisplayName("Abfallarten")> _
     <Description("Feld: WasteTypeKey. key to Wastetypes <caption=Abfallarten> <fielduse=edit> <prompt=Abfallarten> <sort=5>")> _
     <Display(Name:="Abfallarten", Description:="key to Wastetypes", ShortName:="Abfallarten", Prompt:="Abfallarten", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="WasteTypeKey", Usage:=Usage.Editable, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblWasteType", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="WasteTypeKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblWasteType", PkFieldName:="Key")> _
     <Editable(False)> _
     <Browsable(False)> _
     Public Property WasteTypeKey() As System.Nullable(Of System.Guid)
@@ -191,7 +191,7 @@ Public Class PriceListDet
     <DisplayName("Abfallarten")> _
     <Description("Feld: WasteTypeKey. key to Wastetypes <caption=Abfallarten> <fielduse=edit> <prompt=Abfallarten> <sort=5>")> _
     <Display(Name:="Abfallarten", Description:="key to Wastetypes", ShortName:="Abfallarten", Prompt:="Abfallarten", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="WasteTypeKey", Usage:=Usage.Editable, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblWasteType", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="WasteTypeKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblWasteType", PkFieldName:="Key")> _
     <Editable(True)> _
     <Browsable(True)> _
     Public ReadOnly Property WasteType() As Ixtelix.Data.DataRowObject
@@ -223,7 +223,7 @@ Public Class PriceListDet
     <DisplayName("Behältertyp")> _
     <Description("Feld: ObjectTypeKey. key to Objecttype <caption=Behältertyp> <fielduse=edit> <prompt=Behältertyp> <sort=6>")> _
     <Display(Name:="Behältertyp", Description:="key to Objecttype", ShortName:="Behältertyp", Prompt:="Behältertyp", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.Editable, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")> _
     <Editable(False)> _
     <Browsable(False)> _
     Public Property ObjectTypeKey() As System.Nullable(Of System.Guid)
@@ -239,7 +239,7 @@ Public Class PriceListDet
     <DisplayName("Behältertyp")> _
     <Description("Feld: ObjectTypeKey. key to Objecttype <caption=Behältertyp> <fielduse=edit> <prompt=Behältertyp> <sort=6>")> _
     <Display(Name:="Behältertyp", Description:="key to Objecttype", ShortName:="Behältertyp", Prompt:="Behältertyp", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.Editable, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="ObjectTypeKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblObjectTypes", PkFieldName:="Key")> _
     <Editable(True)> _
     <Browsable(True)> _
     Public ReadOnly Property ObjectType() As Ixtelix.Data.DataRowObject
@@ -292,7 +292,7 @@ Public Class PriceListDet
     <DisplayName("Gültig bis")> _
     <Description("Feld: ValidTo. valid to date <caption=Gültig bis> <fielduse=edit> <prompt=Gültig bis> <sort=8>")> _
     <Display(Name:="Gültig bis", Description:="valid to date", ShortName:="Gültig bis", Prompt:="Gültig bis", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="ValidTo", Usage:=Usage.Editable)> _
+    <EntityMemberMetadata(FieldName:="ValidTo", Usage:=Usage.Edit)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property ValidTo() As System.Nullable(Of System.DateTime)
@@ -312,7 +312,7 @@ Public Class PriceListDet
     <DisplayName("Gewicht von")> _
     <Description("Feld: WeightFrom. only by Kehrichtpreisliste valid wheigt from <caption=Gewicht von> <fielduse=edit> <prompt=Gewicht von> <sort=9>")> _
     <Display(Name:="Gewicht von", Description:="only by Kehrichtpreisliste valid wheigt from", ShortName:="Gewicht von", Prompt:="Gewicht von", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="WeightFrom", Usage:=Usage.Editable)> _
+    <EntityMemberMetadata(FieldName:="WeightFrom", Usage:=Usage.Edit)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property WeightFrom() As System.Single
@@ -328,7 +328,7 @@ Public Class PriceListDet
     <DisplayName("Gewicht bis")> _
     <Description("Feld: WeightTo. only by Kehrichtpreisliste valid wheigt to <caption=Gewicht bis> <fielduse=edit> <prompt=Gewicht bis> <sort=10>")> _
     <Display(Name:="Gewicht bis", Description:="only by Kehrichtpreisliste valid wheigt to", ShortName:="Gewicht bis", Prompt:="Gewicht bis", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="WeightTo", Usage:=Usage.Editable)> _
+    <EntityMemberMetadata(FieldName:="WeightTo", Usage:=Usage.Edit)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property WeightTo() As System.Single
@@ -348,7 +348,7 @@ Public Class PriceListDet
     <DisplayName("Anzahl 1")> _
     <Description("Feld: WeightOne. only by Kehrichtpreisliste valid 1 insteda of actual wheigt <caption=Anzahl 1> <fielduse=edit> <prompt=1 anstelle von Gewicht in Dokument> <sort=11>")> _
     <Display(Name:="Anzahl 1", Description:="only by Kehrichtpreisliste valid 1 insteda of actual wheigt", ShortName:="Anzahl 1", Prompt:="1 anstelle von Gewicht in Dokument", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="WeightOne", Usage:=Usage.Editable)> _
+    <EntityMemberMetadata(FieldName:="WeightOne", Usage:=Usage.Edit)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property WeightOne() As Boolean
@@ -368,7 +368,7 @@ Public Class PriceListDet
     <DisplayName("Nummer von")> _
     <Description("Feld: NbrFrom. only valid by parts pricelist valid from amount <caption=Nummer von> <fielduse=edit> <prompt=Nummer von> <sort=12>")> _
     <Display(Name:="Nummer von", Description:="only valid by parts pricelist valid from amount", ShortName:="Nummer von", Prompt:="Nummer von", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="NbrFrom", Usage:=Usage.Editable)> _
+    <EntityMemberMetadata(FieldName:="NbrFrom", Usage:=Usage.Edit)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property NbrFrom() As System.Single
@@ -388,7 +388,7 @@ Public Class PriceListDet
     <DisplayName("Nummer bis")> _
     <Description("Feld: NbrTo. only valid by parts pricelist valid to amount <caption=Nummer bis> <fielduse=edit> <prompt=Nummer bis> <sort=13>")> _
     <Display(Name:="Nummer bis", Description:="only valid by parts pricelist valid to amount", ShortName:="Nummer bis", Prompt:="Nummer bis", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="NbrTo", Usage:=Usage.Editable)> _
+    <EntityMemberMetadata(FieldName:="NbrTo", Usage:=Usage.Edit)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property NbrTo() As System.Single
@@ -408,7 +408,7 @@ Public Class PriceListDet
     <DisplayName("Preis")> _
     <Description("Feld: Price1. valid price <caption=Preis> <fielduse=edit> <prompt=Preis> <sort=14>")> _
     <Display(Name:="Preis", Description:="valid price", ShortName:="Preis", Prompt:="Preis", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="Price1", Usage:=Usage.Editable, MaxLength:=19)> _
+    <EntityMemberMetadata(FieldName:="Price1", Usage:=Usage.Edit, MaxLength:=19)> _
     <Editable(True)> _
     <Browsable(True)> _
     Public Property Price1() As System.Decimal
@@ -428,7 +428,7 @@ Public Class PriceListDet
     <DisplayName("MWST Preis")> _
     <Description("Feld: Price1VATKey. VAT of price <caption=MWST Preis> <fielduse=edit> <prompt=Mehwertsteuer für Preis> <sort=15>")> _
     <Display(Name:="MWST Preis", Description:="VAT of price", ShortName:="MWST Preis", Prompt:="Mehwertsteuer für Preis", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="Price1VATKey", Usage:=Usage.Editable, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblTaxes", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="Price1VATKey", Usage:=Usage.Edit, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblTaxes", PkFieldName:="Key")> _
     <Editable(False)> _
     <Browsable(False)> _
     Public Property Price1VATKey() As System.Nullable(Of System.Guid)
@@ -444,7 +444,7 @@ Public Class PriceListDet
     <DisplayName("MWST Preis")> _
     <Description("Feld: Price1VATKey. VAT of price <caption=MWST Preis> <fielduse=edit> <prompt=Mehwertsteuer für Preis> <sort=15>")> _
     <Display(Name:="MWST Preis", Description:="VAT of price", ShortName:="MWST Preis", Prompt:="Mehwertsteuer für Preis", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="Price1VATKey", Usage:=Usage.Editable, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTaxes", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="Price1VATKey", Usage:=Usage.Edit, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTaxes", PkFieldName:="Key")> _
     <Editable(True)> _
     <Browsable(True)> _
     Public ReadOnly Property Price1VAT() As Ixtelix.Data.DataRowObject
@@ -476,7 +476,7 @@ Public Class PriceListDet
     <DisplayName("Textcode")> _
     <Description("Feld: TextCodeKey. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=16>")> _
     <Display(Name:="Textcode", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode", Prompt:="Texcode für alternativen Text", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="TextCodeKey", Usage:=Usage.Editable, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="TextCodeKey", Usage:=Usage.DropDownText, IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
     <Editable(False)> _
     <Browsable(False)> _
     Public Property TextCodeKey() As System.Nullable(Of System.Guid)
@@ -492,7 +492,7 @@ Public Class PriceListDet
     <DisplayName("Textcode")> _
     <Description("Feld: TextCodeKey. Key to tblTextblocks, Used for alternative Text on invoice <caption=Textcode> <fielduse=ddt> <prompt=Texcode für alternativen Text> <sort=16>")> _
     <Display(Name:="Textcode", Description:="Key to tblTextblocks, Used for alternative Text on invoice", ShortName:="Textcode", Prompt:="Texcode für alternativen Text", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="TextCodeKey", Usage:=Usage.Editable, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="TextCodeKey", Usage:=Usage.DropDownText, IsForeignKey:=True, NoSearch:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key")> _
     <Editable(True)> _
     <Browsable(True)> _
     Public ReadOnly Property TextCode() As Ixtelix.Data.DataRowObject
@@ -524,7 +524,7 @@ Public Class PriceListDet
     <DisplayName("Aenderungsdatum")> _
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=18>")> _
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.CanBeEmpty)> _
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)> _
     <Editable(False)> _
     <Browsable(True)> _
     Public ReadOnly Property DateEdited() As System.DateTime
@@ -541,7 +541,7 @@ Public Class PriceListDet
     <DisplayName("Erfasser")> _
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=19>")> _
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.CanBeEmpty, MaxLength:=25)> _
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)> _
     <Editable(False)> _
     <Browsable(True)> _
     Public ReadOnly Property UserEdited() As System.String

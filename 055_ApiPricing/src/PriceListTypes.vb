@@ -183,7 +183,7 @@ Public Class PriceListType
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
   <EntityMemberMetadataAttribute(FieldName:="Description",
-           Usage:=Usage.Editable,
+           Usage:=Usage.Edit,
            MaxLength:=1000)>
   <Editable(True)>
   <Browsable(True)>
@@ -212,7 +212,7 @@ Public Class PriceListType
             Order:=4,
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
-  <EntityMemberMetadataAttribute(FieldName:="IsSystemType", Usage:=Usage.Viewable)>
+  <EntityMemberMetadataAttribute(FieldName:="IsSystemType", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
   Public Property IsSystemType As Boolean
@@ -241,7 +241,7 @@ Public Class PriceListType
             Order:=6,
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
-  <EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Usage.Viewable)>
+  <EntityMemberMetadataAttribute(FieldName:="DateEdited", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited As DateTime
@@ -267,7 +267,7 @@ Public Class PriceListType
             AutoGenerateField:=True,
             AutoGenerateFilter:=True)>
   <EntityMemberMetadataAttribute(FieldName:="UserEdited",
-           Usage:=Usage.Viewable,
+           Usage:=Usage.View,
            MaxLength:=25)>
   <Editable(False)>
   <Browsable(True)>

@@ -149,7 +149,7 @@ Public Class PriceSource
    ''' </summary>
    <Ixtelix.Data.EntityMemberMetadata(
        FieldName:="ShortCode",
-       Usage:=Ixtelix.Data.Usage.Data,
+       Usage:=Ixtelix.Data.Usage.Edit,
        MaxLength:=2)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "ShortCode" & ". " &
@@ -181,7 +181,7 @@ Public Class PriceSource
    ''' </summary>
    <Ixtelix.Data.EntityMemberMetadata(
        FieldName:="LongText",
-       Usage:=Ixtelix.Data.Usage.Data,
+       Usage:=Ixtelix.Data.Usage.Edit,
        MaxLength:=100)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "LongText" & ". " &
@@ -214,7 +214,7 @@ Public Class PriceSource
    ''' </summary>
    <Ixtelix.Data.EntityMemberMetadata(
        FieldName:="Notes",
-       Usage:=Ixtelix.Data.Usage.Data,
+       Usage:=Ixtelix.Data.Usage.Edit,
        MaxLength:=1000)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "Notes" & ". " &
@@ -246,7 +246,7 @@ Public Class PriceSource
    ''' </summary>
    <Ixtelix.Data.EntityMemberMetadata(
        FieldName:="DateEdited",
-       Usage:=Ixtelix.Data.Usage.Info)>
+       Usage:=Ixtelix.Data.Usage.View)>
    <Editable(False)>
    <System.ComponentModel.Description("Feld: " & "DateEdited" & ". " &
                                      "<caption=Aenderungsdatum> " &
@@ -276,7 +276,7 @@ Public Class PriceSource
    <Ixtelix.Data.EntityMemberMetadata(
        FieldName:="UserEdited",
        MaxLength:=25,
-       Usage:=Ixtelix.Data.Usage.Info)>
+       Usage:=Ixtelix.Data.Usage.View)>
    <Editable(False)>
    <System.ComponentModel.Description("Feld: " & "UserEdited" & ". " &
                                      "<caption=Erfasser> " &

@@ -40,7 +40,7 @@ Public Class PricingBase
   ''' </summary>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), DisplayName("Key"),
    Editable(True), Browsable(False),
-   EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKeyField, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True),
+   EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True),
    Display(Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False, Name:="Key", ShortName:="Key")>
   Public ReadOnly Property Key As Guid
     Get
@@ -55,7 +55,7 @@ Public Class PricingBase
   ''' </summary>
   <Description("Feld: SchemeNr. <caption=Preisschema-Nr.> <fielduse=mand> <prompt=Nr. des Preisschemas> <sort=2>"), DisplayName("Preisschema-Nr."),
    Editable(True), Required, Browsable(True),
-   EntityMemberMetadata(FieldName:="SchemeNr", Usage:=Usage.BusinessKeyField),
+   EntityMemberMetadata(FieldName:="SchemeNr", Usage:=Usage.Mandatory),
    Display(Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Nr. des Preisschemas", Name:="Preisschema-Nr.", ShortName:="Preisschema-Nr.")>
   Public Property SchemeNr As Integer
     Get
@@ -72,7 +72,7 @@ Public Class PricingBase
   ''' </summary>
   <Description("Feld: Scheme. <caption=Preisschemaname> <fielduse=edit> <prompt=Name des Preisschemas> <sort=3>"), DisplayName("Preisschemaname"),
    Editable(True), Browsable(True),
-   EntityMemberMetadata(FieldName:="Scheme", Usage:=Usage.EditableField, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="Scheme", Usage:=Usage.Edit, MaxLength:=25),
    Display(Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Name des Preisschemas", Name:="Preisschemaname", ShortName:="Preisschemaname")>
   Public Property Scheme As String
     Get
@@ -88,7 +88,7 @@ Public Class PricingBase
   ''' </summary>
   <Description("Feld: IsDefault. Flag for the standard scheme, can always only be one !!! <caption=Standardschema> <fielduse=edit> <prompt=Standardschema> <sort=4>"), DisplayName("Standardschema"),
    Editable(True), Browsable(True),
-   EntityMemberMetadata(FieldName:="IsDefault", Usage:=Usage.EditableField),
+   EntityMemberMetadata(FieldName:="IsDefault", Usage:=Usage.Edit),
    Display(Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Standardschema", ShortName:="Standardschema", Name:="Standardschema", Description:="Flag for the standard scheme, can always only be one !!!")>
   Public Property IsDefault As Boolean
     Get
@@ -107,7 +107,7 @@ Public Class PricingBase
   ''' </summary>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=6>"), DisplayName("Aenderungsdatum"),
    Editable(False), Browsable(True),
-   EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewField),
+   EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View),
    Display(Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True, ShortName:="Aenderungsdatum", Name:="Aenderungsdatum", Prompt:="Aenderungsdatum")>
   Public ReadOnly Property DateEdited As DateTime
     Get
@@ -122,7 +122,7 @@ Public Class PricingBase
   ''' </summary>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=7>"), DisplayName("Erfasser"),
    Editable(False), Browsable(True),
-   EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewField, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25),
    Display(Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True, Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser")>
   Public ReadOnly Property UserEdited As String
     Get
@@ -333,7 +333,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"), DisplayName("Key"),
    Editable(True), Browsable(False),
-   EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKeyField, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True),
+   EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True),
    Display(Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False, Name:="Key", ShortName:="Key")>
   Public ReadOnly Property Key As Guid
     Get
@@ -346,7 +346,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: PriceBaseKey. key to tblpricingbase <caption=Preisbasis> <fielduse=hidden> <prompt=Preisbasis> <sort=2>"), DisplayName("Preisbasis"),
   Editable(False), Browsable(False),
-  EntityMemberMetadata(FieldName:="PriceBaseKey", Usage:=Usage.PrimaryKeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingBase", PkFieldName:="Key"),
+  EntityMemberMetadata(FieldName:="PriceBaseKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingBase", PkFieldName:="Key"),
   Display(AutoGenerateField:=False, AutoGenerateFilter:=False, Prompt:="Preisbasis", ShortName:="Preisbasis", Name:="Preisbasis", Description:="key to tblpricingbase")>
   Public Property PriceBaseKey() As Guid
     Get
@@ -364,7 +364,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: PriceBaseKey. key to tblpricingbase <caption=Preisbasis> <fielduse=hidden> <prompt=Preisbasis> <sort=2>"), DisplayName("Preisbasis"),
   Editable(True), Browsable(True),
-  EntityMemberMetadata(FieldName:="PriceBaseKey", Usage:=Usage.PrimaryKeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingBase", PkFieldName:="Key"),
+  EntityMemberMetadata(FieldName:="PriceBaseKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingBase", PkFieldName:="Key"),
   Display(Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False, Prompt:="Preisbasis", ShortName:="Preisbasis", Name:="Preisbasis", Description:="key to tblpricingbase")>
   Public ReadOnly Property PriceBase() As PricingBase
     Get
@@ -389,7 +389,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: PriceTypeKey. key to tblpricingtypes  sort=3 <caption=Preistyp> <fielduse=hidden> <prompt=Preistyp> <sort=3>"), DisplayName("Preistyp"),
   Editable(False), Browsable(False),
-  EntityMemberMetadata(FieldName:="PriceTypeKey", Usage:=Usage.PrimaryKeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingTypes", PkFieldName:="Key"),
+  EntityMemberMetadata(FieldName:="PriceTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingTypes", PkFieldName:="Key"),
   Display(AutoGenerateField:=False, AutoGenerateFilter:=False, Prompt:="Preistyp", ShortName:="Preistyp", Name:="Preistyp", Description:="key to tblpricingtypes sort=3")>
   Public Property PriceTypeKey() As Guid
     Get
@@ -407,7 +407,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: PriceTypeKey. key to tblpricingtypes  sort=3 <caption=Preistyp> <fielduse=hidden> <prompt=Preistyp> <sort=3>"), DisplayName("Preistyp"),
   Editable(True), Browsable(True),
-  EntityMemberMetadata(FieldName:="PriceTypeKey", Usage:=Usage.PrimaryKeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingTypes", PkFieldName:="Key"),
+  EntityMemberMetadata(FieldName:="PriceTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPricingTypes", PkFieldName:="Key"),
   Display(Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False, Prompt:="Preistyp", ShortName:="Preistyp", Name:="Preistyp", Description:="key to tblpricingtypes sort=3")>
   Public ReadOnly Property PriceType() As PricingType
     Get
@@ -428,7 +428,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=5>"), DisplayName("Aenderungsdatum"),
   Editable(False), Browsable(True),
-  EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewField),
+  EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View),
   Display(Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Aenderungsdatum", ShortName:="Aenderungsdatum", Name:="Aenderungsdatum")>
   Public ReadOnly Property DateEdited As DateTime
     Get
@@ -441,7 +441,7 @@ Friend Class PricingBaseDet
   ''' </summary>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=6>"), DisplayName("Erfasser"),
   Editable(False), Browsable(True),
-  EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewField, MaxLength:=25),
+  EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25),
   Display(Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Erfasser", ShortName:="Erfasser", Name:="Erfasser")>
   Public ReadOnly Property UserEdited As String
     Get

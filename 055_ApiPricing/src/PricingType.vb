@@ -78,7 +78,7 @@ Public Class PricingType
    ''' </summary>
    <EntityMemberMetadata(
        FieldName:="Typename",
-       Usage:=Ixtelix.Data.Usage.Label,
+       Usage:=Ixtelix.Data.Usage.Mandatory,
        MaxLength:=25)>
    <Editable(True)>
    <Required()>
@@ -113,7 +113,7 @@ Public Class PricingType
    ''' </summary>
    <EntityMemberMetadata(
        FieldName:="IsPricelist",
-       Usage:=Ixtelix.Data.Usage.Data)>
+       Usage:=Ixtelix.Data.Usage.Edit)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "IsPricelist" & ". " &
                                      "Flag if data are comming from a defined pricelist otherwise from a keyword " &
@@ -149,7 +149,7 @@ Public Class PricingType
    ''' </summary>
    <EntityMemberMetadata(
        FieldName:="Pricelist",
-       Usage:=Ixtelix.Data.Usage.Data)>
+       Usage:=Ixtelix.Data.Usage.DropDown)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "Pricelist" & ". " &
                                      "Key to a pricelist " &
@@ -182,7 +182,7 @@ Public Class PricingType
    ''' </summary>
    <EntityMemberMetadata(
        FieldName:="PriceKeyword",
-       Usage:=Ixtelix.Data.Usage.Data,
+       Usage:=Ixtelix.Data.Usage.Edit,
        MaxLength:=25)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "PriceKeyword" & ". " &
@@ -214,7 +214,7 @@ Public Class PricingType
    ''' </summary>
    <EntityMemberMetadata(
        FieldName:="PriceKeywordCode",
-       Usage:=Ixtelix.Data.Usage.Data,
+       Usage:=Ixtelix.Data.Usage.Edit,
        MaxLength:=3)>
    <Editable(True)>
    <System.ComponentModel.Description("Feld: " & "PriceKeywordCode" & ". " &
@@ -250,7 +250,7 @@ Public Class PricingType
    ''' </summary>
    <EntityMemberMetadata(
        FieldName:="DateEdited",
-       Usage:=Ixtelix.Data.Usage.Info)>
+       Usage:=Ixtelix.Data.Usage.View)>
    <Editable(False)>
    <System.ComponentModel.Description("Feld: " & "DateEdited" & ". " &
                                      "<caption=Aenderungsdatum> " &
@@ -280,7 +280,7 @@ Public Class PricingType
    <EntityMemberMetadata(
        FieldName:="UserEdited",
        MaxLength:=25,
-       Usage:=Ixtelix.Data.Usage.Info)>
+       Usage:=Ixtelix.Data.Usage.View)>
    <Editable(False)>
    <System.ComponentModel.Description("Feld: " & "UserEdited" & ". " &
                                      "<caption=Erfasser> " &

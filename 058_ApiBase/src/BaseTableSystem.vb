@@ -19,7 +19,7 @@ Public Class Unit
 	<DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
 	<Display(Order:=1, Name:="Key", ShortName:="Key", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 	<Editable(True), Browsable(False)>
 	Public ReadOnly Property Key As Guid
 		Get
@@ -34,7 +34,7 @@ Public Class Unit
 	<DisplayName("Einheit")>
 	<Description("Feld: UCode. Kürzel der Mengeneinheit <caption=Einheit> <fielduse=mand> <prompt=Code für die Einheit> <sort=2>")>
 	<Display(Order:=2, Name:="Einheit", ShortName:="Einheit", Description:="Kürzel der Mengeneinheit", Prompt:="Code für die Einheit", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="UCode", Usage:=Usage.Unique, MaxLength:=8, IsUnique:=True)>
+	<EntityMemberMetadata(FieldName:="UCode", Usage:=Usage.Mandatory, MaxLength:=8, IsUnique:=True)>
 	<Editable(True), Required, Browsable(True)>
 	Public Property UCode As String
 		Get
@@ -49,7 +49,7 @@ Public Class Unit
 	<DisplayName("Name D")>
 	<Description("Feld: NameD. Name Mengeneinheit <caption=Name D> <fielduse=edit> <prompt=Name Deutsch> <sort=3>")>
 	<Display(Order:=3, Name:="Name D", ShortName:="Name D", Description:="Name Mengeneinheit", Prompt:="Name Deutsch", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="NameD", Usage:=Usage.None, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="NameD", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property NameD As String
 		Get
@@ -63,7 +63,7 @@ Public Class Unit
 	<DisplayName("Name F")>
 	<Description("Feld: NameF. Name Mengeneinheit <caption=Name F> <fielduse=edit> <prompt=Name Französisch> <sort=4>")>
 	<Display(Order:=4, Name:="Name F", ShortName:="Name F", Description:="Name Mengeneinheit", Prompt:="Name Französisch", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="NameF", Usage:=Usage.None, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="NameF", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property NameF As String
 		Get
@@ -77,7 +77,7 @@ Public Class Unit
 	<DisplayName("Name I")>
 	<Description("Feld: NameI. Name Mengeneinheit <caption=Name I> <fielduse=edit> <prompt=Name Italienisch> <sort=5>")>
 	<Display(Order:=5, Name:="Name I", ShortName:="Name I", Description:="Name Mengeneinheit", Prompt:="Name Italienisch", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="NameI", Usage:=Usage.None, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="NameI", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property NameI As String
 		Get
@@ -91,7 +91,7 @@ Public Class Unit
 	<DisplayName("Name E")>
 	<Description("Feld: NameE. Name Mengeneinheit <caption=Name E> <fielduse=edit> <prompt=Name Englisch> <sort=6>")>
 	<Display(Order:=6, Name:="Name E", ShortName:="Name E", Description:="Name Mengeneinheit", Prompt:="Name Englisch", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="NameE", Usage:=Usage.None, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="NameE", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property NameE As String
 		Get
@@ -105,7 +105,7 @@ Public Class Unit
 	<DisplayName("Aenderungsdatum")>
 	<Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=8>")>
 	<Display(Order:=8, Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Readonly)>
+	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
 	<Editable(False), Browsable(True)>
 	Public ReadOnly Property DateEdited As Date
 		Get
@@ -118,7 +118,7 @@ Public Class Unit
 	<DisplayName("Erfasser")>
 	<Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=9>")>
 	<Display(Order:=9, Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Readonly, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
 	<Editable(False), Browsable(True)>
 	Public ReadOnly Property UserEdited As String
 		Get
@@ -254,7 +254,7 @@ Public Class VarText
 	<DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
 	<Display(Order:=1, Name:="Key", ShortName:="Key", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 	<Editable(True), Browsable(False)>
 	Public ReadOnly Property Key As Guid
 		Get
@@ -265,7 +265,7 @@ Public Class VarText
 	<DisplayName("Variabelname")>
 	<Description("Feld: VarName. Varname used in code to keep it <caption=Variabelname> <fielduse=mand> <prompt=Name der Variabeln> <sort=2>")>
 	<Display(Order:=2, Name:="Variabelname", ShortName:="Variabelname", Description:="Varname used in code to keep it", Prompt:="Name der Variabeln", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="VarName", Usage:=Usage.Unique, MaxLength:=15)>
+	<EntityMemberMetadata(FieldName:="VarName", Usage:=Usage.Mandatory, MaxLength:=15)>
 	<Editable(True), Required, Browsable(True)>
 	Public Property VarName As String
 		Get
@@ -280,7 +280,7 @@ Public Class VarText
 	<DisplayName("VarAbrev")>
 	<Description("Feld: VarAbrev. Abrev always with $ in front <captionkurzname=> <fielduse=mand> <prompt=Abkürzung des Variabelnamens> <sort=3>")>
 	<Display(Order:=3, Description:="Abrev always with $ in front", Prompt:="Abkürzung des Variabelnamens", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="VarAbrev", MaxLength:=15, Usage:=Usage.Unique)>
+	<EntityMemberMetadata(FieldName:="VarAbrev", MaxLength:=15, Usage:=Usage.Mandatory)>
 	<Editable(True), Browsable(True), Required>
 	Public Property VarAbrev As String
 		Get
@@ -296,7 +296,7 @@ Public Class VarText
 	<DisplayName("Inhalt")>
 	<Description("Feld: Desc. Description of the var used <caption=Inhalt> <fielduse=edit> <prompt=Unhalt der Variabeln> <sort=4>")>
 	<Display(Order:=4, Name:="Inhalt", ShortName:="Inhalt", Description:="Description of the var used", Prompt:="Unhalt der Variabeln", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.None, MaxLength:=2000)>
+	<EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=2000)>
 	<Editable(True), Browsable(True)>
 	Public Property Desc As String
 		Get
@@ -310,7 +310,7 @@ Public Class VarText
 	<DisplayName("Aenderungsdatum")>
 	<Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=6>")>
 	<Display(Order:=6, Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Readonly)>
+	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
 	<Editable(False), Browsable(True)>
 	Public ReadOnly Property DateEdited As Date
 		Get
@@ -323,7 +323,7 @@ Public Class VarText
 	<DisplayName("Erfasser")>
 	<Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=7>")>
 	<Display(Order:=7, Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Readonly, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
 	<Editable(False), Browsable(True)>
 	Public ReadOnly Property UserEdited As String
 		Get

@@ -256,7 +256,7 @@ Public Class Company
     <DisplayName("Mandantenname 2")>
     <Description("Feld: CompanyName2. Comments <caption=Mandantenname 2> <fielduse=edit> <prompt=Mandantenname> <sort=4>")>
     <Display(Name:="Mandantenname 2", Description:="Comments", ShortName:="Mandantenname 2", Prompt:="Mandantenname", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(CompanyName2), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(CompanyName2), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property CompanyName2 As String
@@ -271,7 +271,7 @@ Public Class Company
     <DisplayName("Passwort")>
     <Description("Feld: CompanyPw. password crypted <caption=Passwort> <fielduse=edit> <prompt=Mandantenpasswort> <sort=5>")>
     <Display(Name:="Passwort", Description:="password crypted", ShortName:="Passwort", Prompt:="Mandantenpasswort", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(CompanyPw), Usage:=Ixtelix.Data.Usage.None, MaxLength:=20)>
+    <EntityMemberMetadata(FieldName:=NameOf(CompanyPw), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=20)>
     <Editable(True)>
     <Browsable(True)>
     Public Property CompanyPw As String
@@ -303,7 +303,7 @@ Public Class Company
     <DisplayName("Mehrwertsteuer-ID")>
     <Description("Feld: USTID. <caption=Mehrwertsteuer-ID> <fielduse=edit> <prompt=MwSt. ID> <sort=7>")>
     <Display(Name:="Mehrwertsteuer-ID", ShortName:="Mehrwertsteuer-ID", Prompt:="MwSt. ID", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(USTID), Usage:=Ixtelix.Data.Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:=NameOf(USTID), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public Property USTID As String
@@ -318,7 +318,7 @@ Public Class Company
     <DisplayName("Postfach")>
     <Description("Feld: POBox. <caption=Postfach> <fielduse=edit> <prompt=Postfach> <sort=8>")>
     <Display(Name:="Postfach", ShortName:="Postfach", Prompt:="Postfach", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(POBox), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(POBox), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property POBox As String
@@ -333,7 +333,7 @@ Public Class Company
     <DisplayName("trasse")>
     <Description("Feld: Street. <caption=trasse> <fielduse=edit> <prompt=Strasse> <sort=9>")>
     <Display(Name:="trasse", ShortName:="trasse", Prompt:="Strasse", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(Street), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(Street), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Street As String
@@ -348,7 +348,7 @@ Public Class Company
     <DisplayName("Postleitzahl")>
     <Description("Feld: ZIP. from ZIP Table <caption=Postleitzahl> <fielduse=edit> <prompt=Postleitzahl> <sort=10>")>
     <Display(Name:="Postleitzahl", Description:="from ZIP Table", ShortName:="Postleitzahl", Prompt:="Postleitzahl", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(ZIP), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(ZIP), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property ZIP As String
@@ -363,7 +363,7 @@ Public Class Company
     <DisplayName("Ort")>
     <Description("Feld: Place. from ZIP Table <caption=Ort> <fielduse=edit> <prompt=Ortschaft> <sort=11>")>
     <Display(Name:="Ort", Description:="from ZIP Table", ShortName:="Ort", Prompt:="Ortschaft", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(Place), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(Place), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Place As String
@@ -378,7 +378,7 @@ Public Class Company
     <DisplayName("Telefon")>
     <Description("Feld: Phone. <caption=Telefon> <fielduse=edit> <prompt=Telefon> <sort=12>")>
     <Display(Name:="Telefon", ShortName:="Telefon", Prompt:="Telefon", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(Phone), Usage:=Ixtelix.Data.Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:=NameOf(Phone), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Phone As String
@@ -393,7 +393,7 @@ Public Class Company
     <DisplayName("Fax")>
     <Description("Feld: Fax. <caption=Fax> <fielduse=edit> <prompt=Fax> <sort=13>")>
     <Display(Name:="Fax", ShortName:="Fax", Prompt:="Fax", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(Fax), Usage:=Ixtelix.Data.Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:=NameOf(Fax), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Fax As String
@@ -408,7 +408,7 @@ Public Class Company
     <DisplayName("Mobiletelefon")>
     <Description("Feld: Mobile. <caption=Mobiletelefon> <fielduse=edit> <prompt=Mobiltelefon> <sort=14>")>
     <Display(Name:="Mobiletelefon", ShortName:="Mobiletelefon", Prompt:="Mobiltelefon", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(Mobile), Usage:=Ixtelix.Data.Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:=NameOf(Mobile), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Mobile As String
@@ -423,7 +423,7 @@ Public Class Company
     <DisplayName("PostfachWebsite")>
     <Description("Feld: WebSite. <caption=PostfachWebsite> <fielduse=edit> <prompt=Homepage> <sort=15>")>
     <Display(Name:="PostfachWebsite", ShortName:="PostfachWebsite", Prompt:="Homepage", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(WebSite), Usage:=Ixtelix.Data.Usage.None, MaxLength:=100)>
+    <EntityMemberMetadata(FieldName:=NameOf(WebSite), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=100)>
     <Editable(True)>
     <Browsable(True)>
     Public Property WebSite As String
@@ -438,7 +438,7 @@ Public Class Company
     <DisplayName("Firmenmail")>
     <Description("Feld: Email. <caption=Firmenmail> <fielduse=edit> <prompt=Firmenmail> <sort=16>")>
     <Display(Name:="Firmenmail", ShortName:="Firmenmail", Prompt:="Firmenmail", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(Email), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(Email), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property Email As String
@@ -464,7 +464,7 @@ Public Class Company
     <DisplayName("Adresse rechts")>
     <Description("Feld: AdressPostionRight. <caption=Adresse rechts> <fielduse=edit> <prompt=Briefadresse rechts> <sort=18>")>
     <Display(Name:="Adresse rechts", ShortName:="Adresse rechts", Prompt:="Briefadresse rechts", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(AdressPostionRight), Usage:=Ixtelix.Data.Usage.None)>
+    <EntityMemberMetadata(FieldName:=NameOf(AdressPostionRight), Usage:=Ixtelix.Data.Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property AdressPostionRight As Boolean
@@ -480,7 +480,7 @@ Public Class Company
     <DisplayName("Testumgebung")>
     <Description("Feld: TestEnviron. Flag to mark as testing environment <caption=Testumgebung> <fielduse=edit> <prompt=Testumgebung anzeigen> <sort=19>")>
     <Display(Name:="Testumgebung", Description:="Flag to mark as testing environment", ShortName:="Testumgebung", Prompt:="Testumgebung anzeigen", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(TestEnviron), Usage:=Ixtelix.Data.Usage.None)>
+    <EntityMemberMetadata(FieldName:=NameOf(TestEnviron), Usage:=Ixtelix.Data.Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property TestEnviron As Boolean
@@ -496,7 +496,7 @@ Public Class Company
     <DisplayName("Testname")>
     <Description("Feld: TestEnvironText. Text which should be shown at testing environment <caption=Testname> <fielduse=edit> <prompt=Name der Testumgebung> <sort=20>")>
     <Display(Name:="Testname", Description:="Text which should be shown at testing environment", ShortName:="Testname", Prompt:="Name der Testumgebung", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:=NameOf(TestEnvironText), Usage:=Ixtelix.Data.Usage.None, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:=NameOf(TestEnvironText), Usage:=Ixtelix.Data.Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property TestEnvironText As String

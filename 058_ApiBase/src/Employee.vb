@@ -33,7 +33,7 @@ Public Class Employee
 
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.HiddenOnEdit, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True), Browsable(False)>
     Public ReadOnly Property Key As Guid
         Get
@@ -48,7 +48,7 @@ Public Class Employee
     ''' </summary>
     <DisplayName("Kontakt"), Description("Feld: ContactKey. Key to Contact table <caption=Kontakt> <fielduse=edit> <prompt=Kontakt> <sort=2>")>
     <Display(Name:="Kontakt", Description:="Key to Contact table", ShortName:="Kontakt", Prompt:="Kontakt", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsUnique:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsUnique:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property ContactKey As Guid
         Get
@@ -63,7 +63,7 @@ Public Class Employee
 
     <DisplayName("Kontakt"), Description("Feld: ContactKey. Key to Contact table <caption=Kontakt> <fielduse=edit> <prompt=Kontakt> <sort=2>")>
     <Display(Name:="Kontakt", Description:="Key to Contact table", ShortName:="Kontakt", Prompt:="Kontakt", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.None, NoSearch:=True, IsUnique:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="ContactKey", Usage:=Usage.Edit, NoSearch:=True, IsUnique:=True, IsForeignKey:=True, PkTableName:="tblContacts", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property Contact As DataRowObject
         Get
@@ -83,7 +83,7 @@ Public Class Employee
 
     <DisplayName("Angestelltennummer"), Description("Feld: EmployeeNr. <caption=Angestelltennummer> <fielduse=edit> <prompt=Nummer des Angestellten> <sort=3>")>
     <Display(Name:="Angestelltennummer", ShortName:="Angestelltennummer", Prompt:="Nummer des Angestellten", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmployeeNr", Usage:=Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="EmployeeNr", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property EmployeeNr As String
         Get
@@ -97,7 +97,7 @@ Public Class Employee
 
     <DisplayName("Angestelltentyp"), Description("Feld: EmpTypeKey. Relation to Employeetype <caption=Angestelltentyp> <fielduse=edit> <prompt=Typ des Angestellten> <sort=4>")>
     <Display(Name:="Angestelltentyp", Description:="Relation to Employeetype", ShortName:="Angestelltentyp", Prompt:="Typ des Angestellten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="EmpTypeKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblEmpTypes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="EmpTypeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblEmpTypes", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property EmpTypeKey As Guid?
         Get
@@ -110,7 +110,7 @@ Public Class Employee
 
     <DisplayName("Angestelltentyp"), Description("Feld: EmpTypeKey. Relation to Employeetype <caption=Angestelltentyp> <fielduse=edit> <prompt=Typ des Angestellten> <sort=4>")>
     <Display(Name:="Angestelltentyp", Description:="Relation to Employeetype", ShortName:="Angestelltentyp", Prompt:="Typ des Angestellten", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmpTypeKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblEmpTypes", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="EmpTypeKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblEmpTypes", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property EmpType As EmpType
         Get
@@ -126,7 +126,7 @@ Public Class Employee
 
     <DisplayName("Nationalität"), Description("Feld: NationalityKey. Nationality form country table <caption=Nationalität> <fielduse=edit> <prompt=Nationalität> <sort=5>")>
     <Display(Name:="Nationalität", Description:="Nationality form country table", ShortName:="Nationalität", Prompt:="Nationalität", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="NationalityKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="NationalityKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property NationalityKey As Guid?
         Get
@@ -139,7 +139,7 @@ Public Class Employee
 
     <DisplayName("Nationalität"), Description("Feld: NationalityKey. Nationality form country table <caption=Nationalität> <fielduse=edit> <prompt=Nationalität> <sort=5>")>
     <Display(Name:="Nationalität", Description:="Nationality form country table", ShortName:="Nationalität", Prompt:="Nationalität", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="NationalityKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="NationalityKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCountries", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property Nationality As DataRowObject
         Get
@@ -157,7 +157,7 @@ Public Class Employee
 
     <DisplayName("Arbeitserlaubnis"), Description("Feld: WorkPermitType. Type of working permit <caption=Arbeitserlaubnis> <fielduse=edit> <prompt=Typ der Arbeitserlaubnis> <sort=6>")>
     <Display(Name:="Arbeitserlaubnis", Description:="Type of working permit", ShortName:="Arbeitserlaubnis", Prompt:="Typ der Arbeitserlaubnis", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="WorkPermitType", Usage:=Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="WorkPermitType", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property WorkPermitType As String
         Get
@@ -170,7 +170,7 @@ Public Class Employee
 
     <DisplayName("Anstellungsdatum"), Description("Feld: EntryDate. Entry date <caption=Anstellungsdatum> <fielduse=edit> <prompt=Datum der Anstellung> <sort=7>")>
     <Display(Name:="Anstellungsdatum", Description:="Entry date", ShortName:="Anstellungsdatum", Prompt:="Datum der Anstellung", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EntryDate", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="EntryDate", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property EntryDate As Date?
         Get
@@ -183,7 +183,7 @@ Public Class Employee
 
     <DisplayName("Austrittsdatum"), Description("Feld: ExitDate. Exit date <caption=Austrittsdatum> <fielduse=edit> <prompt=Datum des Austritts> <sort=8>")>
     <Display(Name:="Austrittsdatum", Description:="Exit date", ShortName:="Austrittsdatum", Prompt:="Datum des Austritts", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ExitDate", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="ExitDate", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property ExitDate As Date?
         Get
@@ -196,7 +196,7 @@ Public Class Employee
 
     <DisplayName("Geburtsdatum"), Description("Feld: Birthdate. Birthdate <caption=Geburtsdatum> <fielduse=edit> <prompt=Geburtsdatum> <sort=9>")>
     <Display(Name:="Geburtsdatum", Description:="Birthdate", ShortName:="Geburtsdatum", Prompt:="Geburtsdatum", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Birthdate", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="Birthdate", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property Birthdate As Date?
         Get
@@ -209,7 +209,7 @@ Public Class Employee
 
     <DisplayName("AHV Nummer"), Description("Feld: SocialsecNbr. <caption=AHV Nummer> <fielduse=edit> <prompt=AHV Nummer> <sort=10>")>
     <Display(Name:="AHV Nummer", ShortName:="AHV Nummer", Prompt:="AHV Nummer", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SocialsecNbr", Usage:=Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="SocialsecNbr", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property SocialsecNbr As String
         Get
@@ -222,7 +222,7 @@ Public Class Employee
 
     <DisplayName("Schlüsselnummer"), Description("Feld: KeyNumber. Key numer for company or car ?? <caption=Schlüsselnummer> <fielduse=edit> <prompt=Schlüsselnummer Fahrzeug/Firma> <sort=11>")>
     <Display(Name:="Schlüsselnummer", Description:="Key numer for company or car ??", ShortName:="Schlüsselnummer", Prompt:="Schlüsselnummer Fahrzeug/Firma", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="KeyNumber", Usage:=Usage.None, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="KeyNumber", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property KeyNumber As String
         Get
@@ -235,7 +235,7 @@ Public Class Employee
 
     <DisplayName("Aufwandskonto"), Description("Feld: AccKey. Key to account number <caption=Aufwandskonto> <fielduse=edit> <prompt=Kotonummer Aufwand> <sort=12>")>
     <Display(Name:="Aufwandskonto", Description:="Key to account number", ShortName:="Aufwandskonto", Prompt:="Kotonummer Aufwand", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property AccKey As Guid?
         Get
@@ -248,7 +248,7 @@ Public Class Employee
 
     <DisplayName("Aufwandskonto"), Description("Feld: AccKey. Key to account number <caption=Aufwandskonto> <fielduse=edit> <prompt=Kotonummer Aufwand> <sort=12>")>
     <Display(Name:="Aufwandskonto", Description:="Key to account number", ShortName:="Aufwandskonto", Prompt:="Kotonummer Aufwand", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="AccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property Acc As DataRowObject
         Get
@@ -264,7 +264,7 @@ Public Class Employee
 
     <DisplayName("Heimatkostenstelle"), Description("Feld: HomeCostCenterKey. Home costcenter Key to account number <caption=Heimatkostenstelle> <fielduse=edit> <prompt=Heimatkostenstelle> <sort=13>")>
     <Display(Name:="Heimatkostenstelle", Description:="Home costcenter Key to account number", ShortName:="Heimatkostenstelle", Prompt:="Heimatkostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="HomeCostCenterKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="HomeCostCenterKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property HomeCostCenterKey As Guid?
         Get
@@ -277,7 +277,7 @@ Public Class Employee
 
     <DisplayName("Heimatkostenstelle"), Description("Feld: HomeCostCenterKey. Home costcenter Key to account number <caption=Heimatkostenstelle> <fielduse=edit> <prompt=Heimatkostenstelle> <sort=13>")>
     <Display(Name:="Heimatkostenstelle", Description:="Home costcenter Key to account number", ShortName:="Heimatkostenstelle", Prompt:="Heimatkostenstelle", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="HomeCostCenterKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="HomeCostCenterKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(True), Browsable(True)>
     Public ReadOnly Property HomeCostCenter As DataRowObject
         Get
@@ -295,7 +295,7 @@ Public Class Employee
 
     <DisplayName("Beschreibung"), Description("Feld: Desc. <caption=Beschreibung> <fielduse=edit> <prompt=Beschreibung> <sort=14>")>
     <Display(Name:="Beschreibung", ShortName:="Beschreibung", Prompt:="Beschreibung", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.None, MaxLength:=2000)>
+    <EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=2000)>
     <Editable(True), Browsable(True)>
     Public Property Desc As String
         Get
@@ -308,7 +308,7 @@ Public Class Employee
 
     <DisplayName("Kurzzeichen"), Description("Feld: EmpAbbrev. <caption=Kurzzeichen> <fielduse=edit> <prompt=<caption=Kürzel des Mitarbeiters> <sort=15>")>
     <Display(Name:="Kurzzeichen", ShortName:="Kurzzeichen", Prompt:="<caption=Kürzel des Mitarbeiters", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmpAbbrev", Usage:=Usage.None, MaxLength:=10)>
+    <EntityMemberMetadata(FieldName:="EmpAbbrev", Usage:=Usage.Edit, MaxLength:=10)>
     <Editable(True), Browsable(True)>
     Public Property EmpAbbrev As String
         Get
@@ -321,7 +321,7 @@ Public Class Employee
 
     <DisplayName("Aktiv"), Description("Feld: Active. Mitarbeiter ist aktiv <caption=Aktiv> <fielduse=edit> <prompt=Mitarbeiter ist aktiv> <sort=16>")>
     <Display(Name:="Aktiv", Description:="Mitarbeiter ist aktiv", ShortName:="Aktiv", Prompt:="Mitarbeiter ist aktiv", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Active", Usage:=Usage.None)>
+    <EntityMemberMetadata(FieldName:="Active", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property Active As Boolean
         Get
@@ -335,7 +335,7 @@ Public Class Employee
 
     <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=18>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False), Browsable(True)>
     Public ReadOnly Property DateEdited As Date
         Get
@@ -347,7 +347,7 @@ Public Class Employee
 
     <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=19>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False), Browsable(True)>
     Public ReadOnly Property UserEdited As String
         Get

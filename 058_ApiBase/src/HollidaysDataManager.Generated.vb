@@ -113,7 +113,7 @@ Public Class Holiday
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Usage.ForeignKey, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <Editable(True)>
     <Browsable(False)>
@@ -153,7 +153,7 @@ Public Class Holiday
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Accessible, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=25)>
     <Display(Name:="Beschreibung", ShortName:="Beschreibung", Description:="Name of Holliday", Prompt:="Beschreibung des Feiertages", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -173,7 +173,7 @@ Public Class Holiday
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Description:="Dateedited", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(False)>
     <Browsable(True)>
@@ -190,7 +190,7 @@ Public Class Holiday
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(False)>
     <Browsable(True)>

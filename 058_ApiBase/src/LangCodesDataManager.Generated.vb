@@ -120,7 +120,7 @@ Public Class LangCode
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Usage.ForeignKey, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <Editable(True)>
     <Browsable(False)>
@@ -160,7 +160,7 @@ Public Class LangCode
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Language", Usage:=Usage.Accessible, MaxLength:=50)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Language", Usage:=Usage.Edit, MaxLength:=50)>
     <Display(Name:="Sprache", ShortName:="Sprache", Prompt:="Sprache", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -180,7 +180,7 @@ Public Class LangCode
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(False)>
     <Browsable(True)>
@@ -199,7 +199,7 @@ Public Class LangCode
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(False)>
     <Browsable(True)>

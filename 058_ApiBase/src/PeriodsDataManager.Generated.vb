@@ -110,7 +110,7 @@ Public Class Period
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Usage.ForeignKey, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <Editable(True)>
     <Browsable(False)>
@@ -172,7 +172,7 @@ Public Class Period
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="NRPeriodUnits", Usage:=Usage.Accessible)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="NRPeriodUnits", Usage:=Usage.Edit)>
     <Display(Name:="Periodenanzahl", ShortName:="Periodenanzahl", Prompt:="Anzhal EInheiten in der Periode", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -194,7 +194,7 @@ Public Class Period
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(False)>
     <Browsable(True)>
@@ -213,7 +213,7 @@ Public Class Period
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <Editable(False)>
     <Browsable(True)>

@@ -20,7 +20,7 @@ Public Class TBlockToLong
     <Display(Name:="Key", ShortName:="Key", Order:=1,
              AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <EntityMemberMetadata(FieldName:="Key",
-                          Usage:=Usage.KeyField,
+                          Usage:=Usage.Hidden,
                           NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
@@ -38,7 +38,7 @@ Public Class TBlockToLong
     <Display(Name:="Sprachcode", ShortName:="Sprachcode", Prompt:="Sprachcode von Sprachtabelle", Order:=2,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="LangCode",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.DropDown,
                           MaxLength:=3)>
     <Editable(True)>
     <Browsable(True)>
@@ -57,7 +57,7 @@ Public Class TBlockToLong
     <Display(Name:="Textblock", ShortName:="Textblock", Prompt:="Textblock in der Sprache", Order:=3,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TextBlock",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
@@ -74,7 +74,7 @@ Public Class TBlockToLong
     <Display(Name:="Beschreibung", Description:="Bemerkungen zum Textblock", ShortName:="Beschreibung", Prompt:="Ntizen", Order:=4,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="Desc",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
@@ -91,7 +91,7 @@ Public Class TBlockToLong
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=6,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="DateEdited",
-                          Usage:=Usage.UpdateStamp)>
+                          Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited As Date
@@ -107,7 +107,7 @@ Public Class TBlockToLong
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=7,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="UserEdited",
-                          Usage:=Usage.UpdateStamp,
+                          Usage:=Usage.View,
                           MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>
@@ -260,7 +260,7 @@ Public Class TextBlock
     <Display(Name:="Key", ShortName:="Key", Order:=1,
              AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <EntityMemberMetadata(FieldName:="Key",
-                          Usage:=Usage.KeyField,
+                          Usage:=Usage.Hidden,
                           NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
@@ -277,7 +277,7 @@ Public Class TextBlock
              Description:="Name of Textblockn", Prompt:="Name of Textblock", Order:=2,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TBName",
-                          Usage:=Usage.CompoundKey,
+                          Usage:=Usage.Mandatory,
                           MaxLength:=15)>
     <Editable(True)>
     <Required()>
@@ -297,7 +297,7 @@ Public Class TextBlock
     <Display(Name:="Textblocktyp", ShortName:="Textblocktyp", Description:="Type of textblock (defines probably where to use)", Prompt:="Typ des Textblocks", Order:=3,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TBType",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=15)>
     <Editable(True)>
     <Browsable(True)>
@@ -314,7 +314,7 @@ Public Class TextBlock
     <Display(Name:="Beschreibung", ShortName:="Beschreibung", Description:="Bemerkungen", Prompt:="Beschreibung des Textblocks", Order:=4,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TBDescD",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=4000, IsRtfText:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -333,7 +333,7 @@ Public Class TextBlock
     <Display(Name:="Beschreibung", ShortName:="Beschreibung", Description:="Bemerkungen", Prompt:="Beschreibung des Textblocks", Order:=5,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TBDescF",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=4000, IsRtfText:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -350,7 +350,7 @@ Public Class TextBlock
     <Display(Name:="Beschreibung", ShortName:="Beschreibung", Description:="Bemerkungen", Prompt:="Beschreibung des Textblocks", Order:=6,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TBDescI",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=4000, IsRtfText:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -367,7 +367,7 @@ Public Class TextBlock
     <Display(Name:="Beschreibung", ShortName:="Beschreibung", Description:="Bemerkungen", Prompt:="Beschreibung des Textblocks", Order:=7,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TBDescE",
-                          Usage:=Usage.LabelField,
+                          Usage:=Usage.Edit,
                           MaxLength:=4000, IsRtfText:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -386,7 +386,7 @@ Public Class TextBlock
         Description:="Nr of textblock (e.g. used in Balance)", Prompt:="Textcode in Balance verwendet", Order:=8,
         AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="TextCode",
-                          Usage:=Usage.LabelField)>
+                          Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property TextCode As Integer?
@@ -406,7 +406,7 @@ Public Class TextBlock
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=10,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="DateEdited",
-                          Usage:=Usage.UpdateStamp)>
+                          Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited As Date
@@ -421,7 +421,7 @@ Public Class TextBlock
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=11,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="UserEdited",
-                          Usage:=Usage.UpdateStamp,
+                          Usage:=Usage.View,
                           MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>

@@ -44,7 +44,7 @@ Public Class NotePrio
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.dbInternal, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   Public ReadOnly Property Key() As Guid
@@ -57,7 +57,7 @@ Public Class NotePrio
   <DisplayName("Code-Nr.")>
   <Description("Feld: Number. Shortdesc of priority <caption=Code-Nr.> <fielduse=edit> <prompt=Code-Nr. der Priorität> <sort=2>")>
   <Display(Name:="Code-Nr.", ShortName:="Code-Nr.", Description:="Shortdesc of priority", Prompt:="Code-Nr. der Priorität", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Number", Usage:=Usage.AllowEdit)>
+  <EntityMemberMetadata(FieldName:="Number", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property Number() As Integer
@@ -72,7 +72,7 @@ Public Class NotePrio
   <DisplayName("Name")>
   <Description("Feld: Name. Description of priority <caption=Name> <fielduse=edit> <prompt=Name der Priorität> <sort=3>")>
   <Display(Name:="Name", ShortName:="Name", Description:="Description of priority", Prompt:="Name der Priorität", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.AllowEdit, MaxLength:=100)>
+  <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Edit, MaxLength:=100)>
   <Editable(True)>
   <Browsable(True)>
   Public Property Name() As String
@@ -87,7 +87,7 @@ Public Class NotePrio
   <DisplayName("Ist Standard")>
   <Description("Feld: IsDefault. <caption=Ist Standard> <fielduse=edit> <prompt=Ist Standard> <sort=4>")>
   <Display(Name:="Ist Standard", ShortName:="Ist Standard", Prompt:="Ist Standard", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="IsDefault", Usage:=Usage.AllowEdit)>
+  <EntityMemberMetadata(FieldName:="IsDefault", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property IsDefault() As Boolean
@@ -102,7 +102,7 @@ Public Class NotePrio
   <DisplayName("NoteOrCrm")>
   <Description("Feld: NoteOrCrm. 0 = Both, 1 = Note, 2 = Crm <fielduse=edit> <prompt=Notiz oder Crm Typ> <sort=5>")>
   <Display(Description:="0 = Both, 1 = Note, 2 = Crm", Prompt:="Notiz oder Crm Typ", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="NoteOrCrm", Usage:=Usage.AllowEdit)>
+  <EntityMemberMetadata(FieldName:="NoteOrCrm", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property NoteOrCrm() As PriorityType?
@@ -119,7 +119,7 @@ Public Class NotePrio
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=hidden> <prompt=Aenderungsdatum> <sort=7>")>
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.dbInternal, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited() As DateTime
@@ -132,7 +132,7 @@ Public Class NotePrio
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=hidden> <prompt=Erfasser> <sort=8>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.dbInternal, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited() As String

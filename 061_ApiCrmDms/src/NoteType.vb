@@ -42,7 +42,7 @@ Public Class NoteType
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.dbInternal, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   Public ReadOnly Property Key() As Guid
@@ -55,7 +55,7 @@ Public Class NoteType
   <DisplayName("Notiztyp")>
   <Description("Feld: NoteType. Type of note shortname <caption=Notiztyp> <fielduse=edit> <prompt=Kurzbeschreibung der Notiz> <sort=2>")>
   <Display(Name:="Notiztyp", ShortName:="Notiztyp", Description:="Type of note shortname", Prompt:="Kurzbeschreibung der Notiz", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="NoteType", Usage:=Usage.AllowEdit, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="NoteType", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property NoteType() As String
@@ -72,7 +72,7 @@ Public Class NoteType
   <DisplayName("Beschreibung")>
   <Description("Feld: NoteTypeDesc. <caption=Beschreibung> <fielduse=edit> <prompt=Erläuterung zum Typ> <sort=3>")>
   <Display(Name:="Beschreibung", ShortName:="Beschreibung", Prompt:="Erläuterung zum Typ", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="NoteTypeDesc", Usage:=Usage.AllowEdit, MaxLength:=100)>
+  <EntityMemberMetadata(FieldName:="NoteTypeDesc", Usage:=Usage.Edit, MaxLength:=100)>
   <Editable(True)>
   <Browsable(True)>
   Public Property NoteTypeDesc() As String
@@ -88,7 +88,7 @@ Public Class NoteType
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=hidden> <prompt=Aenderungsdatum> <sort=5>")>
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=5, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.dbInternal, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited() As DateTime
@@ -101,7 +101,7 @@ Public Class NoteType
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=hidden> <prompt=Erfasser> <sort=6>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=6, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.dbInternal, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Hidden, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited() As String

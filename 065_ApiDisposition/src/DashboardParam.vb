@@ -28,7 +28,7 @@ Public Class DashboardParam
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Primary, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
     Public ReadOnly Property Key() As [Guid]
@@ -47,7 +47,7 @@ Public Class DashboardParam
     <DisplayName("Dashboardnummer")>
     <Description("Feld: DashboardNumber. Always one is for future use <caption=Dashboardnummer> <fielduse=edit> <prompt=Numer des Dashboard falls mehrere verwendet> <nosearch> <nofilter> <sort=2>")>
     <Display(Name:="Dashboardnummer", Description:="Always one is for future use", ShortName:="Dashboardnummer", Prompt:="Numer des Dashboard falls mehrere verwendet", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DashboardNumber", Usage:=Usage.Optional, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DashboardNumber", Usage:=Usage.Edit, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DashboardNumber() As String
@@ -70,7 +70,7 @@ Public Class DashboardParam
     <DisplayName("Schriftart")>
     <Description("Feld: DashboardFont. Overall font <caption=Schriftart> <fielduse=editt> <prompt=Allgemein Schriftart> <nosearch> <nofilter> <sort=3>")>
     <Display(Name:="Schriftart", Description:="Overall font", ShortName:="Schriftart", Prompt:="Allgemein Schriftart", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DashboardFont", Usage:=Usage.Optional, MaxLength:=2000, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DashboardFont", Usage:=Usage.Edit, MaxLength:=2000, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DashboardFont() As String
@@ -224,7 +224,7 @@ Public Class DashboardParam
     <DisplayName("Standarddrucker")>
     <Description("Feld: DefPrinter. defaultprinter <caption=Standarddrucker> <fielduse=edit> <prompt=Standarddrucker für Ausgabe> <nosearch> <nofilter> <sort=10>")>
     <Display(Name:="Standarddrucker", Description:="defaultprinter", ShortName:="Standarddrucker", Prompt:="Standarddrucker für Ausgabe", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DefPrinter", Usage:=Usage.Optional, MaxLength:=-1, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DefPrinter", Usage:=Usage.Edit, MaxLength:=-1, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DefPrinter() As String
@@ -245,7 +245,7 @@ Public Class DashboardParam
     <DisplayName("Startzeit der Anzeige")>
     <Description("Feld: InitialDailyRangeFrom. time for starttime in the morning <caption=Startzeit der Anzeige> <fielduse=edit> <prompt=Startzeit der Anzeigekoll^one am Tag> <nosearch> <nofilter> <sort=11>")>
     <Display(Name:="Startzeit der Anzeige", Description:="time for starttime in the morning", ShortName:="Startzeit der Anzeige", Prompt:="Startzeit der Anzeigekoll^one am Tag", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InitialDailyRangeFrom", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="InitialDailyRangeFrom", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property InitialDailyRangeFrom() As Date
@@ -268,7 +268,7 @@ Public Class DashboardParam
     <DisplayName("Endzeit der Anzeige")>
     <Description("Feld: FinalDailyRangeTo. time for end time in the morning <caption=Endzeit der Anzeige> <fielduse=edit> <prompt=Endzeit der Anzeigekoll^one am Tag> <nosearch> <nofilter> <sort=12>")>
     <Display(Name:="Endzeit der Anzeige", Description:="time for end time in the morning", ShortName:="Endzeit der Anzeige", Prompt:="Endzeit der Anzeigekoll^one am Tag", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="FinalDailyRangeTo", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="FinalDailyRangeTo", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property FinalDailyRangeTo() As Date
@@ -291,7 +291,7 @@ Public Class DashboardParam
     <DisplayName("Woche startet am")>
     <Description("Feld: WeekStartsAt. Day that the week starts at <caption=Woche startet am> <fielduse=edit> <prompt=Woche startet am> <nosearch> <nofilter> <sort=13>")>
     <Display(Name:="Woche startet am", Description:="Day that the week starts at", ShortName:="Woche startet am", Prompt:="Woche startet am", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="WeekStartsAt", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="WeekStartsAt", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property WeekStartsAt() As Integer
@@ -313,7 +313,7 @@ Public Class DashboardParam
     <DisplayName("Tagesaufteilung")>
     <Description("Feld: DailySplittingRange. Spliting number od a daily columns <caption=Tagesaufteilung> <fielduse=edit> <prompt=Aufteilun der Tagesspalten> <nosearch> <nofilter> <sort=14>")>
     <Display(Name:="Tagesaufteilung", Description:="Spliting number od a daily columns", ShortName:="Tagesaufteilung", Prompt:="Aufteilun der Tagesspalten", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DailySplittingRange", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DailySplittingRange", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DailySplittingRange() As Integer
@@ -335,7 +335,7 @@ Public Class DashboardParam
     <DisplayName("Wochenaufteilung")>
     <Description("Feld: WeeklySplittingRange. Spliting number od a weekly columns <caption=Wochenaufteilung> <fielduse=edit> <prompt=Aufteilung der Wochenspalten> <nosearch> <nofilter> <sort=15>")>
     <Display(Name:="Wochenaufteilung", Description:="Spliting number od a weekly columns", ShortName:="Wochenaufteilung", Prompt:="Aufteilung der Wochenspalten", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="WeeklySplittingRange", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="WeeklySplittingRange", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property WeeklySplittingRange() As Integer
@@ -357,7 +357,7 @@ Public Class DashboardParam
     <DisplayName("Monatsaufteilung")>
     <Description("Feld: MonthlySplittingRange. Spliting number od a monthly columns <caption=Monatsaufteilung> <fielduse=edit> <prompt=Aufteilun der Wochenkollonne in Monatsansicht> <nosearch> <nofilter> <sort=16>")>
     <Display(Name:="Monatsaufteilung", Description:="Spliting number od a monthly columns", ShortName:="Monatsaufteilung", Prompt:="Aufteilun der Wochenkollonne in Monatsansicht", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="MonthlySplittingRange", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="MonthlySplittingRange", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property MonthlySplittingRange() As Integer
@@ -379,7 +379,7 @@ Public Class DashboardParam
     <DisplayName("Aenderungsdatum")>
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=18>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly, Format:="g", NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, Format:="g", NoSearch:=True, NoFilter:=True)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As Date
@@ -397,7 +397,7 @@ Public Class DashboardParam
     <DisplayName("Erfasser")>
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=19>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

@@ -102,7 +102,7 @@ Public Class DispoOrderType
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Prompt:="Key", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=1)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.All, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Browsable(False)>
     <Editable(True)>
     Public ReadOnly Property Key As Guid
@@ -113,7 +113,7 @@ Public Class DispoOrderType
     <DisplayName("Typencode")>
     <Description("Feld: OrderTypeCode. typecode <caption=Typencode> <fielduse=edit> <prompt=Typencode des Dispo Order Typs> <sort=2>")>
     <Display(Name:="Typencode", ShortName:="Typencode", Prompt:="Typencode des Dispo Order Typs", Order:=2, Description:="typecode", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OrderTypeCode", Usage:=Usage.Editable, MaxLength:=6)>
+    <EntityMemberMetadata(FieldName:="OrderTypeCode", Usage:=Usage.Edit, MaxLength:=6)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OrderTypeCode As String
@@ -128,7 +128,7 @@ Public Class DispoOrderType
     <DisplayName("Dispotyp")>
     <Description("Feld: OrderTypeDesc. desc of type <caption=Dispotyp> <fielduse=edit> <prompt=Name des Dispotyp> <sort=3>")>
     <Display(Name:="Dispotyp", ShortName:="Dispotyp", Prompt:="Name des Dispotyp", Order:=3, Description:="desc of type", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OrderTypeDesc", Usage:=Usage.Editable, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="OrderTypeDesc", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OrderTypeDesc As String
@@ -142,7 +142,7 @@ Public Class DispoOrderType
     <DisplayName("Bemerkungen")>
     <Description("Feld: OrderTypeNotes. Note for type <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen zu Dispotyps> <sort=4>")>
     <Display(Name:="Bemerkungen", ShortName:="Bemerkungen", Prompt:="Bemerkungen zu Dispotyps", Order:=4, Description:="Note for type", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OrderTypeNotes", Usage:=Usage.Editable, MaxLength:=2500)>
+    <EntityMemberMetadata(FieldName:="OrderTypeNotes", Usage:=Usage.Edit, MaxLength:=2500)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OrderTypeNotes As String
@@ -156,7 +156,7 @@ Public Class DispoOrderType
     <DisplayName("Interner Code")>
     <Description("Feld: InternalOrderTypeCode. internal code used by app for the dispo type code <caption=Interner Code> <fielduse=edit> <prompt=Interncode zur Verwednung in App> <sort=5>")>
     <Display(Name:="Interner Code", ShortName:="Interner Code", Prompt:="Interncode zur Verwednung in App", Order:=5, Description:="internal code used by app for the dispo type code", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InternalOrderTypeCode", Usage:=Usage.Editable)>
+    <EntityMemberMetadata(FieldName:="InternalOrderTypeCode", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property InternalOrderTypeCode As Integer?
@@ -170,7 +170,7 @@ Public Class DispoOrderType
     <DisplayName("Fakturaparameter")>
     <Description("Feld: DocParamKey. Key to docparam <caption=Fakturaparameter> <fielduse=edit> <prompt=Schlüssel zu Fakturaparameter> <sort=6>")>
     <Display(Name:="Fakturaparameter", ShortName:="Fakturaparameter", Prompt:="Schlüssel zu Fakturaparameter", AutoGenerateField:=False, AutoGenerateFilter:=False, Description:="Key to docparam")>
-    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Editable, NoFilter:=True, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Edit, NoFilter:=True, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
     Public Property DocParamKey As Guid?
@@ -185,7 +185,7 @@ Public Class DispoOrderType
     <DisplayName("Fakturaparameter")>
     <Description("Feld: DocParamKey. Key to docparam <caption=Fakturaparameter> <fielduse=edit> <prompt=Schlüssel zu Fakturaparameter> <sort=6>")>
     <Display(Name:="Fakturaparameter", ShortName:="Fakturaparameter", Prompt:="Schlüssel zu Fakturaparameter", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Key to docparam")>
-    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Editable, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DocParam As DataRowObject
@@ -207,7 +207,7 @@ Public Class DispoOrderType
     <DisplayName("Speicherungsdatum")>
     <Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=8>")>
     <Display(Name:="Speicherungsdatum", ShortName:="Speicherungsdatum", Order:=8, Description:="Date saved", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Editable)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited As DateTime
@@ -219,7 +219,7 @@ Public Class DispoOrderType
     <DisplayName("Benutzer")>
     <Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=9>")>
     <Display(Name:="Benutzer", ShortName:="Benutzer", Order:=9, Description:="User edited", AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Editable, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

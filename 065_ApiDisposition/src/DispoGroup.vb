@@ -17,7 +17,7 @@ Public Class DispoGroup
 
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Usage.None Or Usage.NoDefaultColumn, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadataAttribute(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True), Browsable(False)>
     Public ReadOnly Property Key As Guid
         Get
@@ -43,7 +43,7 @@ Public Class DispoGroup
 
     <DisplayName("GroupNotes"), Description("Feld: GroupNotes. <caption=> <fielduse=edit> <prompt=Notizen zur Gruppe> <nosearch> <nofilter> <sort=3>")>
     <Display(Prompt:="Notizen zur Gruppe", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadataAttribute(FieldName:="GroupNotes", Usage:=Usage.None, MaxLength:=2000, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadataAttribute(FieldName:="GroupNotes", Usage:=Usage.Edit, MaxLength:=2000, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property GroupNotes As String
         Get

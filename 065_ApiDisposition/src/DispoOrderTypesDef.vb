@@ -72,7 +72,7 @@ Public Class DispoOrderTypesDef
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   Public ReadOnly Property Key() As System.Guid
@@ -87,7 +87,7 @@ Public Class DispoOrderTypesDef
   <DisplayName("Typencode")>
   <Description("Feld: OrderTypeKey. typecode <caption=Typencode> <fielduse=edit> <prompt=Typencode des Dispo Order Typs> <sort=2>")>
   <Display(Name:="Typencode", Description:="typecode", ShortName:="Typencode", Prompt:="Typencode des Dispo Order Typs", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="OrderTypeKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoOrderTypes", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="OrderTypeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoOrderTypes", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property OrderTypeKey() As Nullable(Of System.Guid)
@@ -106,7 +106,7 @@ Public Class DispoOrderTypesDef
   <DisplayName("Typencode")>
   <Description("Feld: OrderTypeKey. typecode <caption=Typencode> <fielduse=edit> <prompt=Typencode des Dispo Order Typs> <sort=2>")>
   <Display(Name:="Typencode", Description:="typecode", ShortName:="Typencode", Prompt:="Typencode des Dispo Order Typs", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="OrderTypeKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoOrderTypes", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="OrderTypeKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoOrderTypes", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property OrderType() As DispoOrderType
@@ -129,7 +129,7 @@ Public Class DispoOrderTypesDef
   <DisplayName("Fakturaparameter")>
   <Description("Feld: DispoTypeColor. Key to docparam <caption=Fakturaparameter> <fielduse=edit> <prompt=Schlüssel zu Fakturaparameter> <sort=3>")>
   <Display(Name:="Fakturaparameter", Description:="Key to docparam", ShortName:="Fakturaparameter", Prompt:="Schlüssel zu Fakturaparameter", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DispoTypeColor", Usage:=Usage.None, MaxLength:=2500)>
+  <EntityMemberMetadata(FieldName:="DispoTypeColor", Usage:=Usage.Edit, MaxLength:=2500)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DispoTypeColor() As String
@@ -148,7 +148,7 @@ Public Class DispoOrderTypesDef
   <DisplayName("Speicherungsdatum")>
   <Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=5>")>
   <Display(Name:="Speicherungsdatum", Description:="Date saved", ShortName:="Speicherungsdatum", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.None)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited() As DateTime
@@ -164,7 +164,7 @@ Public Class DispoOrderTypesDef
   <DisplayName("Benutzer")>
   <Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=6>")>
   <Display(Name:="Benutzer", Description:="User edited", ShortName:="Benutzer", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.None, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited() As String

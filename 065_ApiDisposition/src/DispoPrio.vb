@@ -86,7 +86,7 @@ Public Class DispoPrio
   <DisplayName("Key")>
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   Public ReadOnly Property Key() As System.Guid
@@ -121,7 +121,7 @@ Public Class DispoPrio
   <DisplayName("Priorität")>
   <Description("Feld: DispoPrioText. desc of priority <caption=Priorität> <fielduse=edit> <prompt=> <sort=3>")>
   <Display(Name:="Priorität", Description:="desc of priority", ShortName:="Priorität", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DispoPrioText", Usage:=Usage.None, MaxLength:=15)>
+  <EntityMemberMetadata(FieldName:="DispoPrioText", Usage:=Usage.Edit, MaxLength:=15)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DispoPrioText() As String
@@ -160,7 +160,7 @@ Public Class DispoPrio
   <DisplayName("Kommentar")>
   <Description("Feld: DispoPrioComment. comment to the priority <caption=Kommentar> <fielduse=edit> <prompt=Kommentaar zu Priorität> <sort=5>")>
   <Display(Name:="Kommentar", Description:="comment to the priority", ShortName:="Kommentar", Prompt:="Kommentaar zu Priorität", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DispoPrioComment", Usage:=Usage.None, MaxLength:=1500)>
+  <EntityMemberMetadata(FieldName:="DispoPrioComment", Usage:=Usage.Edit, MaxLength:=1500)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DispoPrioComment() As String
@@ -180,7 +180,7 @@ Public Class DispoPrio
   <DisplayName("Speicherungsdatum")>
   <Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=7>")>
   <Display(Name:="Speicherungsdatum", Description:="Date saved", ShortName:="Speicherungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.None)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited() As DateTime
@@ -196,7 +196,7 @@ Public Class DispoPrio
   <DisplayName("Benutzer")>
   <Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=8>")>
   <Display(Name:="Benutzer", Description:="User edited", ShortName:="Benutzer", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.None, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited() As String

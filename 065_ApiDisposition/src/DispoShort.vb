@@ -229,7 +229,7 @@ Public Class DispoShort
     <DisplayName("Key")>
     <System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
     <DataAnnotations.Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <DataAnnotations.Editable(True)>
     <Browsable(False)>
     Public ReadOnly Property Key As Guid
@@ -357,7 +357,7 @@ Public Class DispoShort
     <DisplayName("Standortname2")>
     <System.ComponentModel.Description("Feld: PlaceName2. <caption=Standortname2> <fielduse=edit> <prompt=Name 2 des Standortes> <sort=5>")>
     <DataAnnotations.Display(Name:="Standortname2", ShortName:="Standortname2", Prompt:="Name 2 des Standortes", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceName2", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="PlaceName2", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceName2 As String
@@ -377,7 +377,7 @@ Public Class DispoShort
     <DisplayName("Standortname3")>
     <System.ComponentModel.Description("Feld: PlaceName3. <caption=Standortname3> <fielduse=edit> <prompt=Name 3 des Standortes> <sort=6>")>
     <DataAnnotations.Display(Name:="Standortname3", ShortName:="Standortname3", Prompt:="Name 3 des Standortes", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceName3", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="PlaceName3", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceName3 As String
@@ -397,7 +397,7 @@ Public Class DispoShort
     <DisplayName("Strasse")>
     <System.ComponentModel.Description("Feld: PlaceStreet. <caption=Strasse> <fielduse=edit> <prompt=Strasse des Standortes> <sort=7>")>
     <DataAnnotations.Display(Name:="Strasse", ShortName:="Strasse", Prompt:="Strasse des Standortes", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceStreet", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="PlaceStreet", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceStreet As String
@@ -417,7 +417,7 @@ Public Class DispoShort
     <DisplayName("Postleitzahl")>
     <System.ComponentModel.Description("Feld: PlaceZip. <caption=Postleitzahl> <fielduse=edit> <prompt=PLZ des Standortes> <sort=8>")>
     <DataAnnotations.Display(Name:="Postleitzahl", ShortName:="Postleitzahl", Prompt:="PLZ des Standortes", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceZip", Usage:=Usage.Allowed, MaxLength:=10)>
+    <EntityMemberMetadata(FieldName:="PlaceZip", Usage:=Usage.Edit, MaxLength:=10)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceZip As String
@@ -437,7 +437,7 @@ Public Class DispoShort
     <DisplayName("Ortschaft")>
     <System.ComponentModel.Description("Feld: PlaceName. <caption=Ortschaft> <fielduse=edit> <prompt=Ortschaft des Standortes> <sort=9>")>
     <DataAnnotations.Display(Name:="Ortschaft", ShortName:="Ortschaft", Prompt:="Ortschaft des Standortes", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceName", Usage:=Usage.Allowed, MaxLength:=65)>
+    <EntityMemberMetadata(FieldName:="PlaceName", Usage:=Usage.Edit, MaxLength:=65)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceName As String
@@ -457,7 +457,7 @@ Public Class DispoShort
     <DisplayName("Projektnummer")>
     <System.ComponentModel.Description("Feld: ProjectNumber. <caption=Projektnummer> <fielduse=edit> <prompt=Projektnummer> <sort=10>")>
     <DataAnnotations.Display(Name:="Projektnummer", ShortName:="Projektnummer", Prompt:="Projektnummer", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ProjectNumber", Usage:=Usage.Allowed, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="ProjectNumber", Usage:=Usage.Edit, MaxLength:=25)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property ProjectNumber As String
@@ -477,7 +477,7 @@ Public Class DispoShort
     <DisplayName("Projektbemerkungen")>
     <System.ComponentModel.Description("Feld: ProjectComment. <caption=Projektbemerkungen> <fielduse=edit> <prompt=Bemerkungen zu Projekt> <sort=11>")>
     <DataAnnotations.Display(Name:="Projektbemerkungen", ShortName:="Projektbemerkungen", Prompt:="Bemerkungen zu Projekt", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ProjectComment", Usage:=Usage.Allowed, MaxLength:=2000)>
+    <EntityMemberMetadata(FieldName:="ProjectComment", Usage:=Usage.Edit, MaxLength:=2000)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property ProjectComment As String
@@ -497,7 +497,7 @@ Public Class DispoShort
     <DisplayName("Rechnunsgsadresse 1")>
     <System.ComponentModel.Description("Feld: InvName1. <caption=Rechnunsgsadresse 1> <fielduse=edit> <prompt=Name 1 für Rechnungsadresse> <sort=12>")>
     <DataAnnotations.Display(Name:="Rechnunsgsadresse 1", ShortName:="Rechnunsgsadresse 1", Prompt:="Name 1 für Rechnungsadresse", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvName1", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="InvName1", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property InvName1 As String
@@ -517,7 +517,7 @@ Public Class DispoShort
     <DisplayName("Rechnunsgsadresse 2")>
     <System.ComponentModel.Description("Feld: InvName2. <caption=Rechnunsgsadresse 2> <fielduse=edit> <prompt=Name 2 für Rechnungsadresse> <sort=13>")>
     <DataAnnotations.Display(Name:="Rechnunsgsadresse 2", ShortName:="Rechnunsgsadresse 2", Prompt:="Name 2 für Rechnungsadresse", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvName2", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="InvName2", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property InvName2 As String
@@ -537,7 +537,7 @@ Public Class DispoShort
     <DisplayName("Rechnunsgsadresse 3")>
     <System.ComponentModel.Description("Feld: Invname3. <caption=Rechnunsgsadresse 3> <fielduse=edit> <prompt=Name 3 für Rechnungsadresse> <sort=14>")>
     <DataAnnotations.Display(Name:="Rechnunsgsadresse 3", ShortName:="Rechnunsgsadresse 3", Prompt:="Name 3 für Rechnungsadresse", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Invname3", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="Invname3", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property Invname3 As String
@@ -557,7 +557,7 @@ Public Class DispoShort
     <DisplayName("Strasse")>
     <System.ComponentModel.Description("Feld: InvStreet. <caption=Strasse> <fielduse=edit> <prompt=Strasse der Rechnungsadresse> <sort=15>")>
     <DataAnnotations.Display(Name:="Strasse", ShortName:="Strasse", Prompt:="Strasse der Rechnungsadresse", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvStreet", Usage:=Usage.Allowed, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="InvStreet", Usage:=Usage.Edit, MaxLength:=50)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property InvStreet As String
@@ -577,7 +577,7 @@ Public Class DispoShort
     <DisplayName("Postleitzahl")>
     <System.ComponentModel.Description("Feld: InvPlaceZip. <caption=Postleitzahl> <fielduse=edit> <prompt=PLZ für Rechnungsadresse> <sort=16>")>
     <DataAnnotations.Display(Name:="Postleitzahl", ShortName:="Postleitzahl", Prompt:="PLZ für Rechnungsadresse", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvPlaceZip", Usage:=Usage.Allowed, MaxLength:=10)>
+    <EntityMemberMetadata(FieldName:="InvPlaceZip", Usage:=Usage.Edit, MaxLength:=10)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property InvPlaceZip As String
@@ -597,7 +597,7 @@ Public Class DispoShort
     <DisplayName("Ortschaft")>
     <System.ComponentModel.Description("Feld: InvPlace. <caption=Ortschaft> <fielduse=edit> <prompt=Ortschaft der Rechnungsadresse> <sort=17>")>
     <DataAnnotations.Display(Name:="Ortschaft", ShortName:="Ortschaft", Prompt:="Ortschaft der Rechnungsadresse", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvPlace", Usage:=Usage.Allowed, MaxLength:=65)>
+    <EntityMemberMetadata(FieldName:="InvPlace", Usage:=Usage.Edit, MaxLength:=65)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property InvPlace As String
@@ -617,7 +617,7 @@ Public Class DispoShort
     <DisplayName("Leeren")>
     <System.ComponentModel.Description("Feld: Emptying. <caption=Leeren> <fielduse=edit> <prompt=Lerren des Objektes> <sort=18>")>
     <DataAnnotations.Display(Name:="Leeren", ShortName:="Leeren", Prompt:="Lerren des Objektes", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Emptying", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="Emptying", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property Emptying As Boolean
@@ -638,7 +638,7 @@ Public Class DispoShort
     <DisplayName("Wechseln")>
     <System.ComponentModel.Description("Feld: Changing. <caption=Wechseln> <fielduse=edit> <prompt=Wehcseln des Objektes> <sort=19>")>
     <DataAnnotations.Display(Name:="Wechseln", ShortName:="Wechseln", Prompt:="Wehcseln des Objektes", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Changing", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="Changing", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property Changing As Boolean
@@ -658,7 +658,7 @@ Public Class DispoShort
     <DisplayName("Stellen")>
     <System.ComponentModel.Description("Feld: PlaceIt. <caption=Stellen> <fielduse=edit> <prompt=Stellen des Objektes> <sort=20>")>
     <DataAnnotations.Display(Name:="Stellen", ShortName:="Stellen", Prompt:="Stellen des Objektes", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceIt", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PlaceIt", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceIt As Boolean
@@ -678,7 +678,7 @@ Public Class DispoShort
     <DisplayName("Abholen")>
     <System.ComponentModel.Description("Feld: GetBack. <caption=Abholen> <fielduse=edit> <prompt=Abholen des Objektes> <sort=21>")>
     <DataAnnotations.Display(Name:="Abholen", ShortName:="Abholen", Prompt:="Abholen des Objektes", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="GetBack", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="GetBack", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property GetBack As Boolean
@@ -698,7 +698,7 @@ Public Class DispoShort
     <DisplayName("Stelldatum")>
     <System.ComponentModel.Description("Feld: PlaceDate. <caption=Stelldatum> <fielduse=edit> <prompt=Stelldatum des Objektes> <sort=22>")>
     <DataAnnotations.Display(Name:="Stelldatum", ShortName:="Stelldatum", Prompt:="Stelldatum des Objektes", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceDate", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PlaceDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceDate As Date?
@@ -720,7 +720,7 @@ Public Class DispoShort
     <DisplayName("Stelldatum von")>
     <System.ComponentModel.Description("Feld: PlaceTimeFrom. <caption=Stelldatum von> <fielduse=edit> <prompt=Stelldatum von Zeit> <sort=23>")>
     <DataAnnotations.Display(Name:="Stelldatum von", ShortName:="Stelldatum von", Prompt:="Stelldatum von Zeit", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceTimeFrom", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PlaceTimeFrom", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceTimeFrom As Date?
@@ -742,7 +742,7 @@ Public Class DispoShort
     <DisplayName("Stelldatum bis")>
     <System.ComponentModel.Description("Feld: PlaceTimeTo. <caption=Stelldatum bis> <fielduse=edit> <prompt=Stelldatum bis Zeit> <sort=24>")>
     <DataAnnotations.Display(Name:="Stelldatum bis", ShortName:="Stelldatum bis", Prompt:="Stelldatum bis Zeit", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PlaceTimeTo", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PlaceTimeTo", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PlaceTimeTo As Date?
@@ -764,7 +764,7 @@ Public Class DispoShort
     <DisplayName("Abholdatum bis")>
     <System.ComponentModel.Description("Feld: PickupDate. <caption=Abholdatum bis> <fielduse=edit> <prompt=Abholdatum> <sort=25>")>
     <DataAnnotations.Display(Name:="Abholdatum bis", ShortName:="Abholdatum bis", Prompt:="Abholdatum", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PickupDate", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PickupDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PickupDate As Date?
@@ -787,7 +787,7 @@ Public Class DispoShort
     <DisplayName("Abholdzeit")>
     <System.ComponentModel.Description("Feld: PickupTime. <caption=Abholdzeit> <fielduse=edit> <prompt=Abholzeit> <sort=26>")>
     <DataAnnotations.Display(Name:="Abholdzeit", ShortName:="Abholdzeit", Prompt:="Abholzeit", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PickupTime", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PickupTime", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PickupTime As Date?
@@ -808,7 +808,7 @@ Public Class DispoShort
     <DisplayName("Abholdatum")>
     <System.ComponentModel.Description("Feld: PickupPlace. <caption=Abholdatum> <fielduse=edit> <prompt=Abholstandort> <sort=27>")>
     <DataAnnotations.Display(Name:="Abholdatum", ShortName:="Abholdatum", Prompt:="Abholstandort", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PickupPlace", Usage:=Usage.Allowed, MaxLength:=500)>
+    <EntityMemberMetadata(FieldName:="PickupPlace", Usage:=Usage.Edit, MaxLength:=500)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PickupPlace As String
@@ -828,7 +828,7 @@ Public Class DispoShort
     <DisplayName("Vorauszahlung")>
     <System.ComponentModel.Description("Feld: PrePayment. <caption=Vorauszahlung> <fielduse=edit> <prompt=Vorauszahlung> <sort=28>")>
     <DataAnnotations.Display(Name:="Vorauszahlung", ShortName:="Vorauszahlung", Prompt:="Vorauszahlung", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrePayment", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PrePayment", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PrePayment As Boolean
@@ -848,7 +848,7 @@ Public Class DispoShort
     <DisplayName("Vorauszahlungbetrag")>
     <System.ComponentModel.Description("Feld: PrePaymentAmt. <caption=Vorauszahlungbetrag> <fielduse=edit> <prompt=Vorauszahlungbetrag> <sort=29>")>
     <DataAnnotations.Display(Name:="Vorauszahlungbetrag", ShortName:="Vorauszahlungbetrag", Prompt:="Vorauszahlungbetrag", Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrePaymentAmt", Usage:=Usage.Allowed)>
+    <EntityMemberMetadata(FieldName:="PrePaymentAmt", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property PrePaymentAmt As Single
@@ -869,7 +869,7 @@ Public Class DispoShort
     <DisplayName("Bemerkungen")>
     <System.ComponentModel.Description("Feld: DispoShortComment. <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen zur Kurzdispoerfassung> <sort=30>")>
     <DataAnnotations.Display(Name:="Bemerkungen", ShortName:="Bemerkungen", Prompt:="Bemerkungen zur Kurzdispoerfassung", Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DispoShortComment", Usage:=Usage.Allowed, MaxLength:=3500)>
+    <EntityMemberMetadata(FieldName:="DispoShortComment", Usage:=Usage.Edit, MaxLength:=3500)>
     <DataAnnotations.Editable(True)>
     <Browsable(True)>
     Public Property DispoShortComment As String
@@ -889,7 +889,7 @@ Public Class DispoShort
     <DisplayName("Aenderungsdatum")>
     <System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=32>")>
     <DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=32, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly, Format:="g", NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, Format:="g", NoSearch:=True, NoFilter:=True)>
     <DataAnnotations.Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited As Date
@@ -907,7 +907,7 @@ Public Class DispoShort
     <DisplayName("Erfasser")>
     <System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=33>")>
     <DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=33, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
     <DataAnnotations.Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited As String

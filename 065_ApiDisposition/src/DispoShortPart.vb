@@ -100,7 +100,7 @@ Public Class DispoShortPart
 	<DisplayName("Key")>
 	<Description("Feld: Key. Key <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
 	<Display(AutoGenerateField:=False, AutoGenerateFilter:=False, Description:="Key", Name:="Key", Order:=1, Prompt:="Key", ShortName:="Key")>
-	<EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.Both)>
+	<EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.Hidden)>
 	<Browsable(False)>
 	<Editable(True)>
 	Public ReadOnly Property Key() As Guid
@@ -113,7 +113,7 @@ Public Class DispoShortPart
 	<Description("Feld: Text. Short text of parts <caption=Kurzbeschreibung> <fielduse=mand> <prompt=Kurzbeschreibung> <sort=2>")>
 	<Display(AutoGenerateFilter:=True, AutoGenerateField:=True, Description:="Short text of parts", Name:="Kurzbeschreibung", Order:=2, Prompt:="Kurzbeschreibung", ShortName:="Kurzbeschreibung")>
 	<Required()>
-	<EntityMemberMetadata(FieldName:="Text", MaxLength:=50, Usage:=Usage.Edit)>
+	<EntityMemberMetadata(FieldName:="Text", MaxLength:=50, Usage:=Usage.Mandatory)>
 	<Browsable(True)>
 	<Editable(True)>
 	Public Property Text() As String
@@ -129,7 +129,7 @@ Public Class DispoShortPart
 	<Description("Feld: IsSingle. <caption=Einzelobjekt> <fielduse=mand> <prompt=Einzelobjekt versus mehreren Objekten> <sort=3>")>
 	<Display(AutoGenerateFilter:=True, AutoGenerateField:=True, Name:="Einzelobjekt", Prompt:="Einzelobjekt versus mehreren Objekten", ShortName:="Einzelobjekt", Order:=3)>
 	<Required()>
-	<EntityMemberMetadata(FieldName:="IsSingle", Usage:=Usage.Edit)>
+	<EntityMemberMetadata(FieldName:="IsSingle", Usage:=Usage.Mandatory)>
 	<Browsable(True)>
 	<Editable(True)>
 	Public Property IsSingle() As Boolean
@@ -145,7 +145,7 @@ Public Class DispoShortPart
 	<DisplayName("Artikel")>
 	<Description("Feld: PartKey. <caption=Artikel> <fielduse=edit> <prompt=dazugehörender Artikel (optional)> <sort=4>")>
 	<Display(AutoGenerateFilter:=False, AutoGenerateField:=False, Name:="Artikel", Prompt:="dazugehörender Artikel (optional)", ShortName:="Artikel")>
-	<EntityMemberMetadata(FieldName:="PartKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblParts", Usage:=Usage.None)>
+	<EntityMemberMetadata(FieldName:="PartKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblParts", Usage:=Usage.Edit)>
 	<Browsable(False)>
 	<Editable(False)>
 	Public Property PartKey() As Guid?
@@ -166,7 +166,7 @@ Public Class DispoShortPart
 	<DisplayName("Artikel")>
 	<Description("Feld: PartKey. <caption=Artikel> <fielduse=edit> <prompt=dazugehörender Artikel (optional)> <sort=4>")>
 	<Display(AutoGenerateFilter:=True, AutoGenerateField:=True, Name:="Artikel", Prompt:="dazugehörender Artikel (optional)", ShortName:="Artikel", Order:=4)>
-	<EntityMemberMetadata(FieldName:="PartKey", IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblParts", Usage:=Usage.None)>
+	<EntityMemberMetadata(FieldName:="PartKey", IsForeignKey:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblParts", Usage:=Usage.Edit)>
 	<Browsable(True)>
 	<Editable(True)>
 	Public ReadOnly Property Part() As DataRowObject
@@ -189,7 +189,7 @@ Public Class DispoShortPart
 	<Description("Feld: Amount. Amount of parts min. 1 <caption=Anzahl> <fielduse=mand> <prompt=Anzahl (min. 1)> <sort=5>")>
 	<Display(AutoGenerateFilter:=True, AutoGenerateField:=True, Description:="Amount of parts min. 1", Name:="Anzahl", Order:=5, Prompt:="Anzahl (min. 1)", ShortName:="Anzahl")>
 	<Required()>
-	<EntityMemberMetadata(FieldName:="Amount", Usage:=Usage.Edit)>
+	<EntityMemberMetadata(FieldName:="Amount", Usage:=Usage.Mandatory)>
 	<Browsable(True)>
 	<Editable(True)>
 	Public Property Amount() As Single

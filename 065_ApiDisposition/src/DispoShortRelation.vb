@@ -50,7 +50,7 @@ Public Class DispoShortRelation
 	<DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
 	<Display(AutoGenerateFilter:=False, AutoGenerateField:=False, Name:="Key", Prompt:="Key", ShortName:="Key", Order:=1)>
-	<EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.Both)>
+	<EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoFilter:=True, NoSearch:=True, Usage:=Usage.Hidden)>
 	<Browsable(False)>
 	<Editable(True)>
 	Public ReadOnly Property Key() As Guid
@@ -62,7 +62,7 @@ Public Class DispoShortRelation
 	<DisplayName("Rellation in Tabelle Disposhort")>
 	<Description("Feld: DispoShortKey. <caption=Rellation in Tabelle Disposhort> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=2>")>
 	<Display(AutoGenerateFilter:=False, AutoGenerateField:=False, Name:="Rellation in Tabelle Disposhort", Prompt:="Key", ShortName:="Rellation in Tabelle Disposhort")>
-	<EntityMemberMetadata(FieldName:="DispoShortKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShort", Usage:=Usage.Both)>
+	<EntityMemberMetadata(FieldName:="DispoShortKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShort", Usage:=Usage.Hidden)>
 	<Browsable(False)>
 	<Editable(False)>
 	Public Property DispoShortKey() As Guid?
@@ -82,7 +82,7 @@ Public Class DispoShortRelation
 	<DisplayName("Rellation in Tabelle Disposhort")>
 	<Description("Feld: DispoShortKey. <caption=Rellation in Tabelle Disposhort> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=2>")>
 	<Display(AutoGenerateFilter:=False, AutoGenerateField:=False, Name:="Rellation in Tabelle Disposhort", Prompt:="Key", ShortName:="Rellation in Tabelle Disposhort", Order:=2)>
-	<EntityMemberMetadata(FieldName:="DispoShortKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShort", Usage:=Usage.Both)>
+	<EntityMemberMetadata(FieldName:="DispoShortKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShort", Usage:=Usage.Hidden)>
 	<Browsable(True)>
 	<Editable(True)>
 	Public ReadOnly Property DispoShort() As DispoShort
@@ -102,7 +102,7 @@ Public Class DispoShortRelation
 	<DisplayName("Rellation in Tabelle Dispodetail")>
 	<Description("Feld: DispoShortDetailKey. <caption=Rellation in Tabelle Dispodetail> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=3>")>
 	<Display(AutoGenerateFilter:=False, AutoGenerateField:=False, Name:="Rellation in Tabelle Dispodetail", Prompt:="Key", ShortName:="Rellation in Tabelle Dispodetail")>
-	<EntityMemberMetadata(FieldName:="DispoShortDetailKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShortDetail", Usage:=Usage.Both)>
+	<EntityMemberMetadata(FieldName:="DispoShortDetailKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShortDetail", Usage:=Usage.Hidden)>
 	<Browsable(False)>
 	<Editable(False)>
 	Public Property DispoShortDetailKey() As Guid?
@@ -121,7 +121,7 @@ Public Class DispoShortRelation
 	<DisplayName("Rellation in Tabelle Dispodetail")>
 	<Description("Feld: DispoShortDetailKey. <caption=Rellation in Tabelle Dispodetail> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=3>")>
 	<Display(AutoGenerateFilter:=False, AutoGenerateField:=False, Name:="Rellation in Tabelle Dispodetail", Prompt:="Key", ShortName:="Rellation in Tabelle Dispodetail", Order:=3)>
-	<EntityMemberMetadata(FieldName:="DispoShortDetailKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShortDetail", Usage:=Usage.Both)>
+	<EntityMemberMetadata(FieldName:="DispoShortDetailKey", IsForeignKey:=True, NoFilter:=True, NoSearch:=True, PkFieldName:="Key", PkTableName:="tblDispoShortDetail", Usage:=Usage.Hidden)>
 	<Browsable(True)>
 	<Editable(True)>
 	Public ReadOnly Property DispoShortDetail() As DispoShortDetail

@@ -60,7 +60,7 @@ Public Class DispoShortDetail
 #Region "Fields"
 
 
-	<DisplayName("Key"), Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>"), Editable(True), Browsable(False)>
+	<DisplayName("Key"), Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>"), Editable(True), Browsable(False)>
 	Public ReadOnly Property Key As Guid
 		Get
 			Return GetRowValue(Of Guid)("Key")
@@ -71,7 +71,7 @@ Public Class DispoShortDetail
 	''' The raw foreign key is hidden and read-only in the UI. The third argument names the
 	''' relation property that resolves this key.
 	''' </summary>
-	<DisplayName("Relation"), Display(Name:="Relation", Description:="relation to disposhort", ShortName:="Relation", Prompt:="Relation zu tbl DispoShort", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DispoShortKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoShort", PkFieldName:="Key"), Description("Feld: DispoShortKey. relation to disposhort <caption=Relation> <fielduse=edit> <prompt=Relation zu tbl DispoShort> <sort=2>"), Editable(False), Browsable(False)>
+	<DisplayName("Relation"), Display(Name:="Relation", Description:="relation to disposhort", ShortName:="Relation", Prompt:="Relation zu tbl DispoShort", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DispoShortKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoShort", PkFieldName:="Key"), Description("Feld: DispoShortKey. relation to disposhort <caption=Relation> <fielduse=edit> <prompt=Relation zu tbl DispoShort> <sort=2>"), Editable(False), Browsable(False)>
 	Public Property DispoShortKey As Guid?
 		Get
 			Return GetRowValue(Of Guid?)("DispoShortKey")
@@ -86,7 +86,7 @@ Public Class DispoShortDetail
 	''' Maps to the same DispoShortKey column as the property above, and is the visible,
 	''' editable form of that key.
 	''' </summary>
-	<DisplayName("Relation"), Display(Name:="Relation", Description:="relation to disposhort", ShortName:="Relation", Prompt:="Relation zu tbl DispoShort", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="DispoShortKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoShort", PkFieldName:="Key"), Description("Feld: DispoShortKey. relation to disposhort <caption=Relation> <fielduse=edit> <prompt=Relation zu tbl DispoShort> <sort=2>"), Editable(True), Browsable(True)>
+	<DisplayName("Relation"), Display(Name:="Relation", Description:="relation to disposhort", ShortName:="Relation", Prompt:="Relation zu tbl DispoShort", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="DispoShortKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoShort", PkFieldName:="Key"), Description("Feld: DispoShortKey. relation to disposhort <caption=Relation> <fielduse=edit> <prompt=Relation zu tbl DispoShort> <sort=2>"), Editable(True), Browsable(True)>
 	Public ReadOnly Property DispoShort As DispoShort
 		Get
 			' With no Manager this returns Nothing and caches nothing. A failed lookup also
@@ -126,7 +126,7 @@ Public Class DispoShortDetail
 		End Set
 	End Property
 
-	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortparts", ShortName:="Relation", Prompt:="Reelation zu Artikel", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DispoShortPartKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoShortParts", PkFieldName:="Key"), Description("Feld: DispoShortPartKey. copied from tbl shortparts <caption=Relation> <fielduse=edit> <prompt=Reelation zu Artikel> <sort=5>"), Editable(False), Browsable(False)>
+	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortparts", ShortName:="Relation", Prompt:="Reelation zu Artikel", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DispoShortPartKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoShortParts", PkFieldName:="Key"), Description("Feld: DispoShortPartKey. copied from tbl shortparts <caption=Relation> <fielduse=edit> <prompt=Reelation zu Artikel> <sort=5>"), Editable(False), Browsable(False)>
 	Public Property DispoShortPartKey As Guid?
 		Get
 			Return GetRowValue(Of Guid?)("DispoShortPartKey")
@@ -139,7 +139,7 @@ Public Class DispoShortDetail
 	End Property
 
 
-	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortparts", ShortName:="Relation", Prompt:="Reelation zu Artikel", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="DispoShortPartKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoShortParts", PkFieldName:="Key"), Description("Feld: DispoShortPartKey. copied from tbl shortparts <caption=Relation> <fielduse=edit> <prompt=Reelation zu Artikel> <sort=5>"), Editable(True), Browsable(True)>
+	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortparts", ShortName:="Relation", Prompt:="Reelation zu Artikel", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="DispoShortPartKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoShortParts", PkFieldName:="Key"), Description("Feld: DispoShortPartKey. copied from tbl shortparts <caption=Relation> <fielduse=edit> <prompt=Reelation zu Artikel> <sort=5>"), Editable(True), Browsable(True)>
 	Public ReadOnly Property DispoShortPart As DispoShortPart
 		Get
 			' Same lookup rule as DispoShort: no Manager or no match returns Nothing, and the
@@ -149,7 +149,7 @@ Public Class DispoShortDetail
 		End Get
 	End Property
 
-	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortobject", ShortName:="Relation", Prompt:="Reelation zu Behälter", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DispoShortObjectKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoShortObjects", PkFieldName:="Key"), Description("Feld: DispoShortObjectKey. copied from tbl shortobject <caption=Relation> <fielduse=edit> <prompt=Reelation zu Behälter> <sort=6>"), Editable(False), Browsable(False)>
+	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortobject", ShortName:="Relation", Prompt:="Reelation zu Behälter", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DispoShortObjectKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDispoShortObjects", PkFieldName:="Key"), Description("Feld: DispoShortObjectKey. copied from tbl shortobject <caption=Relation> <fielduse=edit> <prompt=Reelation zu Behälter> <sort=6>"), Editable(False), Browsable(False)>
 	Public Property DispoShortObjectKey As Guid?
 		Get
 			Return GetRowValue(Of Guid?)("DispoShortObjectKey")
@@ -162,7 +162,7 @@ Public Class DispoShortDetail
 	End Property
 
 
-	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortobject", ShortName:="Relation", Prompt:="Reelation zu Behälter", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="DispoShortObjectKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoShortObjects", PkFieldName:="Key"), Description("Feld: DispoShortObjectKey. copied from tbl shortobject <caption=Relation> <fielduse=edit> <prompt=Reelation zu Behälter> <sort=6>"), Editable(True), Browsable(True)>
+	<DisplayName("Relation"), Display(Name:="Relation", Description:="copied from tbl shortobject", ShortName:="Relation", Prompt:="Reelation zu Behälter", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="DispoShortObjectKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoShortObjects", PkFieldName:="Key"), Description("Feld: DispoShortObjectKey. copied from tbl shortobject <caption=Relation> <fielduse=edit> <prompt=Reelation zu Behälter> <sort=6>"), Editable(True), Browsable(True)>
 	Public ReadOnly Property DispoShortObject As DispoShortObject
 		Get
 			If GetRelObject(Of DispoShortObject)("DispoShortObject") Is Nothing Then If Manager Is Nothing Then Return Nothing Else SetRelObject("DispoShortObject", Manager.DispoShortObjects.FindItem("Key", Me.DispoShortObjectKey))
@@ -188,14 +188,14 @@ Public Class DispoShortDetail
 	''' <summary>
 	''' Read-only here and nullable, so a row that has never been saved can return Nothing.
 	''' </summary>
-	<DisplayName("Aenderungsdatum"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly, Format:="g", NoSearch:=True, NoFilter:=True), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=9>"), Editable(False), Browsable(True)>
+	<DisplayName("Aenderungsdatum"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, Format:="g", NoSearch:=True, NoFilter:=True), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=9>"), Editable(False), Browsable(True)>
 	Public ReadOnly Property DateEdited As DateTime?
 		Get
 			Return GetRowValue(Of DateTime?)("DateEdited")
 		End Get
 	End Property
 
-	<DisplayName("Erfasser"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25, NoSearch:=True, NoFilter:=True), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=10>"), Editable(False), Browsable(True)>
+	<DisplayName("Erfasser"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoSearch:=True, NoFilter:=True), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=10>"), Editable(False), Browsable(True)>
 	Public ReadOnly Property UserEdited As String
 		Get
 			' Falls back to "sys" when the column holds no value.

@@ -90,14 +90,14 @@ Public Class DispoShortObject
 #Region "Fields"
 
 
-	<DisplayName("Key"), Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>"), Editable(True), Browsable(False)>
+	<DisplayName("Key"), Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>"), Editable(True), Browsable(False)>
 	Public ReadOnly Property Key As Guid
 		Get
 			Return GetRowValue(Of Guid)("Key")
 		End Get
 	End Property
 
-	<DisplayName("Kurztext"), Display(Name:="Kurztext", ShortName:="Kurztext", Prompt:="Beschreibung des Behälters", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="Text", Usage:=Usage.None, MaxLength:=50), Description("Feld: Text. <caption=Kurztext> <fielduse=editmand> <prompt=Beschreibung des Behälters> <sort=2>"), Editable(True), Browsable(True)>
+	<DisplayName("Kurztext"), Display(Name:="Kurztext", ShortName:="Kurztext", Prompt:="Beschreibung des Behälters", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="Text", Usage:=Usage.Mandatory, MaxLength:=50), Description("Feld: Text. <caption=Kurztext> <fielduse=editmand> <prompt=Beschreibung des Behälters> <sort=2>"), Editable(True), Browsable(True)>
 	Public Property Text As String
 		Get
 			Return GetRowValue(Of String)("Text", "")
@@ -120,7 +120,7 @@ Public Class DispoShortObject
 		End Set
 	End Property
 
-	<DisplayName("Objektkey"), Display(Name:="Objektkey", Description:="optinal key to related object", ShortName:="Objektkey", Prompt:="entsprechneds Objekt dazu (optional)", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="ObjectKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key"), Description("Feld: ObjectKey. optinal key to related object <caption=Objektkey> <fielduse=edit> <prompt=entsprechneds Objekt dazu (optional)> <sort=4>"), Editable(False), Browsable(False)>
+	<DisplayName("Objektkey"), Display(Name:="Objektkey", Description:="optinal key to related object", ShortName:="Objektkey", Prompt:="entsprechneds Objekt dazu (optional)", AutoGenerateField:=False, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="ObjectKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key"), Description("Feld: ObjectKey. optinal key to related object <caption=Objektkey> <fielduse=edit> <prompt=entsprechneds Objekt dazu (optional)> <sort=4>"), Editable(False), Browsable(False)>
 	Public Property ObjectKey As Guid?
 		Get
 			Return GetRowValue(Of Guid?)("ObjectKey")
@@ -132,7 +132,7 @@ Public Class DispoShortObject
 	End Property
 
 
-	<DisplayName("Objektkey"), Display(Name:="Objektkey", Description:="optinal key to related object", ShortName:="Objektkey", Prompt:="entsprechneds Objekt dazu (optional)", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="ObjectKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key"), Description("Feld: ObjectKey. optinal key to related object <caption=Objektkey> <fielduse=edit> <prompt=entsprechneds Objekt dazu (optional)> <sort=4>"), Editable(True), Browsable(True)>
+	<DisplayName("Objektkey"), Display(Name:="Objektkey", Description:="optinal key to related object", ShortName:="Objektkey", Prompt:="entsprechneds Objekt dazu (optional)", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(FieldName:="ObjectKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key"), Description("Feld: ObjectKey. optinal key to related object <caption=Objektkey> <fielduse=edit> <prompt=entsprechneds Objekt dazu (optional)> <sort=4>"), Editable(True), Browsable(True)>
 	Public ReadOnly Property [Object] As DataRowObject
 		Get
 			' Returns Nothing if Manager, its Application or the PartsManager is missing. The
@@ -156,7 +156,7 @@ Public Class DispoShortObject
 		End Set
 	End Property
 
-	<DisplayName("Aenderungsdatum"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly, Format:="g", NoSearch:=True, NoFilter:=True), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=7>"), Editable(False), Browsable(True)>
+	<DisplayName("Aenderungsdatum"), Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, Format:="g", NoSearch:=True, NoFilter:=True), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=7>"), Editable(False), Browsable(True)>
 	Public ReadOnly Property DateEdited As Date
 		Get
 			' Not nullable. A null column reads as a fixed sentinel date at midnight rather
@@ -165,7 +165,7 @@ Public Class DispoShortObject
 		End Get
 	End Property
 
-	<DisplayName("Erfasser"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25, NoSearch:=True, NoFilter:=True), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=8>"), Editable(False), Browsable(True)>
+	<DisplayName("Erfasser"), Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=False), EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoSearch:=True, NoFilter:=True), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=8>"), Editable(False), Browsable(True)>
 	Public ReadOnly Property UserEdited As String
 		Get
 			' Falls back to "sys" when the column holds no value.

@@ -75,7 +75,7 @@ Public Class DispoGroupsDef
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.All, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
     Public ReadOnly Property Key As Guid
@@ -86,7 +86,7 @@ Public Class DispoGroupsDef
     <DisplayName("Gruppenname")>
     <Description("Feld: DispoGroupKey. name of the group <caption=Gruppenname> <fielduse=mand> <prompt=Bezeichnung der Gruppe> <sort=2>")>
     <Display(Name:="Gruppenname", Description:="name of the group", ShortName:="Gruppenname", AutoGenerateField:=False, AutoGenerateFilter:=False, Prompt:="Bezeichnung der Gruppe")>
-    <EntityMemberMetadata(FieldName:="DispoGroupKey", Usage:=Usage.ForeignKey, NoFilter:=True, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoGroups", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DispoGroupKey", Usage:=Usage.Mandatory, NoFilter:=True, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoGroups", PkFieldName:="Key")>
     <Editable(False)>
     <[Required]>
     <Browsable(False)>
@@ -102,7 +102,7 @@ Public Class DispoGroupsDef
     <DisplayName("Gruppenname")>
     <Description("Feld: DispoGroupKey. name of the group <caption=Gruppenname> <fielduse=mand> <prompt=Bezeichnung der Gruppe> <sort=2>")>
     <Display(Name:="Gruppenname", Description:="name of the group", ShortName:="Gruppenname", AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Bezeichnung der Gruppe", Order:=2)>
-    <EntityMemberMetadata(FieldName:="DispoGroupKey", Usage:=CType(Usage.Editable Or Usage.ForeignKey, Usage), NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoGroups", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DispoGroupKey", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoGroups", PkFieldName:="Key")>
     <Editable(True)>
     <[Required]>
     <Browsable(True)>
@@ -121,7 +121,7 @@ Public Class DispoGroupsDef
     <DisplayName("Gruppenfarbe")>
     <Description("Feld: GroupColor. <caption=Gruppenfarbe> <fielduse=edit> <prompt=Farbe der Gruppe> <nosearch> <nofilter> <sort=3>")>
     <Display(Name:="Gruppenfarbe", ShortName:="Gruppenfarbe", AutoGenerateField:=True, AutoGenerateFilter:=False, Prompt:="Farbe der Gruppe", Order:=3)>
-    <EntityMemberMetadata(FieldName:="GroupColor", Usage:=Usage.Editable, MaxLength:=2000, NoFilter:=True, NoSearch:=True)>
+    <EntityMemberMetadata(FieldName:="GroupColor", Usage:=Usage.Edit, MaxLength:=2000, NoFilter:=True, NoSearch:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public Property GroupColor As String

@@ -59,7 +59,7 @@ Public Class Todo
         End Set
     End Property
 
-    <EntityMemberMetadata(Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="NotePrioKey", PkFieldName:="Key", PkTableName:="tblNotePrio")>
+    <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="NotePrioKey", PkFieldName:="Key", PkTableName:="tblNotePrio")>
     <Display(AutoGenerateField:=False, AutoGenerateFilter:=False, Description:="Priority of entry from tblpriority", Prompt:="Prioriät des Eintrages (1=normal; 2=Dringend; 3=Tief)")>
     <Editable(False)>
     <Browsable(False)>
@@ -81,7 +81,7 @@ Public Class Todo
     ''' Maps the same NotePrioKey column as NotePrioKey but shows the related object in the
     ''' grid. The raw key stays hidden.
     ''' </summary>
-    <EntityMemberMetadata(Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, FieldName:="NotePrioKey", PkFieldName:="Key", PkTableName:="tblNotePrio")>
+    <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, IsForeignKey:=True, FieldName:="NotePrioKey", PkFieldName:="Key", PkTableName:="tblNotePrio")>
     <Display(AutoGenerateField:=True, AutoGenerateFilter:=True, Description:="Priority of entry from tblpriority", Prompt:="Prioriät des Eintrages (1=normal; 2=Dringend; 3=Tief)", Order:=4)>
     <Editable(True)>
     <Browsable(True)>

@@ -140,7 +140,7 @@ Public Class TodoType
 
 	''' <summary>Aenderungsdatum</summary>
 	''' <remarks>Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=7></remarks>
-	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ReadOnly, Format:="g", NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, Format:="g", NoSearch:=True, NoFilter:=True)>
 	<Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=False)>
 	<DisplayName("Aenderungsdatum")>
 	<Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=7>")>
@@ -156,7 +156,7 @@ Public Class TodoType
 
 	''' <summary>Erfasser</summary>
 	''' <remarks>Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=8></remarks>
-	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ReadOnly, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 	<Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=False)>
 	<DisplayName("Erfasser")>
 	<Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=8>")>

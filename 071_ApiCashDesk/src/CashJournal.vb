@@ -110,7 +110,7 @@ Public Class CashJournal
     <DisplayName("Key")> _
 <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
 <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-<EntityMemberMetadata([FieldName]:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+<EntityMemberMetadata([FieldName]:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 <Editable(True)>
 <Browsable(False)>
     Public ReadOnly Property [Key]() As System.Guid
@@ -162,7 +162,7 @@ Public Class CashJournal
     <DisplayName("Bar ist Standard")> _
 <Description("Feld: DefaultisReceipt. Default is cash <caption=Bar ist Standard> <fielduse=edit> <prompt=Standard ist Barkasse> <sort=3>")>
 <Display(Name:="Bar ist Standard", Description:="Default is cash", ShortName:="Bar ist Standard", Prompt:="Standard ist Barkasse", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="DefaultisReceipt", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="DefaultisReceipt", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property DefaultisReceipt() As System.Boolean
@@ -182,7 +182,7 @@ Public Class CashJournal
     <DisplayName("Quittungsnummer")> _
 <Description("Feld: ReceiptNbr. Receipt Nbr <caption=Quittungsnummer> <fielduse=edit> <prompt=Eindeutige Qutitungsnummer> <sort=4>")>
 <Display(Name:="Quittungsnummer", Description:="Receipt Nbr", ShortName:="Quittungsnummer", Prompt:="Eindeutige Qutitungsnummer", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="ReceiptNbr", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="ReceiptNbr", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property ReceiptNbr() As System.Nullable(Of Integer)
@@ -197,7 +197,7 @@ Public Class CashJournal
     <DisplayName("Quittungsdatum")> _
 <Description("Feld: ReceiptDate. Date of receipe <caption=Quittungsdatum> <fielduse=edit> <prompt=Datum des Quittungsbeleges> <sort=5>")>
 <Display(Name:="Quittungsdatum", Description:="Date of receipe", ShortName:="Quittungsdatum", Prompt:="Datum des Quittungsbeleges", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="ReceiptDate", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="ReceiptDate", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property ReceiptDate() As System.Nullable(Of System.DateTime)
@@ -216,7 +216,7 @@ Public Class CashJournal
     <DisplayName("Adsressschlüssel")> _
 <Description("Feld: RecAdrKey. Key to adress <caption=Adsressschlüssel> <fielduse=edit> <prompt=Adressschlüssel falls selektiert> <sort=6>")>
 <Display(Name:="Adsressschlüssel", Description:="Key to adress", ShortName:="Adsressschlüssel", Prompt:="Adressschlüssel falls selektiert", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="RecAdrKey", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="RecAdrKey", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property RecAdrKey() As System.Nullable(Of System.Guid)
@@ -231,7 +231,7 @@ Public Class CashJournal
     <DisplayName("Journaldatum")> _
 <Description("Feld: JournalDate. Date of journal entry <caption=Journaldatum> <fielduse=edit> <prompt=Datum des Journaleintrages> <sort=7>")>
 <Display(Name:="Journaldatum", Description:="Date of journal entry", ShortName:="Journaldatum", Prompt:="Datum des Journaleintrages", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="JournalDate", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="JournalDate", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property JournalDate() As System.Nullable(Of System.DateTime)
@@ -250,7 +250,7 @@ Public Class CashJournal
     <DisplayName("Journalnummer")> _
 <Description("Feld: JournalNbr. Nbr of journal entry <caption=Journalnummer> <fielduse=edit> <prompt=Nummer des Journaleintrages> <sort=8>")>
 <Display(Name:="Journalnummer", Description:="Nbr of journal entry", ShortName:="Journalnummer", Prompt:="Nummer des Journaleintrages", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="JournalNbr", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="JournalNbr", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property JournalNbr() As System.Nullable(Of Integer)
@@ -269,7 +269,7 @@ Public Class CashJournal
     <DisplayName("Wiegenummer")> _
 <Description("Feld: WeighingNbr. Weighing number or ID from device <caption=Wiegenummer> <fielduse=edit> <prompt=Original Waagnummer> <sort=9>")>
 <Display(Name:="Wiegenummer", Description:="Weighing number or ID from device", ShortName:="Wiegenummer", Prompt:="Original Waagnummer", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="WeighingNbr", Usage:=Usage.None, MaxLength:=25)>
+<EntityMemberMetadata([FieldName]:="WeighingNbr", Usage:=Usage.Edit, MaxLength:=25)>
 <Editable(True)>
 <Browsable(True)>
     Public Property WeighingNbr() As String
@@ -288,7 +288,7 @@ Public Class CashJournal
     <DisplayName("Bemerkungen")> _
 <Description("Feld: Notes. Remarks <caption=Bemerkungen> <fielduse=edit> <prompt=Notizen> <sort=10>")>
 <Display(Name:="Bemerkungen", Description:="Remarks", ShortName:="Bemerkungen", Prompt:="Notizen", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="Notes", Usage:=Usage.None, MaxLength:=2000)>
+<EntityMemberMetadata([FieldName]:="Notes", Usage:=Usage.Edit, MaxLength:=2000)>
 <Editable(True)>
 <Browsable(True)>
     Public Property Notes() As String
@@ -303,7 +303,7 @@ Public Class CashJournal
     <DisplayName("Zahlungsart")> _
 <Description("Feld: PaymentTypeKey. Key to payment types <caption=Zahlungsart> <fielduse=edit> <prompt=Art der Zahlung Bar, etc.> <sort=11>")>
 <Display(Name:="Zahlungsart", Description:="Key to payment types", ShortName:="Zahlungsart", Prompt:="Art der Zahlung Bar, etc.", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-<EntityMemberMetadata([FieldName]:="PaymentTypeKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPaymentTypes", PkFieldName:="Key")>
+<EntityMemberMetadata([FieldName]:="PaymentTypeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPaymentTypes", PkFieldName:="Key")>
 <Editable(False)>
 <Browsable(False)>
     Public Property PaymentTypeKey() As System.Nullable(Of System.Guid)
@@ -322,7 +322,7 @@ Public Class CashJournal
     <DisplayName("Zahlungsart")> _
 <Description("Feld: PaymentTypeKey. Key to payment types <caption=Zahlungsart> <fielduse=edit> <prompt=Art der Zahlung Bar, etc.> <sort=11>")>
 <Display(Name:="Zahlungsart", Description:="Key to payment types", ShortName:="Zahlungsart", Prompt:="Art der Zahlung Bar, etc.", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="PaymentTypeKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPaymentTypes", PkFieldName:="Key")>
+<EntityMemberMetadata([FieldName]:="PaymentTypeKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPaymentTypes", PkFieldName:="Key")>
 <Editable(True)>
 <Browsable(True)>
     Public ReadOnly Property PaymentType() As DataRowObject
@@ -344,7 +344,7 @@ Public Class CashJournal
     <DisplayName("Gesamttotal")> _
 <Description("Feld: TotAmount. total amount of recipe <caption=Gesamttotal> <fielduse=edit> <prompt=Total der gesamten Quittung> <sort=12>")>
 <Display(Name:="Gesamttotal", Description:="total amount of recipe", ShortName:="Gesamttotal", Prompt:="Total der gesamten Quittung", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotAmount", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotAmount", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotAmount() As System.Single
@@ -361,7 +361,7 @@ Public Class CashJournal
     <DisplayName("MwSt J/N")> _
 <Description("Feld: VatIncl. true for included <caption=MwSt J/N> <fielduse=edit> <prompt=MwSt exkl./Inkl.> <sort=13>")>
 <Display(Name:="MwSt J/N", Description:="true for included", ShortName:="MwSt J/N", Prompt:="MwSt exkl./Inkl.", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="VatIncl", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="VatIncl", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property VatIncl() As System.Boolean
@@ -380,7 +380,7 @@ Public Class CashJournal
     <DisplayName("MwSt %")> _
 <Description("Feld: TotVatPct1. VAT 1 Pct <caption=MwSt %> <fielduse=edit> <prompt=MwSt 1 in %> <sort=14>")>
 <Display(Name:="MwSt %", Description:="VAT 1 Pct", ShortName:="MwSt %", Prompt:="MwSt 1 in %", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotVatPct1", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotVatPct1", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotVatPct1() As System.Single
@@ -395,7 +395,7 @@ Public Class CashJournal
     <DisplayName("MwSt Betrag")> _
 <Description("Feld: TotVatAmt1. VAT 1 Amt <caption=MwSt Betrag> <fielduse=edit> <prompt=MwSt 1 Betrag> <sort=15>")>
 <Display(Name:="MwSt Betrag", Description:="VAT 1 Amt", ShortName:="MwSt Betrag", Prompt:="MwSt 1 Betrag", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotVatAmt1", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotVatAmt1", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotVatAmt1() As System.Single
@@ -410,7 +410,7 @@ Public Class CashJournal
     <DisplayName("MwSt %")> _
 <Description("Feld: TotVatPct2. VAT 2 Pct <caption=MwSt %> <fielduse=edit> <prompt=MwSt 2 in %> <sort=16>")>
 <Display(Name:="MwSt %", Description:="VAT 2 Pct", ShortName:="MwSt %", Prompt:="MwSt 2 in %", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotVatPct2", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotVatPct2", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotVatPct2() As System.Single
@@ -425,7 +425,7 @@ Public Class CashJournal
     <DisplayName("MwSt Betrag")> _
 <Description("Feld: TotVatAmt2. VAT 2 Amt <caption=MwSt Betrag> <fielduse=edit> <prompt=MwSt 2 Betrag> <sort=17>")>
 <Display(Name:="MwSt Betrag", Description:="VAT 2 Amt", ShortName:="MwSt Betrag", Prompt:="MwSt 2 Betrag", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotVatAmt2", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotVatAmt2", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotVatAmt2() As System.Single
@@ -440,7 +440,7 @@ Public Class CashJournal
     <DisplayName("MwSt %")> _
 <Description("Feld: TotVatPct3. VAT 3 Pct <caption=MwSt %> <fielduse=edit> <prompt=MwSt 3 in %> <sort=18>")>
 <Display(Name:="MwSt %", Description:="VAT 3 Pct", ShortName:="MwSt %", Prompt:="MwSt 3 in %", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotVatPct3", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotVatPct3", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotVatPct3() As System.Single
@@ -455,7 +455,7 @@ Public Class CashJournal
     <DisplayName("MwSt Betrag")> _
 <Description("Feld: TotVatAmt3. VAT 3 Amt <caption=MwSt Betrag> <fielduse=edit> <prompt=MwSt 3 Betrag> <sort=19>")>
 <Display(Name:="MwSt Betrag", Description:="VAT 3 Amt", ShortName:="MwSt Betrag", Prompt:="MwSt 3 Betrag", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotVatAmt3", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotVatAmt3", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotVatAmt3() As System.Single
@@ -474,7 +474,7 @@ Public Class CashJournal
     <DisplayName("Gesamttotal")> _
 <Description("Feld: TotAmountIncl. total amount of recipe <caption=Gesamttotal> <fielduse=edit> <prompt=Total der gesamten Quittung> <sort=20>")>
 <Display(Name:="Gesamttotal", Description:="total amount of recipe", ShortName:="Gesamttotal", Prompt:="Total der gesamten Quittung", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="TotAmountIncl", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="TotAmountIncl", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property TotAmountIncl() As System.Single
@@ -493,7 +493,7 @@ Public Class CashJournal
     <DisplayName("Bar erhalten")> _
 <Description("Feld: CashReceived. cash received from customer <caption=Bar erhalten> <fielduse=edit> <prompt=Bargeld erhalten> <sort=21>")>
 <Display(Name:="Bar erhalten", Description:="cash received from customer", ShortName:="Bar erhalten", Prompt:="Bargeld erhalten", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="CashReceived", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="CashReceived", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property CashReceived() As System.Single
@@ -508,7 +508,7 @@ Public Class CashJournal
     <DisplayName("Rückgeld")> _
 <Description("Feld: CashBack. Cash giving back to customer <caption=Rückgeld> <fielduse=edit> <prompt=Rückgeld an Kunde> <sort=22>")>
 <Display(Name:="Rückgeld", Description:="Cash giving back to customer", ShortName:="Rückgeld", Prompt:="Rückgeld an Kunde", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="CashBack", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="CashBack", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public Property CashBack() As System.Single
@@ -538,7 +538,7 @@ Public Class CashJournal
     <DisplayName("Quittungsbemerkungen 1")> _
 <Description("Feld: ReceiptNote1. Notes on recipe printind <caption=Quittungsbemerkungen 1> <fielduse=edit> <prompt=Bermerkungsaufdruck auf Quittung> <sort=24>")>
 <Display(Name:="Quittungsbemerkungen 1", Description:="Notes on recipe printind", ShortName:="Quittungsbemerkungen 1", Prompt:="Bermerkungsaufdruck auf Quittung", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="ReceiptNote1", Usage:=Usage.None, MaxLength:=2000)>
+<EntityMemberMetadata([FieldName]:="ReceiptNote1", Usage:=Usage.Edit, MaxLength:=2000)>
 <Editable(True)>
 <Browsable(True)>
     Public Property ReceiptNote1() As String
@@ -553,7 +553,7 @@ Public Class CashJournal
     <DisplayName("Quittungsbemerkungen 1")> _
 <Description("Feld: ReceiptNote2. Notes on recipe printind <caption=Quittungsbemerkungen 1> <fielduse=edit> <prompt=Bermerkungsaufdruck auf Quittung> <sort=25>")>
 <Display(Name:="Quittungsbemerkungen 1", Description:="Notes on recipe printind", ShortName:="Quittungsbemerkungen 1", Prompt:="Bermerkungsaufdruck auf Quittung", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="ReceiptNote2", Usage:=Usage.None, MaxLength:=2000)>
+<EntityMemberMetadata([FieldName]:="ReceiptNote2", Usage:=Usage.Edit, MaxLength:=2000)>
 <Editable(True)>
 <Browsable(True)>
     Public Property ReceiptNote2() As String
@@ -572,7 +572,7 @@ Public Class CashJournal
     <DisplayName("Stornoquittung")> _
 <Description("Feld: IsStorno. true if a storno of a recipe <caption=Stornoquittung> <fielduse=view> <prompt=Ist eine Stornoquittung> <sort=26>")>
 <Display(Name:="Stornoquittung", Description:="true if a storno of a recipe", ShortName:="Stornoquittung", Prompt:="Ist eine Stornoquittung", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="IsStorno", Usage:=Usage.ReadonlyEdit)>
+<EntityMemberMetadata([FieldName]:="IsStorno", Usage:=Usage.View)>
 <Editable(False)>
 <Browsable(True)>
     Public Property IsStorno() As System.Boolean
@@ -591,7 +591,7 @@ Public Class CashJournal
     <DisplayName("Journalisiert")> _
 <Description("Feld: Journalized. true if journalized (frozen) <caption=Journalisiert> <fielduse=view> <prompt=Eintrag ist journaliziert> <sort=27>")>
 <Display(Name:="Journalisiert", Description:="true if journalized (frozen)", ShortName:="Journalisiert", Prompt:="Eintrag ist journaliziert", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="Journalized", Usage:=Usage.ReadonlyEdit)>
+<EntityMemberMetadata([FieldName]:="Journalized", Usage:=Usage.View)>
 <Editable(False)>
 <Browsable(True)>
     Public Property Journalized() As System.Boolean
@@ -606,7 +606,7 @@ Public Class CashJournal
     <DisplayName("Jurnalisierungs-Nr.")> _
 <Description("Feld: JournalizedNumber. Number to journalization table <caption=Jurnalisierungs-Nr.> <fielduse=view> <prompt=Nummer zu Journalisierungsdaten> <sort=28>")>
 <Display(Name:="Jurnalisierungs-Nr.", Description:="Number to journalization table", ShortName:="Jurnalisierungs-Nr.", Prompt:="Nummer zu Journalisierungsdaten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-<EntityMemberMetadata([FieldName]:="JournalizedNumber", Usage:=Usage.ReadonlyEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblJournalized", PkFieldName:="JournalNumber")>
+<EntityMemberMetadata([FieldName]:="JournalizedNumber", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblJournalized", PkFieldName:="JournalNumber")>
 <Editable(False)>
 <Browsable(False)>
     Public Property JournalizedNumber() As System.Nullable(Of Integer)
@@ -626,7 +626,7 @@ Public Class CashJournal
     <DisplayName("Jurnalisierungs-Nr.")> _
 <Description("Feld: JournalizedNumber. Number to journalization table <caption=Jurnalisierungs-Nr.> <fielduse=view> <prompt=Nummer zu Journalisierungsdaten> <sort=28>")>
 <Display(Name:="Jurnalisierungs-Nr.", Description:="Number to journalization table", ShortName:="Jurnalisierungs-Nr.", Prompt:="Nummer zu Journalisierungsdaten", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="JournalizedNumber", Usage:=Usage.ReadonlyEdit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblJournalized", PkFieldName:="JournalNumber")>
+<EntityMemberMetadata([FieldName]:="JournalizedNumber", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblJournalized", PkFieldName:="JournalNumber")>
 <Editable(False)>
 <Browsable(True)>
     Public ReadOnly Property JournalizedNumberObj() As Journalized
@@ -645,7 +645,7 @@ Public Class CashJournal
     <DisplayName("Speicherungsdatum")> _
 <Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=30>")>
 <Display(Name:="Speicherungsdatum", Description:="Date saved", ShortName:="Speicherungsdatum", Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="DateEdited", Usage:=Usage.None)>
+<EntityMemberMetadata([FieldName]:="DateEdited", Usage:=Usage.Edit)>
 <Editable(True)>
 <Browsable(True)>
     Public ReadOnly Property DateEdited() As System.DateTime
@@ -660,7 +660,7 @@ Public Class CashJournal
     <DisplayName("Benutzer")> _
 <Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=31>")>
 <Display(Name:="Benutzer", Description:="User edited", ShortName:="Benutzer", Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata([FieldName]:="UserEdited", Usage:=Usage.None, MaxLength:=25)>
+<EntityMemberMetadata([FieldName]:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)>
 <Editable(True)>
 <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

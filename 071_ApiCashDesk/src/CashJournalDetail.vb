@@ -97,7 +97,7 @@ Public Class CashJournalDetail
 #Region " Table Columns "
 
   <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
-  <EntityMemberMetadata(FieldName:="Key", usage:=Usage.Noneditable, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <DataAnnotations.Display(name:="Key", ShortName:="Key", order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <DataAnnotations.Editable(True), Browsable(False)>
   Public ReadOnly Property Key As Guid
@@ -108,7 +108,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Key zu Journal"), Description("Feld: CashJournalKey. Key to journal <caption=Key zu Journal> <fielduse=edit> <prompt=Journalkey> <sort=2>")>
-  <EntityMemberMetadata(FieldName:="CashJournalKey", usage:=Usage.Visible, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashJournal", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CashJournalKey", usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashJournal", PkFieldName:="Key")>
   <DataAnnotations.Display(name:="Key zu Journal", description:="Key to journal", ShortName:="Key zu Journal", prompt:="Journalkey", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <DataAnnotations.Editable(False), Browsable(False)>
   Public Property CashJournalKey As Guid
@@ -127,7 +127,7 @@ Public Class CashJournalDetail
   ''' place.
   ''' </summary>
   <DisplayName("Key zu Journal"), Description("Feld: CashJournalKey. Key to journal <caption=Key zu Journal> <fielduse=edit> <prompt=Journalkey> <sort=2>")>
-  <EntityMemberMetadata(FieldName:="CashJournalKey", usage:=Usage.Visible, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCashJournal", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CashJournalKey", usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCashJournal", PkFieldName:="Key")>
   <DataAnnotations.Display(name:="Key zu Journal", description:="Key to journal", ShortName:="Key zu Journal", prompt:="Journalkey", order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public ReadOnly Property CashJournal As CashJournal
@@ -145,7 +145,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Waage Beleg-Nr."), Description("Feld: WeighingRecipeNbr. <caption=Waage Beleg-Nr.> <fielduse=edit> <prompt=Waage Beleg-Nr.> <sort=3>")>
-  <EntityMemberMetadata(FieldName:="WeighingRecipeNbr", usage:=Usage.Visible, maxLength:=15)>
+  <EntityMemberMetadata(FieldName:="WeighingRecipeNbr", usage:=Usage.Edit, maxLength:=15)>
   <DataAnnotations.Display(name:="Waage Beleg-Nr.", ShortName:="Waage Beleg-Nr.", prompt:="Waage Beleg-Nr.", order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property WeighingRecipeNbr As String
@@ -158,7 +158,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Waage Beleg-Datum."), Description("Feld: WeighingRecipeDate. <caption=Waage Beleg-Datum.> <fielduse=edit> <prompt=Waage Beleg-Datum.> <sort=4>")>
-  <EntityMemberMetadata(FieldName:="WeighingRecipeDate", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="WeighingRecipeDate", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="Waage Beleg-Datum.", ShortName:="Waage Beleg-Datum.", prompt:="Waage Beleg-Datum.", order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property WeighingRecipeDate As Date?
@@ -171,7 +171,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Key zur Waage"), Description("Feld: WeighingDataKey. Key to weighing device <caption=Key zur Waage> <fielduse=edit> <prompt=Waagekey> <sort=5>")>
-  <EntityMemberMetadata(FieldName:="WeighingDataKey", usage:=Usage.Visible, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblWeighingData", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WeighingDataKey", usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblWeighingData", PkFieldName:="Key")>
   <DataAnnotations.Display(name:="Key zur Waage", description:="Key to weighing device", ShortName:="Key zur Waage", prompt:="Waagekey", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <DataAnnotations.Editable(False), Browsable(False)>
   Public Property WeighingDataKey As Guid?
@@ -185,7 +185,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Key zur Waage"), Description("Feld: WeighingDataKey. Key to weighing device <caption=Key zur Waage> <fielduse=edit> <prompt=Waagekey> <sort=5>")>
-  <EntityMemberMetadata(FieldName:="WeighingDataKey", usage:=Usage.Visible, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblWeighingData", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WeighingDataKey", usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblWeighingData", PkFieldName:="Key")>
   <DataAnnotations.Display(name:="Key zur Waage", description:="Key to weighing device", ShortName:="Key zur Waage", prompt:="Waagekey", order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public ReadOnly Property WeighingData As DataRowObject
@@ -207,7 +207,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Detailpositionsnummer"), Description("Feld: PosNbr. Position Number <caption=Detailpositionsnummer> <fielduse=edit> <prompt=Eindeutige Positionsnummer> <sort=6>")>
-  <EntityMemberMetadata(FieldName:="PosNbr", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="PosNbr", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="Detailpositionsnummer", description:="Position Number", ShortName:="Detailpositionsnummer", prompt:="Eindeutige Positionsnummer", order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property PosNbr As Integer
@@ -221,7 +221,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Artikel"), Description("Feld: PartKey. Key to parts table <caption=Artikel> <fielduse=edit> <prompt=Artikel> <sort=7>")>
-  <EntityMemberMetadata(FieldName:="PartKey", usage:=Usage.Visible, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="PartKey", usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
   <DataAnnotations.Display(name:="Artikel", description:="Key to parts table", ShortName:="Artikel", prompt:="Artikel", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <DataAnnotations.Editable(False), Browsable(False)>
   Public Property PartKey As Guid?
@@ -235,7 +235,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Artikel"), Description("Feld: PartKey. Key to parts table <caption=Artikel> <fielduse=edit> <prompt=Artikel> <sort=7>")>
-  <EntityMemberMetadata(FieldName:="PartKey", usage:=Usage.Visible, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="PartKey", usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
   <DataAnnotations.Display(name:="Artikel", description:="Key to parts table", ShortName:="Artikel", prompt:="Artikel", order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public ReadOnly Property Part As DataRowObject
@@ -255,7 +255,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Artikelname"), Description("Feld: PartName. Partsname <caption=Artikelname> <fielduse=edit> <prompt=Bezeichnung des Artikels> <sort=8>")>
-  <EntityMemberMetadata(FieldName:="PartName", usage:=Usage.Visible, maxLength:=8000)>
+  <EntityMemberMetadata(FieldName:="PartName", usage:=Usage.Edit, maxLength:=8000)>
   <DataAnnotations.Display(name:="Artikelname", description:="Partsname", ShortName:="Artikelname", prompt:="Bezeichnung des Artikels", order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property PartName As String
@@ -268,7 +268,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Mengeneinheit"), Description("Feld: UnitCode. Key Units <caption=Mengeneinheit> <fielduse=edit> <prompt=Mengenenheit des Eintrages> <sort=9>")>
-  <EntityMemberMetadata(FieldName:="UnitCode", usage:=Usage.Visible, maxLength:=8, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
+  <EntityMemberMetadata(FieldName:="UnitCode", usage:=Usage.Edit, maxLength:=8, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
   <DataAnnotations.Display(name:="Mengeneinheit", description:="Key Units", ShortName:="Mengeneinheit", prompt:="Mengenenheit des Eintrages", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <DataAnnotations.Editable(False), Browsable(False)>
   Public Property UnitCode As String
@@ -282,7 +282,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Mengeneinheit"), Description("Feld: UnitCode. Key Units <caption=Mengeneinheit> <fielduse=edit> <prompt=Mengenenheit des Eintrages> <sort=9>")>
-  <EntityMemberMetadata(FieldName:="UnitCode", usage:=Usage.Visible, maxLength:=8, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
+  <EntityMemberMetadata(FieldName:="UnitCode", usage:=Usage.Edit, maxLength:=8, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
   <DataAnnotations.Display(name:="Mengeneinheit", description:="Key Units", ShortName:="Mengeneinheit", prompt:="Mengenenheit des Eintrages", order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public ReadOnly Property UnitCodeObj As DataRowObject
@@ -301,7 +301,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Anzahl"), Description("Feld: PartUnits. Nbr of Unit <caption=Anzahl> <fielduse=edit> <prompt=Anzahl/Menge> <sort=10>")>
-  <EntityMemberMetadata(FieldName:="PartUnits", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="PartUnits", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="Anzahl", description:="Nbr of Unit", ShortName:="Anzahl", prompt:="Anzahl/Menge", order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property PartUnits As Single
@@ -316,7 +316,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Verkaufspreis"), Description("Feld: RetailPrice. Retailprice <caption=Verkaufspreis> <fielduse=edit> <prompt=Preis der Verkaufseinheit> <sort=11>")>
-  <EntityMemberMetadata(FieldName:="RetailPrice", usage:=Usage.Visible, maxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RetailPrice", usage:=Usage.Edit, maxLength:=19)>
   <DataAnnotations.Display(name:="Verkaufspreis", description:="Retailprice", ShortName:="Verkaufspreis", prompt:="Preis der Verkaufseinheit", order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property RetailPrice As Decimal
@@ -330,7 +330,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Verkaufspreis inkl."), Description("Feld: RetailPriceIncl. Retailprice including VAT <caption=Verkaufspreis inkl.> <fielduse=edit> <prompt=Preis der Verkaufspreis inkl.> <sort=12>")>
-  <EntityMemberMetadata(FieldName:="RetailPriceIncl", usage:=Usage.Visible, maxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RetailPriceIncl", usage:=Usage.Edit, maxLength:=19)>
   <DataAnnotations.Display(name:="Verkaufspreis inkl.", description:="Retailprice including VAT", shortName:="Verkaufspreis inkl.", prompt:="Preis der Verkaufspreis inkl.", order:=12, autoGenerateField:=True, autoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property RetailPriceIncl As Decimal
@@ -343,7 +343,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Anzahl"), Description("Feld: Amount. Amount <caption=Anzahl> <fielduse=edit> <prompt=Anzahl des Artikels> <sort=13>")>
-  <EntityMemberMetadata(FieldName:="Amount", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="Amount", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="Anzahl", description:="Amount", ShortName:="Anzahl", prompt:="Anzahl des Artikels", order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property Amount As Single
@@ -356,7 +356,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Rabatt"), Description("Feld: DiscountPct. Discount <caption=Rabatt> <fielduse=edit> <prompt=Rabatt in %> <sort=14>")>
-  <EntityMemberMetadata(FieldName:="DiscountPct", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="DiscountPct", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="Rabatt", description:="Discount", ShortName:="Rabatt", prompt:="Rabatt in %", order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property DiscountPct As Single
@@ -370,7 +370,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Rabatt CHF"), Description("Feld: DiscountAmt. Discount <caption=Rabatt CHF> <fielduse=edit> <prompt=Rabatt in CHF> <sort=15>")>
-  <EntityMemberMetadata(FieldName:="DiscountAmt", usage:=Usage.Visible, maxLength:=19)>
+  <EntityMemberMetadata(FieldName:="DiscountAmt", usage:=Usage.Edit, maxLength:=19)>
   <DataAnnotations.Display(name:="Rabatt CHF", description:="Discount", ShortName:="Rabatt CHF", prompt:="Rabatt in CHF", order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property DiscountAmt As Decimal
@@ -383,7 +383,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Total"), Description("Feld: RetailPriceTot. Amount <caption=Total> <fielduse=edit> <prompt=Total exklusiv> <sort=16>")>
-  <EntityMemberMetadata(FieldName:="RetailPriceTot", usage:=Usage.Visible, maxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RetailPriceTot", usage:=Usage.Edit, maxLength:=19)>
   <DataAnnotations.Display(name:="Total", description:="Amount", ShortName:="Total", prompt:="Total exklusiv", order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property RetailPriceTot As Decimal
@@ -398,7 +398,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("MwSt %"), Description("Feld: VatPct. VAT % <caption=MwSt %> <fielduse=edit> <prompt=MwSt in %> <sort=17>")>
-  <EntityMemberMetadata(FieldName:="VatPct", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="VatPct", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="MwSt %", description:="VAT %", ShortName:="MwSt %", prompt:="MwSt in %", order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property VatPct As Single
@@ -412,7 +412,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("MwSt CHF"), Description("Feld: VatAmt. VAT CHF <caption=MwSt CHF> <fielduse=edit> <prompt=MwSt in CHF> <sort=18>")>
-  <EntityMemberMetadata(FieldName:="VatAmt", usage:=Usage.Visible, maxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmt", usage:=Usage.Edit, maxLength:=19)>
   <DataAnnotations.Display(name:="MwSt CHF", description:="VAT CHF", ShortName:="MwSt CHF", prompt:="MwSt in CHF", order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property VatAmt As Decimal
@@ -425,7 +425,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Total Inkl."), Description("Feld: RetailPriceTotIncl. Amt incl. Vat <caption=Total Inkl.> <fielduse=edit> <prompt=Total inklusiv MwSt> <sort=19>")>
-  <EntityMemberMetadata(FieldName:="RetailPriceTotIncl", usage:=Usage.Visible, maxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RetailPriceTotIncl", usage:=Usage.Edit, maxLength:=19)>
   <DataAnnotations.Display(name:="Total Inkl.", description:="Amt incl. Vat", shortName:="Total Inkl.", prompt:="Total inklusiv MwSt", order:=19, autoGenerateField:=True, autoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public Property RetailPriceTotIncl As Decimal
@@ -439,7 +439,7 @@ Public Class CashJournalDetail
 
 
   <DisplayName("Speicherungsdatum"), Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=21>")>
-  <EntityMemberMetadata(FieldName:="DateEdited", usage:=Usage.Visible)>
+  <EntityMemberMetadata(FieldName:="DateEdited", usage:=Usage.Edit)>
   <DataAnnotations.Display(name:="Speicherungsdatum", description:="Date saved", ShortName:="Speicherungsdatum", order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public ReadOnly Property DateEdited As Date
@@ -451,7 +451,7 @@ Public Class CashJournalDetail
   End Property
 
   <DisplayName("Benutzer"), Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=22>")>
-  <EntityMemberMetadata(FieldName:="UserEdited", usage:=Usage.Visible, maxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", usage:=Usage.Edit, maxLength:=25)>
   <DataAnnotations.Display(name:="Benutzer", description:="User edited", ShortName:="Benutzer", order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <DataAnnotations.Editable(True), Browsable(True)>
   Public ReadOnly Property UserEdited As String

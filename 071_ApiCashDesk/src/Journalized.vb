@@ -96,7 +96,7 @@ Public Class Journalized
   <DisplayName("Journalisierungsnummer")>
   <Description("Feld: JournalNumber. Incremental number of journalization <caption=Journalisierungsnummer> <fielduse=view> <prompt=Nummer der Journalisierung> <sort=2>")>
   <Display(Name:="Journalisierungsnummer", Description:="Incremental number of journalization", ShortName:="Journalisierungsnummer", Prompt:="Nummer der Journalisierung", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="JournalNumber", Usage:=Usage.Read, IsUnique:=True)>
+  <EntityMemberMetadata(FieldName:="JournalNumber", Usage:=Usage.View, IsUnique:=True)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property JournalNumber As Integer
@@ -114,7 +114,7 @@ Public Class Journalized
   <DisplayName("Journalisierungsdatum")>
   <Description("Feld: JournalizeDate. journalization date <caption=Journalisierungsdatum> <fielduse=view> <prompt=Datum der Journalisierung> <sort=3>")>
   <Display(Name:="Journalisierungsdatum", Description:="journalization date", ShortName:="Journalisierungsdatum", Prompt:="Datum der Journalisierung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="JournalizeDate", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="JournalizeDate", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property JournalizeDate As Date
@@ -132,7 +132,7 @@ Public Class Journalized
   <DisplayName("Kasse")>
   <Description("Feld: CashDeviceKey. Key to cashdevice <caption=Kasse> <fielduse=view> <prompt=Name der Kass des Journals> <sort=4>")>
   <Display(Name:="Kasse", Description:="Key to cashdevice", ShortName:="Kasse", Prompt:="Name der Kass des Journals", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Read, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property CashDeviceKey As System.Guid
@@ -151,7 +151,7 @@ Public Class Journalized
   <DisplayName("Kasse")>
   <Description("Feld: CashDeviceKey. Key to cashdevice <caption=Kasse> <fielduse=view> <prompt=Name der Kass des Journals> <sort=4>")>
   <Display(Name:="Kasse", Description:="Key to cashdevice", ShortName:="Kasse", Prompt:="Name der Kass des Journals", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Read, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property CashDevice As CashDevice
@@ -176,7 +176,7 @@ Public Class Journalized
   <DisplayName("Initialbetrag")>
   <Description("Feld: InitialAmt. Initialamount <caption=Initialbetrag> <fielduse=view> <prompt=Initialbetrag in der Kasse> <sort=5>")>
   <Display(Name:="Initialbetrag", Description:="Initialamount", ShortName:="Initialbetrag", Prompt:="Initialbetrag in der Kasse", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InitialAmt", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="InitialAmt", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property InitialAmt As Single
@@ -194,7 +194,7 @@ Public Class Journalized
   <DisplayName("Journalbetrag")>
   <Description("Feld: TotJournal. Total journal amount <caption=Journalbetrag> <fielduse=view> <prompt=Total aller Journaleinträge> <sort=6>")>
   <Display(Name:="Journalbetrag", Description:="Total journal amount", ShortName:="Journalbetrag", Prompt:="Total aller Journaleinträge", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TotJournal", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="TotJournal", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property TotJournal As Single
@@ -210,7 +210,7 @@ Public Class Journalized
   <DisplayName("Kassentotal")>
   <Description("Feld: TotCash. Total cash <caption=Kassentotal> <fielduse=view> <prompt=Totalbetrag in Kasse> <sort=7>")>
   <Display(Name:="Kassentotal", Description:="Total cash", ShortName:="Kassentotal", Prompt:="Totalbetrag in Kasse", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TotCash", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="TotCash", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property TotCash As Single
@@ -228,7 +228,7 @@ Public Class Journalized
   <DisplayName("Kassendifferenz")>
   <Description("Feld: TotDiff. Total diff cash <caption=Kassendifferenz> <fielduse=view> <prompt=Kassendifferenz> <sort=8>")>
   <Display(Name:="Kassendifferenz", Description:="Total diff cash", ShortName:="Kassendifferenz", Prompt:="Kassendifferenz", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TotDiff", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="TotDiff", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property TotDiff As Single
@@ -246,7 +246,7 @@ Public Class Journalized
   <DisplayName("Total Kassenentnahme")>
   <Description("Feld: TotWithdrawal. Tota withdrawal of cash <caption=Total Kassenentnahme> <fielduse=view> <prompt=Totalbetrag der Kasse entnommen> <sort=9>")>
   <Display(Name:="Total Kassenentnahme", Description:="Tota withdrawal of cash", ShortName:="Total Kassenentnahme", Prompt:="Totalbetrag der Kasse entnommen", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TotWithdrawal", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="TotWithdrawal", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property TotWithdrawal As Single
@@ -262,7 +262,7 @@ Public Class Journalized
   <DisplayName("Kasensaldo neu")>
   <Description("Feld: TotCashNew. Total new cash amount <caption=Kasensaldo neu> <fielduse=view> <prompt=Neuer Kasensaldo> <sort=10>")>
   <Display(Name:="Kasensaldo neu", Description:="Total new cash amount", ShortName:="Kasensaldo neu", Prompt:="Neuer Kasensaldo", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TotCashNew", Usage:=Usage.Read)>
+  <EntityMemberMetadata(FieldName:="TotCashNew", Usage:=Usage.View)>
   <System.ComponentModel.DataAnnotations.Editable(False)>
   <Browsable(True)>
   Public Property TotCashNew As Single

@@ -21,7 +21,7 @@ Public Class PreDefPart
        <DisplayName("Key")> _
        <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
        <ADS.Display(Name:="Key", ShortName:="Key", order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-       <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.KeyField, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+       <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(False)> _
        Public ReadOnly Property Key() As Guid
@@ -33,7 +33,7 @@ Public Class PreDefPart
        <DisplayName("Kasse")> _
        <Description("Feld: CashDeviceKey. Key to parts table <caption=Kasse> <fielduse=hidden> <prompt=Für Kasse> <sort=2>")> _
        <ADS.Display(Name:="Kasse", Description:="Key to parts table", ShortName:="Kasse", Prompt:="Für Kasse", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-       <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.KeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")> _
+       <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")> _
        <ADS.Editable(False)> _
        <System.ComponentModel.Browsable(False)> _
        Public Property CashDeviceKey() As Guid
@@ -52,7 +52,7 @@ Public Class PreDefPart
        <DisplayName("Kasse")> _
        <Description("Feld: CashDeviceKey. Key to parts table <caption=Kasse> <fielduse=hidden> <prompt=Für Kasse> <sort=2>")> _
        <ADS.Display(Name:="Kasse", Description:="Key to parts table", ShortName:="Kasse", Prompt:="Für Kasse", order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-       <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.KeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")> _
+       <EntityMemberMetadata(FieldName:="CashDeviceKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCashDevice", PkFieldName:="Key")> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public ReadOnly Property CashDevice() As CashDevice
@@ -69,7 +69,7 @@ Public Class PreDefPart
        <DisplayName("Artikelkey")> _
        <Description("Feld: PartKey. Key to parts table <caption=Artikelkey> <fielduse=hidden> <prompt=Key des Artikels> <sort=3>")> _
        <ADS.Display(Name:="Artikelkey", Description:="Key to parts table", ShortName:="Artikelkey", Prompt:="Key des Artikels", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-       <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.KeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
+       <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
        <ADS.Editable(False)> _
        <System.ComponentModel.Browsable(False)> _
        Public Property PartKey() As Guid
@@ -84,7 +84,7 @@ Public Class PreDefPart
        <DisplayName("Artikelkey")> _
        <Description("Feld: PartKey. Key to parts table <caption=Artikelkey> <fielduse=hidden> <prompt=Key des Artikels> <sort=3>")> _
        <ADS.Display(Name:="Artikelkey", Description:="Key to parts table", ShortName:="Artikelkey", Prompt:="Key des Artikels", order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-       <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.KeyField, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
+       <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public ReadOnly Property Part() As DataRowObject
@@ -99,7 +99,7 @@ Public Class PreDefPart
        <DisplayName("Gruppierungsname")> _
        <Description("Feld: PartGrpName. Groupname <caption=Gruppierungsname> <fielduse=edit> <prompt=Eindeutiger Gruppenname> <sort=4>")> _
        <ADS.Display(Name:="Gruppierungsname", Description:="Groupname", ShortName:="Gruppierungsname", Prompt:="Eindeutiger Gruppenname", order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-       <EntityMemberMetadata(FieldName:="PartGrpName", Usage:=(Usage.Normal), MaxLength:=50)> _
+       <EntityMemberMetadata(FieldName:="PartGrpName", Usage:=Usage.Edit, MaxLength:=50)> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public Property PartGrpName() As String
@@ -114,7 +114,7 @@ Public Class PreDefPart
        <DisplayName("Gruppierungsbild")> _
        <Description("Feld: PartGrpPic. Picture for grouping <caption=Gruppierungsbild> <fielduse=edit> <prompt=Bild für Gruppeirung> <sort=5>")> _
        <ADS.Display(Name:="Gruppierungsbild", Description:="Picture for grouping", ShortName:="Gruppierungsbild", Prompt:="Bild für Gruppeirung", order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-       <EntityMemberMetadata(FieldName:="PartGrpPic", Usage:=(Usage.Normal), MaxLength:=-1)> _
+       <EntityMemberMetadata(FieldName:="PartGrpPic", Usage:=Usage.Edit, MaxLength:=-1)> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public Property PartGrpPic() As Byte()
@@ -134,7 +134,7 @@ Public Class PreDefPart
        <DisplayName("Sortierungsnummer")> _
        <Description("Feld: SortNbr. sortnumber <caption=Sortierungsnummer> <fielduse=edit> <promptnummer für sortierung=> <sort=6>")> _
        <ADS.Display(Name:="Sortierungsnummer", Description:="sortnumber", ShortName:="Sortierungsnummer", order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-       <EntityMemberMetadata(FieldName:="SortNbr", Usage:=(Usage.Normal))> _
+       <EntityMemberMetadata(FieldName:="SortNbr", Usage:=Usage.Edit)> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public Property SortNbr() As Integer
@@ -151,7 +151,7 @@ Public Class PreDefPart
        <DisplayName("Speicherungsdatum")> _
        <Description("Feld: DateEdited. Date saved <caption=Speicherungsdatum> <fielduse=edit> <promp=Datum gespeichert> <sort=8>")> _
        <ADS.Display(Name:="Speicherungsdatum", Description:="Date saved", ShortName:="Speicherungsdatum", order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-       <EntityMemberMetadata(FieldName:="DateEdited", Usage:=(Usage.Normal))> _
+       <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Edit)> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public ReadOnly Property DateEdited() As Date
@@ -164,7 +164,7 @@ Public Class PreDefPart
        <DisplayName("Benutzer")> _
        <Description("Feld: UserEdited. User edited <caption=Benutzer> <fielduse=edit> <promp=Benutzername Speicherung> <sort=9>")> _
        <ADS.Display(Name:="Benutzer", Description:="User edited", ShortName:="Benutzer", order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-       <EntityMemberMetadata(FieldName:="UserEdited", Usage:=(Usage.Normal), MaxLength:=25)> _
+       <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Edit, MaxLength:=25)> _
        <ADS.Editable(True)> _
        <System.ComponentModel.Browsable(True)> _
        Public ReadOnly Property UserEdited() As String

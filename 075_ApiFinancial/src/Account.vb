@@ -298,7 +298,7 @@ Public Class Account
     <DisplayName("Währung")>
     <Description("Feld: CurrencyKey. Verknüpft mit Währungen <caption=Währung> <fielduse=hiden> <prompt=Währung wählen> <sort=5>")>
     <Display(Name:="Währung", Description:="Verknüpft mit Währungen", ShortName:="Währung", Prompt:="Währung wählen", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadataAttribute(FieldName:="CurrencyKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCurrencies", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="CurrencyKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblCurrencies", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
     Public Property CurrencyKey As Guid?
@@ -314,7 +314,7 @@ Public Class Account
     <DisplayName("Währung")>
     <Description("Feld: CurrencyKey. Verknüpft mit Währungen <caption=Währung> <fielduse=hiden> <prompt=Währung wählen> <sort=5>")>
     <Display(Name:="Währung", Description:="Verknüpft mit Währungen", ShortName:="Währung", Prompt:="Währung wählen", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadataAttribute(FieldName:="CurrencyKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCurrencies", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="CurrencyKey", Usage:=Usage.Hidden, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblCurrencies", PkFieldName:="Key")>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property Currency As Currency
@@ -334,7 +334,7 @@ Public Class Account
     <DisplayName("Kostenstelle")>
     <Description("Feld: DefCostCKey. Verknüpft mit sich selber <caption=Kostenstelle> <fielduse=hiden> <prompt=Kostenstelle wählen> <sort=6>")>
     <Display(Name:="Kostenstelle", Description:="Verknüpft mit sich selber", ShortName:="Kostenstelle", Prompt:="Kostenstelle wählen", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadataAttribute(FieldName:="DefCostCKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="DefCostCKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
     Public Property DefCostCKey As Guid?
@@ -350,7 +350,7 @@ Public Class Account
     <DisplayName("Kostenstelle")>
     <Description("Feld: DefCostCKey. Verknüpft mit sich selber <caption=Kostenstelle> <fielduse=hiden> <prompt=Kostenstelle wählen> <sort=6>")>
     <Display(Name:="Kostenstelle", Description:="Verknüpft mit sich selber", ShortName:="Kostenstelle", Prompt:="Kostenstelle wählen", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadataAttribute(FieldName:="DefCostCKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="DefCostCKey", Usage:=Usage.Hidden, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DefCostC As Account
@@ -370,7 +370,7 @@ Public Class Account
     <DisplayName("Kostenträger")>
     <Description("Feld: DefProfCenterKey. Verknüpft mit sich selber <caption=Kostenträger> <fielduse=hiden> <prompt=Kostenträger wählen> <sort=7>")>
     <Display(Name:="Kostenträger", Description:="Verknüpft mit sich selber", ShortName:="Kostenträger", Prompt:="Kostenträger wählen", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadataAttribute(FieldName:="DefProfCenterKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="DefProfCenterKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
     Public Property DefProfCenterKey As Guid?
@@ -387,7 +387,7 @@ Public Class Account
     <DisplayName("Kostenträger")>
     <Description("Feld: DefProfCenterKey. Verknüpft mit sich selber <caption=Kostenträger> <fielduse=hiden> <prompt=Kostenträger wählen> <sort=7>")>
     <Display(Name:="Kostenträger", Description:="Verknüpft mit sich selber", ShortName:="Kostenträger", Prompt:="Kostenträger wählen", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadataAttribute(FieldName:="DefProfCenterKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="DefProfCenterKey", Usage:=Usage.Hidden, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DefProfCenter As Account
@@ -407,7 +407,7 @@ Public Class Account
     <DisplayName("Steuersatz")>
     <Description("Feld: TaxKey. Verknüpft mit Steuersätze <caption=Steuersatz> <fielduse=hiden> <prompt=Steuersatz wählen> <sort=8>")>
     <Display(Name:="Steuersatz", Description:="Verknüpft mit Steuersätze", ShortName:="Steuersatz", Prompt:="Steuersatz wählen", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadataAttribute(FieldName:="TaxKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="TaxKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
     Public Property TaxKey As Guid?
@@ -424,7 +424,7 @@ Public Class Account
     <DisplayName("Steuersatz")>
     <Description("Feld: TaxKey. Verknüpft mit Steuersätze <caption=Steuersatz> <fielduse=hiden> <prompt=Steuersatz wählen> <sort=8>")>
     <Display(Name:="Steuersatz", Description:="Verknüpft mit Steuersätze", ShortName:="Steuersatz", Prompt:="Steuersatz wählen", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadataAttribute(FieldName:="TaxKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
+    <EntityMemberMetadataAttribute(FieldName:="TaxKey", Usage:=Usage.Hidden, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key")>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property Tax As Tax

@@ -110,7 +110,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")> _
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
     <Editable(True), Browsable(False)> _
     Public ReadOnly Property Key() As System.Guid
         Get
@@ -123,7 +123,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Steuerschlüssel"), Description("Feld: TaxCode. <caption=Steuerschlüssel> <fielduse=mand> <prompt=Steuerschlüssel> <sort=2>")> _
     <Display(Name:="Steuerschlüssel", ShortName:="Steuerschlüssel", Prompt:="Steuerschlüssel", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="TaxCode", Usage:=Usage.Data, MaxLength:=10, IsUnique:=True)> _
+    <EntityMemberMetadata(FieldName:="TaxCode", Usage:=Usage.Mandatory, MaxLength:=10, IsUnique:=True)> _
     <Editable(True), Required(), Browsable(True)> _
     Public Property TaxCode() As System.String
         Get
@@ -139,7 +139,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Prozent"), Description("Feld: Pct. <caption=Prozent> <fielduse=mand> <prompt=Prozent> <sort=3>")> _
     <Display(Name:="Prozent", ShortName:="Prozent", Prompt:="Prozent", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="Pct", Usage:=Usage.Data)> _
+    <EntityMemberMetadata(FieldName:="Pct", Usage:=Usage.Mandatory)> _
     <Editable(True), Required(), Browsable(True)> _
     Public Property Pct() As Single
         Get
@@ -155,7 +155,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Quote"), Description("Feld: Quote. QUUOTE means additional reduction on the tax <caption=Quote> <fielduse=edit> <prompt=Quotenabzug auf Steuer> <sort=4>")> _
     <Display(Name:="Quote", Description:="QUUOTE means additional reduction on the tax", ShortName:="Quote", Prompt:="Quotenabzug auf Steuer", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="Quote", Usage:=Usage.None, MaxLength:=25)> _
+    <EntityMemberMetadata(FieldName:="Quote", Usage:=Usage.Edit, MaxLength:=25)> _
     <Editable(True), Browsable(True)> _
     Public Property Quote() As System.String
         Get
@@ -171,7 +171,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Brutto/Netto"), Description("Feld: BruttoNetto. 1= brutto; 0=netto <caption=Brutto/Netto> <fielduse=edit> <prompt=Abzug von Brutto oder Netto> <sort=5>")> _
     <Display(Name:="Brutto/Netto", Description:="1= brutto; 0=netto", ShortName:="Brutto/Netto", Prompt:="Abzug von Brutto oder Netto", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="BruttoNetto", Usage:=Usage.None)> _
+    <EntityMemberMetadata(FieldName:="BruttoNetto", Usage:=Usage.Edit)> _
     <Editable(True), Browsable(True)> _
     Public Property BruttoNetto() As System.Nullable(Of System.Int32)
         Get
@@ -187,7 +187,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Automatikkonto"), Description("Feld: VATAccKey. <caption=Automatikkonto> <fielduse=edit> <prompt=Automatikkonto> <sort=6>")> _
     <Display(Name:="Automatikkonto", ShortName:="Automatikkonto", Prompt:="Automatikkonto", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="VATAccKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="VATAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")> _
     <Editable(False), Browsable(False)> _
     Public Property VATAccKey() As System.Nullable(Of System.Guid)
         Get
@@ -203,7 +203,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Automatikkonto"), Description("Feld: VATAccKey. <caption=Automatikkonto> <fielduse=edit> <prompt=Automatikkonto> <sort=6>")> _
     <Display(Name:="Automatikkonto", ShortName:="Automatikkonto", Prompt:="Automatikkonto", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="VATAccKey", Usage:=Usage.None, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")> _
+    <EntityMemberMetadata(FieldName:="VATAccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")> _
     <Editable(True), Browsable(True)> _
     Public ReadOnly Property VATAcc As Account
         Get
@@ -220,7 +220,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Buchungstext"), Description("Feld: BookingTxt. <caption=Buchungstext> <fielduse=edit> <prompt=Optionaler Buchungstext> <sort=7>")> _
     <Display(Name:="Buchungstext", ShortName:="Buchungstext", Prompt:="Optionaler Buchungstext", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="BookingTxt", Usage:=Usage.None, MaxLength:=25)> _
+    <EntityMemberMetadata(FieldName:="BookingTxt", Usage:=Usage.Edit, MaxLength:=25)> _
     <Editable(True), Browsable(True)> _
     Public Property BookingTxt() As System.String
         Get
@@ -236,7 +236,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Alternativschlüssel"), Description("Feld: AlterTaxCode. <caption=Alternativschlüssel> <fielduse=edit> <prompt=Alternativer Steuerschlüssel für externe Systeme> <sort=8>")> _
     <Display(Name:="Alternativschlüssel", ShortName:="Alternativschlüssel", Prompt:="Alternativer Steuerschlüssel für externe Systeme", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="AlterTaxCode", Usage:=Usage.None, MaxLength:=15)> _
+    <EntityMemberMetadata(FieldName:="AlterTaxCode", Usage:=Usage.Edit, MaxLength:=15)> _
     <Editable(True), Browsable(True)> _
     Public Property AlterTaxCode() As System.String
         Get
@@ -252,7 +252,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=10>")> _
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Timestamp)> _
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)> _
     <Editable(False), Browsable(True)> _
     Public ReadOnly Property DateEdited() As System.DateTime
         Get
@@ -265,7 +265,7 @@ Public Class Tax
     ''' </summary>
     <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=11>")> _
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Timestamp, MaxLength:=25)> _
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)> _
     <Editable(False), Browsable(True)> _
     Public ReadOnly Property UserEdited() As System.String
         Get
@@ -400,7 +400,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <nosearch> <nofilter> <sort=1>")> _
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)> _
     <Editable(True), Browsable(False)> _
     Public ReadOnly Property Key() As System.Guid
         Get
@@ -413,7 +413,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("Zahlungsart"), Description("Feld: ShortCode. short code of paymenttype <caption=Zahlungsart> <fielduse=edit> <prompt=Zahlungsart> <nosearch> <nofilter> <sort=2>")> _
     <Display(Name:="Zahlungsart", Description:="short code of paymenttype", ShortName:="Zahlungsart", Prompt:="Zahlungsart", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="ShortCode", Usage:=Usage.None, MaxLength:=6, NoSearch:=True, NoFilter:=True)> _
+    <EntityMemberMetadata(FieldName:="ShortCode", Usage:=Usage.Edit, MaxLength:=6, NoSearch:=True, NoFilter:=True)> _
     <Editable(True), Browsable(True)> _
     Public Property ShortCode() As System.String
         Get
@@ -429,7 +429,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("Zahlungsanbieter"), Description("Feld: PayDesc. Long desc of payment channel of paymenttype <caption=Zahlungsanbieter> <fielduse=edit> <prompt=Netzwerk zAHLUNGSANBIETER> <nosearch> <nofilter> <sort=3>")> _
     <Display(Name:="Zahlungsanbieter", Description:="Long desc of payment channel of paymenttype", ShortName:="Zahlungsanbieter", Prompt:="Netzwerk zAHLUNGSANBIETER", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="PayDesc", Usage:=Usage.None, MaxLength:=50, NoSearch:=True, NoFilter:=True)> _
+    <EntityMemberMetadata(FieldName:="PayDesc", Usage:=Usage.Edit, MaxLength:=50, NoSearch:=True, NoFilter:=True)> _
     <Editable(True), Browsable(True)> _
     Public Property PayDesc() As System.String
         Get
@@ -445,7 +445,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("Zahlungsort Barkasse=B; Rechnung=I"), Description("Feld: PaymentPlace. ayment type B=Barkasse; I=per Invoice e <caption=Zahlungsort Barkasse=B; Rechnung=I> <fielduse=edit> <prompt=Ort der des Zahlungswegse Barkasse oder Rechnungs> <nosearch> <nofilter> <sort=4>")> _
     <Display(Name:="Zahlungsort Barkasse=B; Rechnung=I", Description:="ayment type B=Barkasse; I=per Invoice e", ShortName:="Zahlungsort Barkasse=B; Rechnung=I", Prompt:="Ort der des Zahlungswegse Barkasse oder Rechnungs", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="PaymentPlace", Usage:=Usage.None, MaxLength:=25, NoSearch:=True, NoFilter:=True)> _
+    <EntityMemberMetadata(FieldName:="PaymentPlace", Usage:=Usage.Edit, MaxLength:=25, NoSearch:=True, NoFilter:=True)> _
     <Editable(True), Browsable(True)> _
     Public Property PaymentPlace() As System.String
         Get
@@ -461,7 +461,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("not implemented"), Description("Feld: PaymentChannelKey. for future use Bar or CreditCard, Twint, etc. <caption=not implemented> <fielduse=edit> <prompt=noch nicht verwendet> <nosearch> <nofilter> <sort=5>")> _
     <Display(Name:="not implemented", Description:="for future use Bar or CreditCard, Twint, etc.", ShortName:="not implemented", Prompt:="noch nicht verwendet", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=False)> _
-    <EntityMemberMetadata(FieldName:="PaymentChannelKey", Usage:=Usage.None, NoSearch:=True, NoFilter:=True)> _
+    <EntityMemberMetadata(FieldName:="PaymentChannelKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True)> _
     <Editable(True), Browsable(True)> _
     Public Property PaymentChannelKey() As System.Nullable(Of System.Guid)
         Get
@@ -493,7 +493,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("Aenderungsdatum"), Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=8>")> _
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Timestamp)> _
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)> _
     <Editable(False), Browsable(True)> _
     Public ReadOnly Property DateEdited() As System.DateTime
         Get
@@ -506,7 +506,7 @@ Public Class PaymentType
     ''' </summary>
     <DisplayName("Erfasser"), Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=9>")> _
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)> _
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Timestamp, MaxLength:=25)> _
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)> _
     <Editable(False), Browsable(True)> _
     Public ReadOnly Property UserEdited() As System.String
         Get

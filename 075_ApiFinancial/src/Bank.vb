@@ -62,7 +62,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True, Usage:=Usage.Primarykey)>
+    <EntityMemberMetadata(FieldName:="Key", IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True, Usage:=Usage.Hidden)>
     <Browsable(False)>
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
@@ -76,7 +76,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Clearingnummer", ShortName:="Clearingnummer", Prompt:="Clearingnummer der Bank", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="ClearingNr", MaxLength:=15, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="ClearingNr", MaxLength:=15, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Clearingnummer")>
     <Description("Feld: ClearingNr. <caption=Clearingnummer> <fielduse=edit> <prompt=Clearingnummer der Bank> <sort=2>")>
@@ -90,7 +90,7 @@ Public Class Bank
     End Property
     <Display(Name:="Kurzname", ShortName:="Kurzname", Prompt:="Kurzname der Bank", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="ShortName", MaxLength:=25, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="ShortName", MaxLength:=25, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Kurzname")>
     <Description("Feld: ShortName. <caption=Kurzname> <fielduse=edit> <prompt=Kurzname der Bank> <sort=3>")>
@@ -106,7 +106,7 @@ Public Class Bank
     End Property
     <Display(Name:="Name 1", ShortName:="Name 1", Prompt:="Name der Bank", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Name1", MaxLength:=30, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Name1", MaxLength:=30, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Name 1")>
     <Description("Feld: Name1. <caption=Name 1> <fielduse=edit> <prompt=Name der Bank> <sort=4>")>
@@ -120,7 +120,7 @@ Public Class Bank
     End Property
     <Display(Name:="Name 2", ShortName:="Name 2", Prompt:="Name der Bank", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Name2", MaxLength:=30, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Name2", MaxLength:=30, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Name 2")>
     <Description("Feld: Name2. <caption=Name 2> <fielduse=edit> <prompt=Name der Bank> <sort=5>")>
@@ -134,7 +134,7 @@ Public Class Bank
     End Property
     <Display(Name:="Name 3", ShortName:="Name 3", Prompt:="Name der Bank", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Name3", MaxLength:=30, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Name3", MaxLength:=30, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Name 3")>
     <Description("Feld: Name3. <caption=Name 3> <fielduse=edit> <prompt=Name der Bank> <sort=6>")>
@@ -148,7 +148,7 @@ Public Class Bank
     End Property
     <Display(Name:="Name 4", ShortName:="Name 4", Prompt:="Name der Bank", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Name4", MaxLength:=30, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Name4", MaxLength:=30, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Name 4")>
     <Description("Feld: Name4. <caption=Name 4> <fielduse=edit> <prompt=Name der Bank> <sort=7>")>
@@ -162,7 +162,7 @@ Public Class Bank
     End Property
     <Display(Name:="Bankadresse", ShortName:="Bankadresse", Prompt:="Adresse der Bank", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Bankadress", MaxLength:=60, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Bankadress", MaxLength:=60, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Bankadresse")>
     <Description("Feld: Bankadress. <caption=Bankadresse> <fielduse=edit> <prompt=Adresse der Bank> <sort=8>")>
@@ -176,7 +176,7 @@ Public Class Bank
     End Property
     <Display(Name:="Postleitzahl", ShortName:="Postleitzahl", Prompt:="Postleitzahl", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Bankzip", MaxLength:=15, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Bankzip", MaxLength:=15, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Postleitzahl")>
     <Description("Feld: Bankzip. <caption=Postleitzahl> <fielduse=edit> <prompt=Postleitzahl> <sort=9>")>
@@ -190,7 +190,7 @@ Public Class Bank
     End Property
     <Display(Name:="Ort", ShortName:="Ort", Prompt:="Ort", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Bankplace", MaxLength:=50, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Bankplace", MaxLength:=50, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Ort")>
     <Description("Feld: Bankplace. <caption=Ort> <fielduse=edit> <prompt=Ort> <sort=10>")>
@@ -204,7 +204,7 @@ Public Class Bank
     End Property
     <Display(Name:="Land", ShortName:="Land", Prompt:="Land", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Country", MaxLength:=25, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Country", MaxLength:=25, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Land")>
     <Description("Feld: Country. <caption=Land> <fielduse=edit> <prompt=Land> <sort=11>")>
@@ -222,7 +222,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Ländercode", ShortName:="Ländercode", Prompt:="Ländercode", Description:="ISO Code", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="CountryCode", MaxLength:=2, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="CountryCode", MaxLength:=2, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Ländercode")>
     <Description("Feld: CountryCode. ISO Code <caption=Ländercode> <fielduse=edit> <prompt=Ländercode> <sort=12>")>
@@ -240,7 +240,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Geschäftsstellen-ID", ShortName:="Geschäftsstellen-ID", Prompt:="ID der Geschäftsstelle", Description:="Clearing & branch ID are unique", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="BranchID", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="BranchID", Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Geschäftsstellen-ID")>
     <Description("Feld: BranchID. Clearing & branch ID are unique <caption=Geschäftsstellen-ID> <fielduse=edit> <prompt=ID der Geschäftsstelle> <sort=13>")>
@@ -254,7 +254,7 @@ Public Class Bank
     End Property
     <Display(Name:="Telefon", ShortName:="Telefon", Prompt:="Telefonnummer", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Banktel", MaxLength:=25, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Banktel", MaxLength:=25, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Telefon")>
     <Description("Feld: Banktel. <caption=Telefon> <fielduse=edit> <prompt=Telefonnummer> <sort=14>")>
@@ -268,7 +268,7 @@ Public Class Bank
     End Property
     <Display(Name:="Fax", ShortName:="Fax", Prompt:="Fax", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Bankfax", MaxLength:=25, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Bankfax", MaxLength:=25, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Fax")>
     <Description("Feld: Bankfax. <caption=Fax> <fielduse=edit> <prompt=Fax> <sort=15>")>
@@ -282,7 +282,7 @@ Public Class Bank
     End Property
     <Display(Name:="Postcheckkonto", ShortName:="Postcheckkonto", Prompt:="Potscheckkonto", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="BankPCNr", MaxLength:=25, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="BankPCNr", MaxLength:=25, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Postcheckkonto")>
     <Description("Feld: BankPCNr. <caption=Postcheckkonto> <fielduse=edit> <prompt=Potscheckkonto> <sort=16>")>
@@ -296,7 +296,7 @@ Public Class Bank
     End Property
     <Display(Name:="SWIFT Code", ShortName:="SWIFT Code", Prompt:="SWIFT Code", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Swift", MaxLength:=25, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Swift", MaxLength:=25, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("SWIFT Code")>
     <Description("Feld: Swift. <caption=SWIFT Code> <fielduse=edit> <prompt=SWIFT Code> <sort=17>")>
@@ -314,7 +314,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Clearingnummer alt", ShortName:="Clearingnummer alt", Prompt:="Alte Clearingnummer", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="ClearingOld", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="ClearingOld", Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Clearingnummer alt")>
     <Description("Feld: ClearingOld. <caption=Clearingnummer alt> <fielduse=edit> <prompt=Alte Clearingnummer> <sort=18>")>
@@ -328,7 +328,7 @@ Public Class Bank
     End Property
     <Display(Name:="SIC-Nummer", ShortName:="SIC-Nummer", Prompt:="SIC Doe", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="SICnumber", MaxLength:=8, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="SICnumber", MaxLength:=8, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("SIC-Nummer")>
     <Description("Feld: SICnumber. <caption=SIC-Nummer> <fielduse=edit> <prompt=SIC Doe> <sort=19>")>
@@ -342,7 +342,7 @@ Public Class Bank
     End Property
     <Display(Name:="Hauptsitz", ShortName:="Hauptsitz", Prompt:="Hauptsitz", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Headqtr", MaxLength:=15, Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Headqtr", MaxLength:=15, Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Hauptsitz")>
     <Description("Feld: Headqtr. <caption=Hauptsitz> <fielduse=edit> <prompt=Hauptsitz> <sort=20>")>
@@ -356,7 +356,7 @@ Public Class Bank
     End Property
     <Display(Name:="Clearingtyp", ShortName:="Clearingtyp", Prompt:="Clearingtyp (Hauptsitz, Kopfstelle, etc.)", Description:="Type of Clearing Nbr 1=Hauptitz; 2= Kopfstelle, =Filiale", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Clearingtype", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Clearingtype", Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Clearingtyp")>
     <Description("Feld: Clearingtype. Type of Clearing Nbr 1=Hauptitz; 2= Kopfstelle, =Filiale <caption=Clearingtyp> <fielduse=edit> <prompt=Clearingtyp (Hauptsitz, Kopfstelle, etc.)> <sort=21>")>
@@ -374,7 +374,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Gültig ab", ShortName:="Gültig ab", Prompt:="Daten gültig seit...", Description:="Date since when valid", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Mutdate", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Mutdate", Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Gültig ab")>
     <Description("Feld: Mutdate. Date since when valid <caption=Gültig ab> <fielduse=edit> <prompt=Daten gültig seit...> <sort=22>")>
@@ -392,7 +392,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Sprache", ShortName:="Sprache", Prompt:="Sprache", Description:="Language of description 1=german, 2=French,3=italian", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(True)>
-    <EntityMemberMetadata(FieldName:="Lang", Usage:=Usage.Normal)>
+    <EntityMemberMetadata(FieldName:="Lang", Usage:=Usage.Edit)>
     <Browsable(True)>
     <DisplayName("Sprache")>
     <Description("Feld: Lang. Language of description 1=german, 2=French,3=italian <caption=Sprache> <fielduse=edit> <prompt=Sprache> <sort=23>")>
@@ -410,7 +410,7 @@ Public Class Bank
     ''' </summary>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(False)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.[ReadOnly])>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Browsable(True)>
     <DisplayName("Aenderungsdatum")>
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=25>")>
@@ -423,7 +423,7 @@ Public Class Bank
     End Property
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EditableAttribute(False)>
-    <EntityMemberMetadata(FieldName:="UserEdited", MaxLength:=25, Usage:=Usage.[ReadOnly])>
+    <EntityMemberMetadata(FieldName:="UserEdited", MaxLength:=25, Usage:=Usage.View)>
     <Browsable(True)>
     <DisplayName("Erfasser")>
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=26>")>

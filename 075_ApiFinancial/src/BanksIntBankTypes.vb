@@ -76,7 +76,7 @@ Public Class IntBankType
 	''' <summary>
 	''' Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1>
 	''' </summary>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Key, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True)>
 	<DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <sort=1>")>
 	<Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
@@ -100,7 +100,7 @@ Public Class IntBankType
 	''' <summary>
 	''' Feld: Name. <caption=Banktyp> <fielduse=edit> <prompt=Typ (bank, Post, etc.)> <sort=2>
 	''' </summary>
- 	<EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Normal, MaxLength:=25)>
+ 	<EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Edit, MaxLength:=25)>
   <DisplayName("Banktyp")>
 	<Description("Feld: Name. <caption=Banktyp> <fielduse=edit> <prompt=Typ (bank, Post, etc.)> <sort=2>")>
 	<Display(Name:="Banktyp", ShortName:="Banktyp", Prompt:="Typ (bank, Post, etc.)", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
@@ -122,7 +122,7 @@ Public Class IntBankType
 	''' <summary>
 	''' Feld: Desc. <caption=Beschreibung> <fielduse=edit> <prompt=Beschreibung> <sort=3>
 	''' </summary>
- 	<EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Normal, MaxLength:=2000)>
+ 	<EntityMemberMetadata(FieldName:="Desc", Usage:=Usage.Edit, MaxLength:=2000)>
   <DisplayName("Beschreibung")>
 	<Description("Feld: Desc. <caption=Beschreibung> <fielduse=edit> <prompt=Beschreibung> <sort=3>")>
 	<Display(Name:="Beschreibung", ShortName:="Beschreibung", Prompt:="Beschreibung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
@@ -142,7 +142,7 @@ Public Class IntBankType
 	''' <summary>
 	''' Feld: Comment. <caption=Kommentar> <fielduse=edit> <prompt=Kommentar> <sort=4>
 	''' </summary>
- 	<EntityMemberMetadata(FieldName:="Comment", Usage:=Usage.Normal, MaxLength:=100)>
+ 	<EntityMemberMetadata(FieldName:="Comment", Usage:=Usage.Edit, MaxLength:=100)>
   <DisplayName("Kommentar")>
 	<Description("Feld: Comment. <caption=Kommentar> <fielduse=edit> <prompt=Kommentar> <sort=4>")>
 	<Display(Name:="Kommentar", ShortName:="Kommentar", Prompt:="Kommentar", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>

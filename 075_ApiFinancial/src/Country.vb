@@ -48,7 +48,7 @@ Public Class Country
 
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.none, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   <DisplayName("Key")>
@@ -63,7 +63,7 @@ Public Class Country
 
   <Description("Feld: Name. <caption=Ländername> <fielduse=mand> <prompt=Name des Landes> <sort=2>")>
   <Display(Name:="Ländername", ShortName:="Ländername", Prompt:="Name des Landes", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.mandatory, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Mandatory, MaxLength:=50)>
   <Editable(True)>
   <[Required]>
   <Browsable(True)>
@@ -81,7 +81,7 @@ Public Class Country
 
   <Description("Feld: IsoNr. <caption=ISO-NR> <fielduse=edit> <prompt=ISO-Nr> <sort=3>")>
   <Display(Name:="ISO-NR", ShortName:="ISO-NR", Prompt:="ISO-Nr", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="IsoNr", Usage:=Usage.editable)>
+  <EntityMemberMetadata(FieldName:="IsoNr", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("ISO-NR")>
@@ -97,7 +97,7 @@ Public Class Country
 
   <Description("Feld: Iso2. <caption=ISO zweistellig> <fielduse=edit> <prompt=ISO zweistellig> <sort=4>")>
   <Display(Name:="ISO zweistellig", ShortName:="ISO zweistellig", Prompt:="ISO zweistellig", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Iso2", Usage:=Usage.editable, MaxLength:=2)>
+  <EntityMemberMetadata(FieldName:="Iso2", Usage:=Usage.Edit, MaxLength:=2)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("ISO zweistellig")>
@@ -112,7 +112,7 @@ Public Class Country
 
   <Description("Feld: Iso3. <caption=ISO dreistellig> <fielduse=edit> <prompt=ISO dreistellig> <sort=5>")>
   <Display(Name:="ISO dreistellig", ShortName:="ISO dreistellig", Prompt:="ISO dreistellig", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Iso3", Usage:=Usage.editable, MaxLength:=3)>
+  <EntityMemberMetadata(FieldName:="Iso3", Usage:=Usage.Edit, MaxLength:=3)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("ISO dreistellig")>
@@ -127,7 +127,7 @@ Public Class Country
 
   <Description("Feld: Tld. top level domain <caption=TLD> <fielduse=edit> <prompt=Top-Level-Domain> <sort=6>")>
   <Display(Name:="TLD", Description:="top level domain", ShortName:="TLD", Prompt:="Top-Level-Domain", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Tld", Usage:=Usage.editable, MaxLength:=3)>
+  <EntityMemberMetadata(FieldName:="Tld", Usage:=Usage.Edit, MaxLength:=3)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("TLD")>
@@ -142,7 +142,7 @@ Public Class Country
 
   <Description("Feld: MainCapital. <caption=Hauptstadt> <fielduse=edit> <prompt=Hauptstadt> <sort=7>")>
   <Display(Name:="Hauptstadt", ShortName:="Hauptstadt", Prompt:="Hauptstadt", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="MainCapital", Usage:=Usage.editable, MaxLength:=30)>
+  <EntityMemberMetadata(FieldName:="MainCapital", Usage:=Usage.Edit, MaxLength:=30)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Hauptstadt")>
@@ -157,7 +157,7 @@ Public Class Country
 
   <Description("Feld: Continent. Name of continent <caption=Kontinent> <fielduse=edit> <prompt=Kontinent> <sort=8>")>
   <Display(Name:="Kontinent", Description:="Name of continent", ShortName:="Kontinent", Prompt:="Kontinent", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Continent", Usage:=Usage.editable, MaxLength:=20)>
+  <EntityMemberMetadata(FieldName:="Continent", Usage:=Usage.Edit, MaxLength:=20)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Kontinent")>
@@ -172,7 +172,7 @@ Public Class Country
 
   <Description("Feld: TelAreaCode. Telefonvorwahl <caption=Ländervorwahl> <fielduse=edit> <prompt=Ländervorwahl Telefon> <sort=9>")>
   <Display(Name:="Ländervorwahl", Description:="Telefonvorwahl", ShortName:="Ländervorwahl", Prompt:="Ländervorwahl Telefon", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TelAreaCode", Usage:=Usage.editable)>
+  <EntityMemberMetadata(FieldName:="TelAreaCode", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Ländervorwahl")>
@@ -188,7 +188,7 @@ Public Class Country
 
   <Description("Feld: Currency. <caption=Währung> <fielduse=edit> <prompt=Landeswährung> <sort=10>")>
   <Display(Name:="Währung", ShortName:="Währung", Prompt:="Landeswährung", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Currency", Usage:=Usage.editable, MaxLength:=5)>
+  <EntityMemberMetadata(FieldName:="Currency", Usage:=Usage.Edit, MaxLength:=5)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Währung")>
@@ -203,7 +203,7 @@ Public Class Country
 
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=12>")>
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.nochange)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
   <DisplayName("Aenderungsdatum")>
@@ -217,7 +217,7 @@ Public Class Country
 
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=13>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.nochange, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False)>
   <Browsable(True)>
   <DisplayName("Erfasser")>
@@ -383,7 +383,7 @@ Public Class Currency
 
   <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.none, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+  <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
   <Editable(True)>
   <Browsable(False)>
   <DisplayName("Key")>
@@ -396,7 +396,7 @@ Public Class Currency
 
   <Description("Feld: ISOCode. Relation to ISO Code 3-digit <caption=ISO Code> <fielduse=edit> <prompt=ISO Code dreistellig> <sort=2>")>
   <Display(Name:="ISO Code", Description:="Relation to ISO Code 3-digit", ShortName:="ISO Code", Prompt:="ISO Code dreistellig", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ISOCode", Usage:=Usage.editable, MaxLength:=3)>
+  <EntityMemberMetadata(FieldName:="ISOCode", Usage:=Usage.Edit, MaxLength:=3)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("ISO Code")>
@@ -413,7 +413,7 @@ Public Class Currency
 
   <Description("Feld: CurRate. <caption=Kurs> <fielduse=edit> <prompt=Kurs> <sort=3>")>
   <Display(Name:="Kurs", ShortName:="Kurs", Prompt:="Kurs", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CurRate", Usage:=Usage.editable)>
+  <EntityMemberMetadata(FieldName:="CurRate", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Kurs")>
@@ -430,7 +430,7 @@ Public Class Currency
 
   <Description("Feld: Unit. <caption=Einheit> <fielduse=edit> <prompt=Einheit für Umrechnung> <sort=4>")>
   <Display(Name:="Einheit", ShortName:="Einheit", Prompt:="Einheit für Umrechnung", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Unit", Usage:=Usage.editable)>
+  <EntityMemberMetadata(FieldName:="Unit", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Einheit")>
@@ -447,7 +447,7 @@ Public Class Currency
 
   <Description("Feld: DiffAcc. Differenzkonto Währungsgewinne/Verluste <caption=Konto> <fielduse=edit> <prompt=Konto für Währungsgewinne> <sort=5>")>
   <Display(Name:="Konto", Description:="Differenzkonto Währungsgewinne/Verluste", ShortName:="Konto", Prompt:="Konto für Währungsgewinne", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DiffAcc", Usage:=Usage.editable, MaxLength:=15)>
+  <EntityMemberMetadata(FieldName:="DiffAcc", Usage:=Usage.Edit, MaxLength:=15)>
   <Editable(True)>
   <Browsable(True)>
   <DisplayName("Konto")>
@@ -462,7 +462,7 @@ Public Class Currency
 
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=7>")>
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.nochange)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
   <DisplayName("Aenderungsdatum")>
@@ -475,7 +475,7 @@ Public Class Currency
 
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=8>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.nochange, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False)>
   <Browsable(True)>
   <DisplayName("Erfasser")>

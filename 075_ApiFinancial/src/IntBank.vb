@@ -55,7 +55,7 @@ Public Class IntBank
 	<DisplayName("Key")>
 	<Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
 	<Display(name:=NameOf(Key), ShortName:=NameOf(Key), Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(fieldname:=NameOf(Key), usage:=Usage.Key, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(fieldname:=NameOf(Key), usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 	   isprimarykey:=True)>
 	<DataAnnotations.Editable(True), Browsable(False)>
 	Public ReadOnly Property Key As Guid
@@ -374,7 +374,7 @@ Public Class IntBank
 	<DisplayName("Aenderungsdatum")>
 	<Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=17>")>
 	<Display(name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(fieldname:=NameOf(DateEdited), usage:=Usage.ReadOnly)>
+	<EntityMemberMetadata(fieldname:=NameOf(DateEdited), usage:=Usage.View)>
 	<DataAnnotations.Editable(False), Browsable(True)>
 	Public ReadOnly Property DateEdited As Date
 		Get
@@ -387,7 +387,7 @@ Public Class IntBank
 	<DisplayName("Erfasser")>
 	<Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=18>")>
 	<Display(name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(fieldname:=NameOf(UserEdited), usage:=Usage.ReadOnly, maxlength:=25)>
+	<EntityMemberMetadata(fieldname:=NameOf(UserEdited), usage:=Usage.View, maxlength:=25)>
 	<DataAnnotations.Editable(False), Browsable(True)>
 	Public ReadOnly Property UserEdited As String
 		Get

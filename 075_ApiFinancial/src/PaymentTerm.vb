@@ -47,7 +47,7 @@ Public Class PaymentTerm
   <DisplayName("Zahlungskondition")>
   <Description("Feld: Name. <caption=Zahlungskondition> <fielduse=mand> <prompt=Name der Zahlungskondition> <sort=2>")>
   <Display(Name:="Zahlungskondition", ShortName:="Zahlungskondition", Prompt:="Name der Zahlungskondition", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Mandantory, MaxLength:=25, IsUnique:=True)>
+  <EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Mandatory, MaxLength:=25, IsUnique:=True)>
   <Editable(True)>
   <Required()>
   <Browsable(True)>
@@ -70,7 +70,7 @@ Public Class PaymentTerm
   <DisplayName("Alternativer Zahlungscode")>
   <Description("Feld: AlternativeName. <caption=Alternativer Zahlungscode> <fielduse=edit> <prompt=Alternativer Zahlungscode für Buchhaltung> <sort=3>")>
   <Display(Name:="Alternativer Zahlungscode", ShortName:="Alternativer Zahlungscode", Prompt:="Alternativer Zahlungscode für Buchhaltung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="AlternativeName", Usage:=Usage.Optional, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="AlternativeName", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
   Public Property AlternativeName() As String
@@ -88,7 +88,7 @@ Public Class PaymentTerm
   <DisplayName("Beschreibung D")>
   <Description("Feld: DescD. German Description like 30 Tage netto <caption=Beschreibung D> <fielduse=edit> <prompt=Kurzbeschreibung D> <sort=4>")>
   <Display(Name:="Beschreibung D", Description:="German Description like 30 Tage netto", ShortName:="Beschreibung D", Prompt:="Kurzbeschreibung D", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DescD", Usage:=Usage.Optional, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DescD", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DescD() As String
@@ -108,7 +108,7 @@ Public Class PaymentTerm
   <DisplayName("Beschreibung F")>
   <Description("Feld: DescF. French Description like 30 Tage netto <caption=Beschreibung F> <fielduse=edit> <prompt=Kurzbeschreibung F> <sort=5>")>
   <Display(Name:="Beschreibung F", Description:="French Description like 30 Tage netto", ShortName:="Beschreibung F", Prompt:="Kurzbeschreibung F", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DescF", Usage:=Usage.Optional, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DescF", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DescF() As String
@@ -126,7 +126,7 @@ Public Class PaymentTerm
   <DisplayName("Beschreibung I")>
   <Description("Feld: DescI. Italian Description like 30 Tage netto <caption=Beschreibung I> <fielduse=edit> <prompt=Kurzbeschreibung I> <sort=6>")>
   <Display(Name:="Beschreibung I", Description:="Italian Description like 30 Tage netto", ShortName:="Beschreibung I", Prompt:="Kurzbeschreibung I", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DescI", Usage:=Usage.Optional, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DescI", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DescI() As String
@@ -144,7 +144,7 @@ Public Class PaymentTerm
   <DisplayName("Beschreibung E")>
   <Description("Feld: DescE. English Description like 30 Tage netto <caption=Beschreibung E> <fielduse=edit> <prompt=Kurzbeschreibung E> <sort=7>")>
   <Display(Name:="Beschreibung E", Description:="English Description like 30 Tage netto", ShortName:="Beschreibung E", Prompt:="Kurzbeschreibung E", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DescE", Usage:=Usage.Optional, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DescE", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DescE() As String
@@ -162,7 +162,7 @@ Public Class PaymentTerm
   <DisplayName("Zahlungsbemerkung")>
   <Description("Feld: PaymentNotes. some Paymentnotes on the invocie <caption=Zahlungsbemerkung> <fielduse=edit> <prompt=Bemerkungesnotiz auf Rechnung> <sort=8>")>
   <Display(Name:="Zahlungsbemerkung", Description:="some Paymentnotes on the invocie", ShortName:="Zahlungsbemerkung", Prompt:="Bemerkungesnotiz auf Rechnung", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="PaymentNotes", Usage:=Usage.Optional, MaxLength:=250)>
+  <EntityMemberMetadata(FieldName:="PaymentNotes", Usage:=Usage.Edit, MaxLength:=250)>
   <Editable(True)>
   <Browsable(True)>
   Public Property PaymentNotes() As String
@@ -181,7 +181,7 @@ Public Class PaymentTerm
   <DisplayName("Tage")>
   <Description("Feld: CashNetDays. <caption=Tage> <fielduse=edit> <prompt=Zahlung netto in Tagen> <sort=9>")>
   <Display(Name:="Tage", ShortName:="Tage", Prompt:="Zahlung netto in Tagen", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CashNetDays", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="CashNetDays", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CashNetDays() As Nullable(Of Integer)
@@ -201,7 +201,7 @@ Public Class PaymentTerm
   <DisplayName("Skonto 1 %")>
   <Description("Feld: CDiscount1. cash discount in % <caption=Skonto 1 %> <fielduse=edit> <prompt=Skonto 1 in %> <sort=10>")>
   <Display(Name:="Skonto 1 %", Description:="cash discount in %", ShortName:="Skonto 1 %", Prompt:="Skonto 1 in %", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CDiscount1", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="CDiscount1", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CDiscount1() As Nullable(Of Integer)
@@ -222,7 +222,7 @@ Public Class PaymentTerm
   <DisplayName("Skonto 1 in Tagen")>
   <Description("Feld: CDiscountDays1. cash discount in days <caption=Skonto 1 in Tagen> <fielduse=edit> <prompt=Skonto 1 in Tagen> <sort=11>")>
   <Display(Name:="Skonto 1 in Tagen", Description:="cash discount in days", ShortName:="Skonto 1 in Tagen", Prompt:="Skonto 1 in Tagen", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CDiscountDays1", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="CDiscountDays1", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CDiscountDays1() As Nullable(Of Integer)
@@ -242,7 +242,7 @@ Public Class PaymentTerm
   <DisplayName("Skonto 2 %")>
   <Description("Feld: CDiscount2. cash discount in % <caption=Skonto 2 %> <fielduse=edit> <prompt=Skonto 2 in %> <sort=12>")>
   <Display(Name:="Skonto 2 %", Description:="cash discount in %", ShortName:="Skonto 2 %", Prompt:="Skonto 2 in %", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CDiscount2", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="CDiscount2", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CDiscount2() As Nullable(Of Integer)
@@ -260,7 +260,7 @@ Public Class PaymentTerm
   <DisplayName("Skonto 2 in Tagen")>
   <Description("Feld: CDiscountDays2. cash discount in days <caption=Skonto 2 in Tagen> <fielduse=edit> <prompt=Skonto 2 in Tagen> <sort=13>")>
   <Display(Name:="Skonto 2 in Tagen", Description:="cash discount in days", ShortName:="Skonto 2 in Tagen", Prompt:="Skonto 2 in Tagen", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CDiscountDays2", Usage:=Usage.Optional, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="CDiscountDays2", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CDiscountDays2() As String
@@ -281,7 +281,7 @@ Public Class PaymentTerm
   <DisplayName("Skonto 3 %")>
   <Description("Feld: CDiscount3. cash discount in % <caption=Skonto 3 %> <fielduse=edit> <prompt=Skonto 3 in %> <sort=14>")>
   <Display(Name:="Skonto 3 %", Description:="cash discount in %", ShortName:="Skonto 3 %", Prompt:="Skonto 3 in %", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CDiscount3", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="CDiscount3", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CDiscount3() As Nullable(Of Integer)
@@ -299,7 +299,7 @@ Public Class PaymentTerm
   <DisplayName("Skonto 3 in Tagen")>
   <Description("Feld: CDiscountDays3. cash discount in days <caption=Skonto 3 in Tagen> <fielduse=edit> <prompt=Skonto 3 in Tagen> <sort=15>")>
   <Display(Name:="Skonto 3 in Tagen", Description:="cash discount in days", ShortName:="Skonto 3 in Tagen", Prompt:="Skonto 3 in Tagen", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="CDiscountDays3", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="CDiscountDays3", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property CDiscountDays3() As Nullable(Of Integer)
@@ -317,7 +317,7 @@ Public Class PaymentTerm
   <DisplayName("Mahnung ab CHF")>
   <Description("Feld: NoremindSFR. no warning of sFr up to (Keine Mahnung bis) <caption=Mahnung ab CHF> <fielduse=edit> <prompt=Keine Mahnung bis CHF> <sort=16>")>
   <Display(Name:="Mahnung ab CHF", Description:="no warning of sFr up to (Keine Mahnung bis)", ShortName:="Mahnung ab CHF", Prompt:="Keine Mahnung bis CHF", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="NoremindSFR", Usage:=Usage.Optional, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="NoremindSFR", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
   Public Property NoremindSFR() As Decimal
@@ -338,7 +338,7 @@ Public Class PaymentTerm
   <DisplayName("Mahngebühr 1")>
   <Description("Feld: RemFeeAmt1. Mahngebühr 1 <caption=Mahngebühr 1> <fielduse=edit> <prompt=erste Mahngebühr> <sort=17>")>
   <Display(Name:="Mahngebühr 1", Description:="Mahngebühr 1", ShortName:="Mahngebühr 1", Prompt:="erste Mahngebühr", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="RemFeeAmt1", Usage:=Usage.Optional, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RemFeeAmt1", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
   Public Property RemFeeAmt1() As Decimal
@@ -356,7 +356,7 @@ Public Class PaymentTerm
   <DisplayName("Mahngebühr 1 nach TG")>
   <Description("Feld: RemFeeDays1. Mahngebühr 1 nach Anz Tagen <caption=Mahngebühr 1 nach TG> <fielduse=edit> <prompt=Mahngebühr 1 nach Tagen> <sort=18>")>
   <Display(Name:="Mahngebühr 1 nach TG", Description:="Mahngebühr 1 nach Anz Tagen", ShortName:="Mahngebühr 1 nach TG", Prompt:="Mahngebühr 1 nach Tagen", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="RemFeeDays1", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="RemFeeDays1", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property RemFeeDays1() As Nullable(Of Integer)
@@ -376,7 +376,7 @@ Public Class PaymentTerm
   <DisplayName("Mahngebühr 2")>
   <Description("Feld: RemFeeAmt2. <caption=Mahngebühr 2> <fielduse=edit> <prompt=zweite Mahngebühr> <sort=19>")>
   <Display(Name:="Mahngebühr 2", ShortName:="Mahngebühr 2", Prompt:="zweite Mahngebühr", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="RemFeeAmt2", Usage:=Usage.Optional, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RemFeeAmt2", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
   Public Property RemFeeAmt2() As Decimal
@@ -394,7 +394,7 @@ Public Class PaymentTerm
   <DisplayName("Mahngebühr 2 nach TG")>
   <Description("Feld: RemFeeDasy2. <caption=Mahngebühr 2 nach TG> <fielduse=edit> <prompt=Mahngebühr 2 nach Tagen> <sort=20>")>
   <Display(Name:="Mahngebühr 2 nach TG", ShortName:="Mahngebühr 2 nach TG", Prompt:="Mahngebühr 2 nach Tagen", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="RemFeeDasy2", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="RemFeeDasy2", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property RemFeeDasy2() As Nullable(Of Integer)
@@ -415,7 +415,7 @@ Public Class PaymentTerm
   <DisplayName("Mahngebühr 3")>
   <Description("Feld: RemFeeAmt3. <caption=Mahngebühr 3> <fielduse=edit> <prompt=dritte Mahngebühr> <sort=21>")>
   <Display(Name:="Mahngebühr 3", ShortName:="Mahngebühr 3", Prompt:="dritte Mahngebühr", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="RemFeeAmt3", Usage:=Usage.Optional, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RemFeeAmt3", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
   Public Property RemFeeAmt3() As Decimal
@@ -433,7 +433,7 @@ Public Class PaymentTerm
   <DisplayName("Mahngebühr 3 nach TG")>
   <Description("Feld: RemFeeDays3. <caption=Mahngebühr 3 nach TG> <fielduse=edit> <prompt=Mahngebühr 3 nach Tagen> <sort=22>")>
   <Display(Name:="Mahngebühr 3 nach TG", ShortName:="Mahngebühr 3 nach TG", Prompt:="Mahngebühr 3 nach Tagen", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="RemFeeDays3", Usage:=Usage.Optional)>
+  <EntityMemberMetadata(FieldName:="RemFeeDays3", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property RemFeeDays3() As Nullable(Of Integer)
@@ -451,7 +451,7 @@ Public Class PaymentTerm
   <DisplayName("Erlöskonto")>
   <Description("Feld: ProfitAccKey. Erlöskonto <caption=Erlöskonto> <fielduse=edit> <prompt=Erlöskonto Gebühren> <sort=23>")>
   <Display(Name:="Erlöskonto", Description:="Erlöskonto", ShortName:="Erlöskonto", Prompt:="Erlöskonto Gebühren", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ProfitAccKey", Usage:=Usage.Optional, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ProfitAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ProfitAccKey() As Nullable(Of Guid)
@@ -472,7 +472,7 @@ Public Class PaymentTerm
   <DisplayName("Erlöskonto")>
   <Description("Feld: ProfitAccKey. Erlöskonto <caption=Erlöskonto> <fielduse=edit> <prompt=Erlöskonto Gebühren> <sort=23>")>
   <Display(Name:="Erlöskonto", Description:="Erlöskonto", ShortName:="Erlöskonto", Prompt:="Erlöskonto Gebühren", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ProfitAccKey", Usage:=Usage.Optional, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ProfitAccKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ProfitAcc() As Api.Financial.Account
@@ -503,7 +503,7 @@ Public Class PaymentTerm
   <DisplayName("Aenderungsdatum")>
   <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=25>")>
   <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.ViewOnly)>
+  <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property DateEdited() As DateTime
@@ -520,7 +520,7 @@ Public Class PaymentTerm
   <DisplayName("Erfasser")>
   <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=26>")>
   <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.ViewOnly, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
   <Editable(False)>
   <Browsable(True)>
   Public ReadOnly Property UserEdited() As String

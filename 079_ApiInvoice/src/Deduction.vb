@@ -265,7 +265,7 @@ Public Class Deduction
     <DisplayName("Key")>
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.key, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
     Public ReadOnly Property Key() As Guid
@@ -278,7 +278,7 @@ Public Class Deduction
     <DisplayName("Abzugstyp 1=%/0=Betrag")>
     <Description("Feld: DeductionType. 1=% or 0=amount <caption=Abzugstyp 1=%/0=Betrag> <fielduse=edit> <prompt=Definition od % oder Betragsabzug> <sort=2>")>
     <Display(Name:="Abzugstyp 1=%/0=Betrag", Description:="1=% or 0=amount", ShortName:="Abzugstyp 1=%/0=Betrag", Prompt:="Definition od % oder Betragsabzug", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionType", Usage:=Usage.none)>
+    <EntityMemberMetadata(FieldName:="DeductionType", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionType() As Integer?
@@ -295,7 +295,7 @@ Public Class Deduction
     <DisplayName("Abzugsbetrag")>
     <Description("Feld: DeductionAmt. either pct or absolut amount <caption=Abzugsbetrag> <fielduse=edit> <prompt=Betrag oder Prozentzahl des Abzuges> <sort=3>")>
     <Display(Name:="Abzugsbetrag", Description:="either pct or absolut amount", ShortName:="Abzugsbetrag", Prompt:="Betrag oder Prozentzahl des Abzuges", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionAmt", Usage:=Usage.none, MaxLength:=19)>
+    <EntityMemberMetadata(FieldName:="DeductionAmt", Usage:=Usage.Edit, MaxLength:=19)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionAmt() As Decimal
@@ -312,7 +312,7 @@ Public Class Deduction
     <DisplayName("D-Beschreibung")>
     <Description("Feld: DeductionTextD. Text of deduction german <caption=D-Beschreibung> <fielduse=edit> <prompt=Beschreibung Deutsch> <sort=4>")>
     <Display(Name:="D-Beschreibung", Description:="Text of deduction german", ShortName:="D-Beschreibung", Prompt:="Beschreibung Deutsch", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionTextD", Usage:=Usage.none, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DeductionTextD", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionTextD() As String
@@ -327,7 +327,7 @@ Public Class Deduction
     <DisplayName("F-Beschreibung")>
     <Description("Feld: DeductionTextF. Text of deduction french <caption=F-Beschreibung> <fielduse=edit> <prompt=Beschreibung Franz> <sort=5>")>
     <Display(Name:="F-Beschreibung", Description:="Text of deduction french", ShortName:="F-Beschreibung", Prompt:="Beschreibung Franz", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionTextF", Usage:=Usage.none, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DeductionTextF", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionTextF() As String
@@ -342,7 +342,7 @@ Public Class Deduction
     <DisplayName("I-Beschreibung")>
     <Description("Feld: DeductionTextI. Text of deduction italian <caption=I-Beschreibung> <fielduse=edit> <prompt=Beschreibung Ital.> <sort=6>")>
     <Display(Name:="I-Beschreibung", Description:="Text of deduction italian", ShortName:="I-Beschreibung", Prompt:="Beschreibung Ital.", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionTextI", Usage:=Usage.none, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DeductionTextI", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionTextI() As String
@@ -357,7 +357,7 @@ Public Class Deduction
     <DisplayName("E-Beschreibung")>
     <Description("Feld: DeductionTextE. Text of deduction englisch <caption=E-Beschreibung> <fielduse=edit> <prompt=Beschreibung Englisch> <sort=7>")>
     <Display(Name:="E-Beschreibung", Description:="Text of deduction englisch", ShortName:="E-Beschreibung", Prompt:="Beschreibung Englisch", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionTextE", Usage:=Usage.none, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DeductionTextE", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionTextE() As String
@@ -372,7 +372,7 @@ Public Class Deduction
     <DisplayName("Bemerkungen")>
     <Description("Feld: DeductionNote. Note to the deduction <caption=Bemerkungen> <fielduse=edit> <prompt=Bemerkungen zum Abzug> <sort=8>")>
     <Display(Name:="Bemerkungen", Description:="Note to the deduction", ShortName:="Bemerkungen", Prompt:="Bemerkungen zum Abzug", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionNote", Usage:=Usage.none, MaxLength:=300)>
+    <EntityMemberMetadata(FieldName:="DeductionNote", Usage:=Usage.Edit, MaxLength:=300)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeductionNote() As String
@@ -391,7 +391,7 @@ Public Class Deduction
     <DisplayName("Konto")>
     <Description("Feld: DeductionAccKey. account key <caption=Konto> <fielduse=edit> <prompt=Konto für den Abzug> <sort=9>")>
     <Display(Name:="Konto", Description:="account key", ShortName:="Konto", Prompt:="Konto für den Abzug", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DeductionAccKey", Usage:=Usage.none, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DeductionAccKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
     <Editable(False)>
     <Browsable(False)>
     Public Property DeductionAccKey() As Guid?
@@ -408,7 +408,7 @@ Public Class Deduction
     <DisplayName("Konto")>
     <Description("Feld: DeductionAccKey. account key <caption=Konto> <fielduse=edit> <prompt=Konto für den Abzug> <sort=9>")>
     <Display(Name:="Konto", Description:="account key", ShortName:="Konto", Prompt:="Konto für den Abzug", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionAccKey", Usage:=Usage.none, NoSearch:=True, PkTableName:="tblAccounts", PkFieldName:="Key", IsForeignKey:=True)>
+    <EntityMemberMetadata(FieldName:="DeductionAccKey", Usage:=Usage.Edit, NoSearch:=True, PkTableName:="tblAccounts", PkFieldName:="Key", IsForeignKey:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DeductionAcc As DataRowObject
@@ -428,7 +428,7 @@ Public Class Deduction
     <DisplayName("Kst")>
     <Description("Feld: DeductionCostKey. account key <caption=Kst> <fielduse=edit> <prompt=Kostenstelle für den Abzug> <sort=10>")>
     <Display(Name:="Kst", Description:="account key", ShortName:="Kst", Prompt:="Kostenstelle für den Abzug", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DeductionCostKey", Usage:=Usage.none, NoSearch:=True, NoFilter:=True, PkTableName:="tblAccounts", PkFieldName:="Key", IsForeignKey:=True)>
+    <EntityMemberMetadata(FieldName:="DeductionCostKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, PkTableName:="tblAccounts", PkFieldName:="Key", IsForeignKey:=True)>
     <Editable(False)>
     <Browsable(False)>
     Public Property DeductionCostKey() As Guid?
@@ -443,7 +443,7 @@ Public Class Deduction
     <DisplayName("Kst")>
     <Description("Feld: DeductionCostKey. account key <caption=Kst> <fielduse=edit> <prompt=Kostenstelle für den Abzug> <sort=10>")>
     <Display(Name:="Kst", Description:="account key", ShortName:="Kst", Prompt:="Kostenstelle für den Abzug", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionCostKey", Usage:=Usage.none, NoSearch:=True, PkTableName:="tblAccounts", PkFieldName:="Key", IsForeignKey:=True)>
+    <EntityMemberMetadata(FieldName:="DeductionCostKey", Usage:=Usage.Edit, NoSearch:=True, PkTableName:="tblAccounts", PkFieldName:="Key", IsForeignKey:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DeductionCost As DataRowObject
@@ -461,7 +461,7 @@ Public Class Deduction
     <DisplayName("MwSt-Code")>
     <Description("Feld: DeductionTaxKey. tax key <caption=MwSt-Code> <fielduse=edit> <prompt=MwSt Code für den Abzug> <sort=11>")>
     <Display(Name:="MwSt-Code", Description:="tax key", ShortName:="MwSt-Code", Prompt:="MwSt Code für den Abzug", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DeductionTaxKey", Usage:=Usage.none, NoSearch:=True, NoFilter:=True, PkTableName:="tblTaxes", PkFieldName:="Key", IsForeignKey:=True)>
+    <EntityMemberMetadata(FieldName:="DeductionTaxKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, PkTableName:="tblTaxes", PkFieldName:="Key", IsForeignKey:=True)>
     <Editable(False)>
     <Browsable(False)>
     Public Property DeductionTaxKey() As Guid?
@@ -476,7 +476,7 @@ Public Class Deduction
     <DisplayName("MwSt-Code")>
     <Description("Feld: DeductionTaxKey. tax key <caption=MwSt-Code> <fielduse=edit> <prompt=MwSt Code für den Abzug> <sort=11>")>
     <Display(Name:="MwSt-Code", Description:="tax key", ShortName:="MwSt-Code", Prompt:="MwSt Code für den Abzug", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeductionTaxKey", Usage:=Usage.none, NoSearch:=True, PkTableName:="tblTaxes", PkFieldName:="Key", IsForeignKey:=True)>
+    <EntityMemberMetadata(FieldName:="DeductionTaxKey", Usage:=Usage.Edit, NoSearch:=True, PkTableName:="tblTaxes", PkFieldName:="Key", IsForeignKey:=True)>
     <Editable(True)>
     <Browsable(True)>
     Public ReadOnly Property DeductionTax As DataRowObject
@@ -491,7 +491,7 @@ Public Class Deduction
     <DisplayName("Aenderungsdatum")>
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=13>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.system)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As Date
@@ -504,7 +504,7 @@ Public Class Deduction
     <DisplayName("Erfasser")>
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=14>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.system, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

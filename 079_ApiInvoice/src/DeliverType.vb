@@ -85,7 +85,7 @@ Public Class DeliverType
     <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <DisplayName("Key")>
     <Display(Name:="Key", shortname:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.ForeignKey + Usage.NoEdit, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)>
     <Browsable(False)>
     Public ReadOnly Property Key() As Guid
@@ -199,7 +199,7 @@ Public Class DeliverType
     <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=7>")>
     <DisplayName("Aenderungsdatum")>
     <Display(Name:="Aenderungsdatum", shortname:="Aenderungsdatum", prompt:="Aenderungsdatum", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.LocalKey + Usage.NoPersist)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property DateEdited() As Date
@@ -214,7 +214,7 @@ Public Class DeliverType
     <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=8>")>
     <DisplayName("Erfasser")>
     <Display(Name:="Erfasser", shortname:="Erfasser", prompt:="Erfasser", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.LocalKey + Usage.NoPersist, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)>
     <Browsable(True)>
     Public ReadOnly Property UserEdited() As String

@@ -372,7 +372,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Key")>
   <System.ComponentModel.Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
   <DataAnnotations.Display(Name:="Key", ShortName:="Key", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=1)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True, FieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True, FieldName:="Key")>
   <DataAnnotations.Editable(True)>
   <Browsable(False)>
   Public ReadOnly Property Key As Guid
@@ -384,7 +384,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Header Key")>
   <System.ComponentModel.Description("Feld: DocHdrKey. Key to header table <caption=Header Key> <fielduse=hidden> <prompt=> <sort=2>")>
   <DataAnnotations.Display(Name:="Header Key", Description:="Key to header table", ShortName:="Header Key", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="DocHdrKey", PkTableName:="tblDocHdr", PkFieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="DocHdrKey", PkTableName:="tblDocHdr", PkFieldName:="Key")>
   <DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property DocHdrKey As Guid
@@ -401,7 +401,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Header Key")>
   <System.ComponentModel.Description("Feld: DocHdrKey. Key to header table <caption=Header Key> <fielduse=hidden> <prompt=> <sort=2>")>
   <DataAnnotations.Display(Name:="Header Key", Description:="Key to header table", ShortName:="Header Key", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=2)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="DocHdrKey", PkTableName:="tblDocHdr", PkFieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="DocHdrKey", PkTableName:="tblDocHdr", PkFieldName:="Key")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property DocHdr As DocHdr
@@ -468,7 +468,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Artikelschlüssel")>
   <System.ComponentModel.Description("Feld: PartKey. Article key as reference <caption=Artikelschlüssel> <fielduse=hidden> <prompt=Key des Artikels> <sort=6>")>
   <DataAnnotations.Display(Name:="Artikelschlüssel", Description:="Article key as reference", ShortName:="Artikelschlüssel", Prompt:="Key des Artikels", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="PartKey", PkTableName:="tblParts", PkFieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="PartKey", PkTableName:="tblParts", PkFieldName:="Key")>
   <DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property PartKey As Guid?
@@ -485,7 +485,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Artikelschlüssel")>
   <System.ComponentModel.Description("Feld: PartKey. Article key as reference <caption=Artikelschlüssel> <fielduse=hidden> <prompt=Key des Artikels> <sort=6>")>
   <DataAnnotations.Display(Name:="Artikelschlüssel", Description:="Article key as reference", ShortName:="Artikelschlüssel", Prompt:="Key des Artikels", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=6)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="PartKey", PkTableName:="tblParts", PkFieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="PartKey", PkTableName:="tblParts", PkFieldName:="Key")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property Part As DataRowObject
@@ -508,7 +508,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Behälterschlüssell")>
   <System.ComponentModel.Description("Feld: ObjectItemKey. ObjectItem key as reference <caption=Behälterschlüssell> <fielduse=hidden> <prompt=Key des Behälters> <sort=7>")>
   <DataAnnotations.Display(Name:="Behälterschlüssell", Description:="ObjectItem key as reference", ShortName:="Behälterschlüssell", Prompt:="Key des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="ObjectItemKey", PkTableName:="tblObjectItems", PkFieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="ObjectItemKey", PkTableName:="tblObjectItems", PkFieldName:="Key")>
   <DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property ObjectItemKey As Guid?
@@ -525,7 +525,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Behälterschlüssell")>
   <System.ComponentModel.Description("Feld: ObjectItemKey. ObjectItem key as reference <caption=Behälterschlüssell> <fielduse=hidden> <prompt=Key des Behälters> <sort=7>")>
   <DataAnnotations.Display(Name:="Behälterschlüssell", Description:="ObjectItem key as reference", ShortName:="Behälterschlüssell", Prompt:="Key des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=7)>
-  <EntityMemberMetadata(Usage:=Usage.None, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="ObjectItemKey", PkTableName:="tblObjectItems", PkFieldName:="Key")>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="ObjectItemKey", PkTableName:="tblObjectItems", PkFieldName:="Key")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ObjectItem As DataRowObject
@@ -548,7 +548,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Art.-Nr.")>
   <System.ComponentModel.Description("Feld: ObjectNbr. Artikelnumber as reference <caption=Art.-Nr.> <fielduse=edit> <prompt=Artikel-, manuelle- oder Behälter-Nr.> <sort=8>")>
   <DataAnnotations.Display(Name:="Art.-Nr.", Description:="Artikelnumber as reference", ShortName:="Art.-Nr.", Prompt:="Artikel-, manuelle- oder Behälter-Nr.", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=8)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="ObjectNbr", MaxLength:=35)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="ObjectNbr", MaxLength:=35)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property ObjectNbr As String
@@ -563,7 +563,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Bezeichnung")>
   <System.ComponentModel.Description("Feld: PartName. Partsname copied from parts or possibly overwriten by manual input <caption=Bezeichnung> <fielduse=hidden> <prompt=Beschreibung der Zeile (Artkel, Text, etc.)> <rtf> <sort=9>")>
   <DataAnnotations.Display(Name:="Bezeichnung", Description:="Partsname copied from parts or possibly overwriten by manual input", ShortName:="Bezeichnung", Prompt:="Beschreibung der Zeile (Artkel, Text, etc.)", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=9)>
-  <EntityMemberMetadata(Usage:=Usage.None, FieldName:="PartName", MaxLength:=8000, NoSearch:=True, NoFilter:=True, IsRtfText:=True)>
+  <EntityMemberMetadata(Usage:=Usage.Hidden, FieldName:="PartName", MaxLength:=8000, NoSearch:=True, NoFilter:=True, IsRtfText:=True)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property PartName As String
@@ -593,7 +593,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Datum")>
   <System.ComponentModel.Description("Feld: DetailDate. <caption=Datum> <fielduse=edit> <prompt=Datum> <sort=11>")>
   <DataAnnotations.Display(Name:="Datum", ShortName:="Datum", Prompt:="Datum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=11)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="DetailDate")>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="DetailDate")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property DetailDate As Date?
@@ -608,7 +608,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("ME")>
   <System.ComponentModel.Description("Feld: UnitCode. Type of units like Hours, pieces, etc. <caption=ME> <fielduse=edit> <prompt=Mengeneinheit z.B. Stck; Std, etc.> <sort=12>")>
   <DataAnnotations.Display(Name:="ME", Description:="Type of units like Hours, pieces, etc.", ShortName:="ME", Prompt:="Mengeneinheit z.B. Stck; Std, etc.", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(Usage:=Usage.All, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="UnitCode", PkTableName:="tblUnits", PkFieldName:="UCode", MaxLength:=8)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="UnitCode", PkTableName:="tblUnits", PkFieldName:="UCode", MaxLength:=8)>
   <DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property UnitCode As String
@@ -623,7 +623,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("ME")>
   <System.ComponentModel.Description("Feld: UnitCode. Type of units like Hours, pieces, etc. <caption=ME> <fielduse=edit> <prompt=Mengeneinheit z.B. Stck; Std, etc.> <sort=12>")>
   <DataAnnotations.Display(Name:="ME", Description:="Type of units like Hours, pieces, etc.", ShortName:="ME", Prompt:="Mengeneinheit z.B. Stck; Std, etc.", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=12)>
-  <EntityMemberMetadata(Usage:=Usage.All, NoSearch:=True, IsForeignKey:=True, FieldName:="UnitCode", PkTableName:="tblUnits", PkFieldName:="UCode", MaxLength:=8)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, FieldName:="UnitCode", PkTableName:="tblUnits", PkFieldName:="UCode", MaxLength:=8)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property UnitCodeObj As DataRowObject
@@ -646,7 +646,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Menge")>
   <System.ComponentModel.Description("Feld: PartUnits. Amount of the parts <caption=Menge> <fielduse=edit> <prompt=Anzahl Artikel/Behälter> <sort=13>")>
   <DataAnnotations.Display(Name:="Menge", Description:="Amount of the parts", ShortName:="Menge", Prompt:="Anzahl Artikel/Behälter", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=13)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="PartUnits")>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="PartUnits")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property PartUnits As Single
@@ -661,7 +661,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("VP")>
   <System.ComponentModel.Description("Feld: RetailPrice. singleprice sale <caption=VP> <fielduse=edit> <prompt=Verkaufspreis> <sort=14>")>
   <DataAnnotations.Display(Name:="VP", Description:="singleprice sale", ShortName:="VP", Prompt:="Verkaufspreis", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=14)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="RetailPrice", MaxLength:=19)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="RetailPrice", MaxLength:=19)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property RetailPrice As Decimal
@@ -676,7 +676,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Rab.")>
   <System.ComponentModel.Description("Feld: DiscountPct. Discount % <caption=Rab.> <fielduse=edit> <prompt=Rabatt in Prozenten> <sort=15>")>
   <DataAnnotations.Display(Name:="Rab.", Description:="Discount %", ShortName:="Rab.", Prompt:="Rabatt in Prozenten", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=15)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="DiscountPct")>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="DiscountPct")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property DiscountPct As Single
@@ -691,7 +691,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Rab. Fr.")>
   <System.ComponentModel.Description("Feld: DiscountAmt. Discount in Amount <caption=Rab. Fr.> <fielduse=edit> <prompt=Rabattbetrag> <sort=16>")>
   <DataAnnotations.Display(Name:="Rab. Fr.", Description:="Discount in Amount", ShortName:="Rab. Fr.", Prompt:="Rabattbetrag", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=16)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="DiscountAmt", MaxLength:=19)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="DiscountAmt", MaxLength:=19)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property DiscountAmt As Decimal
@@ -706,7 +706,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("MC")>
   <System.ComponentModel.Description("Feld: VatCode. VAT Code from vat table stored in this table <caption=MC> <fielduse=edit> <prompt=Mehwertsteuercode> <sort=17>")>
   <DataAnnotations.Display(Name:="MC", Description:="VAT Code from vat table stored in this table", ShortName:="MC", Prompt:="Mehwertsteuercode", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(Usage:=Usage.All, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="VatCode", PkTableName:="tblTaxes", PkFieldName:="TaxCode", MaxLength:=10)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, FieldName:="VatCode", PkTableName:="tblTaxes", PkFieldName:="TaxCode", MaxLength:=10)>
   <DataAnnotations.Editable(False)>
   <Browsable(False)>
   Public Property VatCode As String
@@ -721,7 +721,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("MC")>
   <System.ComponentModel.Description("Feld: VatCode. VAT Code from vat table stored in this table <caption=MC> <fielduse=edit> <prompt=Mehwertsteuercode> <sort=17>")>
   <DataAnnotations.Display(Name:="MC", Description:="VAT Code from vat table stored in this table", ShortName:="MC", Prompt:="Mehwertsteuercode", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=17)>
-  <EntityMemberMetadata(Usage:=Usage.All, NoSearch:=True, IsForeignKey:=True, FieldName:="VatCode", PkTableName:="tblTaxes", PkFieldName:="TaxCode", MaxLength:=10)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, FieldName:="VatCode", PkTableName:="tblTaxes", PkFieldName:="TaxCode", MaxLength:=10)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property VatCodeObj As DataRowObject
@@ -744,7 +744,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("MwSt. %")>
   <System.ComponentModel.Description("Feld: VatPct. Vat in % <caption=MwSt. %> <fielduse=edit> <prompt=Mehrwertsteuer in Prozenten> <sort=18>")>
   <DataAnnotations.Display(Name:="MwSt. %", Description:="Vat in %", ShortName:="MwSt. %", Prompt:="Mehrwertsteuer in Prozenten", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=18)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="VatPct")>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="VatPct")>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property VatPct As Single
@@ -759,7 +759,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Berechnete MwSt.")>
   <System.ComponentModel.Description("Feld: VatAmt. calculated VAT amount <caption=Berechnete MwSt.> <fielduse=edit> <prompt=Berechneter Mehrertsteuersatz> <sort=19>")>
   <DataAnnotations.Display(Name:="Berechnete MwSt.", Description:="calculated VAT amount", ShortName:="Berechnete MwSt.", Prompt:="Berechneter Mehrertsteuersatz", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=19)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="VatAmt", MaxLength:=19)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="VatAmt", MaxLength:=19)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property VatAmt As Decimal
@@ -774,7 +774,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Betrag")>
   <System.ComponentModel.Description("Feld: RetailPriceTot. summing price sale <caption=Betrag> <fielduse=edit> <prompt=Gesamt für diese Position> <sort=20>")>
   <DataAnnotations.Display(Name:="Betrag", Description:="summing price sale", ShortName:="Betrag", Prompt:="Gesamt für diese Position", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=20)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="RetailPriceTot", MaxLength:=19)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="RetailPriceTot", MaxLength:=19)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property RetailPriceTot As Decimal
@@ -789,7 +789,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Lieferscheinnummer")>
   <System.ComponentModel.Description("Feld: DeliverySlipNbr. Field for delivery slip infos <caption=Lieferscheinnummer> <fielduse=edit> <prompt=Lieferscheinnummer> <sort=21>")>
   <DataAnnotations.Display(Name:="Lieferscheinnummer", Description:="Field for delivery slip infos", ShortName:="Lieferscheinnummer", Prompt:="Lieferscheinnummer", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=21)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="DeliverySlipNbr", MaxLength:=25)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="DeliverySlipNbr", MaxLength:=25)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property DeliverySlipNbr As String
@@ -804,7 +804,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("E-Kto")>
   <System.ComponentModel.Description("Feld: IncAccount. Income Account <caption=E-Kto> <fielduse=edit> <prompt=Ertragskonto> <sort=22>")>
   <DataAnnotations.Display(Name:="E-Kto", Description:="Income Account", ShortName:="E-Kto", Prompt:="Ertragskonto", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=22)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="IncAccount", MaxLength:=25)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="IncAccount", MaxLength:=25)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property IncAccount As String
@@ -819,7 +819,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("A-Kto")>
   <System.ComponentModel.Description("Feld: ExpAccount. Expens Account <caption=A-Kto> <fielduse=edit> <prompt=Aufwandsskonto> <sort=23>")>
   <DataAnnotations.Display(Name:="A-Kto", Description:="Expens Account", ShortName:="A-Kto", Prompt:="Aufwandsskonto", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=23)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="ExpAccount", MaxLength:=25)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="ExpAccount", MaxLength:=25)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property ExpAccount As String
@@ -834,7 +834,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Kst")>
   <System.ComponentModel.Description("Feld: CostCenter. Costcenter <caption=Kst> <fielduse=edit> <prompt=Kostenstelle> <sort=24>")>
   <DataAnnotations.Display(Name:="Kst", Description:="Costcenter", ShortName:="Kst", Prompt:="Kostenstelle", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=24)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="CostCenter", MaxLength:=25)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="CostCenter", MaxLength:=25)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property CostCenter As String
@@ -849,7 +849,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("Ktr")>
   <System.ComponentModel.Description("Feld: ProfitCenter. Expens Account <caption=Ktr> <fielduse=edit> <prompt=Kostenträger oder Projekt> <sort=25>")>
   <DataAnnotations.Display(Name:="Ktr", Description:="Expens Account", ShortName:="Ktr", Prompt:="Kostenträger oder Projekt", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=25)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="ProfitCenter", MaxLength:=25)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="ProfitCenter", MaxLength:=25)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property ProfitCenter As String
@@ -864,7 +864,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("EP")>
   <System.ComponentModel.Description("Feld: PurchasePrice. Einkaufspreis <caption=EP> <fielduse=edit> <prompt=Einkaufspreis> <sort=26>")>
   <DataAnnotations.Display(Name:="EP", Description:="Einkaufspreis", ShortName:="EP", Prompt:="Einkaufspreis", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=26)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="PurchasePrice", MaxLength:=19)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="PurchasePrice", MaxLength:=19)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property PurchasePrice As Decimal
@@ -879,7 +879,7 @@ Public Class DocDetail
   <System.ComponentModel.DisplayName("EP Betrag")>
   <System.ComponentModel.Description("Feld: PurchasePriceTot. Gesamteinkaufspreis <caption=EP Betrag> <fielduse=edit> <prompt=Einkaufspreissumme> <sort=27>")>
   <DataAnnotations.Display(Name:="EP Betrag", Description:="Gesamteinkaufspreis", ShortName:="EP Betrag", Prompt:="Einkaufspreissumme", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=27)>
-  <EntityMemberMetadata(Usage:=Usage.All, FieldName:="PurchasePriceTot", MaxLength:=19)>
+  <EntityMemberMetadata(Usage:=Usage.Edit, FieldName:="PurchasePriceTot", MaxLength:=19)>
   <DataAnnotations.Editable(True)>
   <Browsable(True)>
   Public Property PurchasePriceTot As Decimal

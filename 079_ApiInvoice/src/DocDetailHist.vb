@@ -51,7 +51,7 @@ Imports System.ComponentModel.DataAnnotations
       <DisplayName("Key")>
       <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
       <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
-      <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+      <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
       <Editable(True)>
       <Browsable(False)>
       Public ReadOnly Property Key As Guid
@@ -64,7 +64,7 @@ Imports System.ComponentModel.DataAnnotations
       <DisplayName("Header Key")>
       <Display(Name:="Header Key", Description:="Key to header table", ShortName:="Header Key", AutoGenerateField:=False, AutoGenerateFilter:=False)>
       <Description("Feld: DocHdrHistKey. Key to header table <caption=Header Key> <fielduse=hidden> <prompt=> <sort=2>")>
-      <EntityMemberMetadata(FieldName:="DocHdrHistKey", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocHdrHist", PkFieldName:="Key")>
+      <EntityMemberMetadata(FieldName:="DocHdrHistKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocHdrHist", PkFieldName:="Key")>
       <Editable(False)>
       <Browsable(False)>
       Public Property DocHdrHistKey As Guid
@@ -87,7 +87,7 @@ Imports System.ComponentModel.DataAnnotations
       <DisplayName("Header Key")>
       <Display(Name:="Header Key", Description:="Key to header table", ShortName:="Header Key", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)>
       <Description("Feld: DocHdrHistKey. Key to header table <caption=Header Key> <fielduse=hidden> <prompt=> <sort=2>")>
-      <EntityMemberMetadata(FieldName:="DocHdrHistKey", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocHdrHist", PkFieldName:="Key")>
+      <EntityMemberMetadata(FieldName:="DocHdrHistKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocHdrHist", PkFieldName:="Key")>
       <Editable(True)>
       <Browsable(True)>
       Public ReadOnly Property DocHdrHist As DocHdrHist
@@ -110,7 +110,7 @@ Imports System.ComponentModel.DataAnnotations
                ShortName:="Lt",
                Prompt:="Typ der Positionszeile", Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False)>
       <Description("Feld: LineType. Type of Line can be: 1=textual line; 2=Article; 3=manual article ; 4=summing line ; 5=Titel line ; 6=New page ; 7=ObjectItem <caption=Lt> <fielduse=hidden> <prompt=Typ der Positionszeile> <sort=3>")>
-  <EntityMemberMetadata(FieldName:="LineType", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="LineType", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public Property LineType As Api.Invoice.LineType
@@ -127,7 +127,7 @@ Imports System.ComponentModel.DataAnnotations
   <DisplayName("Sort")>
   <Display(Name:="Sort", Description:="Internal sorting order for detail ;", ShortName:="Sort", Prompt:="Typ der Positionszeile", Order:=4, AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: PosiSort. Internal sorting order for detail ; <caption=Sort> <fielduse=hidden> <prompt=Typ der Positionszeile> <sort=4>")>
-  <EntityMemberMetadata(FieldName:="PosiSort", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True)>
+  <EntityMemberMetadata(FieldName:="PosiSort", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
   Public Property PosiSort As Int32
@@ -145,7 +145,7 @@ Imports System.ComponentModel.DataAnnotations
   <DisplayName("Pos.")>
   <Display(Name:="Pos.", Description:="Automatic position number in the doc", ShortName:="Pos.", Prompt:="Position der Zeile in Dokument", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: PosiNbr. Automatic position number in the doc <caption=Pos.> <fielduse=edit> <prompt=Position der Zeile in Dokument> <sort=5>")>
-  <EntityMemberMetadata(FieldName:="PosiNbr", Usage:=Usage.Standard)>
+  <EntityMemberMetadata(FieldName:="PosiNbr", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
   Public Property PosiNbr As Int32?
@@ -161,7 +161,7 @@ Imports System.ComponentModel.DataAnnotations
   <DisplayName("Artikelschlüssel")>
   <Display(Name:="Artikelschlüssel", Description:="Article key as reference", ShortName:="Artikelschlüssel", Prompt:="Key des Artikels", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: PartKey. Article key as reference <caption=Artikelschlüssel> <fielduse=hidden> <prompt=Key des Artikels> <sort=6>")>
-  <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
 Public Property PartKey As Guid?
@@ -180,7 +180,7 @@ End Property
   <DisplayName("Artikelschlüssel")>
   <Display(Name:="Artikelschlüssel", Description:="Article key as reference", ShortName:="Artikelschlüssel", Prompt:="Key des Artikels", Order:=6, AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: PartKey. Article key as reference <caption=Artikelschlüssel> <fielduse=hidden> <prompt=Key des Artikels> <sort=6>")>
-  <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="PartKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblParts", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property Part As DataRowObject
@@ -202,7 +202,7 @@ End Property
   <DisplayName("Behälterschlüssell")>
   <Display(Name:="Behälterschlüssell", Description:="ObjectItem key as reference", ShortName:="Behälterschlüssell", Prompt:="Key des Behälters", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: ObjectItemKey. ObjectItem key as reference <caption=Behälterschlüssell> <fielduse=hidden> <prompt=Key des Behälters> <sort=7>")>
-  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
 Public Property ObjectItemKey As Guid?
@@ -218,7 +218,7 @@ End Property
   <DisplayName("Behälterschlüssell")>
   <Display(Name:="Behälterschlüssell", Description:="ObjectItem key as reference", ShortName:="Behälterschlüssell", Prompt:="Key des Behälters", Order:=7, AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: ObjectItemKey. ObjectItem key as reference <caption=Behälterschlüssell> <fielduse=hidden> <prompt=Key des Behälters> <sort=7>")>
-  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.HiddenEdit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ObjectItemKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectItems", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ObjectItem As DataRowObject
@@ -239,7 +239,7 @@ End Property
   <DisplayName("Art.-Nr.")>
   <Display(Name:="Art.-Nr.", Description:="Artikelnumber as reference", ShortName:="Art.-Nr.", Prompt:="Artikel-, manuelle- oder Behälter-Nr.", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: ObjectNbr. Artikelnumber as reference <caption=Art.-Nr.> <fielduse=edit> <prompt=Artikel-, manuelle- oder Behälter-Nr.> <sort=8>")>
-  <EntityMemberMetadata(FieldName:="ObjectNbr", Usage:=Usage.Standard, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="ObjectNbr", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
 Public Property ObjectNbr As String
@@ -254,7 +254,7 @@ End Property
   <DisplayName("Bezeichnung")>
   <Display(Name:="Bezeichnung", Description:="Partsname copied from parts or possibly overwriten by manual input", ShortName:="Bezeichnung", Prompt:="Beschreibung der Zeile (Artkel, Text, etc.)", Order:=9, AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: PartName. Partsname copied from parts or possibly overwriten by manual input <caption=Bezeichnung> <fielduse=hidden> <prompt=Beschreibung der Zeile (Artkel, Text, etc.)> <rtf> <sort=9>")>
-  <EntityMemberMetadata(FieldName:="PartName", Usage:=Usage.HiddenEdit, MaxLength:=8000, NoSearch:=True, NoFilter:=True, IsRtfText:=True)>
+  <EntityMemberMetadata(FieldName:="PartName", Usage:=Usage.Hidden, MaxLength:=8000, NoSearch:=True, NoFilter:=True, IsRtfText:=True)>
   <Editable(True)>
   <Browsable(True)>
 Public Property PartName As String
@@ -272,7 +272,7 @@ End Property
 <DisplayName("Bezeichnung")>
 <Display(Name:="Bezeichnung", Description:="Partsname copied from parts or possibly overwriten by manual input in raw format", ShortName:="Bezeichnung", Prompt:="Beschreibung der Zeile (Artkel, Text, etc.)", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: PartNameRaw. Partsname copied from parts or possibly overwriten by manual input in raw format <caption=Bezeichnung> <fielduse=edit> <prompt=Beschreibung der Zeile (Artkel, Text, etc.)> <sort=10>")>
-  <EntityMemberMetadata(FieldName:="PartNameRaw", Usage:=Usage.Standard, MaxLength:=8000)>
+  <EntityMemberMetadata(FieldName:="PartNameRaw", Usage:=Usage.Edit, MaxLength:=8000)>
   <Editable(True)>
   <Browsable(True)>
 Public Property PartNameRaw As String
@@ -287,7 +287,7 @@ End Property
   <DisplayName("Datum")>
   <Display(Name:="Datum", ShortName:="Datum", Prompt:="Datum", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: DetailDate. <caption=Datum> <fielduse=edit> <prompt=Datum> <sort=11> <rtf>")>
-  <EntityMemberMetadata(FieldName:="DetailDate", Usage:=Usage.Standard, IsRtfText:=True)>
+  <EntityMemberMetadata(FieldName:="DetailDate", Usage:=Usage.Edit, IsRtfText:=True)>
   <Editable(True)>
   <Browsable(True)>
 Public Property DetailDate As Date?
@@ -302,7 +302,7 @@ End Property
   <DisplayName("ME")>
   <Display(Name:="ME", Description:="Type of units like Hours, pieces, etc.", ShortName:="ME", Prompt:="Mengeneinheit z.B. Stck; Std, etc.", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: UnitCode. Type of units like Hours, pieces, etc. <caption=ME> <fielduse=edit> <prompt=Mengeneinheit z.B. Stck; Std, etc.> <sort=12>")>
-  <EntityMemberMetadata(FieldName:="UnitCode", Usage:=Usage.Standard, MaxLength:=8, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
+  <EntityMemberMetadata(FieldName:="UnitCode", Usage:=Usage.Edit, MaxLength:=8, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
   <Editable(False)>
   <Browsable(False)>
 Public Property UnitCode As String
@@ -321,7 +321,7 @@ End Property
   <DisplayName("ME")>
   <Display(Name:="ME", Description:="Type of units like Hours, pieces, etc.", ShortName:="ME", Prompt:="Mengeneinheit z.B. Stck; Std, etc.", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: UnitCode. Type of units like Hours, pieces, etc. <caption=ME> <fielduse=edit> <prompt=Mengeneinheit z.B. Stck; Std, etc.> <sort=12>")>
-  <EntityMemberMetadata(FieldName:="UnitCode", Usage:=Usage.Standard, MaxLength:=8, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
+  <EntityMemberMetadata(FieldName:="UnitCode", Usage:=Usage.Edit, MaxLength:=8, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="UCode")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property UnitCodeObj As DataRowObject
@@ -342,7 +342,7 @@ End Property
 <DisplayName("Menge")>
 <Display(Name:="Menge", Description:="Amount of the parts", ShortName:="Menge", Prompt:="Anzahl Artikel/Behälter", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: PartUnits. Amount of the parts <caption=Menge> <fielduse=edit> <prompt=Anzahl Artikel/Behälter> <sort=13>")>
-  <EntityMemberMetadata(FieldName:="PartUnits", Usage:=Usage.Standard)>
+  <EntityMemberMetadata(FieldName:="PartUnits", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
 Public Property PartUnits As Single
@@ -360,7 +360,7 @@ End Property
   <DisplayName("VP")>
   <Display(Name:="VP", Description:="singleprice sale", ShortName:="VP", Prompt:="Verkaufspreis", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: RetailPrice. singleprice sale <caption=VP> <fielduse=edit> <prompt=Verkaufspreis> <sort=14>")>
-  <EntityMemberMetadata(FieldName:="RetailPrice", Usage:=Usage.Standard, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="RetailPrice", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
 Public Property RetailPrice As Decimal
@@ -375,7 +375,7 @@ End Property
   <DisplayName("Rab.")>
   <Display(Name:="Rab.", Description:="Discount %", ShortName:="Rab.", Prompt:="Rabatt in Prozenten", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: DiscountPct. Discount % <caption=Rab.> <fielduse=edit> <prompt=Rabatt in Prozenten> <sort=15>")>
-  <EntityMemberMetadata(FieldName:="DiscountPct", Usage:=Usage.Standard)>
+  <EntityMemberMetadata(FieldName:="DiscountPct", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
 Public Property DiscountPct As Single
@@ -393,7 +393,7 @@ End Property
   <DisplayName("Rab. Fr.")>
   <Display(Name:="Rab. Fr.", Description:="Discount in Ammount", ShortName:="Rab. Fr.", Prompt:="Rabattbetrag", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: DiscountAmt. Discount in Ammount <caption=Rab. Fr.> <fielduse=edit> <prompt=Rabattbetrag> <sort=16>")>
-  <EntityMemberMetadata(FieldName:="DiscountAmt", Usage:=Usage.Standard, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="DiscountAmt", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
 Public Property DiscountAmt As Decimal
@@ -408,7 +408,7 @@ End Property
   <DisplayName("MC")>
   <Display(Name:="MC", Description:="VAT Code from vat table stored in this table", ShortName:="MC", Prompt:="Mehwertsteuercode", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Description("Feld: VatCode. VAT Code from vat table stored in this table <caption=MC> <fielduse=edit> <prompt=Mehwertsteuercode> <sort=17>")>
-  <EntityMemberMetadata(FieldName:="VatCode", Usage:=Usage.Standard, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(False)>
   <Browsable(False)>
 Public Property VatCode As String
@@ -424,7 +424,7 @@ End Property
   <DisplayName("MC")>
   <Display(Name:="MC", Description:="VAT Code from vat table stored in this table", ShortName:="MC", Prompt:="Mehwertsteuercode", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: VatCode. VAT Code from vat table stored in this table <caption=MC> <fielduse=edit> <prompt=Mehwertsteuercode> <sort=17>")>
-  <EntityMemberMetadata(FieldName:="VatCode", Usage:=Usage.Standard, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property VatCodeObj As DataRowObject
@@ -445,7 +445,7 @@ End Property
   <DisplayName("MwSt. %")>
   <Display(Name:="MwSt. %", Description:="Vat in %", ShortName:="MwSt. %", Prompt:="Mehrwertsteuer in Prozenten", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: VatPct. Vat in % <caption=MwSt. %> <fielduse=edit> <prompt=Mehrwertsteuer in Prozenten> <sort=18>")>
-  <EntityMemberMetadata(FieldName:="VatPct", Usage:=Usage.Standard)>
+  <EntityMemberMetadata(FieldName:="VatPct", Usage:=Usage.Edit)>
   <Editable(True)>
   <Browsable(True)>
 Public Property VatPct As Single
@@ -460,7 +460,7 @@ End Property
   <DisplayName("Berechnete MwSt.")>
   <Display(Name:="Berechnete MwSt.", Description:="calculated VAT amount", ShortName:="Berechnete MwSt.", Prompt:="Berechneter Mehrertsteuersatz", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: VatAmt. calculated VAT amount <caption=Berechnete MwSt.> <fielduse=edit> <prompt=Berechneter Mehrertsteuersatz> <sort=19>")>
-  <EntityMemberMetadata(FieldName:="VatAmt", Usage:=Usage.Standard, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmt", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
 Public Property VatAmt As Decimal
@@ -476,7 +476,7 @@ End Property
 <DisplayName("Betrag")>
 <Display(Name:="Betrag", Description:="summing price sale", ShortName:="Betrag", Prompt:="Gesamt für diese Position", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 <Description("Feld: RetailPriceTot. summing price sale <caption=Betrag> <fielduse=edit> <prompt=Gesamt für diese Position> <sort=20>")>
-<EntityMemberMetadata(FieldName:="RetailPriceTot", Usage:=Usage.Standard, MaxLength:=19)>
+<EntityMemberMetadata(FieldName:="RetailPriceTot", Usage:=Usage.Edit, MaxLength:=19)>
 <Editable(True)>
 <Browsable(True)>
 Public Property RetailPriceTot As Decimal
@@ -493,7 +493,7 @@ End Property
 <DisplayName("Lieferscheinnummer")>
 <Display(Name:="Lieferscheinnummer", Description:="Field for delivery slip infos", ShortName:="Lieferscheinnummer", Prompt:="Lieferscheinnummer", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 <Description("Feld: DeliverySlipNumber. Field for delivery slip infos <caption=Lieferscheinnummer> <fielduse=edit> <prompt=Lieferscheinnummer> <sort=21>")>
-<EntityMemberMetadata(FieldName:="DeliverySlipNumber", Usage:=Usage.Standard, MaxLength:=25)>
+<EntityMemberMetadata(FieldName:="DeliverySlipNumber", Usage:=Usage.Edit, MaxLength:=25)>
 <Editable(True)>
 <Browsable(True)>
 Public Property DeliverySlipNumber As String
@@ -508,7 +508,7 @@ End Property
   <DisplayName("E-Kto")>
   <Display(Name:="E-Kto", Description:="Income Account", ShortName:="E-Kto", Prompt:="Ertragskonto", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: IncAccount. Income Account <caption=E-Kto> <fielduse=edit> <prompt=Ertragskonto> <sort=22>")>
-  <EntityMemberMetadata(FieldName:="IncAccount", Usage:=Usage.Standard, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="IncAccount", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
 Public Property IncAccount As String
@@ -523,7 +523,7 @@ End Property
   <DisplayName("A-Kto")>
   <Display(Name:="A-Kto", Description:="Expens Account", ShortName:="A-Kto", Prompt:="Aufwandsskonto", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: ExpAccount. Expens Account <caption=A-Kto> <fielduse=edit> <prompt=Aufwandsskonto> <sort=23>")>
-  <EntityMemberMetadata(FieldName:="ExpAccount", Usage:=Usage.Standard, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="ExpAccount", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
 Public Property ExpAccount As String
@@ -538,7 +538,7 @@ End Property
   <DisplayName("Kst")>
   <Display(Name:="Kst", Description:="Costcenter", ShortName:="Kst", Prompt:="Kostenstelle", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: CostCenter. Costcenter <caption=Kst> <fielduse=edit> <prompt=Kostenstelle> <sort=24>")>
-  <EntityMemberMetadata(FieldName:="CostCenter", Usage:=Usage.Standard, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="CostCenter", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
 Public Property CostCenter As String
@@ -553,7 +553,7 @@ End Property
   <DisplayName("Ktr")>
   <Display(Name:="Ktr", Description:="Expens Account", ShortName:="Ktr", Prompt:="Kostenträger oder Projekt", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: ProfitCenter. Expens Account <caption=Ktr> <fielduse=edit> <prompt=Kostenträger oder Projekt> <sort=25>")>
-  <EntityMemberMetadata(FieldName:="ProfitCenter", Usage:=Usage.Standard, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="ProfitCenter", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True)>
   <Browsable(True)>
 Public Property ProfitCenter As String
@@ -568,7 +568,7 @@ End Property
   <DisplayName("EP")>
   <Display(Name:="EP", Description:="Einkaufspreis", ShortName:="EP", Prompt:="Einkaufspreissummes", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: PurchasePrice. Einkaufspreis <caption=EP> <fielduse=edit> <prompt=Einkaufspreissummes> <sort=26>")>
-  <EntityMemberMetadata(FieldName:="PurchasePrice", Usage:=Usage.Standard, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="PurchasePrice", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
 Public Property PurchasePrice As Decimal
@@ -583,7 +583,7 @@ End Property
   <DisplayName("EP Betrag")>
   <Display(Name:="EP Betrag", Description:="Gesamteinkaufspreis", ShortName:="EP Betrag", Prompt:="Einkaufspreissummes gesamt", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: PurchasePriceTot. Gesamteinkaufspreis <caption=EP Betrag> <fielduse=edit> <prompt=Einkaufspreissummes gesamt> <sort=27>")>
-  <EntityMemberMetadata(FieldName:="PurchasePriceTot", Usage:=Usage.Standard, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="PurchasePriceTot", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True)>
   <Browsable(True)>
 Public Property PurchasePriceTot As Decimal
@@ -598,7 +598,7 @@ End Property
   <DisplayName("Sammelfakturalaufnummer")>
   <Display(Name:="Sammelfakturalaufnummer", Description:="Holds number of an invoice summary run", ShortName:="Sammelfakturalaufnummer", Prompt:="Nummer des Fakturasammellaufes", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Description("Feld: InvSummaryRunNbr. Holds number of an invoice summary run <caption=Sammelfakturalaufnummer> <fielduse=view> <prompt=Nummer des Fakturasammellaufes> <sort=28>")>
-  <EntityMemberMetadata(FieldName:="InvSummaryRunNbr", Usage:=Usage.[ReadOnly])>
+  <EntityMemberMetadata(FieldName:="InvSummaryRunNbr", Usage:=Usage.View)>
   <Editable(False)>
   <Browsable(True)>
 Public Property InvSummaryRunNbr As Nullable(Of Int32)
@@ -615,7 +615,7 @@ End Property
 <DisplayName("Aenderungsdatum")>
 <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=30>")>
-<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.[ReadOnly])>
+<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
 <Editable(False)>
 <Browsable(True)>
 Public ReadOnly Property DateEdited As DateTime
@@ -629,7 +629,7 @@ End Property
 <DisplayName("Erfasser")>
 <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
 <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=31>")>
-<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.[ReadOnly], MaxLength:=25)>
+<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
 <Editable(False)>
 <Browsable(True)>
 Public ReadOnly Property UserEdited As String

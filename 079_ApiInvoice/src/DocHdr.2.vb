@@ -137,7 +137,7 @@ Partial Public Class DocHdr
     ''' </summary>
     <DisplayName("Key")> <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <DataAnnotations.Editable(True)> <Browsable(False)>
     Public ReadOnly Property Key As Guid Implements IDocHdr.Key
         Get
@@ -150,7 +150,7 @@ Partial Public Class DocHdr
     ''' </summary>
     <DisplayName("Dokumententypschlüssel")> <Description("Feld: DocTypeKey. Doctype like Invoice, Order, deliverypaper <caption=Dokumententypschlüssel> <fielduse=hidden> <prompt=Schlüssel zu Dokumententyp> <sort=2>")>
     <DataAnnotations.Display(Name:="Dokumententypschlüssel", Description:="Doctype like Invoice, Order, deliverypaper", ShortName:="Dokumententypschlüssel", Prompt:="Schlüssel zu Dokumententyp", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
     <DataAnnotations.Editable(False)> <Browsable(False)>
     Public Property DocTypeKey As Guid?
         Get
@@ -164,7 +164,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Dokumententypschlüssel")> <Description("Feld: DocTypeKey. Doctype like Invoice, Order, deliverypaper <caption=Dokumententypschlüssel> <fielduse=hidden> <prompt=Schlüssel zu Dokumententyp> <sort=2>")>
     <DataAnnotations.Display(Name:="Dokumententypschlüssel", Description:="Doctype like Invoice, Order, deliverypaper", ShortName:="Dokumententypschlüssel", Prompt:="Schlüssel zu Dokumententyp", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=2)>
-    <EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public ReadOnly Property [DocType] As DocType Implements IDocHdr.DocType
         Get
@@ -181,7 +181,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Fakturaparameter")> <Description("Feld: DocParamKey. Doc parameters <caption=Fakturaparameter> <fielduse=hidden> <prompt=Verwendete Fakturaparamter> <sort=3>")>
     <DataAnnotations.Display(Name:="Fakturaparameter", Description:="Doc parameters", ShortName:="Fakturaparameter", Prompt:="Verwendete Fakturaparamter", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
     <DataAnnotations.Editable(False)> <Browsable(False)>
     Public Property DocParamKey As Guid?
         Get
@@ -195,7 +195,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Fakturaparameter")> <Description("Feld: DocParamKey. Doc parameters <caption=Fakturaparameter> <fielduse=hidden> <prompt=Verwendete Fakturaparamter> <sort=3>")>
     <DataAnnotations.Display(Name:="Fakturaparameter", Description:="Doc parameters", ShortName:="Fakturaparameter", Prompt:="Verwendete Fakturaparamter", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=3)>
-    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public ReadOnly Property [DocParam] As DocParam
         Get
@@ -209,7 +209,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Dokument-Nr.")> <Description("Feld: DocNr. Number of the Doc (can be alpha & numeric) with optional generation based on parameter <caption=Dokument-Nr.> <fielduse=edit> <prompt=Nummer des Dokuemntes (Eindeutig)> <sort=4>")>
     <DataAnnotations.Display(Name:="Dokument-Nr.", Description:="Number of the Doc (can be alpha & numeric) with optional generation based on parameter", ShortName:="Dokument-Nr.", Prompt:="Nummer des Dokuemntes (Eindeutig)", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=4)>
-    <EntityMemberMetadata(FieldName:="DocNr", Usage:=Usage.FieldUseEdit, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="DocNr", Usage:=Usage.Edit, MaxLength:=25)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [DocNr] As String
         Get
@@ -223,7 +223,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Fakturanummer")> <Description("Feld: InvNbr. Invoicenumber <caption=Fakturanummer> <fielduse=edit> <prompt=Fakturanummer> <sort=5>")>
     <DataAnnotations.Display(Name:="Fakturanummer", Description:="Invoicenumber", ShortName:="Fakturanummer", Prompt:="Fakturanummer", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=5)>
-    <EntityMemberMetadata(FieldName:="InvNbr", Usage:=Usage.FieldUseEdit, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="InvNbr", Usage:=Usage.Edit, MaxLength:=25)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [InvNbr] As String
         Get
@@ -235,7 +235,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Belegnummer")> <Description("Feld: AccNbr. Accounting number <caption=Belegnummer> <fielduse=edit> <prompt=Belegnummer für Finanzbuchhaltung> <sort=6>")>
     <DataAnnotations.Display(Name:="Belegnummer", Description:="Accounting number", ShortName:="Belegnummer", Prompt:="Belegnummer für Finanzbuchhaltung", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=6)>
-    <EntityMemberMetadata(FieldName:="AccNbr", Usage:=Usage.FieldUseEdit, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="AccNbr", Usage:=Usage.Edit, MaxLength:=25)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [AccNbr] As String
         Get
@@ -247,7 +247,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Lieferdatum")> <Description("Feld: DeliveryDate. Deliverydate <caption=Lieferdatum> <fielduse=edit> <prompt=Datum derLieferung> <sort=7>")>
     <DataAnnotations.Display(Name:="Lieferdatum", Description:="Deliverydate", ShortName:="Lieferdatum", Prompt:="Datum derLieferung", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=7)>
-    <EntityMemberMetadata(FieldName:="DeliveryDate", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="DeliveryDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [DeliveryDate] As DateTime?
         Get
@@ -260,7 +260,7 @@ Partial Public Class DocHdr
 
     <DisplayName("Fakturadatum")> <Description("Feld: InvDate. Invoicedate <caption=Fakturadatum> <fielduse=edit> <prompt=Datum der Faktura> <sort=8>")>
     <DataAnnotations.Display(Name:="Fakturadatum", Description:="Invoicedate", ShortName:="Fakturadatum", Prompt:="Datum der Faktura", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=8)>
-    <EntityMemberMetadata(FieldName:="InvDate", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="InvDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [InvDate] As DateTime?
         Get
@@ -272,7 +272,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Erstellungsdatum")> <Description("Feld: CreationDate. Date of creation of doc <caption=Erstellungsdatum> <fielduse=edit> <prompt=Datum der Erstellung> <sort=9>")>
     <DataAnnotations.Display(Name:="Erstellungsdatum", Description:="Date of creation of doc", ShortName:="Erstellungsdatum", Prompt:="Datum der Erstellung", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=9)>
-    <EntityMemberMetadata(FieldName:="CreationDate", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="CreationDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public ReadOnly Property [CreationDate] As DateTime
         Get
@@ -283,7 +283,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Druckdatum")> <Description("Feld: PrintingDate. Last Printingdate <caption=Druckdatum> <fielduse=edit> <prompt=Datum des Druckens> <sort=10>")>
     <DataAnnotations.Display(Name:="Druckdatum", Description:="Last Printingdate", ShortName:="Druckdatum", Prompt:="Datum des Druckens", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=10)>
-    <EntityMemberMetadata(FieldName:="PrintingDate", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="PrintingDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [PrintingDate] As DateTime?
         Get
@@ -295,7 +295,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Fakturalaufnummer")> <Description("Feld: InvoiceRunNbr. Possible invoice run number if generated <caption=Fakturalaufnummer> <fielduse=edit> <prompt=Nummer des Fakturalaufs <sort=19> <sort=11>")>
     <DataAnnotations.Display(Name:="Fakturalaufnummer", Description:="Possible invoice run number if generated", ShortName:="Fakturalaufnummer", Prompt:="Nummer des Fakturalaufs <sort=19", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=11)>
-    <EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [InvoiceRunNbr] As Integer?
         Get
@@ -307,7 +307,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Abgeschlossen")> <Description("Feld: InvCompleted. tru if completed <caption=Abgeschlossen> <fielduse=edit> <prompt=Rechnung/Dokument ist abgeschlossen> <sort=12>")>
     <DataAnnotations.Display(Name:="Abgeschlossen", Description:="tru if completed", ShortName:="Abgeschlossen", Prompt:="Rechnung/Dokument ist abgeschlossen", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=12)>
-    <EntityMemberMetadata(FieldName:="InvCompleted", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="InvCompleted", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [InvCompleted] As Boolean
         Get
@@ -320,7 +320,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Verrechnungsdatum")> <Description("Feld: InvCompleteDate. Bill completion date <caption=Verrechnungsdatum> <fielduse=edit> <prompt=Verrechnung/Abschlussdatum> <sort=13>")>
     <DataAnnotations.Display(Name:="Verrechnungsdatum", Description:="Bill completion date", ShortName:="Verrechnungsdatum", Prompt:="Verrechnung/Abschlussdatum", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=13)>
-    <EntityMemberMetadata(FieldName:="InvCompleteDate", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="InvCompleteDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [InvCompleteDate] As DateTime?
         Get
@@ -332,7 +332,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Wurde an Buchhaltung übergeben")> <Description("Feld: AccDelivered. delivered to accounting <caption=Wurde an Buchhaltung übergeben> <fielduse=edit> <prompt=Rechnung/Dokument wurde an Buchhaltung übergeben> <sort=14>")>
     <DataAnnotations.Display(Name:="Wurde an Buchhaltung übergeben", Description:="delivered to accounting", ShortName:="Wurde an Buchhaltung übergeben", Prompt:="Rechnung/Dokument wurde an Buchhaltung übergeben", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=14)>
-    <EntityMemberMetadata(FieldName:="AccDelivered", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="AccDelivered", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [AccDelivered] As Boolean
         Get
@@ -345,7 +345,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("An Buchhaltung übergeben am")> <Description("Feld: AccDeliveredDate. delivered to accounting date <caption=An Buchhaltung übergeben am> <fielduse=edit> <prompt=Rechnung/Dokument wurde an Buchhaltung übergeben am> <sort=15>")>
     <DataAnnotations.Display(Name:="An Buchhaltung übergeben am", Description:="delivered to accounting date", ShortName:="An Buchhaltung übergeben am", Prompt:="Rechnung/Dokument wurde an Buchhaltung übergeben am", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=15)>
-    <EntityMemberMetadata(FieldName:="AccDeliveredDate", Usage:=Usage.FieldUseEdit)>
+    <EntityMemberMetadata(FieldName:="AccDeliveredDate", Usage:=Usage.Edit)>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [AccDeliveredDate] As DateTime?
         Get
@@ -361,7 +361,7 @@ Partial Public Class DocHdr
     ''' </summary>
     <DisplayName("Sprach Code")> <Description("Feld: LanguageCode. language Code from table tblLangCodes <caption=Sprach Code> <fielduse=edit> <prompt=Sprache für Rechnung, Lieferschein usw.> <sort=16>")>
     <DataAnnotations.Display(Name:="Sprach Code", Description:="language Code from table tblLangCodes", ShortName:="Sprach Code", Prompt:="Sprache für Rechnung, Lieferschein usw.", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="LanguageCode", Usage:=Usage.FieldUseEdit, MaxLength:=2, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Code")>
+    <EntityMemberMetadata(FieldName:="LanguageCode", Usage:=Usage.Edit, MaxLength:=2, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Code")>
     <DataAnnotations.Editable(False)> <Browsable(False)>
     Public Property [LanguageCode] As String
         Get
@@ -375,7 +375,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Sprach Code")> <Description("Feld: LanguageCode. language Code from table tblLangCodes <caption=Sprach Code> <fielduse=edit> <prompt=Sprache für Rechnung, Lieferschein usw.> <sort=16>")>
     <DataAnnotations.Display(Name:="Sprach Code", Description:="language Code from table tblLangCodes", ShortName:="Sprach Code", Prompt:="Sprache für Rechnung, Lieferschein usw.", AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=16)>
-    <EntityMemberMetadata(FieldName:="LanguageCode", Usage:=Usage.FieldUseEdit, MaxLength:=2, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Code")>
+    <EntityMemberMetadata(FieldName:="LanguageCode", Usage:=Usage.Edit, MaxLength:=2, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblLangCodes", PkFieldName:="Code")>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public ReadOnly Property [LanguageCodeObj] As Ixtelix.Data.DataRowObject
         Get
@@ -399,7 +399,7 @@ Partial Public Class DocHdr
     ''' </summary>
     <DisplayName("Rechnungsadresse")> <Description("Feld: InvAddressKey. Key to invoice adress <caption=Rechnungsadresse> <fielduse=hidden> <prompt=Adresskey Invoiceadress> <sort=17>")>
     <DataAnnotations.Display(Name:="Rechnungsadresse", Description:="Key to invoice adress", ShortName:="Rechnungsadresse", Prompt:="Adresskey Invoiceadress", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InvAddressKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="InvAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <DataAnnotations.Editable(False)> <Browsable(False)>
     Public Property [InvAddressKey] As Guid?
         Get
@@ -413,7 +413,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Rechnungsadresse")> <Description("Feld: InvAddressKey. Key to invoice adress <caption=Rechnungsadresse> <fielduse=hidden> <prompt=Adresskey Invoiceadress> <sort=17>")>
     <DataAnnotations.Display(Name:="Rechnungsadresse", Description:="Key to invoice adress", ShortName:="Rechnungsadresse", Prompt:="Adresskey Invoiceadress", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=17)>
-    <EntityMemberMetadata(FieldName:="InvAddressKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="InvAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public ReadOnly Property [InvAddress] As Ixtelix.Data.DataRowObject
         Get
@@ -436,7 +436,7 @@ Partial Public Class DocHdr
     ''' </summary>
     <DisplayName("Rechnungslieferadresse")> <Description("Feld: InvDeliveryAddressKey. Key to invoice delivery adress <caption=Rechnungslieferadresse> <fielduse=hidden> <prompt=invAdressdeliverykey Invoiceadress> <sort=18>")>
     <DataAnnotations.Display(Name:="Rechnungslieferadresse", Description:="Key to invoice delivery adress", ShortName:="Rechnungslieferadresse", Prompt:="invAdressdeliverykey Invoiceadress", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InvDeliveryAddressKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="InvDeliveryAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <DataAnnotations.Editable(False)> <Browsable(False)>
     Public Property [InvDeliveryAddressKey] As Guid?
         Get
@@ -450,7 +450,7 @@ Partial Public Class DocHdr
     End Property
     <DisplayName("Rechnungslieferadresse")> <Description("Feld: InvDeliveryAddressKey. Key to invoice delivery adress <caption=Rechnungslieferadresse> <fielduse=hidden> <prompt=invAdressdeliverykey Invoiceadress> <sort=18>")>
     <DataAnnotations.Display(Name:="Rechnungslieferadresse", Description:="Key to invoice delivery adress", ShortName:="Rechnungslieferadresse", Prompt:="invAdressdeliverykey Invoiceadress", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=18)>
-    <EntityMemberMetadata(FieldName:="InvDeliveryAddressKey", Usage:=Usage.FieldUseHidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="InvDeliveryAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")>
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public ReadOnly Property [InvDeliveryAddress] As Ixtelix.Data.DataRowObject
         Get

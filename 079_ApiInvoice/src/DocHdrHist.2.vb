@@ -224,7 +224,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="InvAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -260,7 +260,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="InvAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -300,7 +300,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="InvDeliveryAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -335,7 +335,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="InvDeliveryAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -372,7 +372,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeliveryAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -406,7 +406,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="DeliveryAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -444,7 +444,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="OwnerAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -479,7 +479,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="OwnerAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -516,7 +516,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="BillerAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -550,7 +550,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="BillerAddressKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -587,7 +587,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="OurRefKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,
@@ -622,7 +622,7 @@ Partial Public Class DocHdrHist
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
   <Ixtelix.Data.EntityMemberMetadata(FieldName:="OurRefKey",
-           Usage:=Ixtelix.Data.Usage.Lookup,
+           Usage:=Ixtelix.Data.Usage.Hidden,
            NoSearch:=True,
            NoFilter:=True,
            IsForeignKey:=True,

@@ -19,7 +19,7 @@ Partial Public Class DocHdrHist
            Prompt:="Zahlungsbedingung",
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="PaymentTermKey", Usage:=Usage.UserInput, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPaymentTerms", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="PaymentTermKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPaymentTerms", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property PaymentTermKey() As Nullable(Of Guid)
     Get
@@ -47,7 +47,7 @@ Partial Public Class DocHdrHist
            Prompt:="Zahlungsbedingung",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=29)>
-  <EntityMemberMetadata(FieldName:="PaymentTermKey", Usage:=Usage.UserInput, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPaymentTerms", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="PaymentTermKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPaymentTerms", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property PaymentTerm() As DataRowObject
     Get
@@ -83,7 +83,7 @@ Partial Public Class DocHdrHist
            Prompt:="Zahlung ist fällig am",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=30)>
-  <EntityMemberMetadata(FieldName:="ValueDate", Usage:=Usage.UserInput)>
+  <EntityMemberMetadata(FieldName:="ValueDate", Usage:=Usage.Edit)>
   <Editable(True), Browsable(True)>
   Public Property ValueDate() As Nullable(Of DateTime)
     Get
@@ -108,7 +108,7 @@ Partial Public Class DocHdrHist
            Prompt:="Interne Bank",
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="IntBankKey", Usage:=Usage.UserInput, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblIntBanks", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="IntBankKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblIntBanks", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property IntBankKey() As Nullable(Of Guid)
     Get
@@ -133,7 +133,7 @@ Partial Public Class DocHdrHist
            Prompt:="Interne Bank",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=31)>
-  <EntityMemberMetadata(FieldName:="IntBankKey", Usage:=Usage.UserInput, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblIntBanks", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="IntBankKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblIntBanks", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property IntBank() As DataRowObject
     Get
@@ -164,7 +164,7 @@ Partial Public Class DocHdrHist
            Prompt:="Versandart",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=32)>
-  <EntityMemberMetadata(FieldName:="DeliveryType", Usage:=Usage.UserInput, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="DeliveryType", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True), Browsable(True)>
   Public Property DeliveryType() As String
     Get
@@ -187,7 +187,7 @@ Partial Public Class DocHdrHist
            Prompt:="Ursprung der Generierung (Manuell, Reinigung, etc.",
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=Usage.UserInput, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key")>
   <Editable(False), Browsable(False)>
   Public Property DocSourceKey() As Nullable(Of Guid)
     Get
@@ -211,7 +211,7 @@ Partial Public Class DocHdrHist
            Prompt:="Ursprung der Generierung (Manuell, Reinigung, etc.",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=33)>
-  <EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=Usage.UserInput, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property DocSource() As DocSource
     Get
@@ -243,7 +243,7 @@ Partial Public Class DocHdrHist
            Prompt:="Nummer des Unternehmens",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=34)>
-  <EntityMemberMetadata(FieldName:="UID", Usage:=Usage.UserInput, MaxLength:=25)>
+  <EntityMemberMetadata(FieldName:="UID", Usage:=Usage.Edit, MaxLength:=25)>
   <Editable(True), Browsable(True)>
   Public Property UID() As String
     Get
@@ -266,7 +266,7 @@ Partial Public Class DocHdrHist
            Prompt:="Inklusive MwSt",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=35)>
-  <EntityMemberMetadata(FieldName:="VatInclusive", Usage:=Usage.UserInput)>
+  <EntityMemberMetadata(FieldName:="VatInclusive", Usage:=Usage.Edit)>
   <Editable(True), Browsable(True)>
   Public Property VatInclusive() As Boolean
     Get
@@ -293,7 +293,7 @@ Partial Public Class DocHdrHist
            Prompt:="Code zu Mwst 1",
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="VatCode1", Usage:=Usage.UserInput, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode1", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(False), Browsable(False)>
   Public Property VatCode1() As String
     Get
@@ -318,7 +318,7 @@ Partial Public Class DocHdrHist
            Prompt:="Code zu Mwst 1",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=36)>
-  <EntityMemberMetadata(FieldName:="VatCode1", Usage:=Usage.UserInput, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode1", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property VatCode1Obj() As DataRowObject
     Get
@@ -349,7 +349,7 @@ Partial Public Class DocHdrHist
            Prompt:="Mehrwertsteuersatz 1",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=37)>
-  <EntityMemberMetadata(FieldName:="VatPct1", Usage:=Usage.UserInput)>
+  <EntityMemberMetadata(FieldName:="VatPct1", Usage:=Usage.Edit)>
   <Editable(True), Browsable(True)>
   Public Property VatPct1() As Single
     Get
@@ -376,7 +376,7 @@ Partial Public Class DocHdrHist
            Prompt:="MwSt. Betrag 1",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=38)>
-  <EntityMemberMetadata(FieldName:="VatAmount1", Usage:=Usage.UserInput, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmount1", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True), Browsable(True)>
   Public Property VatAmount1() As Decimal
     Get
@@ -402,7 +402,7 @@ Partial Public Class DocHdrHist
            Prompt:="Betrag für MwSt 1",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=39)>
-  <EntityMemberMetadata(FieldName:="VatAmount1Base", Usage:=Usage.UserInput, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmount1Base", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True), Browsable(True)>
   Public Property VatAmount1Base() As Decimal
     Get
@@ -426,7 +426,7 @@ Partial Public Class DocHdrHist
            Prompt:="Code zu Mwst 2",
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="VatCode2", Usage:=Usage.UserInput, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode2", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(False), Browsable(False)>
   Public Property VatCode2() As String
     Get
@@ -450,7 +450,7 @@ Partial Public Class DocHdrHist
            Prompt:="Code zu Mwst 2",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=40)>
-  <EntityMemberMetadata(FieldName:="VatCode2", Usage:=Usage.UserInput, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode2", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property VatCode2Obj() As DataRowObject
     Get
@@ -478,7 +478,7 @@ Partial Public Class DocHdrHist
            Prompt:="Mehrwertsteuersatz 2",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=41)>
-  <EntityMemberMetadata(FieldName:="VatPct2", Usage:=Usage.UserInput)>
+  <EntityMemberMetadata(FieldName:="VatPct2", Usage:=Usage.Edit)>
   <Editable(True), Browsable(True)>
   Public Property VatPct2() As Single
     Get
@@ -503,7 +503,7 @@ Partial Public Class DocHdrHist
            Prompt:="MwSt. Betrag 2",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=42)>
-  <EntityMemberMetadata(FieldName:="VatAmount2", Usage:=Usage.UserInput, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmount2", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True), Browsable(True)>
   Public Property VatAmount2() As Decimal
     Get
@@ -528,7 +528,7 @@ Partial Public Class DocHdrHist
            Prompt:="Betrag für MwSt 2",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=43)>
-  <EntityMemberMetadata(FieldName:="VatAmount2Base", Usage:=Usage.UserInput, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmount2Base", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True), Browsable(True)>
   Public Property VatAmount2Base() As Decimal
     Get
@@ -552,7 +552,7 @@ Partial Public Class DocHdrHist
            Prompt:="Code zu Mwst 3",
            AutoGenerateField:=False,
            AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="VatCode3", Usage:=Usage.UserInput, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode3", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(False), Browsable(False)>
   Public Property VatCode3() As String
     Get
@@ -576,7 +576,7 @@ Partial Public Class DocHdrHist
            Prompt:="Code zu Mwst 3",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=44)>
-  <EntityMemberMetadata(FieldName:="VatCode3", Usage:=Usage.UserInput, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
+  <EntityMemberMetadata(FieldName:="VatCode3", Usage:=Usage.Edit, MaxLength:=10, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="TaxCode")>
   <Editable(True), Browsable(True)>
   Public ReadOnly Property VatCode3Obj() As DataRowObject
     Get
@@ -604,7 +604,7 @@ Partial Public Class DocHdrHist
            Prompt:="Mehrwertsteuersatz 3",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=45)>
-  <EntityMemberMetadata(FieldName:="VatPct3", Usage:=Usage.UserInput)>
+  <EntityMemberMetadata(FieldName:="VatPct3", Usage:=Usage.Edit)>
   <Editable(True), Browsable(True)>
   Public Property VatPct3() As Single
     Get
@@ -629,7 +629,7 @@ Partial Public Class DocHdrHist
            Prompt:="MwSt. Betrag 3",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=46)>
-  <EntityMemberMetadata(FieldName:="VatAmount3", Usage:=Usage.UserInput, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmount3", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True), Browsable(True)>
   Public Property VatAmount3() As Decimal
     Get
@@ -654,7 +654,7 @@ Partial Public Class DocHdrHist
            Prompt:="Betrag für MwSt 3",
            AutoGenerateField:=True,
            AutoGenerateFilter:=True, Order:=47)>
-  <EntityMemberMetadata(FieldName:="VatAmount3Base", Usage:=Usage.UserInput, MaxLength:=19)>
+  <EntityMemberMetadata(FieldName:="VatAmount3Base", Usage:=Usage.Edit, MaxLength:=19)>
   <Editable(True), Browsable(True)>
   Public Property VatAmount3Base() As Decimal
     Get

@@ -26,7 +26,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Teilnehmer")>
   <Description("Feld: VESRTLN. Post account nbr <caption=Teilnehmer> <fielduse=edit> <prompt=Teilnehmer> <sort=71>")>
   <Display(Name:="Teilnehmer", Description:="Post account nbr", ShortName:="Teilnehmer", Prompt:="Teilnehmer", Order:=71, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="VESRTLN", Usage:=Usage.None, MaxLength:=11)>
+  <EntityMemberMetadata(FieldName:="VESRTLN", Usage:=Usage.Edit, MaxLength:=11)>
   <Editable(True)>
   <Browsable(True)>
   Public Property VESRTLN As String
@@ -51,7 +51,7 @@ Partial Public Class DocHdrHist
   <DisplayName("VESR Bank")>
   <Description("Feld: VESRBankAccount. Referenz of invoice <caption=VESR Bank> <fielduse=edit> <prompt=VESR Bank> <sort=72>")>
   <Display(Name:="VESR Bank", Description:="Referenz of invoice", ShortName:="VESR Bank", Prompt:="VESR Bank", Order:=72, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="VESRBankAccount", Usage:=Usage.None, MaxLength:=27)>
+  <EntityMemberMetadata(FieldName:="VESRBankAccount", Usage:=Usage.Edit, MaxLength:=27)>
   <Editable(True)>
   <Browsable(True)>
   Public Property VESRBankAccount As String
@@ -72,7 +72,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Teilnehmer 1")>
   <Description("Feld: TLAdr1. Companyname of TLN Nbr <caption=Teilnehmer 1> <fielduse=edit> <prompt=Teilnehmer Zeile 1> <sort=73>")>
   <Display(Name:="Teilnehmer 1", Description:="Companyname of TLN Nbr", ShortName:="Teilnehmer 1", Prompt:="Teilnehmer Zeile 1", Order:=73, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TLAdr1", Usage:=Usage.None, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="TLAdr1", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property TLAdr1 As String
@@ -87,7 +87,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Teilnehmer 2")>
   <Description("Feld: TLAdr2. Companyname of TLN Nbr <caption=Teilnehmer 2> <fielduse=edit> <prompt=Teilnehmer Zeile 2> <sort=74>")>
   <Display(Name:="Teilnehmer 2", Description:="Companyname of TLN Nbr", ShortName:="Teilnehmer 2", Prompt:="Teilnehmer Zeile 2", Order:=74, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TLAdr2", Usage:=Usage.None, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="TLAdr2", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property TLAdr2 As String
@@ -102,7 +102,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Teilnehmer 3")>
   <Description("Feld: TLAdr3. Companyname of TLN Nbr <caption=Teilnehmer 3> <fielduse=edit> <prompt=Teilnehmer Zeile 3> <sort=75>")>
   <Display(Name:="Teilnehmer 3", Description:="Companyname of TLN Nbr", ShortName:="Teilnehmer 3", Prompt:="Teilnehmer Zeile 3", Order:=75, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="TLAdr3", Usage:=Usage.None, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="TLAdr3", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property TLAdr3 As String
@@ -121,7 +121,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Bankadresse 1")>
   <Description("Feld: BankAdr1. Bankadress of slip <caption=Bankadresse 1> <fielduse=edit> <prompt=Bankadresse 1> <sort=76>")>
   <Display(Name:="Bankadresse 1", Description:="Bankadress of slip", ShortName:="Bankadresse 1", Prompt:="Bankadresse 1", Order:=76, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="BankAdr1", Usage:=Usage.None, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="BankAdr1", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property BankAdr1 As String
@@ -136,7 +136,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Bankadresse 2")>
   <Description("Feld: BankAdr2. Bankadress of slip <caption=Bankadresse 2> <fielduse=edit> <prompt=Bankadresse 2> <sort=77>")>
   <Display(Name:="Bankadresse 2", Description:="Bankadress of slip", ShortName:="Bankadresse 2", Prompt:="Bankadresse 2", Order:=77, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="BankAdr2", Usage:=Usage.None, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="BankAdr2", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property BankAdr2 As String
@@ -151,7 +151,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Bankadresse 3")>
   <Description("Feld: BankAdr3. Bankadress of slip <caption=Bankadresse 3> <fielduse=edit> <prompt=Bankadresse 3> <sort=78>")>
   <Display(Name:="Bankadresse 3", Description:="Bankadress of slip", ShortName:="Bankadresse 3", Prompt:="Bankadresse 3", Order:=78, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="BankAdr3", Usage:=Usage.None, MaxLength:=35)>
+  <EntityMemberMetadata(FieldName:="BankAdr3", Usage:=Usage.Edit, MaxLength:=35)>
   <Editable(True)>
   <Browsable(True)>
   Public Property BankAdr3 As String
@@ -170,7 +170,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturaadresse 1")>
   <Description("Feld: InvAdrName1. Adress for invoicing <caption=Fakturaadresse 1> <fielduse=edit> <prompt=Fakturaadresse Name 1> <sort=79>")>
   <Display(Name:="Fakturaadresse 1", Description:="Adress for invoicing", ShortName:="Fakturaadresse 1", Prompt:="Fakturaadresse Name 1", Order:=79, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrName1", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrName1", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrName1 As String
@@ -185,7 +185,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturaadresse 2")>
   <Description("Feld: InvAdrName2. Adress for invoicing <caption=Fakturaadresse 2> <fielduse=edit> <prompt=Fakturaadresse Name 2> <sort=80>")>
   <Display(Name:="Fakturaadresse 2", Description:="Adress for invoicing", ShortName:="Fakturaadresse 2", Prompt:="Fakturaadresse Name 2", Order:=80, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrName2", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrName2", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrName2 As String
@@ -200,7 +200,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturaadresse 3")>
   <Description("Feld: InvAdrName3. Adress for invoicing <caption=Fakturaadresse 3> <fielduse=edit> <prompt=Fakturaadresse Name 3> <sort=81>")>
   <Display(Name:="Fakturaadresse 3", Description:="Adress for invoicing", ShortName:="Fakturaadresse 3", Prompt:="Fakturaadresse Name 3", Order:=81, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrName3", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrName3", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrName3 As String
@@ -215,7 +215,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturastrasse")>
   <Description("Feld: InvAdrStreet. Adress for invoicing <caption=Fakturastrasse> <fielduse=edit> <prompt=Fakturaadresse Strasse> <sort=82>")>
   <Display(Name:="Fakturastrasse", Description:="Adress for invoicing", ShortName:="Fakturastrasse", Prompt:="Fakturaadresse Strasse", Order:=82, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrStreet", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrStreet", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrStreet As String
@@ -230,7 +230,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturapostfach")>
   <Description("Feld: InvAdrPObox. Adress for invoicing <caption=Fakturapostfach> <fielduse=edit> <prompt=Fakturaadresse Postfach> <sort=83>")>
   <Display(Name:="Fakturapostfach", Description:="Adress for invoicing", ShortName:="Fakturapostfach", Prompt:="Fakturaadresse Postfach", Order:=83, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrPObox", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrPObox", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrPObox As String
@@ -249,7 +249,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Faktura PLZ")>
   <Description("Feld: InvAdrZip. Adress for invoicing <caption=Faktura PLZ> <fielduse=edit> <prompt=Fakturaadresse Postleitzahl> <sort=84>")>
   <Display(Name:="Faktura PLZ", Description:="Adress for invoicing", ShortName:="Faktura PLZ", Prompt:="Fakturaadresse Postleitzahl", Order:=84, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrZip", Usage:=Usage.None, MaxLength:=10)>
+  <EntityMemberMetadata(FieldName:="InvAdrZip", Usage:=Usage.Edit, MaxLength:=10)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrZip As String
@@ -264,7 +264,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Faktura Ort")>
   <Description("Feld: InvAdrPlace. Adress for invoicing <caption=Faktura Ort> <fielduse=edit> <prompt=Fakturaadresse Ortschaft> <sort=85>")>
   <Display(Name:="Faktura Ort", Description:="Adress for invoicing", ShortName:="Faktura Ort", Prompt:="Fakturaadresse Ortschaft", Order:=85, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrPlace", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrPlace", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrPlace As String
@@ -283,7 +283,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Faktura Land")>
   <Description("Feld: InvAdrCountry. <caption=Faktura Land> <fielduse=edit> <prompt=Fakturaadresse Land> <sort=86>")>
   <Display(Name:="Faktura Land", ShortName:="Faktura Land", Prompt:="Fakturaadresse Land", Order:=86, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvAdrCountry", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvAdrCountry", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvAdrCountry As String
@@ -302,7 +302,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturakontakt")>
   <Description("Feld: InvContact. Invoice contact (First and Last Name) for invoicing <caption=Fakturakontakt> <fielduse=edit> <prompt=Fakturakontakt> <sort=87>")>
   <Display(Name:="Fakturakontakt", Description:="Invoice contact (First and Last Name) for invoicing", ShortName:="Fakturakontakt", Prompt:="Fakturakontakt", Order:=87, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvContact", Usage:=Usage.None, MaxLength:=110)>
+  <EntityMemberMetadata(FieldName:="InvContact", Usage:=Usage.Edit, MaxLength:=110)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvContact As String
@@ -322,7 +322,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturalieferadresse 1")>
   <Description("Feld: InvDelAdrName1. Adress for invoicing delivery <caption=Fakturalieferadresse 1> <fielduse=edit> <prompt=Fakturalieferadresse Name 1> <sort=88>")>
   <Display(Name:="Fakturalieferadresse 1", Description:="Adress for invoicing delivery", ShortName:="Fakturalieferadresse 1", Prompt:="Fakturalieferadresse Name 1", Order:=88, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrName1", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrName1", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrName1 As String
@@ -337,7 +337,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturalieferadresse 2")>
   <Description("Feld: InvDelAdrName2. Adress for invoicing delivery <caption=Fakturalieferadresse 2> <fielduse=edit> <prompt=Fakturalieferadresse Name 2> <sort=89>")>
   <Display(Name:="Fakturalieferadresse 2", Description:="Adress for invoicing delivery", ShortName:="Fakturalieferadresse 2", Prompt:="Fakturalieferadresse Name 2", Order:=89, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrName2", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrName2", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrName2 As String
@@ -352,7 +352,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturalieferadresse 3")>
   <Description("Feld: InvDelAdrName3. Adress for invoicing delivery <caption=Fakturalieferadresse 3> <fielduse=edit> <prompt=Fakturalieferadresse Name 3> <sort=90>")>
   <Display(Name:="Fakturalieferadresse 3", Description:="Adress for invoicing delivery", ShortName:="Fakturalieferadresse 3", Prompt:="Fakturalieferadresse Name 3", Order:=90, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrName3", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrName3", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrName3 As String
@@ -367,7 +367,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturalieferstrasse")>
   <Description("Feld: InvDelAdrStreet. Adress for invoicing delivery <caption=Fakturalieferstrasse> <fielduse=edit> <prompt=Fakturalieferadresse Strasse> <sort=91>")>
   <Display(Name:="Fakturalieferstrasse", Description:="Adress for invoicing delivery", ShortName:="Fakturalieferstrasse", Prompt:="Fakturalieferadresse Strasse", Order:=91, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrStreet", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrStreet", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrStreet As String
@@ -382,7 +382,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturalieferpostfach")>
   <Description("Feld: InvDelAdrPOBox. Adress for invoicing delivery <caption=Fakturalieferpostfach> <fielduse=edit> <prompt=Fakturalieferadresse Postfach> <sort=92>")>
   <Display(Name:="Fakturalieferpostfach", Description:="Adress for invoicing delivery", ShortName:="Fakturalieferpostfach", Prompt:="Fakturalieferadresse Postfach", Order:=92, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrPOBox", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrPOBox", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrPOBox As String
@@ -403,7 +403,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturaliefer PLZ")>
   <Description("Feld: InvDelAdrZip. Adress for invoicing delivery <caption=Fakturaliefer PLZ> <fielduse=edit> <prompt=Fakturalieferadresse Postleitzahl> <sort=93>")>
   <Display(Name:="Fakturaliefer PLZ", Description:="Adress for invoicing delivery", ShortName:="Fakturaliefer PLZ", Prompt:="Fakturalieferadresse Postleitzahl", Order:=93, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrZip", Usage:=Usage.None, MaxLength:=10)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrZip", Usage:=Usage.Edit, MaxLength:=10)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrZip As String
@@ -418,7 +418,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturaliefer Ort")>
   <Description("Feld: InvDelAdrPlace. Adress for invoicing delivery <caption=Fakturaliefer Ort> <fielduse=edit> <prompt=Fakturalieferadresse Ortschaft> <sort=94>")>
   <Display(Name:="Fakturaliefer Ort", Description:="Adress for invoicing delivery", ShortName:="Fakturaliefer Ort", Prompt:="Fakturalieferadresse Ortschaft", Order:=94, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrPlace", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrPlace", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrPlace As String
@@ -433,7 +433,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Fakturaliefer Land")>
   <Description("Feld: InvDelAdrCountry. Adress for invoicing delivery <caption=Fakturaliefer Land> <fielduse=edit> <prompt=Fakturalieferadresse Land> <sort=95>")>
   <Display(Name:="Fakturaliefer Land", Description:="Adress for invoicing delivery", ShortName:="Fakturaliefer Land", Prompt:="Fakturalieferadresse Land", Order:=95, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="InvDelAdrCountry", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="InvDelAdrCountry", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property InvDelAdrCountry As String
@@ -452,7 +452,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Leferadresse 1")>
   <Description("Feld: DeliveryAdrName1. Adress for invoicing <caption=Leferadresse 1> <fielduse=edit> <prompt=Lieferadresse Name 1> <sort=96>")>
   <Display(Name:="Leferadresse 1", Description:="Adress for invoicing", ShortName:="Leferadresse 1", Prompt:="Lieferadresse Name 1", Order:=96, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DeliveryAdrName1", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DeliveryAdrName1", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DeliveryAdrName1 As String
@@ -467,7 +467,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Leferadresse 2")>
   <Description("Feld: DeliveryAdrName2. Adress for invoicing <caption=Leferadresse 2> <fielduse=edit> <prompt=Lieferadresse Name 2> <sort=97>")>
   <Display(Name:="Leferadresse 2", Description:="Adress for invoicing", ShortName:="Leferadresse 2", Prompt:="Lieferadresse Name 2", Order:=97, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DeliveryAdrName2", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DeliveryAdrName2", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DeliveryAdrName2 As String
@@ -482,7 +482,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Leferadresse 3")>
   <Description("Feld: DeliveryAdrName3. Adress for invoicing <caption=Leferadresse 3> <fielduse=edit> <prompt=Lieferadresse Name 3> <sort=98>")>
   <Display(Name:="Leferadresse 3", Description:="Adress for invoicing", ShortName:="Leferadresse 3", Prompt:="Lieferadresse Name 3", Order:=98, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DeliveryAdrName3", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DeliveryAdrName3", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DeliveryAdrName3 As String
@@ -500,7 +500,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Lieferadresse Strasse")>
   <Description("Feld: DeliveryAdrStreet. Adress for invoicing <caption=Lieferadresse Strasse> <fielduse=edit> <prompt=Lieferadresse Strasse> <sort=99>")>
   <Display(Name:="Lieferadresse Strasse", Description:="Adress for invoicing", ShortName:="Lieferadresse Strasse", Prompt:="Lieferadresse Strasse", Order:=99, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DeliveryAdrStreet", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DeliveryAdrStreet", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DeliveryAdrStreet As String
@@ -515,7 +515,7 @@ Partial Public Class DocHdrHist
   <DisplayName("Leferadresse Postfach")>
   <Description("Feld: DeliveryAdrPObox. Adress for invoicing <caption=Leferadresse Postfach> <fielduse=edit> <prompt=Lieferadresse Postfach> <sort=100>")>
   <Display(Name:="Leferadresse Postfach", Description:="Adress for invoicing", ShortName:="Leferadresse Postfach", Prompt:="Lieferadresse Postfach", Order:=100, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="DeliveryAdrPObox", Usage:=Usage.None, MaxLength:=50)>
+  <EntityMemberMetadata(FieldName:="DeliveryAdrPObox", Usage:=Usage.Edit, MaxLength:=50)>
   <Editable(True)>
   <Browsable(True)>
   Public Property DeliveryAdrPObox As String

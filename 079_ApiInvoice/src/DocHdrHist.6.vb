@@ -17,7 +17,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Leferadresse PLZ", Description:="Adress for invoicing",
              ShortName:="Leferadresse PLZ", Prompt:="Lieferadresse PLZ", Order:=101,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryAdrZip", Usage:=Usage.DefaultUsage, MaxLength:=10)>
+    <EntityMemberMetadata(FieldName:="DeliveryAdrZip", Usage:=Usage.Edit, MaxLength:=10)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryAdrZip As String
@@ -42,7 +42,7 @@ Partial Public Class DocHdrHist
     <Description("Feld: DeliveryAdrPlace. <caption=Leferadresse Ort> <fielduse=edit> <prompt=Lieferadresse Ort> <sort=102>")>
     <Display(Name:="Leferadresse Ort", ShortName:="Leferadresse Ort", Prompt:="Lieferadresse Ort", Order:=102,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryAdrPlace", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryAdrPlace", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryAdrPlace As String
@@ -62,7 +62,7 @@ Partial Public Class DocHdrHist
     <Description("Feld: DeliveryAdrCountry. <caption=Lieferung Land> <fielduse=edit> <prompt=Lieferadresse Land> <sort=103>")>
     <Display(Name:="Lieferung Land", ShortName:="Lieferung Land", Prompt:="Lieferadresse Land", Order:=103,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryAdrCountry", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryAdrCountry", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryAdrCountry As String
@@ -83,7 +83,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Lieferkontakt", Description:="Delivery contact (First and Last Name) for deilivery",
              ShortName:="Lieferkontakt", Prompt:="Lieferkontakt", Order:=104,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryContact", Usage:=Usage.DefaultUsage, MaxLength:=110)>
+    <EntityMemberMetadata(FieldName:="DeliveryContact", Usage:=Usage.Edit, MaxLength:=110)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryContact As String
@@ -108,7 +108,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuelle Adresse 1", Description:="Manual Adress 1",
              ShortName:="Manuelle Adresse 1", Prompt:="Manuelle Adressen 1", Order:=105,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrName1", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrName1", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrName1 As String
@@ -129,7 +129,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuelle Adresse 2", Description:="Manual Adress 1",
              ShortName:="Manuelle Adresse 2", Prompt:="Manuelle Adressen 2", Order:=106,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrName2", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrName2", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrName2 As String
@@ -150,7 +150,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuelle Adresse 3", Description:="Manual Adress 1",
              ShortName:="Manuelle Adresse 3", Prompt:="Manuelle Adressen 3", Order:=107,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrName3", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrName3", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrName3 As String
@@ -171,7 +171,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuelle Steasse", Description:="Manual Adress 1",
              ShortName:="Manuelle Steasse", Prompt:="Manuelle Adresse Strasse", Order:=108,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrStreet", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrStreet", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrStreet As String
@@ -192,7 +192,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuelle Strasse", Description:="Manual Adress 1",
              ShortName:="Manuelle Strasse", Prompt:="Manuelle Strasse", Order:=109,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrPObox", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrPObox", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrPObox As String
@@ -213,7 +213,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuelle PLZ", Description:="Manual Adress 1",
              ShortName:="Manuelle PLZ", Prompt:="Manuelle Postleitzahl", Order:=110,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrZip", Usage:=Usage.DefaultUsage, MaxLength:=10)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrZip", Usage:=Usage.Edit, MaxLength:=10)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrZip As String
@@ -234,7 +234,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuell Ort", Description:="Manual Adress 1",
              ShortName:="Manuell Ort", Prompt:="Manuelle Ortschaft", Order:=111,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrPlace", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrPlace", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrPlace As String
@@ -255,7 +255,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Manuell Land", Description:="Manual Adress 1",
              ShortName:="Manuell Land", Prompt:="Manuelle Adresse Land", Order:=112,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliveryMAdrCountry", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DeliveryMAdrCountry", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliveryMAdrCountry As String
@@ -276,7 +276,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümeradresse 1", Description:="Owner adress 1",
              ShortName:="Eigentümeradresse 1", Prompt:="Eigentümeradresse 1", Order:=113,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrName1", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrName1", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrName1 As String
@@ -297,7 +297,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümeradresse 2", Description:="Owner adress 1",
              ShortName:="Eigentümeradresse 2", Prompt:="Eigentümeradresse2", Order:=114,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrName2", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrName2", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrName2 As String
@@ -318,7 +318,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümeradresse 3", Description:="Owner adress 1",
              ShortName:="Eigentümeradresse 3", Prompt:="Eigentümeradresse 3", Order:=115,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrName3", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrName3", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrName3 As String
@@ -339,7 +339,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümerstrasse", Description:="Owner adress 1",
              ShortName:="Eigentümerstrasse", Prompt:="Strasse des Eigentümers", Order:=116,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrStreet", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrStreet", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrStreet As String
@@ -360,7 +360,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümerpostfach", Description:="PO Office of owner",
              ShortName:="Eigentümerpostfach", Prompt:="Eigentümer Postfach", Order:=117,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrPObox", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrPObox", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrPObox As String
@@ -381,7 +381,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümer PLZ", Description:="Owner zip code",
              ShortName:="Eigentümer PLZ", Prompt:="PLZ des Eigentümers", Order:=118,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrZIP", Usage:=Usage.DefaultUsage, MaxLength:=10)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrZIP", Usage:=Usage.Edit, MaxLength:=10)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrZIP As String
@@ -404,7 +404,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümer Ortschaft", Description:="Owner Palace",
              ShortName:="Eigentümer Ortschaft", Prompt:="Ort des Eigentümers", Order:=119,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrPlace", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrPlace", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrPlace As String
@@ -425,7 +425,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümer Land", Description:="Owner adress 1",
              ShortName:="Eigentümer Land", Prompt:="Land des Eigentümers", Order:=120,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrCountry", Usage:=Usage.DefaultUsage, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrCountry", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrCountry As String
@@ -446,7 +446,7 @@ Partial Public Class DocHdrHist
     <Display(Name:="Eigentümer Kontakt", Description:="Owner contact (First and Last Name) for Owner",
              ShortName:="Eigentümer Kontakt", Prompt:="Eigentümer Kontakt", Order:=121,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerContact", Usage:=Usage.DefaultUsage, MaxLength:=110)>
+    <EntityMemberMetadata(FieldName:="OwnerContact", Usage:=Usage.Edit, MaxLength:=110)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerContact As String
@@ -468,7 +468,7 @@ Partial Public Class DocHdrHist
              Description:="Adress for invoicing",
              ShortName:="Fakturaadresse", Prompt:="Fakturaadresse", Order:=122,
              AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="AdressForInvoicing", Usage:=Usage.DefaultBrowseField, MaxLength:=50,
+    <EntityMemberMetadata(FieldName:="AdressForInvoicing", Usage:=Usage.Hidden, MaxLength:=50,
                           NoSearch:=True, NoFilter:=True)>
     <Editable(True)>
     <Browsable(True)>
@@ -495,7 +495,7 @@ Partial Public Class DocHdrHist
              Description:="Internal Representative (Employees key)",
              ShortName:="Interner MA", Prompt:="Verantwortlicher intern",
              AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="IntRepresentativeKey", Usage:=Usage.DefaultUsage,
+    <EntityMemberMetadata(FieldName:="IntRepresentativeKey", Usage:=Usage.Edit,
                           IsForeignKey:=True, PkTableName:="tblEmployees", PkFieldName:="Key",
                           NoSearch:=True, NoFilter:=True)>
     <Editable(False)>
@@ -527,7 +527,7 @@ Partial Public Class DocHdrHist
              Description:="Internal Representative (Employees key)",
              ShortName:="Interner MA", Prompt:="Verantwortlicher intern", Order:=123,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IntRepresentativeKey", Usage:=Usage.DefaultUsage,
+    <EntityMemberMetadata(FieldName:="IntRepresentativeKey", Usage:=Usage.Edit,
                           IsForeignKey:=True, PkTableName:="tblEmployees", PkFieldName:="Key",
                           NoSearch:=True)>
     <Editable(True)>
@@ -566,7 +566,7 @@ Partial Public Class DocHdrHist
              Description:="store invoice address to table",
              ShortName:="F-Adr speichern", Prompt:="Fakturaadresse in Tabelle speichern", Order:=124,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvAdrInDoc", Usage:=Usage.DefaultUsage)>
+    <EntityMemberMetadata(FieldName:="InvAdrInDoc", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property InvAdrInDoc As Boolean
@@ -590,7 +590,7 @@ Partial Public Class DocHdrHist
              Description:="store deliver address to table",
              ShortName:="L-Adr speichern", Prompt:="Lieferadresse in Tabelle speichern", Order:=125,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DeliverAdrInDoc", Usage:=Usage.DefaultUsage)>
+    <EntityMemberMetadata(FieldName:="DeliverAdrInDoc", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property DeliverAdrInDoc As Boolean
@@ -612,7 +612,7 @@ Partial Public Class DocHdrHist
              Description:="store owner address to table",
              ShortName:="E-Adr speichern", Prompt:="Eigentümeradresse in Tabelle speichern", Order:=126,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="OwnerAdrInDoc", Usage:=Usage.DefaultUsage)>
+    <EntityMemberMetadata(FieldName:="OwnerAdrInDoc", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property OwnerAdrInDoc As Boolean
@@ -634,7 +634,7 @@ Partial Public Class DocHdrHist
              Description:="store invoice delivery address to table",
              ShortName:="RL-Adr speichern", Prompt:="Rechnungslieferadresse in Tabelle speichern", Order:=127,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvDeliveryAdrInDoc", Usage:=Usage.DefaultUsage)>
+    <EntityMemberMetadata(FieldName:="InvDeliveryAdrInDoc", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property InvDeliveryAdrInDoc As Boolean
@@ -656,7 +656,7 @@ Partial Public Class DocHdrHist
              Description:="Invoice sent by mail",
              ShortName:="Mailversand", Prompt:="Rechnungsversand per Mail", Order:=128,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvoiceDispatchMail", Usage:=Usage.DefaultUsage)>
+    <EntityMemberMetadata(FieldName:="InvoiceDispatchMail", Usage:=Usage.Edit)>
     <Editable(True)>
     <Browsable(True)>
     Public Property InvoiceDispatchMail As Boolean

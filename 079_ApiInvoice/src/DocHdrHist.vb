@@ -614,7 +614,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
 	<Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimaryKey, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+	<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 	<Editable(True), Browsable(False)>
 	Public ReadOnly Property Key As Guid
 		Get
@@ -630,7 +630,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("HistKey"), Description("Feld: HistKeyFrom. <caption=HistKey> <fielduse=hidden> <prompt=Key of record from where created> <sort=2>")>
 	<Display(Name:="HistKey", ShortName:="HistKey", Prompt:="Key of record from where created", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="HistKeyFrom", Usage:=Usage.RelatedFields + Usage.ForeignKey, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(FieldName:="HistKeyFrom", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 		IsForeignKey:=True, PkTableName:="tblDocHdr", PkFieldName:="Key")>
 	<Editable(False), Browsable(False)>
 	Public Property HistKeyFrom As Guid?
@@ -649,7 +649,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("HistKey"), Description("Feld: HistKeyFrom. <caption=HistKey> <fielduse=hidden> <prompt=Key of record from where created> <sort=2>")>
 	<Display(Name:="HistKey", ShortName:="HistKey", Prompt:="Key of record from where created", Order:=2, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="HistKeyFrom", Usage:=Usage.RelatedFields + Usage.ForeignKey, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(FieldName:="HistKeyFrom", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 		IsForeignKey:=True, PkTableName:="tblDocHdr", PkFieldName:="Key")>
 	<Editable(True), Browsable(True)>
 	Public ReadOnly Property HistKeyFromObj As DocHdr
@@ -670,7 +670,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Histime"), Description("Feld: HistDate. <caption=Histime> <fielduse=hidden> <prompt=Date time whenc created> <sort=3>")>
 	<Display(Name:="Histime", ShortName:="Histime", Prompt:="Date time whenc created", Order:=3, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="HistDate", Usage:=Usage.RelatedFields, NoSearch:=True, NoFilter:=True)>
+	<EntityMemberMetadata(FieldName:="HistDate", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
 	<Editable(True), Browsable(True)>
 	Public Property HistDate As Date?
 		Get
@@ -686,7 +686,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Dokumententypschlüssel"), Description("Feld: DocTypeKey. Doctype like Invoice, Order, deliverypaper <caption=Dokumententypschlüssel> <fielduse=hidden> <prompt=Schlüssel zu Dokumententyp> <sort=4>")>
 	<Display(Name:="Dokumententypschlüssel", Description:="Doctype like Invoice, Order, deliverypaper", ShortName:="Dokumententypschlüssel", Prompt:="Schlüssel zu Dokumententyp", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.RelatedFields + Usage.ForeignKey, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 		IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
 	<Editable(False), Browsable(False)>
 	Public Property DocTypeKey As Guid?
@@ -704,7 +704,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Dokumententypschlüssel"), Description("Feld: DocTypeKey. Doctype like Invoice, Order, deliverypaper <caption=Dokumententypschlüssel> <fielduse=hidden> <prompt=Schlüssel zu Dokumententyp> <sort=4>")>
 	<Display(Name:="Dokumententypschlüssel", Description:="Doctype like Invoice, Order, deliverypaper", ShortName:="Dokumententypschlüssel", Prompt:="Schlüssel zu Dokumententyp", Order:=4, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.RelatedFields + Usage.ForeignKey, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 		IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
 	<Editable(True), Browsable(True)>
 	Public ReadOnly Property DocType As DocType
@@ -725,7 +725,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Fakturaparameter"), Description("Feld: DocParamKey. Doc parameters <caption=Fakturaparameter> <fielduse=hidden> <prompt=Verwendete Fakturaparamter> <sort=5>")>
 	<Display(Name:="Fakturaparameter", Description:="Doc parameters", ShortName:="Fakturaparameter", Prompt:="Verwendete Fakturaparamter", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.RelatedFields + Usage.ForeignKey, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 		IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
 	<Editable(False), Browsable(False)>
 	Public Property DocParamKey As Guid?
@@ -743,7 +743,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Fakturaparameter"), Description("Feld: DocParamKey. Doc parameters <caption=Fakturaparameter> <fielduse=hidden> <prompt=Verwendete Fakturaparamter> <sort=5>")>
 	<Display(Name:="Fakturaparameter", Description:="Doc parameters", ShortName:="Fakturaparameter", Prompt:="Verwendete Fakturaparamter", Order:=5, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-	<EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.RelatedFields + Usage.ForeignKey, NoSearch:=True, NoFilter:=True,
+	<EntityMemberMetadata(FieldName:="DocParamKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True,
 		IsForeignKey:=True, PkTableName:="tblDocParams", PkFieldName:="Key")>
 	<Editable(True), Browsable(True)>
 	Public ReadOnly Property DocParam As DocParam
@@ -764,7 +764,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Dokument-Nr."), Description("Feld: DocNr. Number of the Doc (can be alpha & numeric) with optional generation based on parameter <caption=Dokument-Nr.> <fielduse=edit> <prompt=Nummer des Dokuemntes (Eindeutig)> <sort=6>")>
 	<Display(Name:="Dokument-Nr.", Description:="Number of the Doc (can be alpha & numeric) with optional generation based on parameter", ShortName:="Dokument-Nr.", Prompt:="Nummer des Dokuemntes (Eindeutig)", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="DocNr", Usage:=Usage.ReadAndWrite, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="DocNr", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property DocNr As String
 		Get
@@ -781,7 +781,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Fakturanummer"), Description("Feld: InvNbr. Invoicenumber <caption=Fakturanummer> <fielduse=edit> <prompt=Fakturanummer> <sort=7>")>
 	<Display(Name:="Fakturanummer", Description:="Invoicenumber", ShortName:="Fakturanummer", Prompt:="Fakturanummer", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="InvNbr", Usage:=Usage.ReadAndWrite, MaxLength:=25)>
+	<EntityMemberMetadata(FieldName:="InvNbr", Usage:=Usage.Edit, MaxLength:=25)>
 	<Editable(True), Browsable(True)>
 	Public Property InvNbr As String
 		Get
@@ -797,7 +797,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Lieferdatum"), Description("Feld: DeliveryDate. Deliverydate <caption=Lieferdatum> <fielduse=edit> <prompt=Datum derLieferung> <sort=8>")>
 	<Display(Name:="Lieferdatum", Description:="Deliverydate", ShortName:="Lieferdatum", Prompt:="Datum derLieferung", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="DeliveryDate", Usage:=Usage.ReadAndWrite)>
+	<EntityMemberMetadata(FieldName:="DeliveryDate", Usage:=Usage.Edit)>
 	<Editable(True), Browsable(True)>
 	Public Property DeliveryDate As Date?
 		Get
@@ -813,7 +813,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Fakturadatum"), Description("Feld: InvDate. Invoicedate <caption=Fakturadatum> <fielduse=edit> <prompt=Datum der Faktura> <sort=9>")>
 	<Display(Name:="Fakturadatum", Description:="Invoicedate", ShortName:="Fakturadatum", Prompt:="Datum der Faktura", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="InvDate", Usage:=Usage.ReadAndWrite)>
+	<EntityMemberMetadata(FieldName:="InvDate", Usage:=Usage.Edit)>
 	<Editable(True), Browsable(True)>
 	Public Property InvDate As Date?
 		Get
@@ -829,7 +829,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Erstellungsdatum"), Description("Feld: CreationDate. Date of creation of doc <caption=Erstellungsdatum> <fielduse=edit> <prompt=Datum der Erstellung> <sort=10>")>
 	<Display(Name:="Erstellungsdatum", Description:="Date of creation of doc", ShortName:="Erstellungsdatum", Prompt:="Datum der Erstellung", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="CreationDate", Usage:=Usage.ReadAndWrite)>
+	<EntityMemberMetadata(FieldName:="CreationDate", Usage:=Usage.Edit)>
 	<Editable(True), Browsable(True)>
 	Public ReadOnly Property CreationDate As DateTime
 		Get
@@ -843,7 +843,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Druckdatum"), Description("Feld: PrintingDate. Last Printingdate <caption=Druckdatum> <fielduse=edit> <prompt=Dateum des Druckens> <sort=11>")>
 	<Display(Name:="Druckdatum", Description:="Last Printingdate", ShortName:="Druckdatum", Prompt:="Dateum des Druckens", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="PrintingDate", Usage:=Usage.ReadAndWrite)>
+	<EntityMemberMetadata(FieldName:="PrintingDate", Usage:=Usage.Edit)>
 	<Editable(True), Browsable(True)>
 	Public Property PrintingDate As Date?
 		Get
@@ -859,7 +859,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	<DisplayName("Fakturalaufnummer"), Description("Feld: InvoiceRunNbr. Possible invoice run number if generated <caption=Fakturalaufnummer> <fielduse=edit> <prompt=Nummer des Fakturalaufs <sort=19> <sort=12>")>
 	<Display(Name:="Fakturalaufnummer", Description:="Possible invoice run number if generated", ShortName:="Fakturalaufnummer", Prompt:="Nummer des Fakturalaufs <sort=19", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-	<EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.ReadAndWrite)>
+	<EntityMemberMetadata(FieldName:="InvoiceRunNbr", Usage:=Usage.Edit)>
 	<Editable(True), Browsable(True)>
 	Public Property InvoiceRunNbr As Integer?
 		Get

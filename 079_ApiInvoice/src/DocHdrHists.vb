@@ -95,7 +95,7 @@ Partial Public Class DocHdrHist
         AutoGenerateFilter:=True)>
     <System.ComponentModel.DisplayName("Sammelfakturalaufnummer")>
     <System.ComponentModel.Description("Feld: InvSummaryRunNbr. Holds number of an invoice summary run <caption=Sammelfakturalaufnummer> <fielduse=view> <prompt=Nummer des Fakturasammellaufes> <sort=132>")>
-    <EntityMemberMetadata(Usage:=Usage.ReadOnly, FieldName:="InvSummaryRunNbr")>
+    <EntityMemberMetadata(Usage:=Usage.View, FieldName:="InvSummaryRunNbr")>
     <DataAnnotationsEditable(False)>
     <System.ComponentModel.Browsable(True)>
     Public Property InvSummaryRunNbr() As Integer?
@@ -142,7 +142,7 @@ Partial Public Class DocHdrHist
         AutoGenerateFilter:=True)>
     <System.ComponentModel.DisplayName("Aenderungsdatum")>
     <System.ComponentModel.Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=135>")>
-    <EntityMemberMetadata(Usage:=Usage.ReadOnly, FieldName:="DateEdited")>
+    <EntityMemberMetadata(Usage:=Usage.View, FieldName:="DateEdited")>
     <DataAnnotationsEditable(False)>
     <System.ComponentModel.Browsable(True)>
     Public ReadOnly Property DateEdited() As Date
@@ -162,7 +162,7 @@ Partial Public Class DocHdrHist
         AutoGenerateFilter:=True)>
     <System.ComponentModel.DisplayName("Erfasser")>
     <System.ComponentModel.Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=136>")>
-    <EntityMemberMetadata(Usage:=Usage.ReadOnly, FieldName:="UserEdited", MaxLength:=25)>
+    <EntityMemberMetadata(Usage:=Usage.View, FieldName:="UserEdited", MaxLength:=25)>
     <DataAnnotationsEditable(False)>
     <System.ComponentModel.Browsable(True)>
     Public ReadOnly Property UserEdited() As String

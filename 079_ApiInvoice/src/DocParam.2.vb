@@ -25,7 +25,7 @@ Partial Public Class DocParam : Inherits DataRowObject(Of InvoiceManager) : Impl
     ''' </summary>   
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>"),
    Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="Key", Usage:=Usage.NoUse, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True),
+   EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, IsPrimaryKey:=True, NoSearch:=True, NoFilter:=True),
    System.ComponentModel.DataAnnotations.Editable(True),
    Browsable(False)>
     Public ReadOnly Property [Key] As Guid

@@ -31,7 +31,7 @@ Partial Public Class DocParam
   <Display(Name:="Andockgebühr bei Grösse", ShortName:="Andockgebühr bei Grösse", Prompt:="Andockgebühr aufgrund Conatainergrösse", Order:=40, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeeByObject", Usage:=Usage.edit)>
+  <EntityMemberMetadata(FieldName:="DockFeeByObject", Usage:=Usage.Edit)>
   Public Property DockFeeByObject As Boolean
     Get
       ' The second argument gives False as the default. The flag therefore reads as off unless a
@@ -58,7 +58,7 @@ Partial Public Class DocParam
   <Display(Name:="Andockgebühr bei Gewicht", ShortName:="Andockgebühr bei Gewicht", Prompt:="Andockgebühr aufgrund des Gewichtes", Order:=41, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeeByWheight", Usage:=Usage.edit)>
+  <EntityMemberMetadata(FieldName:="DockFeeByWheight", Usage:=Usage.Edit)>
   Public Property DockFeeByWheight As Boolean
     Get
       ' As with DockFeeByObject, this flag defaults to False. Each of the two docking-fee flags
@@ -83,7 +83,7 @@ Partial Public Class DocParam
   <Display(Name:="Preisparameter Andockgebühren", ShortName:="Preisparameter Andockgebühren", Prompt:="Preisliste der Andockgebühren", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="DockFeePriceListKey", Usage:=Usage.edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeePriceListKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
   Public Property DockFeePriceListKey() As Guid?
     Get
       ' Nothing here means no price list is linked. The key is hidden from generated forms
@@ -112,7 +112,7 @@ Partial Public Class DocParam
   <Display(Name:="Preisparameter Andockgebühren", ShortName:="Preisparameter Andockgebühren", Prompt:="Preisliste der Andockgebühren", Order:=42, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeePriceListKey", Usage:=Usage.edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeePriceListKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
   Public ReadOnly Property DockFeePriceList As DataRowObject
     Get
       ' The linked price list is looked up only while the relation slot reads as Nothing. A
@@ -150,7 +150,7 @@ Partial Public Class DocParam
   <Display(Name:="Mengeneinheit Andockgebühren", ShortName:="Mengeneinheit Andockgebühren", Prompt:="Mengeneinheit der Andockgebühren", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="DockFeeUnitKey", Usage:=Usage.edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeUnitKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
   Public Property DockFeeUnitKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("DockFeeUnitKey")
@@ -175,7 +175,7 @@ Partial Public Class DocParam
   <Display(Name:="Mengeneinheit Andockgebühren", ShortName:="Mengeneinheit Andockgebühren", Prompt:="Mengeneinheit der Andockgebühren", Order:=43, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeeUnitKey", Usage:=Usage.edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeUnitKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
   Public ReadOnly Property DockFeeUnit As DataRowObject
     Get
       ' The unit is resolved from BaseDataManager.Units, not from the pricing or financial
@@ -209,7 +209,7 @@ Partial Public Class DocParam
   <Display(Name:="Ertragskonto", ShortName:="Ertragskonto", Prompt:="Ertragskonto", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="DockFeeIncomeAccKey", Usage:=Usage.view, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeIncomeAccKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public Property DockFeeIncomeAccKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("DockFeeIncomeAccKey")
@@ -234,7 +234,7 @@ Partial Public Class DocParam
   <Display(Name:="Ertragskonto", ShortName:="Ertragskonto", Prompt:="Ertragskonto", Order:=44, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(False)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeeIncomeAccKey", Usage:=Usage.view, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeIncomeAccKey", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public ReadOnly Property DockFeeIncomeAcc As DataRowObject
     Get
       ' The income account is searched in FinancialManager.Accounts by "Key". The field is
@@ -266,7 +266,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="DockFeeCostCKey", Usage:=Usage.view, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeCostCKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public Property DockFeeCostCKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("DockFeeCostCKey")
@@ -290,7 +290,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", Order:=45, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(False)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeeCostCKey", Usage:=Usage.view, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeCostCKey", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public ReadOnly Property DockFeeCostC As DataRowObject
     Get
       ' The cost centre is resolved from the same FinancialManager.Accounts list as the income
@@ -321,7 +321,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="DockFeeProfCKey", Usage:=Usage.view, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeProfCKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public Property DockFeeProfCKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("DockFeeProfCKey")
@@ -345,7 +345,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", Order:=46, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(False)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="DockFeeProfCKey", Usage:=Usage.view, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="DockFeeProfCKey", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public ReadOnly Property DockFeeProfC As DataRowObject
     Get
       ' The cost object is also looked up in FinancialManager.Accounts by "Key", matching the
@@ -378,7 +378,7 @@ Partial Public Class DocParam
   <Display(Name:="Kehrichtpreise J/N", ShortName:="Kehrichtpreise J/N", Prompt:="Kehrichtpreise gemäss Preisliste", Order:=47, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="WasteFee", Usage:=Usage.edit)>
+  <EntityMemberMetadata(FieldName:="WasteFee", Usage:=Usage.Edit)>
   Public Property WasteFee As Boolean
     Get
       ' The waste-fee flag defaults to False. It is stored separately from the two docking-fee
@@ -403,7 +403,7 @@ Partial Public Class DocParam
   <Display(Name:="Preisparameter Kehricht", ShortName:="Preisparameter Kehricht", Prompt:="Preisliste der Kehrichtgebühren", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="WasteFeePriceListKey", Usage:=Usage.edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeePriceListKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
   Public Property WasteFeePriceListKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("WasteFeePriceListKey")
@@ -428,7 +428,7 @@ Partial Public Class DocParam
   <Display(Name:="Preisparameter Kehricht", ShortName:="Preisparameter Kehricht", Prompt:="Preisliste der Kehrichtgebühren", Order:=48, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="WasteFeePriceListKey", Usage:=Usage.edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeePriceListKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPriceList", PkFieldName:="Key")>
   Public ReadOnly Property WasteFeePriceList As DataRowObject
     Get
       ' This works like DockFeePriceList but has its own slot and key. The price list is
@@ -459,7 +459,7 @@ Partial Public Class DocParam
   <Display(Name:="Mengeneinheit Kehricht", ShortName:="Mengeneinheit Kehricht", Prompt:="Mengeneinheit der Kehrichtgebühren", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="WasteFeeUnitKey", Usage:=Usage.edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeUnitKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
   Public Property WasteFeeUnitKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("WasteFeeUnitKey")
@@ -483,7 +483,7 @@ Partial Public Class DocParam
   <Display(Name:="Mengeneinheit Kehricht", ShortName:="Mengeneinheit Kehricht", Prompt:="Mengeneinheit der Kehrichtgebühren", Order:=49, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(True)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="WasteFeeUnitKey", Usage:=Usage.edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeUnitKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblUnits", PkFieldName:="Key")>
   Public ReadOnly Property WasteFeeUnit As DataRowObject
     Get
       ' The unit is resolved from BaseDataManager.Units by "Key", matching PkTableName tblUnits.
@@ -512,7 +512,7 @@ Partial Public Class DocParam
   <Display(Name:="Ertragskonto", ShortName:="Ertragskonto", Prompt:="Ertragskonto", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="WasteFeeIncomeAccKey", Usage:=Usage.view, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeIncomeAccKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public Property WasteFeeIncomeAccKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("WasteFeeIncomeAccKey")
@@ -536,7 +536,7 @@ Partial Public Class DocParam
   <Display(Name:="Ertragskonto", ShortName:="Ertragskonto", Prompt:="Ertragskonto", Order:=50, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(False)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="WasteFeeIncomeAccKey", Usage:=Usage.view, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeIncomeAccKey", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public ReadOnly Property WasteFeeIncomeAcc As DataRowObject
     Get
       ' The income account for waste fees is searched in FinancialManager.Accounts by "Key" and
@@ -565,7 +565,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="WasteFeeCostCKey", Usage:=Usage.view, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeCostCKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public Property WasteFeeCostCKey() As Guid?
     Get
       Return GetRowValue(Of Guid?)("WasteFeeCostCKey")
@@ -589,7 +589,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenstelle", ShortName:="Kostenstelle", Prompt:="Kostenstelle", Order:=51, AutoGenerateField:=True, AutoGenerateFilter:=True)>
   <Editable(False)>
   <Browsable(True)>
-  <EntityMemberMetadata(FieldName:="WasteFeeCostCKey", Usage:=Usage.view, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeCostCKey", Usage:=Usage.View, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public ReadOnly Property WasteFeeCostC As DataRowObject
     Get
       ' The waste-fee cost centre comes from FinancialManager.Accounts, the same list as the
@@ -618,7 +618,7 @@ Partial Public Class DocParam
   <Display(Name:="Kostenträger", ShortName:="Kostenträger", Prompt:="Kostenträger", AutoGenerateField:=False, AutoGenerateFilter:=False)>
   <Editable(False)>
   <Browsable(False)>
-  <EntityMemberMetadata(FieldName:="WasteFeeProfCKey", Usage:=Usage.view, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="WasteFeeProfCKey", Usage:=Usage.View, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key")>
   Public Property WasteFeeProfCKey() As Guid?
     Get
       ' Nothing here means no cost object is linked. The key is hidden from generated forms and

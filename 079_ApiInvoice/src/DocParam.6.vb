@@ -12,7 +12,7 @@ Partial Public Class DocParam
     <Description("Feld: InvDetBotLine3. <caption=Fakturafuss 3> <fielduse=edit> <prompt=Fakturafuss> <sort=68>")>
     <Display(Name:="Fakturafuss 3", ShortName:="Fakturafuss 3", Prompt:="Fakturafuss",
         Order:=68, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvDetBotLine3", Usage:=Usage.Standard, MaxLength:=1000)>
+    <EntityMemberMetadata(FieldName:="InvDetBotLine3", Usage:=Usage.Edit, MaxLength:=1000)>
     <Editable(True), Browsable(True)>
     Public Property InvDetBotLine3 As String
         Get
@@ -32,7 +32,7 @@ Partial Public Class DocParam
     <Description("Feld: InvDetBotLine4. <caption=Fakturafuss 4> <fielduse=edit> <prompt=Fakturafuss> <sort=69>")>
     <Display(Name:="Fakturafuss 4", ShortName:="Fakturafuss 4", Prompt:="Fakturafuss",
         Order:=69, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvDetBotLine4", Usage:=Usage.Standard, MaxLength:=1000)>
+    <EntityMemberMetadata(FieldName:="InvDetBotLine4", Usage:=Usage.Edit, MaxLength:=1000)>
     <Editable(True), Browsable(True)>
     Public Property InvDetBotLine4 As String
         Get
@@ -47,7 +47,7 @@ Partial Public Class DocParam
     <Description("Feld: IsDefaultParam. only one can be the standard parameter <caption=Standardparameter> <fielduse=edit> <prompt=Standardparameter bei Auswahl> <sort=70>")>
     <Display(Name:="Standardparameter", Description:="only one can be the standard parameter", ShortName:="Standardparameter",
         Prompt:="Standardparameter bei Auswahl", Order:=70, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsDefaultParam", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="IsDefaultParam", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property IsDefaultParam As Boolean
         Get
@@ -71,7 +71,7 @@ Partial Public Class DocParam
     <Description("Feld: PeriodsPerYear. Nbr of Periods per Year with a button to count up from 1 to 12 <caption=Periodenanzahl> <fielduse=edit> <prompt=Anzahl Perioden (12,4,2,1)> <sort=71>")>
     <Display(Name:="Periodenanzahl", Description:="Nbr of Periods per Year with a button to count up from 1 to 12", ShortName:="Periodenanzahl",
         Prompt:="Anzahl Perioden (12,4,2,1)", Order:=71, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PeriodsPerYear", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="PeriodsPerYear", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property PeriodsPerYear As Integer?
         Get
@@ -88,7 +88,7 @@ Partial Public Class DocParam
     <Description("Feld: PeriodStart. <caption=Anfangsdatum> <fielduse=edit> <prompt=Datum erster Periode> <sort=72>")>
     <Display(Name:="Anfangsdatum", ShortName:="Anfangsdatum", Prompt:="Datum erster Periode",
         Order:=72, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PeriodStart", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="PeriodStart", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property PeriodStart As Date?
         Get
@@ -109,7 +109,7 @@ Partial Public Class DocParam
     <Description("Feld: VATCompanyNbr. <caption=Firmennummer> <fielduse=edit> <prompt=Firmen-Nummer> <sort=73>")>
     <Display(Name:="Firmennummer", ShortName:="Firmennummer", Prompt:="Firmen-Nummer",
         Order:=73, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="VATCompanyNbr", Usage:=Usage.Standard, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="VATCompanyNbr", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property VATCompanyNbr As String
         Get
@@ -124,7 +124,7 @@ Partial Public Class DocParam
     <Description("Feld: VATNbr. <caption=Mwst-Nummer> <fielduse=edit> <prompt=MWST-Nummer> <sort=74>")>
     <Display(Name:="Mwst-Nummer", ShortName:="Mwst-Nummer", Prompt:="MWST-Nummer",
         Order:=74, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="VATNbr", Usage:=Usage.Standard, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="VATNbr", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property VATNbr As String
         Get
@@ -145,7 +145,7 @@ Partial Public Class DocParam
     <Description("Feld: InvoicePerInvAdr. Invoice per Invoiceadress <caption=Rechnung/Rechnunsgadresse> <fielduse=hidden> <prompt=Rechnung pro Rechungsadresse> <sort=75>")>
     <Display(Name:="Rechnung/Rechnunsgadresse", Description:="Invoice per Invoiceadress", ShortName:="Rechnung/Rechnunsgadresse",
         Prompt:="Rechnung pro Rechungsadresse", Order:=75, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InvoicePerInvAdr", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="InvoicePerInvAdr", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property InvoicePerInvAdr As Boolean
         Get
@@ -162,7 +162,7 @@ Partial Public Class DocParam
     <Description("Feld: InvoicePerPlace. Invoice per Place <caption=Rechnung/Standort> <fielduse=hidden> <prompt=Rechnung pro Standortadresse> <sort=76>")>
     <Display(Name:="Rechnung/Standort", Description:="Invoice per Place", ShortName:="Rechnung/Standort",
         Prompt:="Rechnung pro Standortadresse", Order:=76, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InvoicePerPlace", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="InvoicePerPlace", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property InvoicePerPlace As Boolean
         Get
@@ -177,7 +177,7 @@ Partial Public Class DocParam
     <Description("Feld: InvoicePerObject. Invoice per Object <caption=Rechnung/Object> <fielduse=hidden> <prompt=Rechnung proObject> <sort=77>")>
     <Display(Name:="Rechnung/Object", Description:="Invoice per Object", ShortName:="Rechnung/Object",
         Prompt:="Rechnung proObject", Order:=77, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InvoicePerObject", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="InvoicePerObject", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property InvoicePerObject As Boolean
         Get
@@ -197,7 +197,7 @@ Partial Public Class DocParam
     <Description("Feld: ObjectPerEvent. Schwoing each object per event <caption=Anzeig/Object> <fielduse=hidden> <prompt=Anzeige Object pro Leerung> <sort=78>")>
     <Display(Name:="Anzeig/Object", Description:="Schwoing each object per event", ShortName:="Anzeig/Object",
         Prompt:="Anzeige Object pro Leerung", Order:=78, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ObjectPerEvent", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="ObjectPerEvent", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property ObjectPerEvent As Boolean
         Get
@@ -212,7 +212,7 @@ Partial Public Class DocParam
     <Description("Feld: DockingPerEvent. Schwoing each docking per event <caption=Anzeig/Andock> <fielduse=hidden> <prompt=Anzeige pro Andockung> <sort=79>")>
     <Display(Name:="Anzeig/Andock", Description:="Schwoing each docking per event", ShortName:="Anzeig/Andock",
         Prompt:="Anzeige pro Andockung", Order:=79, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="DockingPerEvent", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="DockingPerEvent", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property DockingPerEvent As Boolean
         Get
@@ -227,7 +227,7 @@ Partial Public Class DocParam
     <Description("Feld: InstallFeePerEvent. Showing Installationfee per event <caption=Montagegebühr/Montage> <fielduse=hidden> <prompt=Anzeige Montagegebühr pro Montage> <sort=80>")>
     <Display(Name:="Montagegebühr/Montage", Description:="Showing Installationfee per event", ShortName:="Montagegebühr/Montage",
         Prompt:="Anzeige Montagegebühr pro Montage", Order:=80, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="InstallFeePerEvent", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="InstallFeePerEvent", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property InstallFeePerEvent As Boolean
         Get
@@ -242,7 +242,7 @@ Partial Public Class DocParam
     <Description("Feld: WeighingPerEvent. showing each weighing event <caption=Anzeige/Leerung> <fielduse=hidden> <prompt=Jede Leerung anzeigen> <sort=81>")>
     <Display(Name:="Anzeige/Leerung", Description:="showing each weighing event", ShortName:="Anzeige/Leerung",
         Prompt:="Jede Leerung anzeigen", Order:=81, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="WeighingPerEvent", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="WeighingPerEvent", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property WeighingPerEvent As Boolean
         Get
@@ -257,7 +257,7 @@ Partial Public Class DocParam
     <Description("Feld: ShowDeliveryField. showing the Lieferschein field on the report <caption=Anzeige/Lieferschein> <fielduse=hidden> <prompt=Feld für Lieferschein anzeigen> <sort=82>")>
     <Display(Name:="Anzeige/Lieferschein", Description:="showing the Lieferschein field on the report", ShortName:="Anzeige/Lieferschein",
         Prompt:="Feld für Lieferschein anzeigen", Order:=82, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ShowDeliveryField", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="ShowDeliveryField", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property ShowDeliveryField As Boolean
         Get
@@ -275,7 +275,7 @@ Partial Public Class DocParam
     <Description("Feld: ShowVATCoding. showing VAT coding on the report <caption=Anzeige/MwSt Code> <fielduse=hidden> <prompt=Mwst Vercodung pro Satz in Detail anzeigen> <sort=83>")>
     <Display(Name:="Anzeige/MwSt Code", Description:="showing VAT coding on the report", ShortName:="Anzeige/MwSt Code",
         Prompt:="Mwst Vercodung pro Satz in Detail anzeigen", Order:=83, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ShowVATCoding", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="ShowVATCoding", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property ShowVATCoding As Boolean
         Get
@@ -290,7 +290,7 @@ Partial Public Class DocParam
     <Description("Feld: ShowPosField. showing the Pos field on the report <caption=Anzeige/Position> <fielduse=hidden> <prompt=Feld für Zeilenposition anzeigen> <sort=84>")>
     <Display(Name:="Anzeige/Position", Description:="showing the Pos field on the report", ShortName:="Anzeige/Position",
         Prompt:="Feld für Zeilenposition anzeigen", Order:=84, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="ShowPosField", Usage:=Usage.Filter, NoSearch:=True, NoFilter:=True)>
+    <EntityMemberMetadata(FieldName:="ShowPosField", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True)>
     <Editable(True), Browsable(True)>
     Public Property ShowPosField As Boolean
         Get
@@ -310,7 +310,7 @@ Partial Public Class DocParam
     <Description("Feld: InvoiceMinAmount. min amount for generating invoice <caption=Min. Fakturabetrag> <fielduse=edit> <prompt=Min. Fakturabetrag wo Rechnung erstellt wird> <sort=85>")>
     <Display(Name:="Min. Fakturabetrag", Description:="min amount for generating invoice", ShortName:="Min. Fakturabetrag",
         Prompt:="Min. Fakturabetrag wo Rechnung erstellt wird", Order:=85, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvoiceMinAmount", Usage:=Usage.Standard, MaxLength:=19)>
+    <EntityMemberMetadata(FieldName:="InvoiceMinAmount", Usage:=Usage.Edit, MaxLength:=19)>
     <Editable(True), Browsable(True)>
     Public Property InvoiceMinAmount As Decimal
         Get
@@ -329,7 +329,7 @@ Partial Public Class DocParam
     <Description("Feld: InvoiceInclVat. Beträge inklusiv MwSt <caption=Inklusive MwSt> <fielduse=edit> <prompt=Inklusive MwSt> <sort=86>")>
     <Display(Name:="Inklusive MwSt", Description:="Beträge inklusiv MwSt", ShortName:="Inklusive MwSt",
         Prompt:="Inklusive MwSt", Order:=86, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvoiceInclVat", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="InvoiceInclVat", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property InvoiceInclVat As Boolean
         Get
@@ -348,7 +348,7 @@ Partial Public Class DocParam
     <Description("Feld: AdressPostionRight. Adresspostion left or right <caption=Adress Posiotion> <fielduse=edit> <prompt=Adressposition auf Dokument link/rechts> <sort=87>")>
     <Display(Name:="Adress Posiotion", Description:="Adresspostion left or right", ShortName:="Adress Posiotion",
         Prompt:="Adressposition auf Dokument link/rechts", Order:=87, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AdressPostionRight", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="AdressPostionRight", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property AdressPostionRight As Boolean
         Get
@@ -368,7 +368,7 @@ Partial Public Class DocParam
     <Description("Feld: SubscriberNumber. Subscribernumber by post <caption=Teilnehmer PC-Konto> <fielduse=edit> <prompt=PC-Konto nummer des Teilnehmers> <sort=88>")>
     <Display(Name:="Teilnehmer PC-Konto", Description:="Subscribernumber by post", ShortName:="Teilnehmer PC-Konto",
         Prompt:="PC-Konto nummer des Teilnehmers", Order:=88, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SubscriberNumber", Usage:=Usage.Standard, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="SubscriberNumber", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property SubscriberNumber As String
         Get
@@ -383,7 +383,7 @@ Partial Public Class DocParam
     <Description("Feld: SubscriberText1. Teilnehmername <caption=Teilnehmer> <fielduse=edit> <prompt=Name des Teilnehmers> <sort=89>")>
     <Display(Name:="Teilnehmer", Description:="Teilnehmername", ShortName:="Teilnehmer",
         Prompt:="Name des Teilnehmers", Order:=89, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SubscriberText1", Usage:=Usage.Standard, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="SubscriberText1", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True), Browsable(True)>
     Public Property SubscriberText1 As String
         Get
@@ -398,7 +398,7 @@ Partial Public Class DocParam
     <Description("Feld: SubscriberText2. TeilnehmerStreet <caption=Teilnehmer Strasse> <fielduse=edit> <prompt=Strasse des Teilnehmers> <sort=90>")>
     <Display(Name:="Teilnehmer Strasse", Description:="TeilnehmerStreet", ShortName:="Teilnehmer Strasse",
         Prompt:="Strasse des Teilnehmers", Order:=90, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SubscriberText2", Usage:=Usage.Standard, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="SubscriberText2", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True), Browsable(True)>
     Public Property SubscriberText2 As String
         Get
@@ -417,7 +417,7 @@ Partial Public Class DocParam
     <Description("Feld: SubscriberText3. TeilnehmerStreet <caption=Teilnehmer Ort> <fielduse=edit> <prompt=Ort des Teilnehmers> <sort=91>")>
     <Display(Name:="Teilnehmer Ort", Description:="TeilnehmerStreet", ShortName:="Teilnehmer Ort",
         Prompt:="Ort des Teilnehmers", Order:=91, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SubscriberText3", Usage:=Usage.Standard, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="SubscriberText3", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True), Browsable(True)>
     Public Property SubscriberText3 As String
         Get
@@ -436,7 +436,7 @@ Partial Public Class DocParam
     <Description("Feld: BankAttnNbr. Kundennummer Bank <caption=Kundenummer Bank> <fielduse=edit> <prompt=Teilnehmernummer der Bank> <sort=92>")>
     <Display(Name:="Kundenummer Bank", Description:="Kundennummer Bank", ShortName:="Kundenummer Bank",
         Prompt:="Teilnehmernummer der Bank", Order:=92, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="BankAttnNbr", Usage:=Usage.Standard, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="BankAttnNbr", Usage:=Usage.Edit, MaxLength:=25)>
     <Editable(True), Browsable(True)>
     Public Property BankAttnNbr As String
         Get
@@ -457,7 +457,7 @@ Partial Public Class DocParam
     <Description("Feld: InvLength. Length of invoice Nbr <caption=Länge Rechnungsnummer> <fielduse=edit> <prompt=Länge der Rechnungsnummer in ESR Referenz> <sort=93>")>
     <Display(Name:="Länge Rechnungsnummer", Description:="Length of invoice Nbr", ShortName:="Länge Rechnungsnummer",
         Prompt:="Länge der Rechnungsnummer in ESR Referenz", Order:=93, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="InvLength", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="InvLength", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property InvLength As Integer?
         Get
@@ -476,7 +476,7 @@ Partial Public Class DocParam
     <Description("Feld: AdrLength. Length of Adr Nbr <caption=Länge Adressnummer> <fielduse=edit> <prompt=Länge der Kundenummer in ESR Referenz> <sort=94>")>
     <Display(Name:="Länge Adressnummer", Description:="Length of Adr Nbr", ShortName:="Länge Adressnummer",
         Prompt:="Länge der Kundenummer in ESR Referenz", Order:=94, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AdrLength", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="AdrLength", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property AdrLength As Integer?
         Get
@@ -495,7 +495,7 @@ Partial Public Class DocParam
     <Description("Feld: AdrNbrFirst. Kundennummer zuerst in Efenznummer ausgeben <caption=Kundennummer zuerst> <fielduse=edit> <prompt=Kundennummer zuerst in Efenznummer ausgeben> <sort=95>")>
     <Display(Name:="Kundennummer zuerst", Description:="Kundennummer zuerst in Efenznummer ausgeben", ShortName:="Kundennummer zuerst",
         Prompt:="Kundennummer zuerst in Efenznummer ausgeben", Order:=95, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AdrNbrFirst", Usage:=Usage.Standard)>
+    <EntityMemberMetadata(FieldName:="AdrNbrFirst", Usage:=Usage.Edit)>
     <Editable(True), Browsable(True)>
     Public Property AdrNbrFirst As Boolean
         Get
@@ -515,7 +515,7 @@ Partial Public Class DocParam
     <Description("Feld: BillerAddressKey. Key to adress table <caption=Rechnungssteller> <fielduse=edit> <prompt=Rechnungssteller> <sort=96>")>
     <Display(Name:="Rechnungssteller", Description:="Key to adress table", ShortName:="Rechnungssteller",
         Prompt:="Rechnungssteller", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="BillerAddressKey", Usage:=Usage.Standard, NoSearch:=True, NoFilter:=True, IsForeignKey:=True,
+    <EntityMemberMetadata(FieldName:="BillerAddressKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True,
          PkTableName:="tblAddresses", PkFieldName:="Key")>
     <Editable(False), Browsable(False)>
     Public Property BillerAddressKey As Guid?

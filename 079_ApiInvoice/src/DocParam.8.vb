@@ -17,7 +17,7 @@ Partial Public Class DocParam
   <DisplayName("Kostenstelle"),
    Description("Feld: DefAddDeducCostCKey. Key to accounts table for invocie deductions & addition costcentre <caption=Kostenstelle> <fielduse=edit> <prompt=Vorschlag Abzüge/Zuschläge Kostenstelle> <sort=109>"),
    Display(Name:="Kostenstelle", Description:="Key to accounts table for invocie deductions & addition costcentre", ShortName:="Kostenstelle", Prompt:="Vorschlag Abzüge/Zuschläge Kostenstelle", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="DefAddDeducCostCKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DefAddDeducCostCKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property DefAddDeducCostCKey() As Nullable(Of Guid)
     Get
@@ -34,7 +34,7 @@ Partial Public Class DocParam
   <DisplayName("Kostenstelle"),
    Description("Feld: DefAddDeducCostCKey. Key to accounts table for invocie deductions & addition costcentre <caption=Kostenstelle> <fielduse=edit> <prompt=Vorschlag Abzüge/Zuschläge Kostenstelle> <sort=109>"),
    Display(Name:="Kostenstelle", Description:="Key to accounts table for invocie deductions & addition costcentre", ShortName:="Kostenstelle", Prompt:="Vorschlag Abzüge/Zuschläge Kostenstelle", Order:=109, AutoGenerateField:=True, AutoGenerateFilter:=True),
-   EntityMemberMetadata(FieldName:="DefAddDeducCostCKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DefAddDeducCostCKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property DefAddDeducCostC() As DataRowObject
     Get
@@ -55,7 +55,7 @@ Partial Public Class DocParam
   <DisplayName("Kostenträger"),
    Description("Feld: DefAddDeducProfCKey. Key to accounts table for invocie deductions & addition Profitcenter <caption=Kostenträger> <fielduse=edit> <prompt=Vorschlag Abzüge/Zuschläge Kostenträger> <sort=110>"),
    Display(Name:="Kostenträger", Description:="Key to accounts table for invocie deductions & addition Profitcenter", ShortName:="Kostenträger", Prompt:="Vorschlag Abzüge/Zuschläge Kostenträger", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="DefAddDeducProfCKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DefAddDeducProfCKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property DefAddDeducProfCKey() As Nullable(Of Guid)
     Get
@@ -71,7 +71,7 @@ Partial Public Class DocParam
   <DisplayName("Kostenträger"),
    Description("Feld: DefAddDeducProfCKey. Key to accounts table for invocie deductions & addition Profitcenter <caption=Kostenträger> <fielduse=edit> <prompt=Vorschlag Abzüge/Zuschläge Kostenträger> <sort=110>"),
    Display(Name:="Kostenträger", Description:="Key to accounts table for invocie deductions & addition Profitcenter", ShortName:="Kostenträger", Prompt:="Vorschlag Abzüge/Zuschläge Kostenträger", Order:=110, AutoGenerateField:=True, AutoGenerateFilter:=True),
-   EntityMemberMetadata(FieldName:="DefAddDeducProfCKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DefAddDeducProfCKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblAccounts", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property DefAddDeducProfC() As DataRowObject
     Get
@@ -88,7 +88,7 @@ Partial Public Class DocParam
   <DisplayName("MwSt Code Zuschlag"),
    Description("Feld: AdditionsVatKey. Key to taxes table for invocie addition VAT <caption=MwSt Code Zuschlag> <fielduse=edit> <prompt=MwSt Code für Zuschlag> <sort=111>"),
    Display(Name:="MwSt Code Zuschlag", Description:="Key to taxes table for invocie addition VAT", ShortName:="MwSt Code Zuschlag", Prompt:="MwSt Code für Zuschlag", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="AdditionsVatKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="AdditionsVatKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property AdditionsVatKey() As Nullable(Of Guid)
     Get
@@ -103,7 +103,7 @@ Partial Public Class DocParam
   <DisplayName("MwSt Code Zuschlag"),
    Description("Feld: AdditionsVatKey. Key to taxes table for invocie addition VAT <caption=MwSt Code Zuschlag> <fielduse=edit> <prompt=MwSt Code für Zuschlag> <sort=111>"),
    Display(Name:="MwSt Code Zuschlag", Description:="Key to taxes table for invocie addition VAT", ShortName:="MwSt Code Zuschlag", Prompt:="MwSt Code für Zuschlag", Order:=111, AutoGenerateField:=True, AutoGenerateFilter:=True),
-   EntityMemberMetadata(FieldName:="AdditionsVatKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="AdditionsVatKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property AdditionsVat() As DataRowObject
     Get
@@ -120,7 +120,7 @@ Partial Public Class DocParam
   <DisplayName("MwSt Code Abzüge"),
    Description("Feld: DeductionsVatKey. Key to taxes table for invocie deduction VAT <caption=MwSt Code Abzüge> <fielduse=edit> <prompt=MwSt Code für Abzüge> <sort=112>"),
    Display(Name:="MwSt Code Abzüge", Description:="Key to taxes table for invocie deduction VAT", ShortName:="MwSt Code Abzüge", Prompt:="MwSt Code für Abzüge", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="DeductionsVatKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DeductionsVatKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property DeductionsVatKey() As Nullable(Of Guid)
     Get
@@ -135,7 +135,7 @@ Partial Public Class DocParam
   <DisplayName("MwSt Code Abzüge"),
    Description("Feld: DeductionsVatKey. Key to taxes table for invocie deduction VAT <caption=MwSt Code Abzüge> <fielduse=edit> <prompt=MwSt Code für Abzüge> <sort=112>"),
    Display(Name:="MwSt Code Abzüge", Description:="Key to taxes table for invocie deduction VAT", ShortName:="MwSt Code Abzüge", Prompt:="MwSt Code für Abzüge", Order:=112, AutoGenerateField:=True, AutoGenerateFilter:=True),
-   EntityMemberMetadata(FieldName:="DeductionsVatKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DeductionsVatKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblTaxes", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property DeductionsVat() As DataRowObject
     Get
@@ -152,7 +152,7 @@ Partial Public Class DocParam
   <DisplayName("Logo anzeigen"),
    Description("Feld: ShowLogoOnInvoice. <caption=Logo anzeigen> <fielduse=edit> <prompt=Logo auf Rechnung anzeigen> <nosearch> <nofilter> <sort=113>"),
    Display(Name:="Logo anzeigen", ShortName:="Logo anzeigen", Prompt:="Logo auf Rechnung anzeigen", Order:=113, AutoGenerateField:=True, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="ShowLogoOnInvoice", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True),
+   EntityMemberMetadata(FieldName:="ShowLogoOnInvoice", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True),
    Editable(True), Browsable(True)>
   Public Property ShowLogoOnInvoice() As Boolean
     Get
@@ -168,7 +168,7 @@ Partial Public Class DocParam
   <DisplayName("Summation pro Standort"),
    Description("Feld: RentObjectSumPerPlace. <caption=Summation pro Standort> <fielduse=edit> <prompt=Totalisierung pro Standort> <nosearch> <nofilter> <sort=114>"),
    Display(Name:="Summation pro Standort", ShortName:="Summation pro Standort", Prompt:="Totalisierung pro Standort", Order:=114, AutoGenerateField:=True, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="RentObjectSumPerPlace", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True),
+   EntityMemberMetadata(FieldName:="RentObjectSumPerPlace", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True),
    Editable(True), Browsable(True)>
   Public Property RentObjectSumPerPlace() As Boolean
     Get
@@ -182,7 +182,7 @@ Partial Public Class DocParam
   <DisplayName("DetailTextcode Prefix"),
    Description("Feld: RentDetailPreTextCodeKey. <caption=DetailTextcode Prefix> <fielduse=edit> <prompt=Prefixtext zu Objekt> <nosearch> <nofilter> <sort=115>"),
    Display(Name:="DetailTextcode Prefix", ShortName:="DetailTextcode Prefix", Prompt:="Prefixtext zu Objekt", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="RentDetailPreTextCodeKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="RentDetailPreTextCodeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property RentDetailPreTextCodeKey() As Nullable(Of Guid)
     Get
@@ -197,7 +197,7 @@ Partial Public Class DocParam
   <DisplayName("DetailTextcode Prefix"),
    Description("Feld: RentDetailPreTextCodeKey. <caption=DetailTextcode Prefix> <fielduse=edit> <prompt=Prefixtext zu Objekt> <nosearch> <nofilter> <sort=115>"),
    Display(Name:="DetailTextcode Prefix", ShortName:="DetailTextcode Prefix", Prompt:="Prefixtext zu Objekt", Order:=115, AutoGenerateField:=True, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="RentDetailPreTextCodeKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="RentDetailPreTextCodeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property RentDetailPreTextCode() As DataRowObject
     Get
@@ -214,7 +214,7 @@ Partial Public Class DocParam
   <DisplayName("Mengeneinheit für Objekt"),
    Description("Feld: RentSalesUnitKey. <caption=Mengeneinheit für Objekt> <fielduse=edit> <prompt=Mengeneinheit für das Objekt> <nosearch> <nofilter> <sort=116>"),
    Display(Name:="Mengeneinheit für Objekt", ShortName:="Mengeneinheit für Objekt", Prompt:="Mengeneinheit für das Objekt", Order:=116, AutoGenerateField:=True, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="RentSalesUnitKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True),
+   EntityMemberMetadata(FieldName:="RentSalesUnitKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True),
    Editable(True), Browsable(True)>
   Public Property RentSalesUnitKey() As Nullable(Of Guid)
     Get
@@ -231,7 +231,7 @@ Partial Public Class DocParam
   <DisplayName("Textcode Rechnungskopf"),
    Description("Feld: RentInvHdrTextCodeKey. <caption=Textcode Rechnungskopf> <fielduse=edit> <prompt=Textcode für Titel der Rechnung> <nosearch> <nofilter> <sort=117>"),
    Display(Name:="Textcode Rechnungskopf", ShortName:="Textcode Rechnungskopf", Prompt:="Textcode für Titel der Rechnung", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="RentInvHdrTextCodeKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="RentInvHdrTextCodeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property RentInvHdrTextCodeKey() As Nullable(Of Guid)
     Get
@@ -246,7 +246,7 @@ Partial Public Class DocParam
   <DisplayName("Textcode Rechnungskopf"),
    Description("Feld: RentInvHdrTextCodeKey. <caption=Textcode Rechnungskopf> <fielduse=edit> <prompt=Textcode für Titel der Rechnung> <nosearch> <nofilter> <sort=117>"),
    Display(Name:="Textcode Rechnungskopf", ShortName:="Textcode Rechnungskopf", Prompt:="Textcode für Titel der Rechnung", Order:=117, AutoGenerateField:=True, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="RentInvHdrTextCodeKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="RentInvHdrTextCodeKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblTextBlocks", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property RentInvHdrTextCode() As DataRowObject
     Get
@@ -263,7 +263,7 @@ Partial Public Class DocParam
   <DisplayName("Dokuementensource"),
    Description("Feld: DocSourceKey. Key to tblDocSouce table <caption=Dokuementensource> <fielduse=edit> <prompt=Herkunftstyp des Dokuemnts> <sort=118>"),
    Display(Name:="Dokuementensource", Description:="Key to tblDocSouce table", ShortName:="Dokuementensource", Prompt:="Herkunftstyp des Dokuemnts", AutoGenerateField:=False, AutoGenerateFilter:=False),
-   EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key"),
    Editable(False), Browsable(False)>
   Public Property DocSourceKey() As Nullable(Of Guid)
     Get
@@ -281,7 +281,7 @@ Partial Public Class DocParam
   <DisplayName("Dokuementensource"),
    Description("Feld: DocSourceKey. Key to tblDocSouce table <caption=Dokuementensource> <fielduse=edit> <prompt=Herkunftstyp des Dokuemnts> <sort=118>"),
    Display(Name:="Dokuementensource", Description:="Key to tblDocSouce table", ShortName:="Dokuementensource", Prompt:="Herkunftstyp des Dokuemnts", Order:=118, AutoGenerateField:=True, AutoGenerateFilter:=True),
-   EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=(Usage.View + Usage.Edit), NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key"),
+   EntityMemberMetadata(FieldName:="DocSourceKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDocSource", PkFieldName:="Key"),
    Editable(True), Browsable(True)>
   Public ReadOnly Property DocSource() As DocSource
     Get
@@ -299,7 +299,7 @@ Partial Public Class DocParam
   <DisplayName("Aenderungsdatum"),
   Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=120>"),
   Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=120, AutoGenerateField:=True, AutoGenerateFilter:=True),
-  EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.All),
+  EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View),
   Editable(False), Browsable(True)>
   Public ReadOnly Property DateEdited() As Nullable(Of DateTime)
     Get
@@ -311,7 +311,7 @@ Partial Public Class DocParam
   <DisplayName("Erfasser"),
    Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=121>"),
    Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=121, AutoGenerateField:=True, AutoGenerateFilter:=True),
-   EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.All, MaxLength:=25),
+   EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25),
    Editable(False), Browsable(True)>
   Public ReadOnly Property UserEdited() As String
     Get

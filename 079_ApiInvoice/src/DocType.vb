@@ -233,7 +233,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Key")> <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.PrimKey Or Usage.ListOnly, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Editable(True)> <Browsable(False)>
     Public ReadOnly Property Key As Guid
         Get
@@ -251,7 +251,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp D")> <Description("Feld: DocNameD. Name of DocType German Empty <caption=Dokumententyp D> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Deutsch> <sort=2>")>
     <Display(Name:="Dokumententyp D", Description:="Name of DocType German Empty", ShortName:="Dokumententyp D", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Deutsch", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameD", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DocNameD", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameD As String
         Get
@@ -272,7 +272,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp F")> <Description("Feld: DocNameF. Name of DocType Franz. Empty <caption=Dokumententyp F> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Franz.> <sort=3>")>
     <Display(Name:="Dokumententyp F", Description:="Name of DocType Franz. Empty", ShortName:="Dokumententyp F", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Franz.", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameF", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DocNameF", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameF As String
         Get
@@ -291,7 +291,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp I")> <Description("Feld: DocNameI. Name of DocType Italian Empty <caption=Dokumententyp I> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Italienisch> <sort=4>")>
     <Display(Name:="Dokumententyp I", Description:="Name of DocType Italian Empty", ShortName:="Dokumententyp I", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Italienisch", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameI", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DocNameI", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameI As String
         Get
@@ -310,7 +310,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp E")> <Description("Feld: DocNameE. Name of DocType english Empty <caption=Dokumententyp E> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Englisch> <sort=5>")>
     <Display(Name:="Dokumententyp E", Description:="Name of DocType english Empty", ShortName:="Dokumententyp E", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Englisch", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameE", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="DocNameE", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameE As String
         Get
@@ -329,7 +329,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp Text D")> <Description("Feld: DocNameTxtD. Name of DocType German Empty <caption=Dokumententyp Text D> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Deutsch> <sort=6>")>
     <Display(Name:="Dokumententyp Text D", Description:="Name of DocType German Empty", ShortName:="Dokumententyp Text D", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Deutsch", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameTxtD", Usage:=Usage.TextOnly, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DocNameTxtD", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameTxtD As String
         Get
@@ -350,7 +350,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp Text F")> <Description("Feld: DocNameTxtF. Name of DocType Franz. Empty <caption=Dokumententyp Text F> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Franz.> <sort=7>")>
     <Display(Name:="Dokumententyp Text F", Description:="Name of DocType Franz. Empty", ShortName:="Dokumententyp Text F", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Franz.", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameTxtF", Usage:=Usage.TextOnly, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DocNameTxtF", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameTxtF As String
         Get
@@ -369,7 +369,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp Text I")> <Description("Feld: DocNameTxtI. Name of DocType Italian Empty <caption=Dokumententyp Text I> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Italienisch> <sort=8>")>
     <Display(Name:="Dokumententyp Text I", Description:="Name of DocType Italian Empty", ShortName:="Dokumententyp Text I", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Italienisch", Order:=8, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameTxtI", Usage:=Usage.TextOnly, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DocNameTxtI", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameTxtI As String
         Get
@@ -388,7 +388,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Dokumententyp Text E")> <Description("Feld: DocNameTxtE. Name of DocType english Empty <caption=Dokumententyp Text E> <fielduse=edit> <prompt=Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Englisch> <sort=9>")>
     <Display(Name:="Dokumententyp Text E", Description:="Name of DocType english Empty", ShortName:="Dokumententyp Text E", Prompt:="Typ z.B. Rechnung, Bestllung, Offerte, etc. auf Englisch", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DocNameTxtE", Usage:=Usage.TextOnly, MaxLength:=50)>
+    <EntityMemberMetadata(FieldName:="DocNameTxtE", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)> <Browsable(True)>
     Public Property DocNameTxtE As String
         Get
@@ -407,7 +407,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Lieferscheinnummer")> <Description("Feld: ShowDeliveryInDetail. true if delivernumber column has to be shown <caption=Lieferscheinnummer> <fielduse=edit> <prompt=Lieferscheinnummer> <sort=10>")>
     <Display(Name:="Lieferscheinnummer", Description:="true if delivernumber column has to be shown", ShortName:="Lieferscheinnummer", Prompt:="Lieferscheinnummer", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ShowDeliveryInDetail", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="ShowDeliveryInDetail", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property ShowDeliveryInDetail As Boolean
         Get
@@ -428,7 +428,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("ShowDetailDatum")> <Description("Feld: ShowDetailDate. true if detaildatum column has to be shown <caption=ShowDetailDatum> <fielduse=edit> <prompt=ShowDetailDatum> <sort=11>")>
     <Display(Name:="ShowDetailDatum", Description:="true if detaildatum column has to be shown", ShortName:="ShowDetailDatum", Prompt:="ShowDetailDatum", Order:=11, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ShowDetailDate", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="ShowDetailDate", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property ShowDetailDate As Boolean
         Get
@@ -447,7 +447,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Bemerkung")> <Description("Feld: Notes. Empty <caption=Bemerkung> <fielduse=edit> <prompt=Bemerkungen zum Typ> <sort=12>")>
     <Display(Name:="Bemerkung", Description:="Empty", ShortName:="Bemerkung", Prompt:="Bemerkungen zum Typ", Order:=12, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.TextOnly, MaxLength:=2500)>
+    <EntityMemberMetadata(FieldName:="Notes", Usage:=Usage.Edit, MaxLength:=2500)>
     <Editable(True)> <Browsable(True)>
     Public Property Notes As String
         Get
@@ -466,7 +466,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Standard")> <Description("Feld: IsDefaultType. true if default doctype (only one possible !!!) Empty <caption=Standard> <fielduse=edit> <prompt=Standard Dokumententyp> <sort=13>")>
     <Display(Name:="Standard", Description:="true if default doctype (only one possible !!!) Empty", ShortName:="Standard", Prompt:="Standard Dokumententyp", Order:=13, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsDefaultType", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="IsDefaultType", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property IsDefaultType As Boolean
         Get
@@ -490,7 +490,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Adressespeicherung")> <Description("Feld: AdrStorInDoc. tru if adress have to be stored in doc record Empty <caption=Adressespeicherung> <fielduse=edit> <prompt=Adresse in Dok gespeichert> <sort=14>")>
     <Display(Name:="Adressespeicherung", Description:="tru if adress have to be stored in doc record Empty", ShortName:="Adressespeicherung", Prompt:="Adresse in Dok gespeichert", Order:=14, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AdrStorInDoc", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="AdrStorInDoc", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property AdrStorInDoc As Boolean
         Get
@@ -509,7 +509,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Verrechenbar")> <Description("Feld: Settle. to be setteled (Verrechnen) <caption=Verrechenbar> <fielduse=edit> <prompt=Ist verrechenbar> <sort=15>")>
     <Display(Name:="Verrechenbar", Description:="to be setteled (Verrechnen)", ShortName:="Verrechenbar", Prompt:="Ist verrechenbar", Order:=15, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="Settle", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="Settle", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property Settle As Boolean
         Get
@@ -528,7 +528,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Gutschrift")> <Description("Feld: IsCredit. Ist der Typ für Gutschriften <caption=Gutschrift> <fielduse=edit> <prompt=Gutschrift> <sort=16>")>
     <Display(Name:="Gutschrift", Description:="Ist der Typ für Gutschriften", ShortName:="Gutschrift", Prompt:="Gutschrift", Order:=16, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="IsCredit", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="IsCredit", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property IsCredit As Boolean
         Get
@@ -547,7 +547,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Sortierindex")> <Description("Feld: SortIndex. Sorting in browsers <caption=Sortierindex> <fielduse=edit> <prompt=Sortierung in Auswahl> <sort=17>")>
     <Display(Name:="Sortierindex", Description:="Sorting in browsers", ShortName:="Sortierindex", Prompt:="Sortierung in Auswahl", Order:=17, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="SortIndex", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="SortIndex", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property SortIndex As Integer?
         Get
@@ -568,7 +568,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Reportname")> <Description("Feld: ReportOri. Crystalreport for origin <caption=Reportname> <fielduse=edit> <prompt=Crystalreportname> <sort=18>")>
     <Display(Name:="Reportname", Description:="Crystalreport for origin", ShortName:="Reportname", Prompt:="Crystalreportname", Order:=18, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ReportOri", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="ReportOri", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property ReportOri As String
         Get
@@ -589,7 +589,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Alle Seiten")> <Description("Feld: AllPageEqual. true if printer used for all pages <caption=Alle Seiten> <fielduse=edit> <prompt=Alle Seiten gleich> <sort=19>")>
     <Display(Name:="Alle Seiten", Description:="true if printer used for all pages", ShortName:="Alle Seiten", Prompt:="Alle Seiten gleich", Order:=19, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AllPageEqual", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="AllPageEqual", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property AllPageEqual As Boolean
         Get
@@ -610,7 +610,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erste Seite")> <Description("Feld: PrintFPageKey. Printername for first page <caption=Erste Seite> <fielduse=edit> <prompt=Printer für erste Seiten> <sort=20>")>
     <Display(Name:="Erste Seite", Description:="Printername for first page", ShortName:="Erste Seite", Prompt:="Printer für erste Seiten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintFPageKey", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintFPageKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintFPageKey As Guid?
         Get
@@ -633,7 +633,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erste Seite")> <Description("Feld: PrintFPageKey. Printername for first page <caption=Erste Seite> <fielduse=edit> <prompt=Printer für erste Seiten> <sort=20>")>
     <Display(Name:="Erste Seite", Description:="Printername for first page", ShortName:="Erste Seite", Prompt:="Printer für erste Seiten", Order:=20, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintFPageKey", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintFPageKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintFPage As PrinterDefName
         Get
@@ -659,7 +659,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Folgeseite")> <Description("Feld: PrintMPageKey. Printername for middle page <caption=Folgeseite> <fielduse=edit> <prompt=Printer für weitere Seiten> <sort=21>")>
     <Display(Name:="Folgeseite", Description:="Printername for middle page", ShortName:="Folgeseite", Prompt:="Printer für weitere Seiten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintMPageKey", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintMPageKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintMPageKey As Guid?
         Get
@@ -679,7 +679,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Folgeseite")> <Description("Feld: PrintMPageKey. Printername for middle page <caption=Folgeseite> <fielduse=edit> <prompt=Printer für weitere Seiten> <sort=21>")>
     <Display(Name:="Folgeseite", Description:="Printername for middle page", ShortName:="Folgeseite", Prompt:="Printer für weitere Seiten", Order:=21, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintMPageKey", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintMPageKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintMPage As PrinterDefName
         Get
@@ -703,7 +703,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Letzte Seite")> <Description("Feld: PrintLPageKey. Printername for last page <caption=Letzte Seite> <fielduse=edit> <prompt=Printer für letzte Seite> <sort=22>")>
     <Display(Name:="Letzte Seite", Description:="Printername for last page", ShortName:="Letzte Seite", Prompt:="Printer für letzte Seite", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintLPageKey", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintLPageKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintLPageKey As Guid?
         Get
@@ -723,7 +723,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Letzte Seite")> <Description("Feld: PrintLPageKey. Printername for last page <caption=Letzte Seite> <fielduse=edit> <prompt=Printer für letzte Seite> <sort=22>")>
     <Display(Name:="Letzte Seite", Description:="Printername for last page", ShortName:="Letzte Seite", Prompt:="Printer für letzte Seite", Order:=22, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintLPageKey", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintLPageKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintLPage As PrinterDefName
         Get
@@ -746,7 +746,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Einzelseite")> <Description("Feld: PrintSPageKey. Printername for single page <caption=Einzelseite> <fielduse=edit> <prompt=Printer für Einseitiges Dokument> <sort=23>")>
     <Display(Name:="Einzelseite", Description:="Printername for single page", ShortName:="Einzelseite", Prompt:="Printer für Einseitiges Dokument", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintSPageKey", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintSPageKey", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintSPageKey As Guid?
         Get
@@ -766,7 +766,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Einzelseite")> <Description("Feld: PrintSPageKey. Printername for single page <caption=Einzelseite> <fielduse=edit> <prompt=Printer für Einseitiges Dokument> <sort=23>")>
     <Display(Name:="Einzelseite", Description:="Printername for single page", ShortName:="Einzelseite", Prompt:="Printer für Einseitiges Dokument", Order:=23, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintSPageKey", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintSPageKey", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintSPage As PrinterDefName
         Get
@@ -789,7 +789,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Reportname Kopie 1")> <Description("Feld: ReportCopy1. Crystalreport for first copy1 <caption=Reportname Kopie 1> <fielduse=edit> <prompt=Crystalreportname> <sort=24>")>
     <Display(Name:="Reportname Kopie 1", Description:="Crystalreport for first copy1", ShortName:="Reportname Kopie 1", Prompt:="Crystalreportname", Order:=24, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ReportCopy1", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="ReportCopy1", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property ReportCopy1 As String
         Get
@@ -808,7 +808,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Alle Seiten Kopie 1")> <Description("Feld: AllPageEqualCopy1. true if printer used for all pages <caption=Alle Seiten Kopie 1> <fielduse=edit> <prompt=Alle Seiten gleich> <sort=25>")>
     <Display(Name:="Alle Seiten Kopie 1", Description:="true if printer used for all pages", ShortName:="Alle Seiten Kopie 1", Prompt:="Alle Seiten gleich", Order:=25, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AllPageEqualCopy1", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="AllPageEqualCopy1", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property AllPageEqualCopy1 As Boolean
         Get
@@ -827,7 +827,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erste Seite Kopie 1")> <Description("Feld: PrintFPageCopy1Key. Printername for first page <caption=Erste Seite Kopie 1> <fielduse=edit> <prompt=Printer für erste Seiten> <sort=26>")>
     <Display(Name:="Erste Seite Kopie 1", Description:="Printername for first page", ShortName:="Erste Seite Kopie 1", Prompt:="Printer für erste Seiten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintFPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintFPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintFPageCopy1Key As Guid?
         Get
@@ -847,7 +847,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erste Seite Kopie 1")> <Description("Feld: PrintFPageCopy1Key. Printername for first page <caption=Erste Seite Kopie 1> <fielduse=edit> <prompt=Printer für erste Seiten> <sort=26>")>
     <Display(Name:="Erste Seite Kopie 1", Description:="Printername for first page", ShortName:="Erste Seite Kopie 1", Prompt:="Printer für erste Seiten", Order:=26, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintFPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintFPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintFPageCopy1 As PrinterDefName
         Get
@@ -871,7 +871,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Folgeseiten Kopie 1")> <Description("Feld: PrintMPageCopy1Key. Printername for middle page <caption=Folgeseiten Kopie 1> <fielduse=edit> <prompt=Printer für weitere Seiten> <sort=27>")>
     <Display(Name:="Folgeseiten Kopie 1", Description:="Printername for middle page", ShortName:="Folgeseiten Kopie 1", Prompt:="Printer für weitere Seiten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintMPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintMPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintMPageCopy1Key As Guid?
         Get
@@ -891,7 +891,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Folgeseiten Kopie 1")> <Description("Feld: PrintMPageCopy1Key. Printername for middle page <caption=Folgeseiten Kopie 1> <fielduse=edit> <prompt=Printer für weitere Seiten> <sort=27>")>
     <Display(Name:="Folgeseiten Kopie 1", Description:="Printername for middle page", ShortName:="Folgeseiten Kopie 1", Prompt:="Printer für weitere Seiten", Order:=27, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintMPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintMPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintMPageCopy1 As PrinterDefName
         Get
@@ -913,7 +913,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Letzte Seite Kopie 1")> <Description("Feld: PrintLPageCopy1Key. Printername for last page <caption=Letzte Seite Kopie 1> <fielduse=edit> <prompt=Printer für letzte Seite> <sort=28>")>
     <Display(Name:="Letzte Seite Kopie 1", Description:="Printername for last page", ShortName:="Letzte Seite Kopie 1", Prompt:="Printer für letzte Seite", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintLPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintLPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintLPageCopy1Key As Guid?
         Get
@@ -933,7 +933,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Letzte Seite Kopie 1")> <Description("Feld: PrintLPageCopy1Key. Printername for last page <caption=Letzte Seite Kopie 1> <fielduse=edit> <prompt=Printer für letzte Seite> <sort=28>")>
     <Display(Name:="Letzte Seite Kopie 1", Description:="Printername for last page", ShortName:="Letzte Seite Kopie 1", Prompt:="Printer für letzte Seite", Order:=28, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintLPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintLPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintLPageCopy1 As PrinterDefName
         Get
@@ -955,7 +955,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Einzelseite Kopie 1")> <Description("Feld: PrintSPageCopy1Key. Printername for single page <caption=Einzelseite Kopie 1> <fielduse=edit> <prompt=Printer für Einseitiges Dokument> <sort=29>")>
     <Display(Name:="Einzelseite Kopie 1", Description:="Printername for single page", ShortName:="Einzelseite Kopie 1", Prompt:="Printer für Einseitiges Dokument", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintSPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintSPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintSPageCopy1Key As Guid?
         Get
@@ -975,7 +975,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Einzelseite Kopie 1")> <Description("Feld: PrintSPageCopy1Key. Printername for single page <caption=Einzelseite Kopie 1> <fielduse=edit> <prompt=Printer für Einseitiges Dokument> <sort=29>")>
     <Display(Name:="Einzelseite Kopie 1", Description:="Printername for single page", ShortName:="Einzelseite Kopie 1", Prompt:="Printer für Einseitiges Dokument", Order:=29, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintSPageCopy1Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintSPageCopy1Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintSPageCopy1 As PrinterDefName
         Get
@@ -998,7 +998,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Reportname Kopie 2")> <Description("Feld: ReportCopy2. Crystalreport for second copy2 <caption=Reportname Kopie 2> <fielduse=edit> <prompt=Crystalreportname> <sort20=> <sort=30>")>
     <Display(Name:="Reportname Kopie 2", Description:="Crystalreport for second copy2", ShortName:="Reportname Kopie 2", Prompt:="Crystalreportname", Order:=30, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ReportCopy2", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="ReportCopy2", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property ReportCopy2 As String
         Get
@@ -1017,7 +1017,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Alle Seiten Kopie 2")> <Description("Feld: AllPageEqualCopy2. true if printer used for all pages <caption=Alle Seiten Kopie 2> <fielduse=edit> <prompt=Alle Seiten gleich> <sort=31>")>
     <Display(Name:="Alle Seiten Kopie 2", Description:="true if printer used for all pages", ShortName:="Alle Seiten Kopie 2", Prompt:="Alle Seiten gleich", Order:=31, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="AllPageEqualCopy2", Usage:=Usage.TextOnly)>
+    <EntityMemberMetadata(FieldName:="AllPageEqualCopy2", Usage:=Usage.Edit)>
     <Editable(True)> <Browsable(True)>
     Public Property AllPageEqualCopy2 As Boolean
         Get
@@ -1036,7 +1036,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erste Seite Kopie 2")> <Description("Feld: PrintFPageCopy2Key. Printername for first page <caption=Erste Seite Kopie 2> <fielduse=edit> <prompt=Printer für erste Seiten> <sort=32>")>
     <Display(Name:="Erste Seite Kopie 2", Description:="Printername for first page", ShortName:="Erste Seite Kopie 2", Prompt:="Printer für erste Seiten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintFPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintFPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintFPageCopy2Key As Guid?
         Get
@@ -1056,7 +1056,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erste Seite Kopie 2")> <Description("Feld: PrintFPageCopy2Key. Printername for first page <caption=Erste Seite Kopie 2> <fielduse=edit> <prompt=Printer für erste Seiten> <sort=32>")>
     <Display(Name:="Erste Seite Kopie 2", Description:="Printername for first page", ShortName:="Erste Seite Kopie 2", Prompt:="Printer für erste Seiten", Order:=32, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintFPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintFPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintFPageCopy2 As PrinterDefName
         Get
@@ -1079,7 +1079,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Folgeseiten Kopie 2")> <Description("Feld: PrintMPageCopy2Key. Printername for middle page <caption=Folgeseiten Kopie 2> <fielduse=edit> <prompt=Printer für weitere Seiten> <sort=33>")>
     <Display(Name:="Folgeseiten Kopie 2", Description:="Printername for middle page", ShortName:="Folgeseiten Kopie 2", Prompt:="Printer für weitere Seiten", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintMPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintMPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintMPageCopy2Key As Guid?
         Get
@@ -1099,7 +1099,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Folgeseiten Kopie 2")> <Description("Feld: PrintMPageCopy2Key. Printername for middle page <caption=Folgeseiten Kopie 2> <fielduse=edit> <prompt=Printer für weitere Seiten> <sort=33>")>
     <Display(Name:="Folgeseiten Kopie 2", Description:="Printername for middle page", ShortName:="Folgeseiten Kopie 2", Prompt:="Printer für weitere Seiten", Order:=33, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintMPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintMPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintMPageCopy2 As PrinterDefName
         Get
@@ -1121,7 +1121,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Letzte Seite Kopie 2")> <Description("Feld: PrintLPageCopy2Key. Printername for last page <caption=Letzte Seite Kopie 2> <fielduse=edit> <prompt=Printer für letzte Seite> <sort=34>")>
     <Display(Name:="Letzte Seite Kopie 2", Description:="Printername for last page", ShortName:="Letzte Seite Kopie 2", Prompt:="Printer für letzte Seite", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintLPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintLPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintLPageCopy2Key As Guid?
         Get
@@ -1141,7 +1141,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Letzte Seite Kopie 2")> <Description("Feld: PrintLPageCopy2Key. Printername for last page <caption=Letzte Seite Kopie 2> <fielduse=edit> <prompt=Printer für letzte Seite> <sort=34>")>
     <Display(Name:="Letzte Seite Kopie 2", Description:="Printername for last page", ShortName:="Letzte Seite Kopie 2", Prompt:="Printer für letzte Seite", Order:=34, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintLPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintLPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintLPageCopy2 As PrinterDefName
         Get
@@ -1163,7 +1163,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Einzelseite Kopie 2")> <Description("Feld: PrintSPageCopy2Key. Printername for single page <caption=Einzelseite Kopie 2> <fielduse=edit> <prompt=Printer für Einseitiges Dokument> <sort=35>")>
     <Display(Name:="Einzelseite Kopie 2", Description:="Printername for single page", ShortName:="Einzelseite Kopie 2", Prompt:="Printer für Einseitiges Dokument", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="PrintSPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintSPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(False)> <Browsable(False)>
     Public Property PrintSPageCopy2Key As Guid?
         Get
@@ -1183,7 +1183,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Einzelseite Kopie 2")> <Description("Feld: PrintSPageCopy2Key. Printername for single page <caption=Einzelseite Kopie 2> <fielduse=edit> <prompt=Printer für Einseitiges Dokument> <sort=35>")>
     <Display(Name:="Einzelseite Kopie 2", Description:="Printername for single page", ShortName:="Einzelseite Kopie 2", Prompt:="Printer für Einseitiges Dokument", Order:=35, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrintSPageCopy2Key", Usage:=Usage.TextOnly, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
+    <EntityMemberMetadata(FieldName:="PrintSPageCopy2Key", Usage:=Usage.Edit, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblPrinterDefNames", PkFieldName:="Key")>
     <Editable(True)> <Browsable(True)>
     Public ReadOnly Property PrintSPageCopy2 As PrinterDefName
         Get
@@ -1206,7 +1206,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Reportname EZ")> <Description("Feld: ReportPaySlip. Printername for paymentslip <caption=Reportname EZ> <fielduse=edit> <prompt=Crystalreportname> <sort26=> <sort=36>")>
     <Display(Name:="Reportname EZ", Description:="Printername for paymentslip", ShortName:="Reportname EZ", Prompt:="Crystalreportname", Order:=36, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="ReportPaySlip", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="ReportPaySlip", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property ReportPaySlip As String
         Get
@@ -1226,7 +1226,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Prinetername")> <Description("Feld: PrinterPaySlip. Printername for paymentslip <caption=Prinetername> <fielduse=edit> <prompt=Printername EZ> <sort=37>")>
     <Display(Name:="Prinetername", Description:="Printername for paymentslip", ShortName:="Prinetername", Prompt:="Printername EZ", Order:=37, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="PrinterPaySlip", Usage:=Usage.TextOnly, MaxLength:=30)>
+    <EntityMemberMetadata(FieldName:="PrinterPaySlip", Usage:=Usage.Edit, MaxLength:=30)>
     <Editable(True)> <Browsable(True)>
     Public Property PrinterPaySlip As String
         Get
@@ -1247,7 +1247,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Betreff D")> <Description("Feld: EmailSubjectD. subject text german <caption=Betreff D> <fielduse=edit> <prompt=Betreff auf Deutsch> <sort=38>")>
     <Display(Name:="Betreff D", Description:="subject text german", ShortName:="Betreff D", Prompt:="Betreff auf Deutsch", Order:=38, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailSubjectD", Usage:=Usage.TextOnly, MaxLength:=150)>
+    <EntityMemberMetadata(FieldName:="EmailSubjectD", Usage:=Usage.Edit, MaxLength:=150)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailSubjectD As String
         Get
@@ -1268,7 +1268,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Betreff F")> <Description("Feld: EmailSubjectF. subject text french <caption=Betreff F> <fielduse=edit> <prompt=Betreff auf Französisch> <sort=39>")>
     <Display(Name:="Betreff F", Description:="subject text french", ShortName:="Betreff F", Prompt:="Betreff auf Französisch", Order:=39, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailSubjectF", Usage:=Usage.TextOnly, MaxLength:=150)>
+    <EntityMemberMetadata(FieldName:="EmailSubjectF", Usage:=Usage.Edit, MaxLength:=150)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailSubjectF As String
         Get
@@ -1287,7 +1287,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Betreff I")> <Description("Feld: EmailSubjectI. subject text italian <caption=Betreff I> <fielduse=edit> <prompt=Betreff auf Italienisch> <sort=40>")>
     <Display(Name:="Betreff I", Description:="subject text italian", ShortName:="Betreff I", Prompt:="Betreff auf Italienisch", Order:=40, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailSubjectI", Usage:=Usage.TextOnly, MaxLength:=150)>
+    <EntityMemberMetadata(FieldName:="EmailSubjectI", Usage:=Usage.Edit, MaxLength:=150)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailSubjectI As String
         Get
@@ -1306,7 +1306,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Betreff E")> <Description("Feld: EmailSubjectE. subject text english <caption=Betreff E> <fielduse=edit> <prompt=Betreff auf Englisch> <sort=41>")>
     <Display(Name:="Betreff E", Description:="subject text english", ShortName:="Betreff E", Prompt:="Betreff auf Englisch", Order:=41, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailSubjectE", Usage:=Usage.TextOnly, MaxLength:=150)>
+    <EntityMemberMetadata(FieldName:="EmailSubjectE", Usage:=Usage.Edit, MaxLength:=150)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailSubjectE As String
         Get
@@ -1325,7 +1325,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Deutsch")> <Description("Feld: EmailTextD. subject text german <caption=Deutsch> <fielduse=edit> <prompt=E-Mail Text auf Deutsch> <sort=42>")>
     <Display(Name:="Deutsch", Description:="subject text german", ShortName:="Deutsch", Prompt:="E-Mail Text auf Deutsch", Order:=42, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailTextD", Usage:=Usage.TextOnly, MaxLength:=-1)>
+    <EntityMemberMetadata(FieldName:="EmailTextD", Usage:=Usage.Edit, MaxLength:=-1)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailTextD As String
         Get
@@ -1346,7 +1346,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Französisch")> <Description("Feld: EmailTextF. subject text french <caption=Französisch> <fielduse=edit> <prompt=E-Mail Text auf Französisch> <sort=43>")>
     <Display(Name:="Französisch", Description:="subject text french", ShortName:="Französisch", Prompt:="E-Mail Text auf Französisch", Order:=43, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailTextF", Usage:=Usage.TextOnly, MaxLength:=-1)>
+    <EntityMemberMetadata(FieldName:="EmailTextF", Usage:=Usage.Edit, MaxLength:=-1)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailTextF As String
         Get
@@ -1365,7 +1365,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Italienisch")> <Description("Feld: EmailTextI. subject text italian <caption=Italienisch> <fielduse=edit> <prompt=E-Mail Text auf Italienisch> <sort=44>")>
     <Display(Name:="Italienisch", Description:="subject text italian", ShortName:="Italienisch", Prompt:="E-Mail Text auf Italienisch", Order:=44, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailTextI", Usage:=Usage.TextOnly, MaxLength:=-1)>
+    <EntityMemberMetadata(FieldName:="EmailTextI", Usage:=Usage.Edit, MaxLength:=-1)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailTextI As String
         Get
@@ -1384,7 +1384,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Englisch")> <Description("Feld: EmailTextE. subject text english <caption=Englisch> <fielduse=edit> <prompt=E-Mail Text auf Englisch> <sort=45>")>
     <Display(Name:="Englisch", Description:="subject text english", ShortName:="Englisch", Prompt:="E-Mail Text auf Englisch", Order:=45, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="EmailTextE", Usage:=Usage.TextOnly, MaxLength:=-1)>
+    <EntityMemberMetadata(FieldName:="EmailTextE", Usage:=Usage.Edit, MaxLength:=-1)>
     <Editable(True)> <Browsable(True)>
     Public Property EmailTextE As String
         Get
@@ -1403,7 +1403,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Aenderungsdatum")> <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <sort=47>")>
     <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=47, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.DataView)>
+    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View)>
     <Editable(False)> <Browsable(True)>
     Public ReadOnly Property DateEdited As Date
         Get
@@ -1422,7 +1422,7 @@ Public Class DocType
     ''' </summary>
     <DisplayName("Erfasser")> <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <sort=48>")>
     <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=48, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.DataView, MaxLength:=25)>
+    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25)>
     <Editable(False)> <Browsable(True)>
     Public ReadOnly Property UserEdited As String
         Get

@@ -246,7 +246,7 @@ Public Class DocSource
 #Region "Table Properties"
     <DisplayName("Key"), Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=> <sort=1>")>
     <Display(Name:="Key", ShortName:="Key", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=1)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Disabled, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+    <EntityMemberMetadata(FieldName:="Key", Usage:=Ixtelix.Data.Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <Browsable(False), Editable(True)>
     Public ReadOnly Property Key() As Guid
         Get

@@ -124,7 +124,7 @@ End Property
 <DisplayName("Key")>
 <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
 <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Primary, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
+<EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
 <Editable(true)>
 <Browsable(false)>	
 Public ReadOnly Property Key() As Guid
@@ -141,7 +141,7 @@ End Property
 <DisplayName("Name")>
 <Description("Feld: Name. <fielduse=view> <prompt=Name des Nummernkreises> <sort=2>")>
 <Display(Prompt:="Name des Nummernkreises", Order:=2, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata(FieldName:="Name", Usage:=Usage.Default, MaxLength:=50)>		
+<EntityMemberMetadata(FieldName:="Name", Usage:=Usage.View, MaxLength:=50)>		
 <Editable(false)>
 <Browsable(true)>
 Public Property Name() As String
@@ -161,7 +161,7 @@ End Property
 <DisplayName("Nummerntyp")>
 <Description("Feld: DocOrInv. 1 = Doc number, 2 = Inv Number 3 = Accounting number <caption=Nummerntyp> <fielduse=view> <prompt=Nr.-Kreis für Dokument oder Rechnung> <sort=3>")>
 <Display(Name:="Nummerntyp", Description:="1 = Doc number, 2 = Inv Number 3 = Accounting number", ShortName:="Nummerntyp", Prompt:="Nr.-Kreis für Dokument oder Rechnung", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata(FieldName:="DocOrInv", Usage:=Usage.Default)>		
+<EntityMemberMetadata(FieldName:="DocOrInv", Usage:=Usage.View)>		
 <Editable(false)>
 <Browsable(true)>
 Public Property DocOrInv() As DocOrInvNbr
@@ -183,7 +183,7 @@ End Property
 <DisplayName("Erste Dok-Inv-Blg-Nummer")>
 <Description("Feld: StartNbr. <caption=Erste Dok-Inv-Blg-Nummer> <fielduse=view> <prompt=Erste zu verwendende Dok-Inv.-Blg-Nummer> <sort=4>")>
 <Display(Name:="Erste Dok-Inv-Blg-Nummer", ShortName:="Erste Dok-Inv-Blg-Nummer", Prompt:="Erste zu verwendende Dok-Inv.-Blg-Nummer", Order:=4, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata(FieldName:="StartNbr", Usage:=Usage.Default)>		
+<EntityMemberMetadata(FieldName:="StartNbr", Usage:=Usage.View)>		
 <Editable(false)>
 <Browsable(true)>
 Public Property StartNbr() As Integer
@@ -205,7 +205,7 @@ End Property
 <DisplayName("Letzte Dok-Inv-Blg-Nummer")>
 <Description("Feld: EndNbr. <caption=Letzte Dok-Inv-Blg-Nummer> <fielduse=view> <prompt=Letzte zu verwendende Dok-Inv.-Blg-Nummer> <sort=5>")>
 <Display(Name:="Letzte Dok-Inv-Blg-Nummer", ShortName:="Letzte Dok-Inv-Blg-Nummer", Prompt:="Letzte zu verwendende Dok-Inv.-Blg-Nummer", Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata(FieldName:="EndNbr", Usage:=Usage.Default)>		
+<EntityMemberMetadata(FieldName:="EndNbr", Usage:=Usage.View)>		
 <Editable(false)>
 <Browsable(true)>
 Public Property EndNbr() As Integer
@@ -225,7 +225,7 @@ End Property
 <DisplayName("Aktuelle Dok-Inv-Blg-Nummer")>
 <Description("Feld: CurrentNbr. <caption=Aktuelle Dok-Inv-Blg-Nummer> <fielduse=view> <prompt=Zuletzt verwendet Doc-Inv-Blg-nummer> <sort=6>")>
 <Display(Name:="Aktuelle Dok-Inv-Blg-Nummer", ShortName:="Aktuelle Dok-Inv-Blg-Nummer", Prompt:="Zuletzt verwendet Doc-Inv-Blg-nummer", Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata(FieldName:="CurrentNbr", Usage:=Usage.Default)>		
+<EntityMemberMetadata(FieldName:="CurrentNbr", Usage:=Usage.View)>		
 <Editable(false)>
 <Browsable(true)>
 Public Property CurrentNbr() As Integer
@@ -247,7 +247,7 @@ End Property
 <DisplayName("Bemerkungen")>
 <Description("Feld: Comment. Note to the Doc-Inv-Number <caption=Bemerkungen> <fielduse=view> <prompt=Bemerkungen zum Doc-Inv-Number> <sort=7>")>
 <Display(Name:="Bemerkungen", Description:="Note to the Doc-Inv-Number", ShortName:="Bemerkungen", Prompt:="Bemerkungen zum Doc-Inv-Number", Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-<EntityMemberMetadata(FieldName:="Comment", Usage:=Usage.Default, MaxLength:=2500)>		
+<EntityMemberMetadata(FieldName:="Comment", Usage:=Usage.View, MaxLength:=2500)>		
 <Editable(false)>
 <Browsable(true)>
 Public Property Comment() As String
@@ -267,7 +267,7 @@ End Property
 <DisplayName("Aenderungsdatum")>
 <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=9>")>
 <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum", Order:=9, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.Default, Format:="g", NoSearch:=True, NoFilter:=True)>
+<EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, Format:="g", NoSearch:=True, NoFilter:=True)>
 <Editable(false)>		
 <Browsable(true)>
 Public ReadOnly Property DateEdited() As Nullable(Of DateTime)
@@ -284,7 +284,7 @@ End Property
 <DisplayName("Erfasser")>
 <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=10>")>
 <Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=False)>
-<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.Default, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
+<EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoSearch:=True, NoFilter:=True)>
 <Editable(false)>	
 <Browsable(true)>
 Public ReadOnly Property UserEdited() As string

@@ -187,7 +187,7 @@ Public Class PrintDefsUser
     <ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum",
                                             Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <ComponentModel.Browsable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.ReadOnly)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View)>
     Public ReadOnly Property DateEdited As Date
         Get
             Return GetRowValue(Of Date)("DateEdited", New Date(1900, 1, 1))
@@ -202,7 +202,7 @@ Public Class PrintDefsUser
     <ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser",
                                             Order:=7, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <ComponentModel.Browsable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.ReadOnly, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)>
     Public ReadOnly Property UserEdited() As String
         Get
             Return GetRowValue(Of String)("UserEdited", "sys")
@@ -396,7 +396,7 @@ Public Class PrinterDefName
     <ComponentModel.DataAnnotations.Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", Prompt:="Aenderungsdatum",
                                             Order:=5, AutoGenerateField:=True, AutoGenerateFilter:=False)>
     <ComponentModel.Browsable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.ReadOnly,
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="DateEdited", Usage:=Ixtelix.Data.Usage.View,
         NoSearch:=True, NoFilter:=True)>
     Public ReadOnly Property DateEdited As Date
         Get
@@ -412,7 +412,7 @@ Public Class PrinterDefName
     <ComponentModel.DataAnnotations.Display(Name:="Erfasser", ShortName:="Erfasser", Prompt:="Erfasser",
                                             Order:=6, AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <ComponentModel.Browsable(True)>
-    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.ReadOnly, MaxLength:=25)>
+    <Ixtelix.Data.EntityMemberMetadata(FieldName:="UserEdited", Usage:=Ixtelix.Data.Usage.View, MaxLength:=25)>
     Public ReadOnly Property UserEdited() As String
         Get
             Return GetRowValue(Of String)("UserEdited", "sys")
