@@ -325,6 +325,9 @@ namespace Ixtelix.Data
 
         public Type ItemType => typeof(T);
 
+        /// <summary>The manager of the table (Nothing for a table without one).</summary>
+        public object Manager => ManagerObject;
+
         public bool HasChanges => _isLoaded && (Items.Any(i => i != null && i.HasChanges) || _deletedItems.Any(i => i.IsDeleted));
 
         #endregion
@@ -640,6 +643,8 @@ namespace Ixtelix.Data
 
         IDataRowObject IDataTableObject.this[int index] => this[index];
 
+        object IDataTableObject.FindItem(string fieldName, object value) => FindItem(fieldName, value);
+
         #endregion
     }
 
@@ -687,7 +692,7 @@ namespace Ixtelix.Data
         }
 #pragma warning restore CS0612
 
-        public TManager Manager => _manager;
+        public new TManager Manager => _manager;
 
         internal override object ManagerObject => _manager;
 

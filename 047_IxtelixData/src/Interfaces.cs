@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using Ixtelix.Core;
 
@@ -20,7 +21,7 @@ namespace Ixtelix.Data
     }
 
     /// <summary>A table of row objects.</summary>
-    public interface IDataTableObject
+    public interface IDataTableObject : IEnumerable
     {
         int Count { get; }
         IDataRowObject this[int index] { get; }
@@ -31,6 +32,8 @@ namespace Ixtelix.Data
         bool Save(bool enableRefCollectionUpdater = false);
         bool Cancel();
         void Requery();
+        /// <summary>The first row whose column holds the value; Nothing when none does.</summary>
+        object FindItem(string fieldName, object value);
         ErrorMsgDictionary GetRelErrorMsgs();
     }
 }

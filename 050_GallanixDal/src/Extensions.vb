@@ -15,7 +15,7 @@ Friend Module Extensions
     ''' </summary>
     Friend Function GetSchemaFilePath() As String
         Dim asmPath As String = Path.GetDirectoryName(Assembly.GetEntryAssembly.Location)
-        asmPath = Path.Combine(asmPath, "..\DBDef\GallanixDBShema.dbdf")
+        asmPath = Path.Combine(asmPath, "..", "DBDef", "GallanixDBShema.dbdf")
         ' Resolves the "..", so the error message shows the absolute path.
         asmPath = Path.GetFullPath(asmPath)
         If Not File.Exists(asmPath) Then

@@ -264,7 +264,7 @@ Public NotInheritable Class GallanixDataSet
     ''' <summary>
     ''' This exposes the protected overload, so company and year are prepended here as well.
     ''' </summary>
-    Public Function GetSqlStr(ByVal tableName As String, ByVal customSuffix As String, args() As Object) As String
+    Public Function GetSqlStr(ByVal tableName As String, ByVal customSuffix As String, ParamArray args() As Object) As String
         Return GetSqlStatment(tableName, customSuffix, args)
     End Function
 

@@ -96,12 +96,12 @@ Public Class Table(Of T As {New, DataRowObject(Of TManager)}, TManager)
     ''' Unlike the other overloads, the base is built with only the manager. Filter and sort are
     ''' applied afterwards through Init.
     ''' </summary>
-    Protected Sub New(ByVal manager As TManager, ByVal filterExpression As String, ByVal sort As String)
+    Protected Sub New(ByVal manager As TManager, ByVal filterExpression As String, Optional ByVal sort As String = Nothing)
         MyBase.New(manager)
         Init(manager, Nothing, filterExpression, sort, False, False, "", False)
     End Sub
 
-    Protected Sub New(ByVal manager As TManager, ByVal getList As Func(Of IEnumerable(Of T)), ByVal sort As String, ByVal sourceList As DataTableObject(Of T))
+    Protected Sub New(ByVal manager As TManager, ByVal getList As Func(Of IEnumerable(Of T)), Optional ByVal sort As String = Nothing, Optional ByVal sourceList As DataTableObject(Of T) = Nothing)
         MyBase.New(manager, getList, sort, sourceList)
     End Sub
 

@@ -23,7 +23,7 @@ Public Class Employee
     Public ReadOnly Property EmployeeShortSign As String
         Get
             If Contact IsNot Nothing Then
-                Return Contact.ShortSign
+                Return CObj(Contact).ShortSign
             End If
             Return Nothing
         End Get
@@ -414,7 +414,7 @@ Public Class Employee
             ' for ContactKey is raised.
             Case "ContactKey"
                 If Contact IsNot Nothing Then
-                    With Contact
+                    With CObj(Contact)
                         ' Birthdate is always replaced by the contact's value, so a birthdate
                         ' entered before the contact was picked is overwritten.
                         Birthdate = CType(.Birthdate, Date?)
