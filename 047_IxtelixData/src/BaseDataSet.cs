@@ -94,7 +94,7 @@ namespace Ixtelix.Data
         {
             get
             {
-                if (_dbdfVersion == null && !string.IsNullOrWhiteSpace(_dbdfFilePath) && File.Exists(_dbdfFilePath))
+                if (_dbdfVersion is null && !string.IsNullOrWhiteSpace(_dbdfFilePath) && File.Exists(_dbdfFilePath))
                     _dbdfVersion = ReadDbdf(_dbdfFilePath);
                 return _dbdfVersion;
             }
