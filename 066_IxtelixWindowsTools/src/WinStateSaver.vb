@@ -19,7 +19,7 @@ Public NotInheritable Class WinStateSaver
     Private Shared ReadOnly _lock As New Object()
 
     Private Sub New()
-        fp = System.IO.Path.Combine(HelperFunctions.LocalUserAppDataPath, "WindowsSettings.xml")
+        fp = System.IO.Path.Combine(HelpFunc.LocalUserAppDataPath, "WindowsSettings.xml")
     End Sub
 
     Public Shared ReadOnly Property Current As WinStateSaver
