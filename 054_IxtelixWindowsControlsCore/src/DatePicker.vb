@@ -1,0 +1,6 @@
+''' <summary>
+''' Datumsfeld der Masken (WPF-DatePicker).
+''' </summary>
+Public Class DatePicker
+    Inherits System.Windows.Controls.DatePicker
+End Class

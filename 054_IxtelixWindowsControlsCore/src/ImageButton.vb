@@ -1,0 +1,50 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Media
+
+''' <summary>
+''' Knopf mit Bild und Text.
+''' </summary>
+Public Class ImageButton
+    Inherits Button
+
+    Public Shared ReadOnly ImageProperty As DependencyProperty = DependencyProperty.Register(
+        "Image", GetType(ImageSource), GetType(ImageButton), New PropertyMetadata(Nothing, AddressOf OnImageOrTextChanged))
+
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register(
+        "Text", GetType(String), GetType(ImageButton), New PropertyMetadata(Nothing, AddressOf OnImageOrTextChanged))
+
+    Public Property Image As ImageSource
+        Get
+            Return CType(GetValue(ImageProperty), ImageSource)
+        End Get
+        Set(value As ImageSource)
+            SetValue(ImageProperty, value)
+        End Set
+    End Property
+
+    Public Property Text As String
+        Get
+            Return CStr(GetValue(TextProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Baut den Inhalt aus Bild und Text, solange kein eigener Inhalt gesetzt ist.
+    ''' </summary>
+    Private Shared Sub OnImageOrTextChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim btn As ImageButton = CType(d, ImageButton)
+        If btn.Content IsNot Nothing AndAlso btn.Content IsNot btn._builtContent Then Return
+        Dim panel As New StackPanel With {.Orientation = Orientation.Horizontal}
+        If btn.Image IsNot Nothing Then panel.Children.Add(New Image With {.Source = btn.Image, .Width = 16, .Height = 16, .Margin = New Thickness(2)})
+        If Not String.IsNullOrEmpty(btn.Text) Then panel.Children.Add(New TextBlock With {.Text = btn.Text, .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(2)})
+        btn._builtContent = panel
+        btn.Content = panel
+    End Sub
+
+    Private _builtContent As Object
+
+End Class

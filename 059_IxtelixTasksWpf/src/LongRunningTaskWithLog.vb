@@ -1,0 +1,68 @@
+Imports System.Threading
+Imports Ixtelix.Core.Logging
+
+Namespace Global.Ixtelix.Tasks
+
+    ''' <summary>
+    ''' Basis einer langen Aufgabe, die ihren Fortschritt über IProgress meldet, in ein Protokoll
+    ''' schreibt und über das CancellationToken abgebrochen werden kann.
+    ''' </summary>
+    Public MustInherit Class LongRunningTaskWithLog(Of TLog As SimpleLoggerBase)
+        Implements IDisposable
+
+        Private ReadOnly _progress As IProgress(Of ProgressInfo)
+        Private ReadOnly _log As TLog
+        Private ReadOnly _ct As CancellationToken
+
+        Protected Sub New(progress As IProgress(Of ProgressInfo), log As TLog, ct As CancellationToken)
+            If log Is Nothing Then Throw New ArgumentNullException(NameOf(log), Wpf.GlobalStrings.ExErrMsgNoLoggerInstance)
+            _progress = progress
+            _log = log
+            _ct = ct
+        End Sub
+
+        Public ReadOnly Property Log As TLog
+            Get
+                Return _log
+            End Get
+        End Property
+
+        Protected ReadOnly Property Ct As CancellationToken
+            Get
+                Return _ct
+            End Get
+        End Property
+
+        ''' <summary>Anzahl der bisher verarbeiteten Datensätze.</summary>
+        Public Property CurrentCount As Integer
+
+        ''' <summary>Anzahl aller zu verarbeitenden Datensätze.</summary>
+        Public Property MaxCount As Integer
+
+        ''' <summary>
+        ''' Meldet einen Fortschritt; Nothing und -1 lassen den Wert unverändert.
+        ''' </summary>
+        Protected Sub Report(Optional message As String = Nothing, Optional value As Double = -1, Optional progressText As String = Nothing, Optional maximum As Double = -1, Optional minimum As Double = -1, Optional isIndeterminate As Boolean = False, Optional cancelBtnIsDisabled As Boolean = False)
+            If _progress IsNot Nothing Then
+                _progress.Report(New ProgressInfo(message, value, progressText, maximum, minimum, isIndeterminate, cancelBtnIsDisabled))
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' "Datensatz {0} von {1} verarbeitet...", oder der angegebene Text mit diesen Platzhaltern.
+        ''' </summary>
+        Protected Shared Function CreateProgressText(count As Integer, maxCount As Integer, text As String) As String
+            Return String.Format(If(text, Wpf.GlobalStrings.RecordXofYprocessed), count, maxCount)
+        End Function
+
+        Protected Overridable Sub Dispose(disposing As Boolean)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Dispose(True)
+            GC.SuppressFinalize(Me)
+        End Sub
+
+    End Class
+
+End Namespace
