@@ -13,7 +13,7 @@ Friend NotInheritable Class DatabaseTypeConversion
         Dim atDataType As AtDataType = DatabaseInfo.GetDataTypeId(dataType,
                                                                   length,
                                                                   dbAppType)
-        If atDataType <> AtDataType.Unknown Then
+        If atDataType <> AtDataType.None Then
             Return atDataType
         End If
 
@@ -22,7 +22,7 @@ Friend NotInheritable Class DatabaseTypeConversion
 
     Private Shared Function GetFallbackDataTypeToId(dataType As String) As AtDataType
         If String.IsNullOrWhiteSpace(dataType) Then
-            Return AtDataType.Unknown
+            Return AtDataType.None
         End If
 
         Dim key As String = dataType.Trim().ToLowerInvariant()
@@ -30,13 +30,13 @@ Friend NotInheritable Class DatabaseTypeConversion
             Case "bit"
                 Return AtDataType.Boolean
             Case "tinyint", "smallint", "int"
-                Return AtDataType.Integer
+                Return AtDataType.Int
             Case "decimal", "numeric", "money", "smallmoney"
                 Return AtDataType.Decimal
             Case "float"
                 Return AtDataType.Double
             Case "real"
-                Return AtDataType.Float
+                Return AtDataType.Single
             Case "date", "datetime", "datetime2", "datetimeoffset", "time"
                 Return AtDataType.DateTime
             Case "smalldatetime"
@@ -44,11 +44,11 @@ Friend NotInheritable Class DatabaseTypeConversion
             Case "uniqueidentifier"
                 Return AtDataType.Guid
             Case "binary", "varbinary", "image"
-                Return AtDataType.ByteArray
+                Return AtDataType.Image
             Case "char", "varchar", "text", "nchar", "nvarchar", "ntext", "xml"
-                Return AtDataType.String
+                Return AtDataType.VarChar
             Case Else
-                Return AtDataType.Unknown
+                Return AtDataType.None
         End Select
     End Function
 

@@ -9,7 +9,7 @@ Imports Ixtelix.Data.Core
 Public Class DbConnectionRequest
     Public Sub New()
         DbType = DataBaseType.MSSqlServer
-        Provider = ProviderName.SqlServer
+        Provider = ProviderName.Sql
     End Sub
 
     ''' <summary>
@@ -18,8 +18,8 @@ Public Class DbConnectionRequest
     ''' </summary>
     Public Sub New(ByVal connection As DbConnection, ByVal dbType As DataBaseType, ByVal provider As ProviderName)
         If connection Is Nothing Then Throw New ArgumentNullException("connection")
-        If dbType = DataBaseType.Undefined Then Throw New ArgumentException(GlobalStrings.ErrDatabaseTypeMissing, "dbType")
-        If provider = ProviderName.Undefined Then Throw New ArgumentException(GlobalStrings.ErrDatabaseProviderMissing, "provider")
+        If dbType = DataBaseType.None Then Throw New ArgumentException(GlobalStrings.ErrDatabaseTypeMissing, "dbType")
+        If provider = ProviderName.None Then Throw New ArgumentException(GlobalStrings.ErrDatabaseProviderMissing, "provider")
 
         Me.Connection = connection
         Me.DbType = dbType
@@ -37,8 +37,8 @@ Public Class DbConnectionRequest
     ''' </summary>
     Friend Sub Validate()
         If Connection Is Nothing Then Throw New InvalidOperationException(GlobalStrings.ErrDatabaseConnectionMissing)
-        If DbType = DataBaseType.Undefined Then Throw New InvalidOperationException(GlobalStrings.ErrDatabaseTypeMissing)
-        If Provider = ProviderName.Undefined Then Throw New InvalidOperationException(GlobalStrings.ErrDatabaseProviderMissing)
+        If DbType = DataBaseType.None Then Throw New InvalidOperationException(GlobalStrings.ErrDatabaseTypeMissing)
+        If Provider = ProviderName.None Then Throw New InvalidOperationException(GlobalStrings.ErrDatabaseProviderMissing)
     End Sub
 
 End Class

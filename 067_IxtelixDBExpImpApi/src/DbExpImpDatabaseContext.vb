@@ -240,7 +240,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
 
         Dim problems As New List(Of String)()
 
-        If Me.DBAppType <> DBAppType.SqlServer Then
+        If Me.DBAppType <> DBAppType.MSSql Then
             HandleIntegrityWarning(GlobalStrings.MsgExportIntegrityProviderNotFullySupported, options.TreatWarningsAsErrors, log, problems)
             ThrowIfExportIntegrityProblemsFound(problems)
             Return
@@ -284,7 +284,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Throw New ArgumentNullException(NameOf(tableInfos))
         End If
 
-        If Me.DBAppType <> DBAppType.SqlServer Then
+        If Me.DBAppType <> DBAppType.MSSql Then
             If options IsNot Nothing AndAlso IsImportIntegrityOptionEnabled(options) Then
                 Throw New InvalidOperationException(GlobalStrings.ErrImportIntegrityProviderNotSupported)
             End If
@@ -321,7 +321,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Throw New ArgumentNullException(NameOf(tableInfos))
         End If
 
-        If Me.DBAppType <> DBAppType.SqlServer Then
+        If Me.DBAppType <> DBAppType.MSSql Then
             Throw New InvalidOperationException(GlobalStrings.ErrImportIntegrityRevalidationProviderNotSupported)
         End If
 
@@ -501,7 +501,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Throw New ArgumentNullException(NameOf(tableInfos))
         End If
 
-        If Me.DBAppType = DBAppType.Access AndAlso Me.DatabaseInfo.ForeignKeys.Count > 0 Then
+        If Me.DBAppType = DBAppType.Anywhere AndAlso Me.DatabaseInfo.ForeignKeys.Count > 0 Then
             Me.DatabaseInfo.SaveForeignKeys()
         End If
 
@@ -535,7 +535,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Me.foreignKeysDisabledByImport = New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
         End If
 
-        If Me.DBAppType = DBAppType.Access AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
+        If Me.DBAppType = DBAppType.Anywhere AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
             Me.DatabaseInfo.LoadForeignKeys()
         End If
 
@@ -573,7 +573,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
 
         If Me.foreignKeysDisabledByImport Is Nothing Then Return True
 
-        If Me.DBAppType = DBAppType.Access AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
+        If Me.DBAppType = DBAppType.Anywhere AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
             Me.DatabaseInfo.LoadForeignKeys()
         End If
 
@@ -623,7 +623,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
     Private Function CreateDisableForeignKeyQuery(ByVal foreignKey As ForeignKey) As String
         If foreignKey.IsDisabled Then Return Nothing
 
-        If Me.DBAppType = DBAppType.Access Then
+        If Me.DBAppType = DBAppType.Anywhere Then
             Return foreignKey.SqlDropRelation(Me.DBAppType)
         End If
 
@@ -633,7 +633,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
     Private Function CreateEnableForeignKeyQuery(ByVal foreignKey As ForeignKey, ByVal allowReferentialViolations As Boolean, ByVal revalidateConstraints As Boolean) As String
         If Not Me.foreignKeysDisabledByImport.Contains(foreignKey.Name) Then Return Nothing
 
-        If Me.DBAppType = DBAppType.Access Then
+        If Me.DBAppType = DBAppType.Anywhere Then
             Return foreignKey.SqlCreateRelation(Me.DatabaseInfo, False)
         ElseIf allowReferentialViolations AndAlso Not revalidateConstraints Then
             Return $"ALTER TABLE {QuoteIdentifier(foreignKey.FKTableName)} WITH NOCHECK CHECK CONSTRAINT {QuoteIdentifier(foreignKey.Name)};"
@@ -647,7 +647,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
     End Function
 
     Private Function IsForeignKeyStillDisabled(ByVal foreignKey As ForeignKey) As Boolean
-        If Me.DBAppType <> DBAppType.SqlServer Then Return True
+        If Me.DBAppType <> DBAppType.MSSql Then Return True
 
         Using command = Me.CreateCommand(90)
             command.CommandType = CommandType.Text
@@ -817,7 +817,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Throw New ArgumentNullException(NameOf(values))
         End If
 
-        If Me.DBAppType <> DBAppType.SqlServer Then Return
+        If Me.DBAppType <> DBAppType.MSSql Then Return
 
         Dim missingParentValues =
             values.Where(Function(value) value IsNot Nothing AndAlso Not Convert.IsDBNull(value)).

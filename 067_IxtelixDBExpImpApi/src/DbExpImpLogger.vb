@@ -84,7 +84,7 @@ Friend NotInheritable Class DbExpImpLogger
     Private Sub ResetLogFile()
         Try
             SyncLock DbExpImpLogger.writeSync
-                Dim directoryPath As String = Path.GetDirectoryName(Me.FullPath)
+                Dim directoryPath As String = IO.Path.GetDirectoryName(Me.FullPath)
 
                 If Not String.IsNullOrWhiteSpace(directoryPath) Then
                     Directory.CreateDirectory(directoryPath)

@@ -35,7 +35,7 @@ Friend Class DumpColumn
 	Public ReadOnly Property IsBinary As Boolean
 		Get
 			Return Me.DumpDataTypeString IsNot Nothing AndAlso
-				   Me.DumpDataTypeString.IdDataType = AtDataType.SqlBinary
+				   Me.DumpDataTypeString.IdDataType = AtDataType.Image
 		End Get
 	End Property
 	Friend Sub SetDataType(value As String)
@@ -43,8 +43,8 @@ Friend Class DumpColumn
 		Dim dts As DumpDataTypeString = New DumpDataTypeString(value)
 		' Unrecognised types fall back to varchar with the parsed maximum length. DataType
 		' still keeps the raw string as written in the dump.
-		If dts.IdDataType = AtDataType.Unknow Then
-			dts = New DumpDataTypeString(AtDataType.SqlVarchar, dts.CharacterMax)
+		If dts.IdDataType = AtDataType.None Then
+			dts = New DumpDataTypeString(AtDataType.VarChar, dts.CharacterMax)
 		End If
 		Me.DumpDataTypeString = dts
 		Me.DataType = value

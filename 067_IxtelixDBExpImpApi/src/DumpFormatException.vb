@@ -13,6 +13,10 @@ Class DumpFormatException
     ''' The message is built by the shared CreateMessage before the base constructor runs, because
     ''' instance fields cannot be used there yet.
     ''' </summary>
+    Public Sub New(message As String)
+        Me.New(message, 0, Nothing, Nothing)
+    End Sub
+
     Public Sub New(message As String, lineNumber As Integer, tableName As String, lineType As Char)
         MyBase.New(CreateMessage(message, lineNumber, tableName, lineType))
 

@@ -7,6 +7,10 @@ Friend NotInheritable Class DumpLineParser
     ''' Blank lines give Nothing so callers can skip them. Decryption happens before splitting, so
     ''' separators are looked for in plain text.
     ''' </summary>
+    Friend Shared Function Parse(line As String, lineNumber As Integer) As DumpLine
+        Return Parse(line, lineNumber, False, Nothing)
+    End Function
+
     Friend Shared Function Parse(line As String, lineNumber As Integer, isCrypted As Boolean, currentTableName As String) As DumpLine
 
         If String.IsNullOrWhiteSpace(line) Then

@@ -7,6 +7,7 @@ Imports Ixtelix.Data.Info
 ''' </summary>
 Friend Module DumpReaderDatabaseExtensions
 
+    <Extension()>
     Friend Sub UpdateTargetInfos(dataFile As DumpReader, dbInfo As DatabaseInfo)
         If dataFile Is Nothing Then
             Throw New ArgumentNullException(NameOf(dataFile))

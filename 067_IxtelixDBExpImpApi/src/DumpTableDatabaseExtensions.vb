@@ -44,7 +44,7 @@ Friend Module DumpTableDatabaseExtensions
         End If
         TargetDatabaseState.SetExistsInTargetDatabase(dumpColumn, True)
         TargetDatabaseState.SetAllowsTargetNull(dumpColumn, tablecolumn.IsNullable)
-        If dbInfo.Provider = ProviderName.SqlServer Then
+        If dbInfo.Provider = ProviderName.Sql Then
             ' For example, column "Id" with Index 3 gives "@pId3".
             TargetDatabaseState.SetTargetParameterName(dumpColumn, "@p" & dumpColumn.ColumnName & dumpColumn.Index.ToString)
         Else

@@ -139,7 +139,7 @@ Friend Module ImportDumpRowMapper
         Select Case column.DumpDataTypeString.IdDataType
             Case AtDataType.Boolean
                 Return ParseBoolean(importValue, column)
-            Case AtDataType.Date, AtDataType.DateTime
+            Case AtDataType.SmallDateTime, AtDataType.DateTime
                 Return ParseDate(importValue, column)
             Case AtDataType.Decimal
                 Return ParseValue(Of Decimal)(importValue, column, AddressOf Decimal.TryParse)
@@ -149,11 +149,11 @@ Friend Module ImportDumpRowMapper
                 Return ParseValue(Of Guid)(importValue, column, AddressOf Guid.TryParse)
             Case AtDataType.Single
                 Return ParseValue(Of Single)(importValue, column, AddressOf Single.TryParse)
-            Case AtDataType.String
+            Case AtDataType.VarChar
                 Return DumpEscaping.UnescapeValue(importValue)
-            Case AtDataType.Binary
+            Case AtDataType.Image
                 Return DBNull.Value
-            Case AtDataType.Integer, AtDataType.AutoIncrement
+            Case AtDataType.Int, AtDataType.AutoNumber
                 Return ParseValue(Of Integer)(importValue, column, AddressOf Integer.TryParse)
             Case Else
                 Throw New InvalidOperationException(GlobalStrings.ErrInvalidAtDataType)
@@ -199,15 +199,15 @@ Friend Module ImportDumpRowMapper
     ''' </summary>
     Private Function GetDefaultValue(column As DumpColumn) As Object
         Select Case column.DumpDataTypeString.IdDataType
-            Case AtDataType.Integer, AtDataType.Single, AtDataType.Double, AtDataType.Decimal, AtDataType.AutoIncrement
+            Case AtDataType.Int, AtDataType.Single, AtDataType.Double, AtDataType.Decimal, AtDataType.AutoNumber
                 Return 0
             Case AtDataType.Boolean
                 Return False
-            Case AtDataType.Date, AtDataType.DateTime
+            Case AtDataType.SmallDateTime, AtDataType.DateTime
                 Return New Date(1900, 1, 1)
             Case AtDataType.Guid
                 Return Guid.Empty
-            Case AtDataType.String
+            Case AtDataType.VarChar
                 Return String.Empty
             Case Else
                 Return DBNull.Value

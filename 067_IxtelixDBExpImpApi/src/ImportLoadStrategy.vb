@@ -46,7 +46,7 @@ Friend NotInheritable Class ImportLoadStrategy
 	Friend Function ShouldUseSqlBulkCopy(ByVal table As DumpTable) As Boolean
 		If table Is Nothing Then Throw New ArgumentNullException(NameOf(table))
 		' Bulk copy is used only on SQL Server, and only for a full overwrite.
-		If Me.context.Provider <> ProviderName.SQLSERVER Then Return False
+		If Me.context.Provider <> ProviderName.Sql Then Return False
 
 		Return Me.context.IsFullOverwrite(table)
 	End Function

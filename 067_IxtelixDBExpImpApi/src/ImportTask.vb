@@ -300,7 +300,7 @@ Friend Class ImportTask
             progressReporter.Report(table.TableName, -1, Nothing, -1, -1, Nothing, table.TableName, 0, Nothing, progressReporter.SubMaxCount, -1, Nothing)
             ' The batch size depends on the row count and on whether the table carries binary
             ' data.
-            Dim batchSize As Integer = ImportBatchSize.GetBatchSize(table.RowCount, If(table.HasBinaryData, ImportRowDataType.Binary, ImportRowDataType.Text))
+            Dim batchSize As Integer = ImportBatchSize.GetBatchSize(table.RowCount, If(table.HasBinaryData, ImportRowDataType.Binary, ImportRowDataType.DataRows))
             If loadStrategy.ShouldUseSqlBulkCopy(table) Then
                 sqlTableWriter.ImportTable(dataFile, table, batchSize, AddressOf SetSubProgress)
             Else
@@ -361,7 +361,7 @@ Friend Class ImportTask
     Private Sub ValidateImportedForeignKeyParents(context As ImportRunContext, dataFile As DumpReader, table As DumpTable, foreignKeys As IEnumerable(Of ForeignKey))
         ' The dump is read again in batches of the same size used for loading, so memory use
         ' per batch matches the load.
-        Dim maxNumOfRows As Integer = ImportBatchSize.GetBatchSize(table.RowCount, If(table.HasBinaryData, ImportRowDataType.Binary, ImportRowDataType.Text))
+        Dim maxNumOfRows As Integer = ImportBatchSize.GetBatchSize(table.RowCount, If(table.HasBinaryData, ImportRowDataType.Binary, ImportRowDataType.DataRows))
         Using rowReader As New ImportDumpRowBatchReader(dataFile.CreateRowReader(table), table, context.DatabaseInfo.GetForeignKeys(dataFile.TableSelections.ToTableNameArray()), Nothing)
             rowReader.ReadDataStart()
             Dim isEof As Boolean = False

@@ -33,7 +33,7 @@ Friend Class TableSelectionStateCollection
             Throw New ArgumentNullException("collection")
         End If
 
-        For Each item In collection
+        For Each item As TableSelectionState In collection
             Add(item)
         Next
 

@@ -17,6 +17,7 @@ Friend Module TargetDatabaseState
     ''' Checks if the table exists in target database
     ''' </summary>
     ''' <param name="dumpTable">dump table</param>
+    <Extension()>
     Friend Function ExistsInTargetDatabase(dumpTable As DumpTable) As Boolean
 
         If dumpTable Is Nothing Then
@@ -42,6 +43,7 @@ Friend Module TargetDatabaseState
     ''' Checks if the column exists in target database
     ''' </summary>
     ''' <param name="dumpColumn">dump column</param>
+    <Extension()>
     Friend Function ExistsInTargetDatabase(dumpColumn As DumpColumn) As Boolean
 
         If dumpColumn Is Nothing Then
