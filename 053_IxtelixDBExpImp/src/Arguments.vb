@@ -80,7 +80,7 @@ Public Class Arguments
 		Get
 			' The default is Obolus, so DataBaseType.None fails validation only when it is
 			' given explicitly.
-			Return If(HasArgValue("dbtype"), GetArgEnumValue(Of DataBaseType)("dbtype"), DataBaseType.Obolus)
+			Return If(HasArgValue("dbtype"), GetArgEnumValue(Of DataBaseType)("dbtype"), DataBaseType.MSSqlServer)
 		End Get
 	End Property
 
@@ -164,11 +164,11 @@ Public Class Arguments
 				Case "a", "add", "append"
 					Return LoadType.Append
 				Case "o"
-					Return LoadType.OnlyIfTableIsEmpty
+					Return LoadType.Overwrite
 				Case "u"
-					Return LoadType.UpdateInsert
+					Return LoadType.Update
 				Case "n"
-					Return LoadType.Insert
+					Return LoadType.AddIfMissing
 				Case Else
 					Return (GetArgEnumValue(Of LoadType)("loadtype"))
 			End Select
@@ -556,8 +556,8 @@ Friend NotInheritable Class CommandLineRequestFactory
 	Private Shared Function GetProvider(args As Arguments) As ProviderName
 		' The provider depends only on DbType, not on -conn. Obolus always uses the SQL Server
 		' client, and every other type uses ODBC.
-		Return If(args.DbType = DataBaseType.Obolus,
-				ProviderName.SqlServer,
+		Return If(args.DbType = DataBaseType.MSSqlServer,
+				ProviderName.Sql,
 				ProviderName.ODBC)
 	End Function
 
@@ -584,7 +584,7 @@ Friend NotInheritable Class CommandLineRequestFactory
 	''' </summary>
 	Private Shared Function CreateConnection(provider As ProviderName, connectionString As String) As System.Data.Common.DbConnection
 		Select Case provider
-			Case ProviderName.SqlServer
+			Case ProviderName.Sql
 				Return New System.Data.SqlClient.SqlConnection(connectionString)
 			Case ProviderName.ODBC
 				Return New System.Data.Odbc.OdbcConnection(connectionString)

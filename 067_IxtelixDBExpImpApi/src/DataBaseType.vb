@@ -6,4 +6,8 @@ Public Enum DataBaseType
     MSSqlServer
     Sybase
     Postgress
+    ''' <summary>
+    ''' Any other database, reached through an ODBC driver.
+    ''' </summary>
+    Odbc
 End Enum
