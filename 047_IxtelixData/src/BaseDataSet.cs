@@ -379,8 +379,13 @@ namespace Ixtelix.Data
         /// <summary>Drops the cached table schemas; managers on this data set drop their tables.</summary>
         protected void DestroyDS()
         {
-            lock (_schemas) _schemas.Clear();
+            ClearSchemas();
             Destroyed?.Invoke(this, EventArgs.Empty);
+        }
+
+        internal void ClearSchemas()
+        {
+            lock (_schemas) _schemas.Clear();
         }
 
         #endregion

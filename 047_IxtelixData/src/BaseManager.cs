@@ -160,6 +160,14 @@ namespace Ixtelix.Data
             if (dispose && old is IDisposable disposable) disposable.Dispose();
         }
 
+        /// <summary>Empties the cached tables and the data set's table schemas; the tables load again on next use.</summary>
+        protected void ClearAllDataTables(bool dispose)
+        {
+            _ds.ClearSchemas();
+            foreach (object table in _collections.Values.ToList())
+                (table as ITableOwner)?.ClearData(dispose);
+        }
+
         /// <summary>Drops all cached tables; they load again on next use.</summary>
         public void ResetCollections(bool dispose)
         {

@@ -15,7 +15,7 @@ namespace Ixtelix.Data
     /// tracks its changes and saves, deletes and cancels them through its table's data set.
     /// A row created on its own keeps its values until a table takes it in (AddNew, Add).
     /// </summary>
-    public abstract class DataRowObject : IDataRowObject, INotifyPropertyChanged, INotifyPropertyChanging, IEditableObject, IDataErrorInfo
+    public abstract class DataRowObject : IDataRowObject, INotifyPropertyChanged, INotifyPropertyChanging, IEditableObject, IDataErrorInfo, IDisposable
     {
         private DataRow _row;
         private Dictionary<string, object> _pending;
@@ -35,6 +35,12 @@ namespace Ixtelix.Data
         protected DataRowObject()
         {
         }
+
+        /// <summary>While True, saving skips SaveReferenceData and DeleteReferenceData of every row.</summary>
+        public static bool NoUpdateReferenceData { get; set; }
+
+        /// <summary>False: property changes raise no PropertyChanging/PropertyChanged events.</summary>
+        public bool RaiseChangeEvents { get; set; } = true;
 
         #region Row binding
 
@@ -67,6 +73,9 @@ namespace Ixtelix.Data
         protected virtual DataTable TableSchema => null;
 
         internal DataTable GetTableSchema() => TableSchema;
+
+        /// <summary>The table holding this row; Nothing for a row not yet in a table.</summary>
+        protected IDataTableObject MyCollection => _table as IDataTableObject;
 
         /// <summary>The data set of the table holding this row; Nothing for a row not yet in a table.</summary>
         public BaseDataSet DataSet => _table?.DataSet;
@@ -153,6 +162,39 @@ namespace Ixtelix.Data
             return result;
         }
 
+        /// <summary>
+        /// A new row of the given type with the values of this one but its key; it gets a new key
+        /// when a table takes it in. Related objects and child lists are not copied.
+        /// </summary>
+        public T ShallowCopy<T>() where T : DataRowObject, new()
+        {
+            var copy = new T();
+            CopyValuesTo(copy);
+            return copy;
+        }
+
+        /// <summary>A new row of this row's type with its values but its key, see <see cref="ShallowCopy{T}"/>.</summary>
+        public object ShallowCopy()
+        {
+            var copy = (DataRowObject)Activator.CreateInstance(GetType(), true);
+            CopyValuesTo(copy);
+            return copy;
+        }
+
+        private void CopyValuesTo(DataRowObject copy)
+        {
+            var keys = new HashSet<string>(GetPkValuesWithFldName().Keys, StringComparer.OrdinalIgnoreCase);
+            IEnumerable<string> fields = _row != null
+                ? _row.Table.Columns.Cast<DataColumn>().Select(c => c.ColumnName)
+                : (IEnumerable<string>)_pending?.Keys ?? new string[0];
+            copy._pending = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+            foreach (string field in fields.Where(f => !keys.Contains(f)).ToList())
+            {
+                object value = GetStoredValue(field);
+                if (value != null && !(value is DBNull)) copy._pending[field] = value;
+            }
+        }
+
         #endregion
 
         #region Related objects
@@ -217,6 +259,9 @@ namespace Ixtelix.Data
                 return _row.RowState != DataRowState.Unchanged || _row.HasVersion(DataRowVersion.Proposed);
             }
         }
+
+        /// <summary>True while the row is new or has changes not yet saved.</summary>
+        protected bool Editing => HasChanges;
 
         /// <summary>A new row with no value in any column but its keys.</summary>
         public bool IsEmptyRow
@@ -371,7 +416,11 @@ namespace Ixtelix.Data
             return result;
         }
 
-        string IDataErrorInfo.Error => string.Join(Environment.NewLine, _errors.Values);
+        /// <summary>The row's errors from its last check, one a line.</summary>
+        public string Error => string.Join(Environment.NewLine, _errors.Values);
+
+        /// <summary>True when the last check of the row found errors.</summary>
+        public bool HasErrors => _errors.Count > 0;
 
         string IDataErrorInfo.this[string columnName]
         {
@@ -405,15 +454,28 @@ namespace Ixtelix.Data
 
         protected virtual void OnPropertyChanged(string propertyName)
         {
-            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
+            if (RaiseChangeEvents) PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
         }
 
         protected virtual void OnPropertyChanging(string propertyName)
         {
-            PropertyChanging?.Invoke(this, new PropertyChangingEventArgs(propertyName));
+            if (RaiseChangeEvents) PropertyChanging?.Invoke(this, new PropertyChangingEventArgs(propertyName));
         }
 
         #endregion
+
+        /// <summary>Releases the cached related objects; the row's data stays.</summary>
+        public void Dispose()
+        {
+            Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+
+        protected virtual void Dispose(bool disposing)
+        {
+            if (disposing)
+                foreach (string name in _relObjects.Keys.ToList()) RemoveRelObject(name);
+        }
     }
 
     /// <summary>An entity row that knows the manager of its table.</summary>

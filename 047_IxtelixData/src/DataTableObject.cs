@@ -270,9 +270,28 @@ namespace Ixtelix.Data
             }
         }
 
+        /// <summary>Filters and sorts the loaded rows again (a list of other rows asks for them again).</summary>
+        public void Refresh()
+        {
+            if (!_isLoaded) return;
+            if (_getList != null) Load();
+            else ApplyView();
+        }
+
         /// <summary>Loads the table again; changes not saved are lost.</summary>
         public void Requery()
         {
+            Requery(true);
+        }
+
+        /// <summary>Loads the table again; without force, a table not loaded yet only loads on its next use.</summary>
+        public void Requery(bool force)
+        {
+            if (!force && !_isLoaded)
+            {
+                _noLoadData = false;
+                return;
+            }
             _noLoadData = false;
             if (_sourceList != null && _getList == null) _sourceList.Requery();
             else Load();
@@ -330,6 +349,15 @@ namespace Ixtelix.Data
 
         public bool HasChanges => _isLoaded && (Items.Any(i => i != null && i.HasChanges) || _deletedItems.Any(i => i.IsDeleted));
 
+        /// <summary>True when the last check of a row found errors.</summary>
+        public bool HasErrors => _isLoaded && Items.Any(i => i != null && i.HasErrors);
+
+        /// <summary>False: adding, removing and reloading announce no collection changes.</summary>
+        public bool RaiseListChangedEvents { get; set; } = true;
+
+        /// <summary>False: the table raises no PropertyChanged events.</summary>
+        public bool RaiseChangeEvents { get; set; } = true;
+
         #endregion
 
         #region Parent objects
@@ -346,6 +374,11 @@ namespace Ixtelix.Data
         }
 
         protected void SetParentObj<TParent>(string name, TParent obj)
+        {
+            SetParentObj(name, (object)obj);
+        }
+
+        protected void SetParentObj(string name, object obj)
         {
             if (obj == null) _parentObjs.Remove(name);
             else _parentObjs[name] = obj;
@@ -489,6 +522,22 @@ namespace Ixtelix.Data
             }
         }
 
+        /// <summary>Drops the loaded rows; the table loads again on its next use.</summary>
+        void ITableOwner.ClearData(bool dispose)
+        {
+            if (_getList == null && _sourceList == null && _isLoaded)
+            {
+                _isLoaded = false;
+                _originalList.Clear();
+                _deletedItems.Clear();
+                _rowMap.Clear();
+                if (dispose) _dataTable?.Dispose();
+                _dataTable = null;
+                Items.Clear();
+                OnCollectionChanged(new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset));
+            }
+        }
+
         void ITableOwner.OnRowStored(DataRowObject row, bool wasDeleted)
         {
             if (!wasDeleted) return;
@@ -548,8 +597,13 @@ namespace Ixtelix.Data
 
         protected override void OnCollectionChanged(NotifyCollectionChangedEventArgs e)
         {
-            if (_bulkImport) return;
+            if (_bulkImport || !RaiseListChangedEvents) return;
             base.OnCollectionChanged(e);
+        }
+
+        protected override void OnPropertyChanged(PropertyChangedEventArgs e)
+        {
+            if (RaiseChangeEvents) base.OnPropertyChanged(e);
         }
 
         public ErrorMsgDictionary GetRelErrorMsgs()
@@ -567,7 +621,13 @@ namespace Ixtelix.Data
 
         public void Dispose()
         {
-            _dataTable?.Dispose();
+            Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+
+        protected virtual void Dispose(bool disposing)
+        {
+            if (disposing) _dataTable?.Dispose();
         }
 
         #endregion
@@ -644,6 +704,8 @@ namespace Ixtelix.Data
         IDataRowObject IDataTableObject.this[int index] => this[index];
 
         object IDataTableObject.FindItem(string fieldName, object value) => FindItem(fieldName, value);
+
+        object IDataTableObject.AddNew() => AddNew();
 
         #endregion
     }

@@ -26,6 +26,7 @@ namespace Ixtelix.Data
         int Count { get; }
         IDataRowObject this[int index] { get; }
         bool HasChanges { get; }
+        bool HasErrors { get; }
         Type ItemType { get; }
         string Filter { get; set; }
         string Sort { get; set; }
@@ -34,6 +35,8 @@ namespace Ixtelix.Data
         void Requery();
         /// <summary>The first row whose column holds the value; Nothing when none does.</summary>
         object FindItem(string fieldName, object value);
+        /// <summary>Adds a new row and returns it.</summary>
+        object AddNew();
         ErrorMsgDictionary GetRelErrorMsgs();
     }
 }

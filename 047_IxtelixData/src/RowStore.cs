@@ -13,6 +13,7 @@ namespace Ixtelix.Data
         void OnRowDeleted(DataRowObject row, bool wasNew);
         void OnRowCancelled(DataRowObject row, bool wasNew, bool wasDeleted);
         void OnRowStored(DataRowObject row, bool wasDeleted);
+        void ClearData(bool dispose);
     }
 
     /// <summary>Saving of a set of rows, shared by rows and tables.</summary>
@@ -48,7 +49,7 @@ namespace Ixtelix.Data
             ds.BeginTransaction();
             try
             {
-                if (deleted.Any(r => !r.RunDeleteReferenceData()))
+                if (!DataRowObject.NoUpdateReferenceData && deleted.Any(r => !r.RunDeleteReferenceData()))
                 {
                     ds.RollbackTransaction();
                     return false;
@@ -63,7 +64,7 @@ namespace Ixtelix.Data
                         return false;
                     }
                 }
-                if (changed.Where(r => !deleted.Contains(r)).Any(r => !r.RunSaveReferenceData()))
+                if (!DataRowObject.NoUpdateReferenceData && changed.Where(r => !deleted.Contains(r)).Any(r => !r.RunSaveReferenceData()))
                 {
                     ds.RollbackTransaction();
                     return false;
