@@ -52,6 +52,7 @@ Friend Module WindowExtensions
     ''' <param name="autoAdjust">If true, moves the window into the visible area if it would not fit.</param>
     ''' <returns>True if the window fits within the screen's work area, false otherwise.</returns>
     ''' <remarks>Uses the work area of the monitor, excluding the taskbar.</remarks>
+    <Extension()>
     Friend Function IsWindowOnAnyScreen(win As Window, windowSizeX As Short, windowSizeY As Short, autoAdjust As Boolean) As Boolean
         ' Example: with a work area from 0,0 to 1920,1040, Left 1800 and width 400 give a
         ' right edge of 2200, past 1920. With autoAdjust, Left then becomes 1520.
