@@ -41,6 +41,13 @@ namespace Ixtelix.Data
         private readonly Dictionary<DataRow, T> _rowMap = new Dictionary<DataRow, T>();
         private readonly Dictionary<string, object> _parentObjs = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
 
+        /// <summary>The collection's property changes, open to any listener.</summary>
+        public new event PropertyChangedEventHandler PropertyChanged
+        {
+            add { base.PropertyChanged += value; }
+            remove { base.PropertyChanged -= value; }
+        }
+
         public event EventHandler FilledOriginalList;
         public event EventHandler DataReloaded;
         public event AddingNewEventHandler AddingNew;
