@@ -13,6 +13,7 @@ Public Module DbConnStringExtension
     ''' <summary>
     ''' Verschlüsselt den Password aus einem DB-ConnectionString, in Bezug auf das angegebene Provider.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Public Function WithEncryptedPass(ByRef conString As String, ProviderName As ProviderName) As String
 
         Dim h As DbConnectionStringHelper = New DbConnectionStringHelper(ProviderName, conString)
@@ -30,6 +31,7 @@ Public Module DbConnStringExtension
     ''' <summary>
     ''' Entschlüsselt den Password aus einem DB-ConnectionString, in Bezug auf das angegebene Provider.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Public Function WithDecryptedPass(conString As String, ProviderName As ProviderName) As String
 
         Dim h As DbConnectionStringHelper = New DbConnectionStringHelper(ProviderName, conString)
