@@ -10,6 +10,7 @@ Partial Public Module DatabaseInfoExtensions
     ''' Stringarray mit den Spaltennamen
     ''' oder ein leeres Array, wenn keine Primärschlüsselspalten übergeben wurden
     ''' </returns>
+    <Runtime.CompilerServices.Extension()>
     Public Function ToPkColArray(pkList As ObjectModel.ReadOnlyCollection(Of PrimaryKey)) As String()
         If pkList Is Nothing Then Throw New ArgumentNullException(NameOf(pkList))
         If pkList.Count = 0 Then Return Array.Empty(Of String)
@@ -27,6 +28,7 @@ Partial Public Module DatabaseInfoExtensions
     ''' Stringarray mit den Spaltennamen
     ''' oder ein leeres Array, wenn keine Spalten übergeben wurden
     ''' </returns>
+    <Runtime.CompilerServices.Extension()>
     Public Function ToColNameArray(colList As ObjectModel.ReadOnlyCollection(Of ShemaColumn)) As String()
         If colList Is Nothing Then Throw New ArgumentNullException(NameOf(colList))
         If colList.Count = 0 Then Return Array.Empty(Of String)
@@ -36,6 +38,7 @@ Partial Public Module DatabaseInfoExtensions
         Next
         Return _RetLst.ToArray
     End Function
+    <Runtime.CompilerServices.Extension()>
     Friend Function ToTableNameArray(tblList As ObjectModel.ReadOnlyCollection(Of ShemaTable)) As String()
         If tblList Is Nothing Then Throw New ArgumentNullException(NameOf(tblList))
         If tblList.Count = 0 Then Return Array.Empty(Of String)
@@ -45,6 +48,7 @@ Partial Public Module DatabaseInfoExtensions
         Next
         Return _RetLst.ToArray
     End Function
+    <Runtime.CompilerServices.Extension()>
     Friend Function ToViewNameArray(vwList As ObjectModel.ReadOnlyCollection(Of ShemaView)) As String()
         If vwList Is Nothing Then Throw New ArgumentNullException(NameOf(vwList))
         If vwList.Count = 0 Then Return Array.Empty(Of String)
@@ -55,6 +59,7 @@ Partial Public Module DatabaseInfoExtensions
         Return _RetLst.ToArray
     End Function
 
+    <Runtime.CompilerServices.Extension()>
     Public Function Find(colList As ObjectModel.ReadOnlyCollection(Of ShemaColumn), tableName As String, columnName As String) As ShemaColumn
         If colList Is Nothing Then Throw New ArgumentNullException(NameOf(colList))
         If colList.Count = 0 Then Return Nothing
@@ -65,6 +70,7 @@ Partial Public Module DatabaseInfoExtensions
         Return colList.Where(Function(itm) String.Equals(itm.TableName, tableName, StringComparison.CurrentCultureIgnoreCase) AndAlso
                                            String.Equals(itm.ColumnName, columnName, StringComparison.CurrentCultureIgnoreCase)).FirstOrDefault
     End Function
+    <Runtime.CompilerServices.Extension()>
     Public Function Find(tblList As ObjectModel.ReadOnlyCollection(Of ShemaTable), tableName As String) As ShemaTable
         If tblList Is Nothing Then Throw New ArgumentNullException(NameOf(tblList))
         If tblList.Count = 0 Then Return Nothing

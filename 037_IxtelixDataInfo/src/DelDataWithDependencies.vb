@@ -96,7 +96,7 @@ Public Module DelDataWithDependencies
     Private Function InitLog(debug As Boolean) As SimpleLogger
         Dim Log As SimpleLogger = SimpleLogger.Log
         Log.FileName = SimpleLogger.CreateFileName("DeleteDataWithDependencies", True, True)
-        If debug Then Log.WriteLogLevel = LogLevel.Insane
+        If debug Then Log.WriteLogLevel = LogLevel.ALL
         Log.DeleteLog()
         Return Log
     End Function

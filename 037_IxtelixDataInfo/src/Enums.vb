@@ -2,6 +2,7 @@ Public Enum DBAppType
     Unknown = 0
     MSSql = 1
     Anywhere = 2
+    PostgreSQL = 3
 End Enum
 
 <System.Xml.Serialization.XmlType("AtDataType")> _
