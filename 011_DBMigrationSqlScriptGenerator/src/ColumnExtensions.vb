@@ -29,7 +29,7 @@ Module ColumnExtensions
 
 		If Not column.AllowNull Then
 			sb.Append("NOT ")
-		ElseIf dbAppType = DBAppType.TestApp AndAlso column.IsUniqueKey Then
+		ElseIf dbAppType = DBAppType.Anywhere AndAlso column.IsUniqueKey Then
 			sb.Append("NOT ")
 		End If
 
@@ -52,7 +52,7 @@ Module ColumnExtensions
         ' Only GuiApp names the default constraint. The name DF_<table>_<column> must match the
         ' one SqlDropConstraint looks up. For example, table Orders and column State give
         ' [DF_Orders_State].
-        If dbAppType = DBAppType.GuiApp Then
+        If dbAppType = DBAppType.MSSql Then
             sb.Append(" CONSTRAINT ")
             sb.Append("["c)
             sb.Append("DF_")
@@ -66,7 +66,7 @@ Module ColumnExtensions
 
         ' TestApp writes the value bare, as DEFAULT 0; GuiApp wraps it in parentheses, as
         ' DEFAULT(0).
-        If dbAppType = DBAppType.TestApp Then
+        If dbAppType = DBAppType.Anywhere Then
             sb.Append(" ")
             sb.Append(defaultValue)
         Else
@@ -78,6 +78,7 @@ Module ColumnExtensions
         Return sb.ToString
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function SqlDropConstraint(column As Column, dbAppType As DBAppType) As String
         If column Is Nothing Then
             Throw New ArgumentNullException(NameOf(column))
@@ -110,6 +111,7 @@ Module ColumnExtensions
         Return sb.ToString
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function SqlDropConstraint(constraint As Constraint, dbAppType As DBAppType) As String
         If constraint Is Nothing Then
             Throw New ArgumentNullException(NameOf(constraint))
@@ -152,7 +154,7 @@ Module ColumnExtensions
 		End If
 
 		' GuiApp always gets Nothing here.
-		If dbAppType <> DBAppType.TestApp Then Return Nothing
+		If dbAppType <> DBAppType.Anywhere Then Return Nothing
 
 		If String.IsNullOrWhiteSpace(column.Description) Then Return Nothing
 
@@ -216,13 +218,14 @@ Module ColumnExtensions
 
         ' TestApp gets "current timestamp" in place of getdate(), matched ignoring case, so
         ' GETDATE() maps too. Every other default passes through unchanged.
-        If dbAppType = DBAppType.TestApp AndAlso String.Equals(dv, "getdate()", StringComparison.InvariantCultureIgnoreCase) Then
+        If dbAppType = DBAppType.Anywhere AndAlso String.Equals(dv, "getdate()", StringComparison.InvariantCultureIgnoreCase) Then
             Return "current timestamp"
         Else
             Return dv
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function AddConvertWhenNeeded(destColumn As Column, srcColumn As ShemaColumn, dbAppType As DBAppType) As String
         If destColumn Is Nothing Then
             Throw New ArgumentNullException(NameOf(destColumn))
@@ -240,6 +243,7 @@ Module ColumnExtensions
         Return AddConvertWhenNeeded(dstDtInfo, srcDtInfo, srcColumn.ColumnName, dbAppType)
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function AddConvertWhenNeeded(destColumn As Column, srcColumn As Column, dbAppType As DBAppType) As String
         If destColumn Is Nothing Then
             Throw New ArgumentNullException(NameOf(destColumn))
@@ -407,7 +411,7 @@ Module ColumnExtensions
 
         ' TestApp never gets TRY_CONVERT. A value that cannot be converted there raises an error
         ' instead of becoming NULL.
-        If dbAppType = DBAppType.TestApp Then tryConvert = False
+        If dbAppType = DBAppType.Anywhere Then tryConvert = False
 
         Dim sb As New StringBuilder
         If tryConvert Then
@@ -425,6 +429,7 @@ Module ColumnExtensions
         Return sb.ToString()
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function AddIsNullWhenNeeded(column As Column, check_expression As String, dbAppType As DBAppType) As String
         If column Is Nothing Then
             Throw New ArgumentNullException(NameOf(column))
@@ -445,6 +450,7 @@ Module ColumnExtensions
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function AddIsNullWhenNeeded(column As Column, dbAppType As DBAppType) As String
         If column Is Nothing Then
             Throw New ArgumentNullException(NameOf(column))
@@ -472,6 +478,7 @@ Module ColumnExtensions
         Return sb.ToString()
     End Function
 
+	<System.Runtime.CompilerServices.Extension()>
 	Friend Function CheckUniqueidentifier(column As Column, srcCol As ShemaColumn, dbAppType As DBAppType, defRetString As String) As String
 		If column Is Nothing Then
 			Throw New ArgumentNullException(NameOf(column))
@@ -483,7 +490,7 @@ Module ColumnExtensions
 
 		' Only GuiApp nullable uniqueidentifier targets are wrapped; everything else returns
 		' defRetString unchanged.
-		If dbAppType = DBAppType.TestApp Then Return defRetString
+		If dbAppType = DBAppType.Anywhere Then Return defRetString
 		If column.DataType <> DataType.Uniqueidentifier Then Return defRetString
 		If Not column.AllowNull Then Return defRetString
 

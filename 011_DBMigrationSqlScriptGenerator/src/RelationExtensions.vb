@@ -104,7 +104,7 @@ Public Module RelationExtensions
 
         ' On SQL Server, WITH NOCHECK only skips validating existing rows. A separate batch then
         ' sets whether the constraint is enforced from now on, using the same noCheck decision.
-        If dbAppType = DBAppType.SqlServer Then
+        If dbAppType = DBAppType.MSSql Then
             sb.AppendLine("GO")
             sb.Append(relation.SqlCheckNoCheckRelation(dbAppType, noCheck))
         End If
@@ -126,7 +126,7 @@ Public Module RelationExtensions
 
         sb.AppendLine(relation.FkTable.SqlAlterTable(dbAppType, False))
         sb.Append(vbTab)
-        If dbAppType = DBAppType.SqlServer Then
+        If dbAppType = DBAppType.MSSql Then
             If relation.SqlWithNoCheck(noCheck) Then
                 sb.Append("WITH NOCHECK ")
             Else
@@ -197,7 +197,7 @@ Public Module RelationExtensions
         Dim sb As New StringBuilder
 
         ' Only SQL Server gets this statement. Other platforms get Nothing.
-        If Not dbAppType = DBAppType.SqlServer Then
+        If Not dbAppType = DBAppType.MSSql Then
             Return Nothing
         End If
 
@@ -223,7 +223,7 @@ Public Module RelationExtensions
             Return noCheck
         End If
 
-        If relation.DependencyDataAction = Ixtelix.Core.DependencyUpdateAction.Nocheck Then
+        If relation.DependencyDataAction = Ixtelix.Core.DependencyUpdateAction.KeepAll Then
             Return True
         End If
 

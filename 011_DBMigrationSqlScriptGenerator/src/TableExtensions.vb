@@ -26,7 +26,7 @@ Public Module TableExtensions
 
 		' SQL Anywhere's OBJECT_ID takes only the name. SQL Server's 'U' argument limits the
 		' match to user tables. The name sits inside a string literal, so it is not quoted.
-		If dbAppType = DBAppType.DBAsa Then
+		If dbAppType = DBAppType.Anywhere Then
 			sqlText.Append("')")
 		Else
 			sqlText.Append("', 'U')")
@@ -36,6 +36,7 @@ Public Module TableExtensions
 
 		Return sqlText.ToString()
 	End Function
+	<System.Runtime.CompilerServices.Extension()>
 	Friend Function SqlDropTable(table As Table, dbAppType As DBAppType, Optional dropTemp As Boolean = False) As String
 		If table Is Nothing Then
 			Throw New ArgumentNullException("table")
@@ -85,7 +86,7 @@ Public Module TableExtensions
 		End If
 
 		Dim sqlText As New StringBuilder()
-		If dbAppType = DBAppType.DBAsa Then
+		If dbAppType = DBAppType.Anywhere Then
 			If String.IsNullOrWhiteSpace(tableName) Then
 				sqlText.Append("ALTER TABLE ")
 				sqlText.Append(DBInfoConstants.GetQuotedString(DBInfoConstants.DBSchema(dbAppType)))
@@ -230,6 +231,7 @@ Public Module TableExtensions
 
 		Return sqlText.ToString()
 	End Function
+	<System.Runtime.CompilerServices.Extension()>
 	Friend Function SqlAlterTable(table As Table, dbAppType As DBAppType, Optional createTemp As Boolean = False) As String
 		If table Is Nothing Then
 			Throw New ArgumentNullException("table")
@@ -523,7 +525,7 @@ Public Module TableExtensions
 		End If
 
 		Dim sqlText As New StringBuilder()
-		If dbAppType = DBAppType.DBSql Then
+		If dbAppType = DBAppType.MSSql Then
 			sqlText.Append("ALTER TABLE ")
 			sqlText.Append(DBInfoConstants.GetQuotedString(DBInfoConstants.DBSchema(dbAppType)))
 			sqlText.Append(".")
@@ -540,14 +542,14 @@ Public Module TableExtensions
 		sqlText.Append(DBInfoConstants.GetQuotedString(srcTableName))
 		' SQL Anywhere needs IF ... THEN ... END IF, while SQL Server uses a bare IF in front
 		' of the single statement.
-		If dbAppType = DBAppType.DBAsa Then
+		If dbAppType = DBAppType.Anywhere Then
 			sqlText.AppendLine(") THEN")
 		Else
 			sqlText.AppendLine(")")
 		End If
 		sqlText.Append(Chr(9))
 
-		If dbAppType = DBAppType.DBAsa Then
+		If dbAppType = DBAppType.Anywhere Then
 			' The INSERT is wrapped in EXEC('...') so it is parsed only when it runs, after
 			' the IF EXISTS check. Because of this, every single quote in the source
 			' expressions must be doubled.
@@ -572,7 +574,7 @@ Public Module TableExtensions
 		sqlText.Append(".")
 		sqlText.Append(DBInfoConstants.GetQuotedString(srcTableName))
 
-		If dbAppType = DBAppType.DBSql Then
+		If dbAppType = DBAppType.MSSql Then
 			' On SQL Server the source table is locked exclusively and the lock is held until
 			' the copy is done.
 			sqlText.Append(" With (HOLDLOCK TABLOCKX)")
@@ -586,7 +588,7 @@ Public Module TableExtensions
 
 		sqlText.Append("')")
 
-		If dbAppType = DBAppType.DBAsa Then
+		If dbAppType = DBAppType.Anywhere Then
 			sqlText.AppendLine()
 			sqlText.Append("END IF")
 		End If
@@ -606,7 +608,7 @@ Public Module TableExtensions
 		If Not String.IsNullOrWhiteSpace(table.Description) Then
 			' SQL Anywhere stores descriptions with COMMENT ON. SQL Server stores them as the
 			' MS_Description extended property.
-			If dbAppType = DBAppType.DBAsa Then
+			If dbAppType = DBAppType.Anywhere Then
 				sqlText.Append(SqlAddAnyDescription(table, dbAppType))
 
 			Else
@@ -622,7 +624,7 @@ Public Module TableExtensions
 		For Each col As Column In columlist
 			i += 1
 			If Not String.IsNullOrWhiteSpace(col.Description) Then
-				If dbAppType = DBAppType.DBAsa Then
+				If dbAppType = DBAppType.Anywhere Then
 					sqlText.Append(col.SqlAddAnyDescription(dbAppType))
 
 				Else
@@ -643,7 +645,7 @@ Public Module TableExtensions
 			Throw New ArgumentNullException("table")
 		End If
 
-		If dbAppType <> DBAppType.DBAsa Then
+		If dbAppType <> DBAppType.Anywhere Then
 			Return Nothing
 		End If
 
@@ -819,7 +821,7 @@ Public Module TableExtensions
 		' Default and other constraints are dropped only on SQL Server. With a DatabaseInfo
 		' every constraint it reports is dropped. Without one, the drop statements come from
 		' the model columns that have a default.
-		If dbAppType = DBAppType.DBSql Then
+		If dbAppType = DBAppType.MSSql Then
 			sql = SqlDropConstraints(oldTable, dbInfo, dbAppType)
 			If Not String.IsNullOrWhiteSpace(sql) Then
 				sqlText.AppendLine(sql)

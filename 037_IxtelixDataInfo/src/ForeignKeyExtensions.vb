@@ -117,6 +117,7 @@ Public Module ForeignKeyExtensions
 		Return sbQuery.ToString
 	End Function
 
+	<System.Runtime.CompilerServices.Extension()>
 	Public Function SqlDropRelation(relation As ForeignKey, dbAppType As DBAppType) As String
         If (relation Is Nothing) Then
             Throw New ArgumentNullException("relation")
