@@ -18,7 +18,7 @@ Friend Module Main
   Private newShemaVersion As Integer
 
   <STAThread>
-  Public Function f(args() As String) As Integer
+  Public Function Main(args() As String) As Integer
 
     Dim exitCode As Integer = -1
 
@@ -35,7 +35,7 @@ Friend Module Main
           Console.WriteLine("Ein oder mehrere Parameter sind ungültig:")
           If Not String.IsNullOrWhiteSpace(_ParameterErrorMsg) Then Console.WriteLine(_ParameterErrorMsg)
           For Each errMsg In _Parameters.ErrorMsgs
-            Console.WriteLine(String.Format("{0}: {1}", errMsg.Value.GetDisplayName, errMsg.Value.ErrorMsg))
+            Console.WriteLine(String.Format("{0}: {1}", errMsg.Value.GetDisplayName, errMsg.Value.Message))
           Next
           Console.WriteLine("Drücke eine belibige Taste zum Beenden")
           Console.ReadKey()
@@ -353,7 +353,7 @@ Friend Module Main
 
     ' Standart databases are file based, so the message names the file. All others name the
     ' server.
-    If sysDBinfo.DBAppType = DBAppType.Standart Then
+    If sysDBinfo.DBAppType = DBAppType.Anywhere Then
       Return String.Format(My.Resources.MsgDBMigRequired, oldDBVersion, shemaVersion, sysDBinfo.DBName, sysDBinfo.DBFile)
     Else
       Return String.Format(My.Resources.MsgDBMigRequired, oldDBVersion, shemaVersion, sysDBinfo.DBName, sysDBinfo.DBServerName)
