@@ -94,7 +94,7 @@ namespace Ixtelix.Data
         {
             get
             {
-                if (_dbdfVersion == null && !string.IsNullOrWhiteSpace(_dbdfFilePath) && File.Exists(_dbdfFilePath))
+                if (_dbdfVersion is null && !string.IsNullOrWhiteSpace(_dbdfFilePath) && File.Exists(_dbdfFilePath))
                     _dbdfVersion = ReadDbdf(_dbdfFilePath);
                 return _dbdfVersion;
             }
@@ -379,8 +379,13 @@ namespace Ixtelix.Data
         /// <summary>Drops the cached table schemas; managers on this data set drop their tables.</summary>
         protected void DestroyDS()
         {
-            lock (_schemas) _schemas.Clear();
+            ClearSchemas();
             Destroyed?.Invoke(this, EventArgs.Empty);
+        }
+
+        internal void ClearSchemas()
+        {
+            lock (_schemas) _schemas.Clear();
         }
 
         #endregion
