@@ -11,4 +11,25 @@ Public Module TypeExtensions
         Return openChar & value & closeChar
     End Function
 
+    ''' <summary>
+    ''' True für die ganzzahligen und die Gleitkomma-/Dezimaltypen (auch als Nullable).
+    ''' </summary>
+    <Extension()>
+    Public Function IsNumericType(t As Type) As Boolean
+        Select Case Type.GetTypeCode(If(Nullable.GetUnderlyingType(t), t))
+            Case TypeCode.Byte, TypeCode.SByte, TypeCode.Int16, TypeCode.UInt16, TypeCode.Int32, TypeCode.UInt32,
+                 TypeCode.Int64, TypeCode.UInt64, TypeCode.Single, TypeCode.Double, TypeCode.Decimal
+                Return True
+        End Select
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' True für Date (auch als Nullable).
+    ''' </summary>
+    <Extension()>
+    Public Function IsDateType(t As Type) As Boolean
+        Return If(Nullable.GetUnderlyingType(t), t) Is GetType(Date)
+    End Function
+
 End Module
