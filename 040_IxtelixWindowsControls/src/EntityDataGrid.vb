@@ -1,0 +1,79 @@
+Imports System.ComponentModel
+Imports System.Windows
+Imports System.Windows.Controls
+Imports Ixtelix.Data
+
+''' <summary>
+''' DataGrid für Entitäten: die automatisch erzeugten Spalten folgen den Metadaten der
+''' Eigenschaften (EntityMemberMetadata): ohne Metadaten oder mit Usage Hidden/None keine Spalte,
+''' Usage View nur lesend; die Überschrift ist der DisplayName.
+''' </summary>
+Public Class EntityDataGrid
+    Inherits DataGrid
+
+    Protected Overrides Sub OnAutoGeneratingColumn(e As DataGridAutoGeneratingColumnEventArgs)
+        Dim pd As PropertyDescriptor = TryCast(e.PropertyDescriptor, PropertyDescriptor)
+        Dim meta As EntityMemberMetadataAttribute = If(pd Is Nothing, Nothing, TryCast(pd.Attributes(GetType(EntityMemberMetadataAttribute)), EntityMemberMetadataAttribute))
+        If meta Is Nothing OrElse meta.Usage = Usage.Hidden OrElse meta.Usage = Usage.None Then
+            e.Cancel = True
+        Else
+            e.Column.Header = pd.DisplayName
+            If meta.Usage = Usage.View Then e.Column.IsReadOnly = True
+        End If
+        MyBase.OnAutoGeneratingColumn(e)
+    End Sub
+
+End Class
+
+''' <summary>
+''' EntityDataGrid, dessen Spalten sich über das Kontextmenü (DgManagerWindow) anordnen und
+''' ausblenden lassen; die Einstellungen verwaltet DgManager.
+''' </summary>
+Public Class EntityDataGridWithDgMngr
+    Inherits EntityDataGrid
+
+    Private _menuItem As MenuItem
+
+    Private Sub EntityDataGridWithDgMngr_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        If ContextMenu Is Nothing Then ContextMenu = New ContextMenu()
+        If _menuItem Is Nothing Then
+            _menuItem = New MenuItem With {.Header = "Spalten einstellen..."}
+            AddHandler _menuItem.Click, AddressOf MenuItem_Click
+            ContextMenu.Items.Add(_menuItem)
+        End If
+        DgManager.Current.ApplyDgSetting(Me, DgManager.Current.GetDgSetting(Me))
+    End Sub
+
+    Private Sub MenuItem_Click(sender As Object, e As RoutedEventArgs)
+        Dim setting As DgSetting = DgManager.Current.GetDgSetting(Me)
+        If setting Is Nothing Then Return
+        DgManager.Current.IsGlobal = False
+        DgManager.Current.CurrentDgSetting = setting
+        Dim win As New DgManagerWindow With {.Owner = Window.GetWindow(Me)}
+        win.ctrlDgManager.DataContext = setting
+        win.ShowDialog()
+        DgManager.Current.ApplyDgSetting(Me, DgManager.Current.GetDgSetting(Me))
+    End Sub
+
+End Class
+
+''' <summary>
+''' ComboBox-Spalte, deren ComboBox beim Bearbeiten eingebbar sein und Text suchen kann.
+''' </summary>
+Public Class DataGridExtComboBoxColumn
+    Inherits DataGridComboBoxColumn
+
+    Public Property IsEditable As Boolean
+    Public Property IsTextSearchEnabled As Boolean = True
+
+    Protected Overrides Function GenerateEditingElement(cell As DataGridCell, dataItem As Object) As FrameworkElement
+        Dim element As FrameworkElement = MyBase.GenerateEditingElement(cell, dataItem)
+        Dim combo As ComboBox = TryCast(element, ComboBox)
+        If combo IsNot Nothing Then
+            combo.IsEditable = IsEditable
+            combo.IsTextSearchEnabled = IsTextSearchEnabled
+        End If
+        Return element
+    End Function
+
+End Class
