@@ -2,6 +2,7 @@ Imports System.Windows
 
 Public Module LocalExtencions
 
+  <Runtime.CompilerServices.Extension()>
   Public Sub ForWindowFromTemplate(templateFrameworkElement As Object, action As Action(Of Window))
     ' The cast throws unless the argument is a FrameworkElement; action runs only under a Window
     ' template.
@@ -12,6 +13,7 @@ Public Module LocalExtencions
     End If
   End Sub
 
+  <Runtime.CompilerServices.Extension()>
   Public Function GetWindowHandle(window As Window) As IntPtr
     Dim windowInteropHelper As New System.Windows.Interop.WindowInteropHelper(window)
     ' Zero until the window's native handle exists.

@@ -11,6 +11,12 @@ Public Class ImageButton
     Public Shared ReadOnly ImageProperty As DependencyProperty = DependencyProperty.Register(
         "Image", GetType(ImageSource), GetType(ImageButton), New PropertyMetadata(Nothing, AddressOf OnImageOrTextChanged))
 
+    ''' <summary>
+    ''' Anderer Name für Image, den manche Masken verwenden.
+    ''' </summary>
+    Public Shared ReadOnly ImageSourceProperty As DependencyProperty = DependencyProperty.Register(
+        "ImageSource", GetType(ImageSource), GetType(ImageButton), New PropertyMetadata(Nothing, AddressOf OnImageOrTextChanged))
+
     Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register(
         "Text", GetType(String), GetType(ImageButton), New PropertyMetadata(Nothing, AddressOf OnImageOrTextChanged))
 
@@ -20,6 +26,15 @@ Public Class ImageButton
         End Get
         Set(value As ImageSource)
             SetValue(ImageProperty, value)
+        End Set
+    End Property
+
+    Public Property ImageSource As ImageSource
+        Get
+            Return CType(GetValue(ImageSourceProperty), ImageSource)
+        End Get
+        Set(value As ImageSource)
+            SetValue(ImageSourceProperty, value)
         End Set
     End Property
 
@@ -39,7 +54,8 @@ Public Class ImageButton
         Dim btn As ImageButton = CType(d, ImageButton)
         If btn.Content IsNot Nothing AndAlso btn.Content IsNot btn._builtContent Then Return
         Dim panel As New StackPanel With {.Orientation = Orientation.Horizontal}
-        If btn.Image IsNot Nothing Then panel.Children.Add(New Image With {.Source = btn.Image, .Width = 16, .Height = 16, .Margin = New Thickness(2)})
+        Dim img As ImageSource = If(btn.Image, btn.ImageSource)
+        If img IsNot Nothing Then panel.Children.Add(New Image With {.Source = img, .Width = 16, .Height = 16, .Margin = New Thickness(2)})
         If Not String.IsNullOrEmpty(btn.Text) Then panel.Children.Add(New TextBlock With {.Text = btn.Text, .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(2)})
         btn._builtContent = panel
         btn.Content = panel
