@@ -4,6 +4,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Data
 Imports System.Windows.Input
+Imports Ixtelix.Windows.Controls.Core
 
 ''' <summary>
 ''' Liste zum Durchsuchen und Auswählen von Datensätzen: oben ein Suchfeld, das die Liste auf die
@@ -151,7 +152,29 @@ Partial Public Class BrowserControl
         End Set
     End Property
 
+    Public Property SelectionMode As DataGridSelectionMode
+        Get
+            Return dgItems.SelectionMode
+        End Get
+        Set(value As DataGridSelectionMode)
+            dgItems.SelectionMode = value
+        End Set
+    End Property
+
+    Public Property SelectionUnit As DataGridSelectionUnit
+        Get
+            Return dgItems.SelectionUnit
+        End Get
+        Set(value As DataGridSelectionUnit)
+            dgItems.SelectionUnit = value
+        End Set
+    End Property
+
 #End Region
+
+    Public Function GetCell(row As Integer, column As Integer) As DataGridCell
+        Return dgItems.GetCell(row, column)
+    End Function
 
     Private Shared Sub OnItemsSourceChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim ctrl As BrowserControl = CType(d, BrowserControl)

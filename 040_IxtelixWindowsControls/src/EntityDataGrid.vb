@@ -11,6 +11,27 @@ Imports Ixtelix.Data
 Public Class EntityDataGrid
     Inherits DataGrid
 
+    Private _isEditing As Boolean
+
+    ''' <summary>
+    ''' True, solange eine Zelle bearbeitet wird.
+    ''' </summary>
+    Public ReadOnly Property IsEditing As Boolean
+        Get
+            Return _isEditing
+        End Get
+    End Property
+
+    Protected Overrides Sub OnBeginningEdit(e As DataGridBeginningEditEventArgs)
+        MyBase.OnBeginningEdit(e)
+        If Not e.Cancel Then _isEditing = True
+    End Sub
+
+    Protected Overrides Sub OnCellEditEnding(e As DataGridCellEditEndingEventArgs)
+        MyBase.OnCellEditEnding(e)
+        If Not e.Cancel Then _isEditing = False
+    End Sub
+
     Protected Overrides Sub OnAutoGeneratingColumn(e As DataGridAutoGeneratingColumnEventArgs)
         Dim pd As PropertyDescriptor = TryCast(e.PropertyDescriptor, PropertyDescriptor)
         Dim meta As EntityMemberMetadataAttribute = If(pd Is Nothing, Nothing, TryCast(pd.Attributes(GetType(EntityMemberMetadataAttribute)), EntityMemberMetadataAttribute))

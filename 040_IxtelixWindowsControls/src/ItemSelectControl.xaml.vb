@@ -310,11 +310,16 @@ Partial Public Class ItemSelectControl
         OpenBrowser()
     End Sub
 
+    Public Sub SetFocusInTextBox()
+        txtSearch.Focus()
+        Keyboard.Focus(txtSearch)
+    End Sub
+
     ''' <summary>
     ''' Der Fokus geht ins Textfeld.
     ''' </summary>
     Private Sub ItemSelectControl_GotFocus(sender As Object, e As RoutedEventArgs) Handles Me.GotFocus
-        If e.OriginalSource Is Me Then txtSearch.Focus()
+        If e.OriginalSource Is Me Then SetFocusInTextBox()
     End Sub
 
 End Class

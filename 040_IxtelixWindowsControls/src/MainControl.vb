@@ -24,6 +24,8 @@ Public Class MainControl
         "BrowserItemsSource", GetType(IEnumerable), GetType(MainControl), New PropertyMetadata(Nothing, AddressOf OnListChanged))
     Private Shared ReadOnly ViewModelItemsSourceProperty As DependencyProperty = DependencyProperty.Register(
         "ViewModelItemsSource", GetType(IEnumerable), GetType(MainControl), New PropertyMetadata(Nothing, AddressOf OnListChanged))
+    Public Shared ReadOnly ButtonContentProperty As DependencyProperty = DependencyProperty.Register("ButtonContent", GetType(Object), GetType(MainControl))
+    Public Shared ReadOnly ButtonFootContentProperty As DependencyProperty = DependencyProperty.Register("ButtonFootContent", GetType(Object), GetType(MainControl))
     Public Shared ReadOnly IsViewOnlyProperty As DependencyProperty = DependencyProperty.Register(
         "IsViewOnly", GetType(Boolean), GetType(MainControl), New PropertyMetadata(False, AddressOf OnRightsChanged))
 
@@ -120,6 +122,30 @@ Public Class MainControl
         End Get
         Set(value As String)
             _currentPath = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Zusätzliche Knöpfe über dem Inhalt.
+    ''' </summary>
+    Public Property ButtonContent As Object
+        Get
+            Return GetValue(ButtonContentProperty)
+        End Get
+        Set(value As Object)
+            SetValue(ButtonContentProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Zusätzliche Knöpfe neben der Bearbeitungsleiste.
+    ''' </summary>
+    Public Property ButtonFootContent As Object
+        Get
+            Return GetValue(ButtonFootContentProperty)
+        End Get
+        Set(value As Object)
+            SetValue(ButtonFootContentProperty, value)
         End Set
     End Property
 

@@ -1,4 +1,5 @@
 Imports System.Runtime.CompilerServices
+Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
