@@ -39,12 +39,19 @@ Namespace Global.Ixtelix.Tasks
         ''' <summary>Anzahl aller zu verarbeitenden Datensätze.</summary>
         Public Property MaxCount As Integer
 
+        ''' <summary>Gilt für die Meldungen, die es nicht selbst angeben.</summary>
+        Public Property IsIndeterminate As Boolean
+
+        ''' <summary>Gilt für die Meldungen, die es nicht selbst angeben.</summary>
+        Public Property CancelBtnIsDisabled As Boolean
+
         ''' <summary>
-        ''' Meldet einen Fortschritt; Nothing und -1 lassen den Wert unverändert.
+        ''' Meldet einen Fortschritt; Nothing und -1 lassen den Wert unverändert. Ohne Angabe gelten
+        ''' IsIndeterminate und CancelBtnIsDisabled der Aufgabe.
         ''' </summary>
-        Protected Sub Report(Optional message As String = Nothing, Optional value As Double = -1, Optional progressText As String = Nothing, Optional maximum As Double = -1, Optional minimum As Double = -1, Optional isIndeterminate As Boolean = False, Optional cancelBtnIsDisabled As Boolean = False)
+        Protected Sub Report(Optional message As String = Nothing, Optional value As Double = -1, Optional progressText As String = Nothing, Optional maximum As Double = -1, Optional minimum As Double = -1, Optional isIndeterminate As Boolean? = Nothing, Optional cancelBtnIsDisabled As Boolean? = Nothing)
             If _progress IsNot Nothing Then
-                _progress.Report(New ProgressInfo(message, value, progressText, maximum, minimum, isIndeterminate, cancelBtnIsDisabled))
+                _progress.Report(New ProgressInfo(message, value, progressText, maximum, minimum, If(isIndeterminate, Me.IsIndeterminate), If(cancelBtnIsDisabled, Me.CancelBtnIsDisabled)))
             End If
         End Sub
 

@@ -32,7 +32,9 @@ Public Class IxtelixTasksWpfTests
                 CurrentCount = i
                 Report("Lesen", CurrentCount, CreateProgressText(CurrentCount, MaxCount, Nothing), MaxCount, 0)
             Next
-            Report(Nothing, -1, "fertig", -1, -1, True)
+            ' Ohne eigene Angabe gilt IsIndeterminate der Aufgabe.
+            IsIndeterminate = True
+            Report(Nothing, -1, "fertig", -1, -1)
         End Sub
     End Class
 
