@@ -35,6 +35,7 @@ Public Class MainControl
 
     Private _browser As BrowserControl
     Private _editButtons As EditButtonsControl
+    Private _newButtonVisibility As Visibility = Visibility.Visible
     Private _userCanAdd As Boolean = True
     Private _userCanDelete As Boolean = True
     Private _currentPath As String
@@ -161,6 +162,16 @@ Public Class MainControl
         End Set
     End Property
 
+    Public Property NewButtonVisibility As Visibility
+        Get
+            Return _newButtonVisibility
+        End Get
+        Set(value As Visibility)
+            _newButtonVisibility = value
+            UpdateRights()
+        End Set
+    End Property
+
     Public Property UserCanAdd As Boolean
         Get
             Return _userCanAdd
@@ -266,6 +277,7 @@ Public Class MainControl
     Private Sub UpdateRights()
         If _editButtons Is Nothing Then Return
         _editButtons.AllowEditing = Not IsViewOnly
+        _editButtons.NewButtonVisibility = NewButtonVisibility
         _editButtons.UserCanAdd = UserCanAdd
         _editButtons.UserCanDelete = UserCanDelete
     End Sub

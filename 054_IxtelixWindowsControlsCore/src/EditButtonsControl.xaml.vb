@@ -206,6 +206,15 @@ Partial Public Class EditButtonsControl
         End Set
     End Property
 
+    Public Property NewButtonVisibility As Visibility
+        Get
+            Return btnNew.Visibility
+        End Get
+        Set(value As Visibility)
+            btnNew.Visibility = value
+        End Set
+    End Property
+
     Public Property NewButtonIsEnabled As Boolean
         Get
             Return btnNew.IsEnabled
