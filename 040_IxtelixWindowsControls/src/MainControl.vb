@@ -310,9 +310,7 @@ Public Class MainControl
         ElseIf ViewModel IsNot Nothing Then
             e.Cancel = Not ViewModel.CreateNew()
         ElseIf Table IsNot Nothing Then
-            Dim tbl As Object = Table
-            ' Jede Tabelle (DataTableObject) hat AddNew; der Aufruf ist spät gebunden.
-            Current = tbl.AddNew()
+            Current = Table.AddNew()
         End If
     End Sub
 

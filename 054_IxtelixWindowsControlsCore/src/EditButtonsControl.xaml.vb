@@ -302,11 +302,7 @@ Partial Public Class EditButtonsControl
 #Region "Clicks"
 
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs) Handles btnNew.Click
-        Dim tbl As Object = Table
-        If tbl IsNot Nothing Then
-            ' Jede Tabelle (DataTableObject) hat AddNew; der Aufruf ist spät gebunden.
-            Current = tbl.AddNew()
-        End If
+        If Table IsNot Nothing Then Current = Table.AddNew()
         If Raise(NewButtonClickEvent) Then ManageButtonsActivity(DataAction.Changed)
     End Sub
 

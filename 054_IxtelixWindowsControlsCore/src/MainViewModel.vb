@@ -47,9 +47,8 @@ Public Class MainViewModel
     ''' Fügt der Tabelle einen Datensatz an und macht ihn zum aktuellen.
     ''' </summary>
     Public Overridable Function CreateNew() As Boolean Implements IMainViewModel.CreateNew
-        Dim table As Object = ItemsSource
+        Dim table As IDataTableObject = TryCast(ItemsSource, IDataTableObject)
         If table Is Nothing Then Return False
-        ' Jede Tabelle (DataTableObject) hat AddNew; der Aufruf ist spät gebunden.
         Current = table.AddNew()
         Return Current IsNot Nothing
     End Function
