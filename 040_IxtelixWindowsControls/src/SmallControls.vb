@@ -18,9 +18,16 @@ Public Class FirstButton
 
     Protected Overrides Sub OnClick()
         MyBase.OnClick()
-        Dim main As MainControl = Ixtelix.Windows.Tools.UIHelper.FindVisualParent(Of MainControl)(Me)
+        MoveTo(Me, True)
+    End Sub
+
+    ''' <summary>
+    ''' Macht im MainControl um den Knopf den ersten oder letzten Eintrag der Liste zum aktuellen.
+    ''' </summary>
+    Friend Shared Sub MoveTo(btn As Button, first As Boolean)
+        Dim main As MainControl = Ixtelix.Windows.Tools.UIHelper.FindVisualParent(Of MainControl)(btn)
         Dim list As IList = TryCast(If(main?.BrowserItemsSource, TryCast(main?.DataContext, IEnumerable)), IList)
-        If list IsNot Nothing AndAlso list.Count > 0 Then main.Current = list(0)
+        If list IsNot Nothing AndAlso list.Count > 0 Then main.Current = list(If(first, 0, list.Count - 1))
     End Sub
 
 End Class
@@ -37,9 +44,7 @@ Public Class LastButton
 
     Protected Overrides Sub OnClick()
         MyBase.OnClick()
-        Dim main As MainControl = Ixtelix.Windows.Tools.UIHelper.FindVisualParent(Of MainControl)(Me)
-        Dim list As IList = TryCast(If(main?.BrowserItemsSource, TryCast(main?.DataContext, IEnumerable)), IList)
-        If list IsNot Nothing AndAlso list.Count > 0 Then main.Current = list(list.Count - 1)
+        FirstButton.MoveTo(Me, False)
     End Sub
 
 End Class
