@@ -62,13 +62,13 @@ Public Module ConnStrExtensions
     ''' </summary>
     Public Function GetProviderFromRegistry() As ProviderName
 
-        ' With no Provider value the text "SqlClient" is parsed, so SqlClient is the default.
+        ' With no Provider value the text "Sql" is parsed, so Sql is the default.
         ' Parsing ignores case. Text that names no ProviderName member yields the enum's zero
         ' value. A missing key also yields the zero value.
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(constAppRegKeyPath)
             Dim result As ProviderName = Nothing
             If key IsNot Nothing Then
-                Return If([Enum].TryParse(Of ProviderName)(key.GetValue(constProviderValueName, ProviderName.SqlClient.ToString), True, result), result, Nothing)
+                Return If([Enum].TryParse(Of ProviderName)(key.GetValue(constProviderValueName, ProviderName.Sql.ToString), True, result), result, Nothing)
             Else
                 Registry.CurrentUser.CreateSubKey(constAppRegKeyPath)
             End If
@@ -140,13 +140,13 @@ Public Module ConnStrExtensions
     ''' </summary>
     Public Function GetRepSrvProviderFromRegistry() As ProviderName
 
-        ' Same defaults as GetProviderFromRegistry, read from RepSrvProvider: SqlClient when
+        ' Same defaults as GetProviderFromRegistry, read from RepSrvProvider: Sql when
         ' the value is absent, the zero value when the key is absent or the text does not
         ' parse.
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(constAppRegKeyPath)
             Dim result As ProviderName = Nothing
             If key IsNot Nothing Then
-                Return If([Enum].TryParse(Of ProviderName)(key.GetValue(constRepSrvProviderValueName, ProviderName.SqlClient.ToString), True, result), result, Nothing)
+                Return If([Enum].TryParse(Of ProviderName)(key.GetValue(constRepSrvProviderValueName, ProviderName.Sql.ToString), True, result), result, Nothing)
             Else
                 Registry.CurrentUser.CreateSubKey(constAppRegKeyPath)
             End If

@@ -1,4 +1,4 @@
-Imports System.ComponentModel
+﻿Imports System.ComponentModel
 Imports Ixtelix.Data
 
 ''' <summary>
@@ -97,12 +97,12 @@ Public Class Table(Of T As {New, DataRowObject(Of TManager)}, TManager)
     ''' Unlike the other overloads, this one builds with the manager only. It then hands filter
     ''' and sort to Init, with an empty string and False as the last two arguments.
     ''' </summary>
-    Protected Sub New(manager As TManager, filterExpression As String, sort As String)
+    Protected Sub New(manager As TManager, filterExpression As String, Optional sort As String = Nothing)
         MyBase.New(manager)
         Me.Init(manager, Nothing, filterExpression, sort, False, False, "", False)
     End Sub
 
-    Protected Sub New(manager As TManager, getList As Func(Of IEnumerable(Of T)), sort As String, sourceList As DataTableObject(Of T))
+    Protected Sub New(manager As TManager, getList As Func(Of IEnumerable(Of T)), Optional sort As String = Nothing, Optional sourceList As DataTableObject(Of T) = Nothing)
         MyBase.New(manager, getList, sort, sourceList)
     End Sub
 
