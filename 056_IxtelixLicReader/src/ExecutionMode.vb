@@ -7,4 +7,9 @@ Public Enum ExecutionMode As Integer
     ReadOnlyMode
     NormalMode
     DemoMode
+    ' Results of LicReaderManager.ReadLicense.
+    Licensed
+    InvalidLicenseFile
+    LicenseExpired
+    LicenseVersionExpired
 End Enum
