@@ -217,6 +217,7 @@ Public Module AppSettingsHelper
 #End Region
 
 #Region "System Param 150 ObjectDefTaxCodeVK"
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetObjectDefTaxCodeVK(ByVal appSettingsMngr As AppSettingsManager) As String
         If (appSettingsMngr Is Nothing) Then Throw New ArgumentNullException("appSettingsMngr")
         Const MybSysParamInternCode As Integer = 150
@@ -253,6 +254,7 @@ Public Module AppSettingsHelper
 #End Region
 
 #Region "System Param 141 PartDefTaxCodeVK"
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetPartDefTaxCodeVK(ByVal appSettingsMngr As AppSettingsManager) As String
         If (appSettingsMngr Is Nothing) Then Throw New ArgumentNullException("appSettingsMngr")
         Const MybSysParamInternCode As Integer = 141
@@ -626,6 +628,7 @@ Public Module AppSettingsHelper
 #End Region
 
 #Region "System Param 148 Number of last days WD (Ladevorgänge)"
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetNumberOfLastDaysWD(ByVal appSettingsMngr As AppSettingsManager) As Integer
         If (appSettingsMngr Is Nothing) Then Throw New ArgumentNullException("appSettingsMngr")
         Const MybSysParamInternCode As Integer = 148
@@ -881,7 +884,7 @@ Public Module AppSettingsHelper
         End Select
         ' Boolean defaults are shown as a box symbol instead of True or False. CBool throws
         ' InvalidCastException if DefValue is text that is neither a Boolean nor a number.
-        If (sysp.ValueType = SysParamValueType.Bool) Then
+        If (sysp.ValueType = SystemParameter.ValueTypes.Bool) Then
             Return IsChecked(CBool(sysp.DefValue))
         End If
         Return sysp.DefaultValue

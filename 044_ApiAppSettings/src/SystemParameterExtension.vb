@@ -12,6 +12,7 @@ Module SystemParameterExtension
 	''' <summary>
 	''' Handles the Sort number changes of the params
 	''' </summary>
+	<System.Runtime.CompilerServices.Extension()>
 	Friend Sub RefreshSortNbrs(sysParam As SystemParameter, newSortNbr As Integer, oldSortNbr As Integer)
 		If sysParam Is Nothing Then
 			Throw New ArgumentNullException("sysParam")
@@ -61,6 +62,7 @@ Module SystemParameterExtension
 		End If
 	End Sub
 
+	<System.Runtime.CompilerServices.Extension()>
 	Public Sub NewCountForSortNbr(sysParam As SystemParameter, moduleNbr As Integer)
 		' A null parameter is ignored here, unlike in RefreshSortNbrs.
 		If sysParam IsNot Nothing AndAlso Not _sortingInProgress Then
