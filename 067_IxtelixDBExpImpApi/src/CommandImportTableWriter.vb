@@ -60,10 +60,10 @@ Friend NotInheritable Class CommandImportTableWriter
                     For Each row As DataRow In rowBatchReader.DataTable.Rows
                         context.CancellationToken.ThrowIfCancellationRequested()
 
-                        ' Row values are bound by target column name so the physical source order can differ
-                        ' from the schema-aligned target parameter list.
+                        ' Row values are read by column name; parameters are addressed by position, as
+                        ' the positional ? placeholders of ODBC need (parameter i belongs to column i).
                         For Each column In table
-                            dbCommand.Parameters(TargetDatabaseState.GetTargetParameterName(column)).Value = row(column.ColumnName)
+                            dbCommand.Parameters(column.Index).Value = row(column.ColumnName)
                         Next
 
                         ' A single top-level identity primary key can be mapped back into the dump session.

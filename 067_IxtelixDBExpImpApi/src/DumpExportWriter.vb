@@ -45,13 +45,20 @@ Friend NotInheritable Class DumpExportWriter
     Friend Sub WriteTableSchema(tableName As String)
         Me.tableName = tableName
         columns = databaseContext.GetColumns(tableName).OrderBy(Function(column) column.ColumnPos).
-            Select(Function(column) New KeyValuePair(Of String, DumpDataTypeString)(column.ColumnName,
-                New DumpDataTypeString(DatabaseTypeConversion.GetDataTypeToId(column.DataType, column.MaxLength, databaseContext.DBAppType), column.MaxLength))).ToList()
+            Select(Function(column) New KeyValuePair(Of String, DumpDataTypeString)(column.ColumnName, CreateTypeString(column))).ToList()
 
         writer.WriteLine(DumpWriter.CreateTableLine(tableName))
         writer.WriteLine(DumpWriter.CreateFieldLine(columns.Select(Function(column) column.Key)))
         writer.WriteLine(DumpWriter.CreateTypeLine(columns.Select(Function(column) column.Value.ToString())))
     End Sub
+
+    ''' <summary>
+    ''' Only text columns carry their length; the import sets it as the maximum length of text.
+    ''' </summary>
+    Private Function CreateTypeString(column As ShemaColumn) As DumpDataTypeString
+        Dim typeId = DatabaseTypeConversion.GetDataTypeToId(column.DataType, column.MaxLength, databaseContext.DBAppType)
+        Return New DumpDataTypeString(typeId, If(typeId = AtDataType.VarChar AndAlso column.MaxLength > 0, column.MaxLength, -1))
+    End Function
 
     Friend Sub BufferValueRow(reader As DbDataReader)
         Dim values As New List(Of String)
