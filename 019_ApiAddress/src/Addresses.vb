@@ -32,7 +32,7 @@ Public Class Addresses
     End sub
 
     Friend sub New(manager as AddressManager, filterExpression As String)
-        MyBase.new(manager, Nothing, filterExpression)
+        MyBase.new(manager, DirectCast(Nothing, Object()), filterExpression, Nothing)
     End sub
 
     Friend sub New(manager As AddressManager, getList As Func(Of IEnumerable(Of Address)), sort As String, sourceList As Addresses)
@@ -46,23 +46,23 @@ Public Class Addresses
     Friend sub New(manager as AddressManager, address As Address)
         ' Loads the addresses whose delivery address or superior address is the given address.
         ' Both key comparisons use the key's string form.
-        MyBase.new(manager, Nothing, "(([InvDeliveryAdressKey] = '" & address.Key.ToString() & "') OR ([SuperiorAdressKey] = '" & address.Key.ToString() & "'))")
+        MyBase.new(manager, DirectCast(Nothing, Object()), "(([InvDeliveryAdressKey] = '" & address.Key.ToString() & "') OR ([SuperiorAdressKey] = '" & address.Key.ToString() & "'))", Nothing)
         
     End Sub
 
     Friend sub New(manager as AddressManager, addressOwner As AddressOwner)
         ' Stores the owner so that InsertItemCore can stamp its key onto new items.
-        MyBase.new(manager, Nothing, "([AdrOwnerKey] = '" & addressOwner.Key.ToString() & "')")
+        MyBase.new(manager, DirectCast(Nothing, Object()), "([AdrOwnerKey] = '" & addressOwner.Key.ToString() & "')", Nothing)
         SetParentObj("AdrOwner", addressOwner)
     End sub
 
     Friend sub New(manager as AddressManager, addressType As AddressType)
-        MyBase.new(manager, Nothing, "([AdrTypeCodeKey] = '" & addressType.Key.ToString() & "')")
+        MyBase.new(manager, DirectCast(Nothing, Object()), "([AdrTypeCodeKey] = '" & addressType.Key.ToString() & "')", Nothing)
         SetParentObj("AdrTypeCode", addressType)
     End sub
 
     Friend sub New(manager as AddressManager, adrOrigin As AdrOrigin)
-        MyBase.new(manager, Nothing, "([AdrOriginKey] = '" & adrOrigin.Key.ToString() & "')")
+        MyBase.new(manager, DirectCast(Nothing, Object()), "([AdrOriginKey] = '" & adrOrigin.Key.ToString() & "')", Nothing)
         SetParentObj("AdrOrigin", adrOrigin)
     End sub
 
