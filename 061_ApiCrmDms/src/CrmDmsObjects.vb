@@ -269,7 +269,7 @@ Public Class DmsStore
     ''' Any change to the list re-announces FirstFileName, so bindings to that name reread it
     ''' after inserts, removals and resets.
     ''' </summary>
-    Private Sub DmsStore_ListChanged(sender As Object, e As ListChangedEventArgs) Handles Me.ListChanged
+    Private Sub DmsStore_ListChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles Me.CollectionChanged
         Me.OnPropertyChanged("FirstFileName")
     End Sub
 
@@ -295,7 +295,7 @@ Public Class DmsStore
 
         ' The cast fixes Nothing to Object(), so overload resolution picks the base
         ' constructor with that parameter type rather than failing as ambiguous.
-        MyBase.New(manager, DirectCast(Nothing, Object()), filterExpression)
+        MyBase.New(manager, DirectCast(Nothing, Object()), filterExpression, Nothing)
 
     End Sub
 
@@ -307,7 +307,7 @@ Public Class DmsStore
 
     Friend Sub New(ByVal manager As CrmDmsManager, ByVal getList As System.Func(Of IEnumerable(Of DmsFile)), ByVal sourceList As DmsStore)
 
-        MyBase.New(manager, getList, sourceList)
+        MyBase.New(manager, getList, sourceList:=sourceList)
 
     End Sub
 
@@ -318,7 +318,7 @@ Public Class DmsStore
         ' be Nothing, because its Key is read before the base constructor runs. The parent is
         ' stored only after the base constructor returns, so anything that constructor does
         ' through InsertItemCore sees no CustomerNote yet.
-        MyBase.New(manager, DirectCast(Nothing, Object()), "([CustomerNoteKey] = '" & parentNote.Key.ToString() & "')")
+        MyBase.New(manager, DirectCast(Nothing, Object()), "([CustomerNoteKey] = '" & parentNote.Key.ToString() & "')", Nothing)
 
         Me.SetParentObj("CustomerNote", parentNote)
 
@@ -538,7 +538,7 @@ Public Class NoteActions
 
     Friend Sub New(ByVal manager As CrmDmsManager, filterExpression As String)
 
-        MyBase.New(manager, DirectCast(Nothing, Object()), filterExpression)
+        MyBase.New(manager, DirectCast(Nothing, Object()), filterExpression, Nothing)
 
     End Sub
 
@@ -550,7 +550,7 @@ Public Class NoteActions
 
     Friend Sub New(ByVal manager As CrmDmsManager, ByVal getList As System.Func(Of IEnumerable(Of NoteAction)), ByVal sourceList As NoteActions)
 
-        MyBase.New(manager, getList, sourceList)
+        MyBase.New(manager, getList, sourceList:=sourceList)
 
     End Sub
 

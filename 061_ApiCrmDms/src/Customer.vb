@@ -24,15 +24,14 @@ Public Class CustomerNotes
     End Sub
 
     ''' <summary>
-    ''' The skipped second argument leaves the base parameter at its default, so only the filter and
-    ''' sort are passed.
+    ''' No database arguments (Nothing), so only the filter and sort are passed.
     ''' </summary>
     Friend Sub New(manager As CrmDmsManager, filterExpression As String, sort As String)
-        MyBase.New(manager,, filterExpression, sort)
+        MyBase.New(manager, Nothing, filterExpression, sort)
     End Sub
 
     Friend Sub New(manager As CrmDmsManager, filterExpression As String)
-        MyBase.New(manager,, filterExpression)
+        MyBase.New(manager, Nothing, filterExpression, "")
     End Sub
 
     ''' <summary>
@@ -50,19 +49,19 @@ Public Class CustomerNotes
         ' The Guid's string form holds only hex digits and hyphens, so quoting it inside the
         ' filter needs no escaping. A noteAction of Nothing throws here before the base
         ' constructor runs.
-        MyBase.New(manager,, "([NoteActionKey] = '" & noteAction.Key.ToString & "')")
+        MyBase.New(manager, Nothing, "([NoteActionKey] = '" & noteAction.Key.ToString & "')", "")
         ' The parent is registered only after the base constructor returns. InsertItemCore reads
         ' it, so only inserts made after this line get the key stamped.
         SetParentObj(Of NoteAction)("NoteAction", noteAction)
     End Sub
 
     Friend Sub New(manager As CrmDmsManager, notePrio As NotePrio)
-        MyBase.New(manager,, "([NotePrioKey] = '" & notePrio.Key.ToString & "')")
+        MyBase.New(manager, Nothing, "([NotePrioKey] = '" & notePrio.Key.ToString & "')", "")
         SetParentObj(Of NotePrio)("NotePrio", notePrio)
     End Sub
 
     Friend Sub New(manager As CrmDmsManager, noteType As NoteType)
-        MyBase.New(manager,, "([NoteTypeKey] = '" & noteType.Key.ToString & "')")
+        MyBase.New(manager, Nothing, "([NoteTypeKey] = '" & noteType.Key.ToString & "')", "")
         SetParentObj(Of NoteType)("NoteType", noteType)
     End Sub
 
@@ -204,7 +203,7 @@ Public Class CustomerNote
         Return True
     End Function
 
-    Private Sub _DmsStore_ListChanged(sender As Object, e As ListChangedEventArgs) Handles _dmsStore.ListChanged
+    Private Sub _DmsStore_ListChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _dmsStore.CollectionChanged
         ' Raised on any change to the attachment list, so bound views re-read the file name.
         OnPropertyChanged("DmsFileName")
     End Sub
