@@ -140,7 +140,8 @@ Public Class AddressManager
             Using mDbR = CType(Global.Gallanix.Dal.GallanixDataSet.GetInstance, BaseDataSet).ExecuteReader(My.Resources.AddressSqlStrings.GetAddressAndMarketingCodes, 120)
                 Do While mDbR.Read
                     ' A DBNull key cannot be cast to Guid and ends the load with an exception.
-                    tmpAdrKey = CType(mDbR(0), Guid)
+                    ' Through ODBC the key may come as its text, so it is read from that.
+                    tmpAdrKey = New Guid(mDbR(0).ToString())
                     ' A NULL code is stored as an empty string. A missing code and an empty code
                     ' look the same to callers.
                     tmpMarkCode = If(IsDBNull(mDbR(1)), String.Empty, CStr(mDbR(1)))
