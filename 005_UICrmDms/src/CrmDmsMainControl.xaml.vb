@@ -38,7 +38,7 @@ Partial Public Class CrmDmsMainControl
 
     Private Sub dgvCrms_Sorting(sender As Object, e As DataGridSortingEventArgs) Handles dgvCrms.Sorting
 
-        Dim cView As ComponentModel.IEditableCollectionView = TryCast(Windows.Data.CollectionViewSource.GetDefaultView(dgvCrms.ItemsSource), ComponentModel.IEditableCollectionView)
+        Dim cView As ComponentModel.IEditableCollectionView = TryCast(CollectionViewSource.GetDefaultView(dgvCrms.ItemsSource), ComponentModel.IEditableCollectionView)
         If cView Is Nothing Then Exit Sub
 
         ' WPF collection views do not allow re-sorting during a pending add or edit, so the click
