@@ -38,7 +38,7 @@ Partial Public Class AddressMainControl
         Me.AdrDet.txtName1.Focus()
         If AddressViewModel IsNot Nothing AndAlso AddressViewModel.CurrentAddress IsNot Nothing Then
             ' Reports pick up the current address through this report variable.
-            AddressViewModel.AddressManager.Application.ReportServer.Variables.Update(RptVariables.AdrKey, AddressViewModel.CurrentAddress.Key)
+            AddressViewModel.AddressManager.Application.ReportServer.Variables.Update(RptVariables.ActAdr, AddressViewModel.CurrentAddress.Key)
             updateBrowserBasedOnIndex()
         End If
 
