@@ -30,4 +30,13 @@ Public Class AdrInvoiceControl
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Shows the invoices of the current address whenever the tab comes into view.
+    ''' </summary>
+    Private Sub AdrInvoiceControl_IsVisibleChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.IsVisibleChanged
+        Dim vm = TryCast(DataContext, AddressViewModel)
+        If Not IsVisible OrElse vm Is Nothing OrElse vm.CurrentAddress Is Nothing Then Return
+        dgAdrInvoice.ItemsSource = New Api.Invoice.DocHdrs(vm.App.InvoiceManager, $"[InvAddressKey] = '{vm.CurrentAddress.Key}'", Nothing)
+    End Sub
 End Class
