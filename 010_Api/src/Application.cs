@@ -355,6 +355,7 @@ namespace Api
         /// Read-only here; the schema version is owned by the dataset.
         /// </summary>
         internal int DBSchemaVersion { get => this.DS.DBSchemaVersion; }
+        int IApplication.DBSchemaVersion { get => this.DBSchemaVersion; }
 
         #endregion
         #region Methoden
@@ -370,11 +371,12 @@ namespace Api
                     // ReportServerManager is built, and it stays set for every later instance in
                     // the process. CurrentUser and ReportDir are copied in once at creation, so
                     // changing CurrentUser afterwards does not reach the cached report server.
-                    _repApp = new ReportServerManager() { ImplementedInApp = AppType.Windows, CurrentUser = CurrentUser, ReportPath = ReportDir, DefaultReportsZipFilePath = DefaultReportsZipFilePath };
+                    _repApp = new ReportServerManager() { ImplementedInApp = AppType.Gallanix, CurrentUser = CurrentUser, ReportPath = ReportDir, DefaultReportsZipFilePath = DefaultReportsZipFilePath };
                 }
                 return _repApp;
             }
         }
+        object IApplication.ReportServer { get => this.ReportServer; }
 
         public IWinService WinService
         {

@@ -25,7 +25,7 @@ namespace Api {
             bool flag = true;
             if (IsDataMigrationActive())
             {
-                flag = UpdateCleanedHashCode(app);
+                flag = UpdateCleanedHashCode(app) && UpdatePartNameRaw(app) && UpdateWasteDataHashCode(app);
                 if (flag)
                 {
                     DeactivateDataMigration();
@@ -125,12 +125,12 @@ namespace Api {
             {
                 return true;
             }
-            return false;
+            return app.BalanceManager.WasteDatas.UpdateColumnsWithExpressionColumn();
         }
         
         public static bool IsDataMigrationActive()
         {
-            using (Microsoft.Win32.RegistryKey key = Api.My.MyProject.Computer.Registry.CurrentUser.OpenSubKey("Software\\IXTELIX\\Gallanix"))
+            using (Microsoft.Win32.RegistryKey key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\IXTELIX\\Gallanix"))
             {
                 if ((key == null))
                 {
@@ -146,7 +146,7 @@ namespace Api {
         
         public static void DeactivateDataMigration()
         {
-            using (Microsoft.Win32.RegistryKey key = Api.My.MyProject.Computer.Registry.CurrentUser.CreateSubKey("Software\\IXTELIX\\Gallanix"))
+            using (Microsoft.Win32.RegistryKey key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\IXTELIX\\Gallanix"))
             {
                 if ((key == null))
                 {
