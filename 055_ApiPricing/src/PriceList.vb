@@ -448,7 +448,7 @@ Public Class PriceList
   ''' </remarks>
   Public ReadOnly Property PLType As PLType
     Get
-      Return GetPLType(Me)
+      Return PriceListExtensions.GetPLType(Me)
     End Get
   End Property
 
