@@ -206,6 +206,15 @@ Partial Public Class EditButtonsControl
         End Set
     End Property
 
+    Public Property NewButtonVisibility As Visibility
+        Get
+            Return btnNew.Visibility
+        End Get
+        Set(value As Visibility)
+            btnNew.Visibility = value
+        End Set
+    End Property
+
     Public Property NewButtonIsEnabled As Boolean
         Get
             Return btnNew.IsEnabled
@@ -293,11 +302,7 @@ Partial Public Class EditButtonsControl
 #Region "Clicks"
 
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs) Handles btnNew.Click
-        Dim tbl As Object = Table
-        If tbl IsNot Nothing Then
-            ' Jede Tabelle (DataTableObject) hat AddNew; der Aufruf ist spät gebunden.
-            Current = tbl.AddNew()
-        End If
+        If Table IsNot Nothing Then Current = Table.AddNew()
         If Raise(NewButtonClickEvent) Then ManageButtonsActivity(DataAction.Changed)
     End Sub
 
