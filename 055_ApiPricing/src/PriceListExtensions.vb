@@ -9,6 +9,11 @@ Public Enum PLType
     ObjectItem = 2
     ObjectType = 3
     Article = 4
+    ''' <summary>
+    ''' Named by the price list line editor (060), which leaves its fields as they are for it; no
+    ''' price code gives it.
+    ''' </summary>
+    COMPLETE = 5
 End Enum
 
 Module PriceListExtensions

@@ -116,7 +116,7 @@ Public Class CopyPriceListDetsWindow
                     iscParts.Visibility = Windows.Visibility.Collapsed
                     iscObjectType.Visibility = Windows.Visibility.Collapsed
 
-                Case PLType.Parts
+                Case PLType.Article
                     txtArtikel.Visibility = Windows.Visibility.Visible
                     txtBehalter.Visibility = Windows.Visibility.Collapsed
                     txtAbfalltyp.Visibility = Windows.Visibility.Collapsed

@@ -37,7 +37,7 @@ Public Class PriceListDetDetailsControl
    Private Sub PriceListDetDetailsControl_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
       ' The price accepts a decimal point, unlike the range boxes, which take digits only.
-      Call TextBoxValidations.AssignValidation(txbPrice, TextBoxValidations.TxbValidationType.NumbericWithDecimalPoint)
+      Call TextBoxValidations.AssignValidation(txbPrice, TextBoxValidations.TxbValidationType.ValidateOnlyNumbersStr)
 
    End Sub
 
@@ -74,7 +74,7 @@ Public Class PriceListDetDetailsControl
 
          Select Case priceListType
 
-            Case PLType.WithTour
+            Case PLType.ObjectItem
 
                ' Assigning IsEnabled directly replaces the XAML binding to cboWeightOne for the
                ' weight boxes.
@@ -98,7 +98,7 @@ Public Class PriceListDetDetailsControl
                   iscIdentTaxKey.SelectedValue = oi.IdentTaxKey
                End If
 
-            Case PLType.WithoutTour
+            Case PLType.WasteType
 
                txtWeightFrom.IsEnabled = True
                txtWeightTo.IsEnabled = True
@@ -113,7 +113,7 @@ Public Class PriceListDetDetailsControl
                iscParts.Visibility = Visibility.Collapsed
                iscObjectType.Visibility = Visibility.Collapsed
 
-            Case PLType.Parts
+            Case PLType.Article
 
                txtWeightFrom.IsEnabled = False
                txtWeightTo.IsEnabled = False

@@ -149,7 +149,7 @@ Public Class PriceListViewModel
     ''' </summary>
     Private Function HasSameObject(itm As PriceListDet, cmp As PriceListDet) As Boolean
         If CurrentPriceList Is Nothing Then Return False
-        Return (((itm.PartKey = cmp.PartKey) AndAlso CurrentPriceList.PLType = PLType.Part) OrElse
+        Return (((itm.PartKey = cmp.PartKey) AndAlso CurrentPriceList.PLType = PLType.Article) OrElse
                ((itm.ObjectItemKey = cmp.ObjectItemKey) AndAlso CurrentPriceList.PLType = PLType.ObjectItem) OrElse
                ((itm.ObjectTypeKey = cmp.ObjectTypeKey) AndAlso CurrentPriceList.PLType = PLType.ObjectType) OrElse
                ((itm.WasteTypeKey = cmp.WasteTypeKey) AndAlso CurrentPriceList.PLType = PLType.WasteType)).GetValueOrDefault()
@@ -171,7 +171,7 @@ Public Class PriceListViewModel
     ''' </summary>
     Private Function HasSameNbrs(errorItm As PriceListDet, cmp As PriceListDet) As Boolean
         If CurrentPriceList Is Nothing Then Return False
-        If CurrentPriceList.PLType = PLType.Part Then Return errorItm.NbrFrom = cmp.NbrFrom AndAlso errorItm.NbrTo = cmp.NbrTo
+        If CurrentPriceList.PLType = PLType.Article Then Return errorItm.NbrFrom = cmp.NbrFrom AndAlso errorItm.NbrTo = cmp.NbrTo
         Return errorItm.WeightFrom = cmp.WeightFrom AndAlso errorItm.WeightTo = cmp.WeightTo
     End Function
 
@@ -180,13 +180,13 @@ Public Class PriceListViewModel
             For Each itm In PriceListDets
                 ' Rows with both bounds at zero have no range. They are skipped entirely,
                 ' including the overlap check and the first-entry check.
-                If itm.NbrFrom = 0 AndAlso itm.NbrTo = 0 AndAlso CurrentPriceList.PLType = PLType.Part Then
+                If itm.NbrFrom = 0 AndAlso itm.NbrTo = 0 AndAlso CurrentPriceList.PLType = PLType.Article Then
                     Continue For
                 End If
-                If itm.WeightFrom = 0 AndAlso itm.WeightTo = 0 AndAlso CurrentPriceList.PLType <> PLType.Part Then
+                If itm.WeightFrom = 0 AndAlso itm.WeightTo = 0 AndAlso CurrentPriceList.PLType <> PLType.Article Then
                     Continue For
                 End If
-                If CurrentPriceList.PLType = PLType.Part Then
+                If CurrentPriceList.PLType = PLType.Article Then
                     If itm.NbrFrom > itm.NbrTo Then
                         System.Windows.MessageBox.Show("Anzahl From can not be greater than Anzahl To in the selected item",
                       PricingStrings.PricingWindowTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
@@ -205,7 +205,7 @@ Public Class PriceListViewModel
                 Dim itemsLst = PriceListDets.Where(Function(c) CType(c, PriceListDet) IsNot itm AndAlso HasSameObject(itm, c))
                 If itemsLst.Count Then
                     For Each nbrItm In itemsLst
-                        If CurrentPriceList.PLType = PLType.Part Then
+                        If CurrentPriceList.PLType = PLType.Article Then
                             ' The endpoint test is inclusive, so 1–10 and 10–20 for the same part
                             ' clash. Weight ranges of rows that share an object are not compared
                             ' here.
@@ -221,7 +221,7 @@ Public Class PriceListViewModel
                 Else
                     ' Reached when no other row has the same object. A lone row's range must start
                     ' at 0 or below.
-                    If CurrentPriceList.PLType = PLType.Part Then
+                    If CurrentPriceList.PLType = PLType.Article Then
                         If itm.NbrFrom > 0 Then
                             System.Windows.MessageBox.Show("Die Anzahl von des ersten Eintrags muss kleiner oder gleich 0 sein",
                             PricingStrings.PricingWindowTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
