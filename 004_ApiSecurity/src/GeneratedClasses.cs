@@ -110,6 +110,15 @@ namespace Api.Security
 				return (Ixtelix.Data.IDataTableObject)UserMenuFavorites;
 			}
 		}
+
+		/// <summary>
+		/// The interface's properties read and write through the get_/set_ methods above.
+		/// </summary>
+		Ixtelix.Data.IDataTableObject Api.Common.ISecurityManager.get_UserMenuFavoritesNld(bool noLoadData) { return this[noLoadData]; }
+		Api.Common.IApplication Api.Common.ISecurityManager.Application { get { return get_Application(); } }
+		string Api.Common.ISecurityManager.CurrentUser { get { return get_CurrentUser(); } set { set_CurrentUser(value); } }
+		int Api.Common.ISecurityManager.CompanyNr { get { return get_CompanyNr(); } set { set_CompanyNr(value); } }
+		int Api.Common.ISecurityManager.FinYearNr { get { return get_FinYearNr(); } set { set_FinYearNr(value); } }
 	}
 
 	/// <summary>
@@ -175,7 +184,8 @@ namespace Api.Security
 			var s = new UserMenuFavorites(Manager, true);
 			// Single quotes are doubled so the value stays inside the quoted literal of the filter
 			// expression. For example, O'Brien becomes [WinUserKey] = 'O''Brien'.
-			s.Select(string.Format("[WinUserKey] = '{0}'", winUserKey.Replace("'", "''")));
+			s.Filter = string.Format("[WinUserKey] = '{0}'", winUserKey.Replace("'", "''"));
+			s.Requery();
 			return s;
 		}
 	}

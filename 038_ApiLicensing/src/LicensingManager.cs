@@ -108,9 +108,9 @@ namespace Api.Licensing
 							if (_sys != null)
 							{
 								if (Operators.CompareString(_currApp, "3000", false) == 0)
-									_sys.AccessType = AccessType.Visible;
+									_sys.AccessType = AccessType.Show_Enable;
 								else if (Operators.CompareString(_currApp, "4000", false) == 0)
-									_sys.AccessTypeInvoice = AccessType.Visible;
+									_sys.AccessTypeInvoice = AccessType.Show_Enable;
 							}
 						}
 						return true;
@@ -185,6 +185,7 @@ namespace Api.Licensing
 			get{ if (GetCollection("LicenseModuleAccessesNld") == null) SetCollection("LicenseModuleAccessesNld", new LicenseModuleAccesses(this, noLoadData)); return (LicenseModuleAccesses)GetCollection("LicenseModuleAccessesNld"); }
     	}
 		IDataTableObject ILicensingManager.LicenseModuleAccesses { get { return LicenseModuleAccesses; }}
+		IDataTableObject ILicensingManager.get_LicenseModuleAccessesNld(bool noLoadData) { return this[noLoadData]; }
 		
 		#endregion Autorelations
 	}
