@@ -30,4 +30,13 @@ Public Class PropertyWindow
       settingsManager.AdminMode = False
     End If
   End Sub
+
+  ''' <summary>
+  ''' The window is opened with the AppSettingsManager; its parameters are shown through a view
+  ''' model over that manager.
+  ''' </summary>
+  Private Sub PropertyWindow_DataContextChanged(sender As Object, e As System.Windows.DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+    Dim settingsManager = TryCast(DataContext, AppSettingsManager)
+    If settingsManager IsNot Nothing Then cntrSystemParameters.DataContext = New SystemParametersViewModel(settingsManager)
+  End Sub
 End Class

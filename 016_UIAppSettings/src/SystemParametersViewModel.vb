@@ -302,7 +302,7 @@ Public Class SystemParametersViewModel
     Dim itm As SystemParameter = DirectCast(ItemsSource, Api.AppSettings.SystemParameters).AddNew
 
     'Neue Parameter sind standardmäßig vom Typ "Zeichenfolge"
-    itm.ValueType = Api.AppSettings.ParamValType.Text
+    itm.ValueType = Api.AppSettings.SystemParameter.ValueTypes.Text
 
     'Wenn momentan ein Modul ausgewählt ist, dann wird das neue Item diesem Modul
     'zugewiesen, und nicht zu den unzugewiesenen Elementen.
