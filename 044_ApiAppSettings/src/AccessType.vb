@@ -5,4 +5,6 @@ Public Enum AccessType As Integer
 	Show_Enable = 0
 	Show_Disable = 1
 	Hidden = 2
+	' No access row stored for the element and module.
+	Unknown = -1
 End Enum

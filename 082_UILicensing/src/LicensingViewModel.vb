@@ -220,7 +220,7 @@ Public Class LicensingViewModel
 
         'Satz hinzufügen
         If licModAccess Is Nothing Then
-            If Not moduleAccess.AccessType = AccessType.Unknown Then
+            If Not moduleAccess.AccessType = Api.AppSettings.AccessType.Unknown Then
                 Dim newLicModulAccess As LicenseModuleAccess = LicenseModuleAccesses.AddNew()
                 newLicModulAccess.AppType = moduleAccess.AccessInfo.AppType
                 newLicModulAccess.ModuleNbr = moduleAccess.SystemModule.ModuleNbr
@@ -237,7 +237,7 @@ Public Class LicensingViewModel
             'Satz updaten
         Else
             'Satz löschen
-            If moduleAccess.AccessType = AccessType.Unknown Then
+            If moduleAccess.AccessType = Api.AppSettings.AccessType.Unknown Then
                 ' A removal is saved through the collection, while add and update save the single
                 ' record.
                 LicenseModuleAccesses.Remove(licModAccess)
