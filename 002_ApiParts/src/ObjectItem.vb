@@ -651,7 +651,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10></summary>
   <DisplayName("Identifikationstyp"), Description("Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10>")>
   <Display(Name:="Identifikationstyp", Description:="Key to objectitemtypes", ShortName:="Identifikationstyp", Prompt:="Typ der Identifikation, z.B. RFID", AutoGenerateField:=False, AutoGenerateFilter:=False)>
-  <EntityMemberMetadata(FieldName:="ObjectIdentifier", Usage:=Usage.Mandatory, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ObjectIdentifierKey", Usage:=Usage.Mandatory, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
   <Editable(False)>
   <Browsable(False)>
   Public Property ObjectIdentifierKey As Guid
@@ -665,7 +665,7 @@ Public Class ObjectItem
   ''' <summary>Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10></summary>
   <DisplayName("Identifikationstyp"), Description("Feld: ObjectIdentifier. Key to objectitemtypes <caption=Identifikationstyp> <fielduse=man> <prompt=Typ der Identifikation, z.B. RFID> <sort=10>")>
   <Display(Name:="Identifikationstyp", Description:="Key to objectitemtypes", ShortName:="Identifikationstyp", Prompt:="Typ der Identifikation, z.B. RFID", Order:=10, AutoGenerateField:=True, AutoGenerateFilter:=True)>
-  <EntityMemberMetadata(FieldName:="ObjectIdentifier", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
+  <EntityMemberMetadata(FieldName:="ObjectIdentifierKey", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblObjectIdentifiers", PkFieldName:="Key")>
   <Editable(True)>
   <Browsable(True)>
   Public ReadOnly Property ObjectIdentifier As ObjectIdentifier

@@ -18,7 +18,7 @@ Public Class PartsManager
 	''' Applikationsobjekt per Referenz
 	''' </summary>
 	''' <returns></returns>
-	Public ReadOnly Property Application As IApplication
+	Public ReadOnly Property Application As IApplication Implements IPartsManager.Application
 
 	''' <summary>
 	''' Konstruktor
@@ -28,7 +28,7 @@ Public Class PartsManager
 		' The data set comes from the factory GallanixDataSet.GetInstance, which is handed to
 		' the base class. Application is set only after the base constructor has run, so it is
 		' still Nothing while that constructor runs.
-		MyBase.New(AddressOf GallanixDataSet.GetInstance)
+		MyBase.New(GallanixDataSet.GetInstance)
 		Me.Application = application
 	End Sub
 
@@ -36,7 +36,7 @@ Public Class PartsManager
 	''' Kürzel des aktuellen Benzers
 	''' </summary>
 	''' <value></value>
-	Public Property CurrentUser As String
+	Public Property CurrentUser As String Implements IPartsManager.CurrentUser
 		Get
 			' The value is held on DS and not on the manager. Setting it here changes it for
 			' everything that reads the same DS.
@@ -51,7 +51,7 @@ Public Class PartsManager
 	''' Wert der aktuellen Firmennummer
 	''' </summary>
 	''' <returns>Nummer der Firma</returns>
-	Public Property CompanyNr As Integer
+	Public Property CompanyNr As Integer Implements IPartsManager.CompanyNr
 		Get
 			' Read from and written to DS on every access; the manager keeps no copy of its
 			' own.
@@ -66,7 +66,7 @@ Public Class PartsManager
 	''' Liefert aktuell eingestellte bearbeitbare Wirtschaftsjahr
 	''' </summary>
 	''' <value></value>
-	Public Property FinYearNr As Integer
+	Public Property FinYearNr As Integer Implements IPartsManager.FinYearNr
 		Get
 			' Same pass-through to DS as CurrentUser and CompanyNr.
 			Return MyBase.DS.FinYearNr
@@ -406,6 +406,12 @@ Public Class PartsManager
 	Private ReadOnly Property IPartsManager_VeVaCodes As IDataTableObject Implements IPartsManager.VeVaCodes
 		Get
 			Return Me.VeVaCodes
+		End Get
+	End Property
+
+	Private ReadOnly Property IPartsManager_VeVaCodesNld(noLoadData As Boolean) As IDataTableObject Implements IPartsManager.VeVaCodesNld
+		Get
+			Return Me.VeVaCodesNld(noLoadData)
 		End Get
 	End Property
 
