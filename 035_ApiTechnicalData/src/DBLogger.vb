@@ -137,7 +137,7 @@ Public Class DBLogger
    ''' <exception cref="InvalidOperationException">Zusammenfassung kann erst erstellt werden, wenn zuvor das 
    ''' Protokoll gespeichert wurde.</exception>
    Public Function CreateDBSummary(techMngr As TechnicalDataManager, protocolTypeCode As ProtcolTypeCode, protocolName As String, Optional description As String = "",
-                                   Optional smryLogLevel As LogLevel = LogLevel.Failure Or LogLevel.Warning Or LogLevel.Information Or LogLevel.Success) As Protocol
+                                   Optional smryLogLevel As LogLevel = LogLevel.Error Or LogLevel.Warning Or LogLevel.Info Or LogLevel.Success) As Protocol
 
       ' When no entries are cached, no protocol is created and Nothing is returned.
       If Not CachingLogEntriesForSummary Then Return Nothing
@@ -163,12 +163,12 @@ Public Class DBLogger
       Dim sort As Integer
 
       ' write summary of Fehler
-      If smryLogLevel.HasFlag(LogLevel.Failure) Then
+      If smryLogLevel.HasFlag(LogLevel.Error) Then
          ' Matched by equality, not HasFlag, so each entry lands only in the group of its exact
          ' level.
          Dim errList As List(Of LogEntry) = (From itm In LogEntriesCache
-                                             Where itm.LogLevel = LogLevel.Failure).ToList
-         WriteSummary(LogLevel.Failure, errList, sort)
+                                             Where itm.LogLevel = LogLevel.Error).ToList
+         WriteSummary(LogLevel.Error, errList, sort)
       End If
 
       ' write summary of Warnungen
@@ -179,10 +179,10 @@ Public Class DBLogger
       End If
 
       ' write summary of Info
-      If smryLogLevel.HasFlag(LogLevel.Information) Then
+      If smryLogLevel.HasFlag(LogLevel.Info) Then
          Dim infoList As List(Of LogEntry) = (From itm In LogEntriesCache
-                                              Where itm.LogLevel = LogLevel.Information).ToList
-         WriteSummary(LogLevel.Information, infoList, sort)
+                                              Where itm.LogLevel = LogLevel.Info).ToList
+         WriteSummary(LogLevel.Info, infoList, sort)
       End If
       ' write summary of Erfolge
       If smryLogLevel.HasFlag(LogLevel.Success) Then
@@ -220,7 +220,7 @@ Public Class DBLogger
    ''' <param name="smryLogLevel">The log levels written to the summary.</param>
    ''' <returns>Protocol.</returns>
    Public Async Function CreateDBSummaryAsync(techMngr As TechnicalDataManager, protocolTypeCode As ProtcolTypeCode, protocolName As String, Optional description As String = "",
-                                              Optional smryLogLevel As LogLevel = LogLevel.Failure Or LogLevel.Warning Or LogLevel.Information Or LogLevel.Success) As Task(Of Protocol)
+                                              Optional smryLogLevel As LogLevel = LogLevel.Error Or LogLevel.Warning Or LogLevel.Info Or LogLevel.Success) As Task(Of Protocol)
       ' CreateDBSummary runs on a thread-pool thread. Protocol creation is still passed to the
       ' dispatcher inside InitNewProtocol.
       Return Await Task.Run(Function() CreateDBSummary(techMngr, protocolTypeCode, protocolName, description, smryLogLevel))
@@ -327,7 +327,7 @@ Public Class DBLogger
       End Sub)
 
       ' Publishes the new key so the report service can refer to this protocol.
-      _TechManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ProtocolKey, curProtocol.Key)
+      _TechManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActProtocolKey, curProtocol.Key)
 
 
       Return curProtocol
@@ -376,7 +376,7 @@ Public Class DBLogger
             End If
 
             If _TechManager IsNot Nothing Then
-               _TechManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ProtocolKey, curProtocol.Key)
+               _TechManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActProtocolKey, curProtocol.Key)
             End If
             ' Cleared so the next InitNewProtocol creates a new protocol instead of returning
             ' this one.
@@ -406,7 +406,7 @@ Public Class DBLogger
             curProtocol.Save(False)
             If _TechManager IsNot Nothing Then
                ' Nothing clears the published key, since the protocol no longer exists.
-               _TechManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ProtocolKey, Nothing)
+               _TechManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActProtocolKey, Nothing)
             End If
             curProtocol = Nothing
          End If
@@ -465,7 +465,7 @@ Public Class DBLogger
       Catch ex As Exception
          ' Do not check everything for no log
          Dim tmp As New LogEntry(String.Empty, ex)
-         tmp.SetLogLevel(LogLevel.Failure)
+         tmp.SetLogLevel(LogLevel.Error)
          MyBase.WriteEntryToLog(tmp)
       End Try
    End Sub

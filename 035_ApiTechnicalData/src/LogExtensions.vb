@@ -1,8 +1,8 @@
 Imports Ixtelix.Core.Logging
 
 ''' <summary>
-''' Routes one message to either Trace or Warning on the given logger. No member carries the
-''' Extension attribute, so callers pass the logger as the first argument.
+''' Routes one message to either Trace or Warning on the given logger. The members are extensions
+''' of the logger and of the core log level.
 ''' </summary>
 Public Module LogExtensions
 
@@ -10,6 +10,7 @@ Public Module LogExtensions
     ''' Maps each core level to the stored level of the same name. DBLogLevel.None is never
     ''' returned.
     ''' </summary>
+    <Extension()>
     Friend Function ToDBLogLevel(ByVal logLevel As Ixtelix.Core.Logging.LogLevel) As DBLogLevel
 
         Select Case logLevel
@@ -39,6 +40,7 @@ Public Module LogExtensions
     ''' A null logger throws ArgumentNullException. The text is passed on unchanged, even when it is
     ''' Nothing.
     ''' </summary>
+    <Extension()>
     Public Sub TraceOrWarning(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal text As String)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -60,6 +62,7 @@ Public Module LogExtensions
     ''' The logger is checked before formatting, so a null logger is reported as such rather than
     ''' hidden behind a format error. Errors from String.Format still reach the caller.
     ''' </summary>
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal format As String, ByVal arg0 As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -68,6 +71,7 @@ Public Module LogExtensions
 
     End Sub
 
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal format As String, ByVal arg0 As Object, ByVal arg1 As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -76,6 +80,7 @@ Public Module LogExtensions
 
     End Sub
 
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal format As String, ByVal arg0 As Object, ByVal arg1 As Object, ByVal arg2 As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -88,6 +93,7 @@ Public Module LogExtensions
     ''' The provider sets the culture for numbers and dates. Nothing falls back to the current
     ''' culture.
     ''' </summary>
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal provider As IFormatProvider, ByVal format As String, ByVal arg0 As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -96,6 +102,7 @@ Public Module LogExtensions
 
     End Sub
 
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal provider As IFormatProvider, ByVal format As String, ByVal arg0 As Object, ByVal arg1 As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -104,6 +111,7 @@ Public Module LogExtensions
 
     End Sub
 
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal provider As IFormatProvider, ByVal format As String, ByVal arg0 As Object, ByVal arg1 As Object, ByVal arg2 As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -116,6 +124,7 @@ Public Module LogExtensions
     ''' With args 3 and 7, "{0} of {1}" logs "3 of 7". A placeholder with no matching argument
     ''' throws FormatException.
     ''' </summary>
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal format As String, ByVal ParamArray args() As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))
@@ -124,6 +133,7 @@ Public Module LogExtensions
 
     End Sub
 
+    <Extension()>
     Public Sub TraceOrWarningFormat(ByVal logger As SimpleLoggerBase, ByVal isWarning As Boolean, ByVal provider As IFormatProvider, ByVal format As String, ByVal ParamArray args() As Object)
 
         If logger Is Nothing Then Throw New ArgumentNullException(NameOf(logger))

@@ -35,13 +35,13 @@ Partial Public Class TechnicalDataManager
 
 #Region "Properties"
 
-    Public ReadOnly Property Application() As Api.Common.IApplication
+    Public ReadOnly Property Application() As Api.Common.IApplication Implements Api.Common.ITechnicalDataManager.Application
         Get
             Return _application
         End Get
     End Property
 
-    Public Property CurrentUser() As String
+    Public Property CurrentUser() As String Implements Api.Common.ITechnicalDataManager.CurrentUser
         Get
             Return DS.CurrentUser
         End Get
@@ -51,7 +51,7 @@ Partial Public Class TechnicalDataManager
     End Property
 
 
-    Public Property CompanyNr() As Integer
+    Public Property CompanyNr() As Integer Implements Api.Common.ITechnicalDataManager.CompanyNr
         Get
             Return DS.CompanyNr
         End Get
@@ -61,7 +61,7 @@ Partial Public Class TechnicalDataManager
     End Property
 
 
-    Public Property FinYearNr() As Integer
+    Public Property FinYearNr() As Integer Implements Api.Common.ITechnicalDataManager.FinYearNr
         Get
             Return DS.FinYearNr
         End Get
@@ -297,6 +297,12 @@ Partial Public Class TechnicalDataManager
     Private ReadOnly Property ITechnicalDataManager_DigitalTypes() As IDataTableObject Implements Api.Common.ITechnicalDataManager.DigitalTypes
         Get
             Return DigitalTypes
+        End Get
+    End Property
+
+    Private ReadOnly Property ITechnicalDataManager_DigitalTypesNld(noLoadData As Boolean) As IDataTableObject Implements Api.Common.ITechnicalDataManager.DigitalTypesNld
+        Get
+            Return DigitalTypesNld(noLoadData)
         End Get
     End Property
 
