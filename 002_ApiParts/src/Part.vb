@@ -246,7 +246,7 @@ Public Class Part
       ' A blank setting, or a code not found in the tax table, leaves TaxCodeER unchanged and
       ' reports False. Callers then zero the counterpart price.
       If Not String.IsNullOrWhiteSpace(ret) Then
-        Dim taxcode = Manager.Application.FinancialManager.Taxes.FindByCode(ret)
+        Dim taxcode = DirectCast(Manager.Application.FinancialManager.Taxes, Api.Financial.Taxes).FindByCode(ret)
         ' The write goes through the TaxCodeER property, so its change handling applies just as
         ' for an edit by the user.
         If taxcode Is Nothing Then Return False Else TaxCodeER = taxcode.Key
@@ -267,7 +267,7 @@ Public Class Part
     If TaxA Is Nothing Then
       Dim ret = AppSettingsHelper.GetPartDefTaxCodeEK(Manager.Application.AppSettingsManager)
       If Not String.IsNullOrWhiteSpace(ret) Then
-        Dim taxcode = Manager.Application.FinancialManager.Taxes.FindByCode(ret)
+        Dim taxcode = DirectCast(Manager.Application.FinancialManager.Taxes, Api.Financial.Taxes).FindByCode(ret)
         ' Writes through TaxCodeA, so the TaxCodeA change handling applies.
         If taxcode Is Nothing Then Return False Else TaxCodeA = taxcode.Key
       Else
