@@ -11,6 +11,7 @@ Module ProtocolExtensions
   ''' </summary>
   ''' <param name="protocol">Das Protokoll, das gedruckt werden soll</param>
   ''' <exception cref="ArgumentNullException">Wird geworfen, wenn protocol Nothing ist</exception>
+  <Extension()>
   Public Sub Print(protocol As Protocol)
 
     If protocol Is Nothing Then Throw New ArgumentNullException("protocol")

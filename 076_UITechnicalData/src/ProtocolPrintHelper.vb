@@ -78,7 +78,7 @@ Class ProtocolPrintHelper
       Dim protocolUserEdited As String = "Erfasser: " + protocol.UserEdited
       Dim protocolTextHead As String = "Protokolltext:"
       ' Holds the text still to print. Each page removes the characters that fit.
-      protocolText = protocol.Protocol
+      protocolText = protocol.ProtocolText
       args.Graphics.DrawString(protocolHeadline, HeadlineFont, Brushes.Black, New PointF(x, y))
 
       ' dy is one line of the normal font. The headline is followed by a gap of three such lines.

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Button bar bound to the view model's PrintCommand and CloseCommand.
+''' Button bar bound to the view model's PrintProtCommand and CloseWinCommand.
 ''' </summary>
 Public Class ProtocolShowControl
 End Class

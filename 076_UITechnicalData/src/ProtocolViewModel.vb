@@ -167,9 +167,9 @@ Public Class ProtocolViewModel
                     ' Keeps the report server's current-protocol variable in sync with the
                     ' selection. It is cleared when nothing is selected, so reports never use a
                     ' stale key.
-                    Me.TechDataMngr.Application.ReportServer.Variables.Update(RptVariables.CurrentProtocol, Me.SelectedProtocol.Key)
+                    Me.TechDataMngr.Application.ReportServer.Variables.Update(RptVariables.ActProtocolKey, Me.SelectedProtocol.Key)
                 Else
-                    Me.TechDataMngr.Application.ReportServer.Variables.Update(RptVariables.CurrentProtocol, Nothing)
+                    Me.TechDataMngr.Application.ReportServer.Variables.Update(RptVariables.ActProtocolKey, Nothing)
                 End If
         End Select
 
