@@ -7,7 +7,7 @@ Imports Api.Parts
 
 
 ''' <summary>
-''' Every field binds to SelObjectitem of the inherited DataContext; no code logic.
+''' Every field binds to CurrentObjectItm of the inherited DataContext; no code logic.
 ''' </summary>
 Public Class ObjectItemsDispoControl
 

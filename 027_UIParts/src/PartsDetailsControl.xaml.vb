@@ -7,7 +7,7 @@ Imports UI.Common
 Partial Public Class PartsDetailsControl
 
     Private Sub PartsDetailsControl_Initialized(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Initialized
-        TextBoxValidations.AssignValidation(txtUnitVol, TextBoxValidations.TxbValidationType.NumericValue)
+        TextBoxValidations.AssignValidation(txtUnitVol, TextBoxValidations.TxbValidationType.ValidateOnlyNumbersSng)
     End Sub
 
     ''' <summary>

@@ -28,7 +28,7 @@ Partial Public Class PartsMainControl
         If Not cpart Is Nothing Then
             ' The report variable is updated only when a part is current, so clearing the
             ' selection keeps the previous key.
-            cpart.Manager.Application.ReportServer.Variables.Update(RptVariables.PartnummerExternalId, cpart.Key)
+            cpart.Manager.Application.ReportServer.Variables.Update(RptVariables.ActPartnumber, cpart.Key)
         End If
     End Sub
     Private Sub tcParts_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) _

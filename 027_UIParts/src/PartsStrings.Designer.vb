@@ -120,4 +120,148 @@ Public Class PartsStrings
             Return ResourceManager.GetString("PartsWindowTitle", resourceCulture)
         End Get
     End Property
+
+    '''<summary>
+    '''  Looks up a localized string similar to Artikelnummer.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Number() As String
+        Get
+            Return ResourceManager.GetString("LblText_Number", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Aktiv.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Active() As String
+        Get
+            Return ResourceManager.GetString("LblText_Active", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Artikelbeschreibung 1.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_Description1D() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_Description1D", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Artikelbeschreibung 2.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_Description2D() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_Description2D", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Artikelbeschreibung 3.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_Description3D() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_Description3D", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Artikelgruppe.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_Product_group() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_Product_group", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Volumen.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_Vol_Unit() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_Vol_Unit", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to EAN Code.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_EAN_code() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_EAN_code", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Barcode.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_Part_BAR_code() As String
+        Get
+            Return ResourceManager.GetString("LblText_Part_BAR_code", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Artikel seit.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_part_valid_from() As String
+        Get
+            Return ResourceManager.GetString("LblText_part_valid_from", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Artikel aktiv bis.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_part_valid_till() As String
+        Get
+            Return ResourceManager.GetString("LblText_part_valid_till", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Ist Vorlage.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_IsTemplate() As String
+        Get
+            Return ResourceManager.GetString("LblText_IsTemplate", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Kassenartikel.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_cash_register_valid() As String
+        Get
+            Return ResourceManager.GetString("LblText_cash_register_valid", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Runden auf Einheit.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_unit_rounding() As String
+        Get
+            Return ResourceManager.GetString("LblText_unit_rounding", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Waagartikel.
+    '''</summary>
+    Public Shared ReadOnly Property LblText_weighingdevice_valid() As String
+        Get
+            Return ResourceManager.GetString("LblText_weighingdevice_valid", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Runden auf Einheit (Waage).
+    '''</summary>
+    Public Shared ReadOnly Property LblText_unitrounding_wd() As String
+        Get
+            Return ResourceManager.GetString("LblText_unitrounding_wd", resourceCulture)
+        End Get
+    End Property
 End Class

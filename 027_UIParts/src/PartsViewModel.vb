@@ -90,7 +90,7 @@ Public Class PartsViewModel
 
 		If CurrentPart IsNot Nothing Then
 			'Daten an den ReportServer übergeben
-			PartsManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.SelPartKey, CurrentPart.Key)
+			PartsManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActPartnumber, CurrentPart.Key)
 		End If
 
 
@@ -104,8 +104,8 @@ Public Class PartsViewModel
 	Public Overrides Function CreateNew() As Boolean
 		Dim newPart As Part = DirectCast(ItemsSource, Api.Parts.Parts).AddNew
 		'#3673 - 28.11.2014 - A
-		Dim objTaxEK = App.AppSettingsManager.GetPartDefTaxCodeEK
-		Dim objTaxVK = App.AppSettingsManager.GetPartDefTaxCodeVK
+		Dim objTaxEK = AppSettingsHelper.GetPartDefTaxCodeEK(App.AppSettingsManager)
+		Dim objTaxVK = AppSettingsHelper.GetPartDefTaxCodeVK(App.AppSettingsManager)
 		Dim taxEK As Tax = App.FinancialManager.Taxes.FindByCode(objTaxEK)
 		If taxEK IsNot Nothing Then
 			newPart.TaxCodeA = taxEK.Key
