@@ -154,7 +154,7 @@ Public Class ObjectItemsViewModel
 	Public Overrides Function CreateNew() As Boolean
 		Dim oItm As ObjectItem = DirectCast(ItemsSource, ObjectItems).AddNew
 		'#3673 - 28.11.2014 - A -> Standard Steuersaetze gehen die
-		Dim objTax = AppSettingsHelper.GetObjectDefTaxCodeVK(App.AppSettingsManager)
+		Dim objTax = App.AppSettingsManager.GetObjectDefTaxCodeVK
 		Dim tax = App.FinancialManager.Taxes.FindByCode(objTax)
 		' An unknown tax code leaves all three tax keys as AddNew created them.
 		If tax IsNot Nothing Then

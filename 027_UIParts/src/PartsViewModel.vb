@@ -104,8 +104,8 @@ Public Class PartsViewModel
 	Public Overrides Function CreateNew() As Boolean
 		Dim newPart As Part = DirectCast(ItemsSource, Api.Parts.Parts).AddNew
 		'#3673 - 28.11.2014 - A
-		Dim objTaxEK = AppSettingsHelper.GetPartDefTaxCodeEK(App.AppSettingsManager)
-		Dim objTaxVK = AppSettingsHelper.GetPartDefTaxCodeVK(App.AppSettingsManager)
+		Dim objTaxEK = App.AppSettingsManager.GetPartDefTaxCodeEK
+		Dim objTaxVK = App.AppSettingsManager.GetPartDefTaxCodeVK
 		Dim taxEK As Tax = App.FinancialManager.Taxes.FindByCode(objTaxEK)
 		If taxEK IsNot Nothing Then
 			newPart.TaxCodeA = taxEK.Key
