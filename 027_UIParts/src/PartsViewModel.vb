@@ -90,7 +90,7 @@ Public Class PartsViewModel
 
 		If CurrentPart IsNot Nothing Then
 			'Daten an den ReportServer übergeben
-			PartsManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.SelPartKey, CurrentPart.Key)
+			PartsManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActPartnumber, CurrentPart.Key)
 		End If
 
 
