@@ -642,15 +642,17 @@ Public Module ExportImportManager
     End Function
 
     Private Sub AddReportExportContent(contents As List(Of AdditionalContent), app As Api.Common.IApplication, isFullDatabase As Boolean)
-        If app?.ReportServer Is Nothing Then Return
+        ' IApplication hands the report server over as Object.
+        Dim reportServer = TryCast(app?.ReportServer, Ixtelix.ReportServer.Api.ReportServerManager)
+        If reportServer Is Nothing Then Return
         ' On export, a missing or absent report root is an error. On import, a missing root
         ' silently skips the report content (see AddReportImportContent).
-        If String.IsNullOrWhiteSpace(app.ReportServer.ReportPath) Then Throw New InvalidOperationException("Der Report-Root-Pfad fehlt.")
-        If Not Directory.Exists(app.ReportServer.ReportPath) Then Throw New DirectoryNotFoundException($"Das Report-Root-Verzeichnis wurde nicht gefunden: {app.ReportServer.ReportPath}")
+        If String.IsNullOrWhiteSpace(reportServer.ReportPath) Then Throw New InvalidOperationException("Der Report-Root-Pfad fehlt.")
+        If Not Directory.Exists(reportServer.ReportPath) Then Throw New DirectoryNotFoundException($"Das Report-Root-Verzeichnis wurde nicht gefunden: {reportServer.ReportPath}")
 
         Dim reportFiles As New List(Of ReportFile)
-        For Each report In app.ReportServer.Reports
-            If isFullDatabase OrElse Not report.SystemReport Then reportFiles.Add(ReportFile.FromReport(report, app.ReportServer.ReportPath))
+        For Each report In reportServer.Reports
+            If isFullDatabase OrElse Not report.SystemReport Then reportFiles.Add(ReportFile.FromReport(report, reportServer.ReportPath))
         Next
         contents.AddRange(AdditionalContentFactory.CreateForExport(reportFiles))
     End Sub
@@ -659,9 +661,10 @@ Public Module ExportImportManager
         ' A full import writes into the report root. A company import writes into the "user"
         ' subfolder, from the matching archive folder. For a new client, OverwriteExisting is
         ' false, so files that already exist are kept.
-        If app?.ReportServer?.ReportPath Is Nothing Then Return
+        Dim reportServer = TryCast(app?.ReportServer, Ixtelix.ReportServer.Api.ReportServerManager)
+        If reportServer?.ReportPath Is Nothing Then Return
 
-        Dim targetPath As String = If(isFullDatabase, app.ReportServer.ReportPath, Path.Combine(app.ReportServer.ReportPath, ReportUserFolderName))
+        Dim targetPath As String = If(isFullDatabase, reportServer.ReportPath, Path.Combine(reportServer.ReportPath, ReportUserFolderName))
         contents.Add(New AdditionalContent With {
             .TargetPath = targetPath,
             .ArchivePath = If(isFullDatabase, ReportArchivePath, Path.Combine(ReportArchivePath, ReportUserFolderName)),
