@@ -247,7 +247,7 @@ Public Class ImportExportViewModel
 					' Reads the header synchronously on the UI thread. Any read failure is treated
 					' like an unknown dump and clears the header, which keeps Start disabled for
 					' imports.
-					CurrentDumpHeader = New Ixtelix.DBExpImp.Api.DumpInspectionService().ReadHeaderAsync(filepath, Nothing, Threading.CancellationToken.None).GetAwaiter().GetResult()
+					CurrentDumpHeader = New Ixtelix.DBExpImp.Api.DumpInspectionService().ReadHeaderAsync(filepath, Nothing, System.Threading.CancellationToken.None).GetAwaiter().GetResult()
 					' Option code 1 allows only a full-database import, with import settings
 					' disabled. Code 2 enables the client import settings. Any other code is
 					' treated as no usable header.
