@@ -69,7 +69,13 @@ Public MustInherit Class DBInfoBase
 
     Public ReadOnly Property DBAppInfo As DBAppInfo
         Get
-            If Not _dbAppInfo.HasValue Then _dbAppInfo = GetDBAppInfo(_connection)
+            If Not _dbAppInfo.HasValue Then
+                Try
+                    _dbAppInfo = GetDBAppInfo(_connection)
+                Catch ex As Exception
+                    _dbAppInfo = New DBAppInfo()
+                End Try
+            End If
             Return _dbAppInfo.Value
         End Get
     End Property

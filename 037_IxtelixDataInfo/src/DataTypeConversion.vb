@@ -57,4 +57,32 @@ Public Module DataTypeConversion
         End Select
     End Function
 
+    Public Function GetDbType(id As AtDataType) As System.Data.DbType
+        Select Case id
+            Case AtDataType.VarChar : Return System.Data.DbType.String
+            Case AtDataType.Int, AtDataType.AutoNumber : Return System.Data.DbType.Int32
+            Case AtDataType.Single : Return System.Data.DbType.Single
+            Case AtDataType.Double : Return System.Data.DbType.Double
+            Case AtDataType.Decimal : Return System.Data.DbType.Decimal
+            Case AtDataType.DateTime, AtDataType.SmallDateTime : Return System.Data.DbType.DateTime
+            Case AtDataType.Image : Return System.Data.DbType.Binary
+            Case AtDataType.Guid : Return System.Data.DbType.Guid
+            Case AtDataType.Boolean : Return System.Data.DbType.Boolean
+            Case Else : Return System.Data.DbType.String
+        End Select
+    End Function
+    Public Function GetDotNetType(id As AtDataType) As Type
+        Select Case id
+            Case AtDataType.VarChar : Return GetType(String)
+            Case AtDataType.Int, AtDataType.AutoNumber : Return GetType(Integer)
+            Case AtDataType.Single : Return GetType(Single)
+            Case AtDataType.Double : Return GetType(Double)
+            Case AtDataType.Decimal : Return GetType(Decimal)
+            Case AtDataType.DateTime, AtDataType.SmallDateTime : Return GetType(Date)
+            Case AtDataType.Image : Return GetType(Byte())
+            Case AtDataType.Guid : Return GetType(Guid)
+            Case AtDataType.Boolean : Return GetType(Boolean)
+            Case Else : Return Nothing
+        End Select
+    End Function
 End Module

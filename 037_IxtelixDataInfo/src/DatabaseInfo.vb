@@ -271,7 +271,7 @@ Public NotInheritable Class DatabaseInfo
 
         Using connection As DbConnection = CreateDbConnection(Me.Provider, Me.ConnectionString)
             connection.Open()
-            Dim data As DataTable = connection.GetSchema("Tables")
+            Dim data As DataTable = ReadSchema(connection, "Tables")
             ' Rows are read by position: 0 catalog, 1 schema, 2 name and, in IsUserTable, 3
             ' type.
             For Each row As DataRow In data.Rows
@@ -385,7 +385,7 @@ Public NotInheritable Class DatabaseInfo
 
         Using connection As DbConnection = CreateDbConnection(Me.Provider, Me.ConnectionString)
             connection.Open()
-            Dim data As DataTable = connection.GetSchema("Views")
+            Dim data As DataTable = ReadSchema(connection, "Views")
             For Each row As DataRow In data.Rows
                 ' Only rows whose row(1) is not SYS and whose row(3) is not SYSTEM TABLE are
                 ' kept, compared after ToUpperInvariant. This is a narrower filter than the
@@ -1345,11 +1345,31 @@ Public NotInheritable Class DatabaseInfo
 
         Try
             OpenConnection()
-            Return Me.Connection.GetSchema("DataTypes")
+            Try
+                Return Me.Connection.GetSchema("DataTypes")
+            Catch ex As ArgumentNullException
+                Return Nothing
+            End Try
         Finally
             If stateVorher.HasFlag(ConnectionState.Open) = False Then
                 CloseConnection()
             End If
+        End Try
+    End Function
+
+    ' Mono's ODBC provider has no GetSchema; the same rows come from INFORMATION_SCHEMA.
+    Private Shared Function ReadSchema(connection As DbConnection, collection As String) As DataTable
+        Try
+            Return connection.GetSchema(collection)
+        Catch ex As ArgumentNullException
+            Using command = connection.CreateCommand()
+                command.CommandText = "SELECT TABLE_CATALOG, TABLE_SCHEMA, TABLE_NAME, TABLE_TYPE FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_SCHEMA = DATABASE() AND TABLE_TYPE " & If(collection = "Views", "= 'VIEW'", "<> 'VIEW'")
+                Dim data As New DataTable()
+                Using reader = command.ExecuteReader()
+                    data.Load(reader)
+                End Using
+                Return data
+            End Using
         End Try
     End Function
 

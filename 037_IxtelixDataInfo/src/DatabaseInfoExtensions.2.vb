@@ -78,6 +78,7 @@ Partial Public Module DatabaseInfoExtensions
         Return tblList.Where(Function(itm) String.Equals(itm.Name, tableName, StringComparison.CurrentCultureIgnoreCase)).FirstOrDefault
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub SaveForeignKeys(dbInfo As DatabaseInfo)
         If dbInfo Is Nothing Then Throw New ArgumentNullException(NameOf(dbInfo))
         Call SaveForeignKeys(dbInfo, GetForeignKeysFilePath(dbInfo))
@@ -155,6 +156,7 @@ Partial Public Module DatabaseInfoExtensions
         Return _RetBld.ToString
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function LoadForeignKeys(dbInfo As DatabaseInfo) As ObjectModel.ReadOnlyCollection(Of ForeignKey)
         If dbInfo Is Nothing Then Throw New ArgumentNullException(NameOf(dbInfo))
         Dim _FilePath As String = GetForeignKeysFilePath(dbInfo)
@@ -413,7 +415,11 @@ Partial Public Module DatabaseInfoExtensions
             ' The connection is opened only if it was closed and closed again only then, so a
             ' caller's open connection stays open.
             If Not _ConnStateBefore.HasFlag(ConnectionState.Open) Then connection.Open()
-            Return connection.GetSchema("DataSourceInformation")
+            Try
+                Return connection.GetSchema("DataSourceInformation")
+            Catch ex As ArgumentNullException
+                Return Nothing
+            End Try
         Finally
             If Not _ConnStateBefore.HasFlag(ConnectionState.Open) Then connection.Close()
         End Try
@@ -424,6 +430,7 @@ Partial Public Module DatabaseInfoExtensions
     ''' zurück
     ''' </summary>
     ''' <param name="connection">Die zu testende Verbindung</param>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetDBAppInfo(connection As System.Data.Common.DbConnection) As DBAppInfo
         ' A null connection returns the default DBAppInfo instead of throwing.
         If connection Is Nothing Then Return Nothing

@@ -25,6 +25,7 @@ Public Enum AtDataType
     ''' <summary>
     ''' Fixed at 99, so adding members above does not change its value.
     ''' </summary>
+    DoubleText
     <System.Xml.Serialization.XmlEnum()> [AutoNumber] = 99
 
 End Enum

@@ -10,6 +10,7 @@ Imports Ixtelix.Data.Info.DBInfoConstants
 Public Module ForeignKeyExtensions
     Private Const PkTblName As String = "PKTbl"
     '------------------------------------------------------------------------------------------------------------------------------
+	<System.Runtime.CompilerServices.Extension()>
 	Public Function SqlCreateRelation(relation As ForeignKey, dbInfo As DatabaseInfo, Optional noCheck As Boolean = False) As String
         ' One ALTER TABLE adds the constraint over all column pairs of the relation. On SQL Server
         ' a second statement after GO then switches checking on or off.
