@@ -6,5 +6,7 @@ Public Enum AccessType
     Hidden = 0
     Edit = 1
     ViewOnly = 2
+    ''' <summary>No access chosen yet (no window or tab selected in the rights screen).</summary>
+    Disabled = -1
 
 End Enum

@@ -932,7 +932,7 @@ Public Class CommandDefinitionViewModel
             Exit Sub
         End If
 
-        For Each Tab In SelectedWinToMod.TabItemInfos
+        For Each Tab As UMTab In SelectedWinToMod.TabItemInfos
 
             Dim TabInfo = Tab
             Dim winGrpTab = Manager.UMWindowsToGroups.FirstOrDefault(Function(WinToGrp) (WinToGrp.WindowKey = SelectedWinToMod.Key AndAlso
@@ -1003,7 +1003,7 @@ Public Class CommandDefinitionViewModel
                     winGrpWin.Save(False)
                 End If
 
-                For Each Tab In WinInfo.TabItemInfos
+                For Each Tab As UMTab In WinInfo.TabItemInfos
 
                     Dim TabInfo = Tab
                     Dim winGrpTab = Manager.UMWindowsToGroups.FirstOrDefault(Function(WinToGrp) (WinToGrp.WindowKey = WinInfo.Key AndAlso

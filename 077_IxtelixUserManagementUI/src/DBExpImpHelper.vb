@@ -31,7 +31,7 @@ Module DBExpImpHelper
         Dim importReq As New ImportRequest With {
             .Connection = CreateConnectionRequest(Manager),
             .InputFilePath = ImpExpFilePath,
-            .LoadType = LoadType.Merge
+            .LoadType = LoadType.Update
         }
         ' No filters and no tblUMTabs here, so the import requests only the other six tables.
         AddUserManagementTables(importReq.Tables, Nothing, Nothing, False)
@@ -61,12 +61,12 @@ Module DBExpImpHelper
     End Function
 
     ''' <summary>
-    ''' Only MySQL and SQL Server are supported; any other provider throws.
+    ''' Only ODBC (e.g. MySQL) and SQL Server are supported; any other provider throws.
     ''' </summary>
     Private Function GetDataBaseType(ByVal [provider] As ProviderName) As DataBaseType
         Select Case [provider]
-            Case ProviderName.MySql : Return DataBaseType.MySql
-            Case ProviderName.SqlServer : Return DataBaseType.SqlServer
+            Case ProviderName.Odbc : Return DataBaseType.Odbc
+            Case ProviderName.Sql : Return DataBaseType.MSSqlServer
             Case Else
                 Throw New InvalidOperationException("Der Datenbankprovider wird vom UserManagement-Import/-Export nicht unterstützt.")
         End Select

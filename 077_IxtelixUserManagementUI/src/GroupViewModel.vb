@@ -341,7 +341,7 @@ Public Class GroupViewModel
             If (_OpenCommandDefinitionWindowCommand Is Nothing) Then
                 ' Enabled only for a group that has been saved. A new group has no rows to
                 ' edit yet.
-                _OpenCommandDefinitionWindowCommand = New Core.RelayCommand(Sub() Me.OpenCmdDefWin(),
+                _OpenCommandDefinitionWindowCommand = New RelayCommand(Sub() Me.OpenCmdDefWin(),
                                                                             Function() If(Me.CurrentGroup Is Nothing, False, If(Me.CurrentGroup.IsNew, False, True)))
             End If
             Return _OpenCommandDefinitionWindowCommand
@@ -366,7 +366,7 @@ Public Class GroupViewModel
     Public ReadOnly Property OpenCopyGroupWindowCommand() As ICommand
         Get
             If (_OpenCopyGroupWindow Is Nothing) Then
-                _OpenCopyGroupWindow = New Core.RelayCommand(Of Object)(Sub(win) Me.OpenCopyCurrentGroupWin(TryCast(win, Window)),
+                _OpenCopyGroupWindow = New RelayCommand(Of Object)(Sub(win) Me.OpenCopyCurrentGroupWin(TryCast(win, Window)),
                                                                 Function(win)
                                                                     Dim result As Boolean
 
@@ -408,7 +408,7 @@ Public Class GroupViewModel
     Public ReadOnly Property CopyCurrentGroupCommand() As ICommand
         Get
             If _CopyCurrentGroup Is Nothing Then
-                _CopyCurrentGroup = New Core.RelayCommand(Of Object)(Sub(win) Me.CopyCurrentGroup(TryCast(win, Window)),
+                _CopyCurrentGroup = New RelayCommand(Of Object)(Sub(win) Me.CopyCurrentGroup(TryCast(win, Window)),
                                                                      Function(win)
                                                                          Dim result As Boolean
 

@@ -229,19 +229,19 @@ Public Class TreeViewModel
                     winToGrp.GroupKey = grp.Key
                     ' New relations start with no access for every group. Rights must then be
                     ' granted explicitly.
-                    winToGrp.Access = Api.AccessRightIds.NoRight
-                    winToGrp.DisableAddDelete = Api.CommandDisableType.Enable
+                    winToGrp.Access = Api.AccessType.Hidden
+                    winToGrp.DisableAddDelete = ButtonAccess.BothEnable
                     winToGrp.Save(False)
                     ' Each tab of the window gets its own row, in addition to the window-level
                     ' row, with the same defaults.
-                    For Each tab In draggedWindow.TabItemInfos
+                    For Each tab As Api.UMTab In draggedWindow.TabItemInfos
                         Dim winToGrpTab = Manager.UMWindowsToGroups.AddNew()
                         winToGrpTab.WindowKey = draggedWindow.Key
                         winToGrpTab.TabKey = tab.Key
                         winToGrpTab.SysModuleNbr = SysModule.SystemModule.UMRowNbr
                         winToGrpTab.GroupKey = grp.Key
-                        winToGrpTab.Access = Api.AccessRightIds.NoRight
-                        winToGrpTab.DisableAddDelete = Api.CommandDisableType.Enable
+                        winToGrpTab.Access = Api.AccessType.Hidden
+                        winToGrpTab.DisableAddDelete = ButtonAccess.BothEnable
                         winToGrpTab.Save(False)
                     Next
                 End If
@@ -283,8 +283,9 @@ Public Class TreeViewModel
                         winGroup.WindowKey = draggedWindow.Key
                         winGroup.SysModuleNbr = SysModule.SystemModule.UMRowNbr
                         winGroup.GroupKey = grp.Key
-                        ' Only Access is taken over from the source row. Each source row yields
-                        ' one new row under the target module.
+                        ' Tab and Access are taken over from the source row. Each source row
+                        ' yields one new row under the target module.
+                        winGroup.TabKey = winToGrp.TabKey
                         winGroup.Access = winToGrp.Access
                         winGroup.Save(False)
                     Next

@@ -19,38 +19,17 @@ Public Class UMWindowRights
         End Get
     End Property
 
+    Private _rule As UMWindowRightsRule
+
     Private Sub ApplyWindowRights()
-        ' Without a manager or a signed-in user, the window stays as designed with no
-        ' restrictions.
-        If Manager Is Nothing OrElse Manager.LoggedUser Is Nothing Then Return
-
-        Dim UmWindowInfo = Manager.UMWindows.FirstOrDefault(
-            Function(win As UMWindow)
-                ' Matches on the runtime type name, so a derived window is looked up under its
-                ' own class name, not UMWindowRights.
-                Return win.WindowName = Me.GetType().Name
-            End Function)
-
-        ' Windows not registered in UMWindows are left unrestricted.
-        If UmWindowInfo Is Nothing Then Return
-
-        Dim UMGroupInfo As UMGroup = Manager.UMGroups.FirstOrDefault(
-            Function(grp As UMGroup)
-                Return grp.Key = Manager.LoggedUser.GroupKey
-            End Function)
-        If UMGroupInfo Is Nothing Then Return
-
-        Dim TabinfoWin = Manager.UMWindowsToGroups.FirstOrDefault(
-            Function(WinToGrp)
-                ' The row with no TabKey holds the window-level right; tab-level rows always
-                ' carry a TabKey.
-                Return WinToGrp.GroupKey = Manager.LoggedUser.GroupKey AndAlso WinToGrp.WindowKey = UmWindowInfo.Key AndAlso WinToGrp.TabKey Is Nothing
-            End Function)
-
-        ' HasValue excludes groups without an app code, so only the license group for this
-        ' application can match.
-        Dim LicenseGroup = Manager.UMGroups.FirstOrDefault(Function(grp) grp.IsLicenseGroup AndAlso grp.LicenseAppCode.HasValue AndAlso grp.LicenseAppCode = UserMngmtManager.Instance.LicenseAppCode)
-        Dim WindowInfoLic = GetHighestLicWindowAccess(LicenseGroup, UmWindowInfo)
+        ' The rows that decide the window's rights; without them the window stays as designed.
+        _rule = New UMWindowRightsRule(Manager)
+        If Not _rule.Load(Me.GetType().Name) Then Return
+        Dim UmWindowInfo = _rule.UmWindowInfo
+        Dim UMGroupInfo As UMGroup = _rule.UMGroupInfo
+        Dim TabinfoWin = _rule.TabinfoWin
+        Dim LicenseGroup = _rule.LicenseGroup
+        Dim WindowInfoLic = _rule.WindowInfoLic
 
         ' With no license row or no window row for the group, the window is closed before any
         ' element is touched.
@@ -80,7 +59,7 @@ Public Class UMWindowRights
             If obj.ObjType = UIObjType.Window Then
                 ' KeineRechte on either side closes the window, and Exit For stops all further
                 ' changes.
-                If WindowInfoLic.Access = UserRights.KeineRechte OrElse TabinfoWin.Access = UserRights.KeineRechte Then
+                If WindowInfoLic.Access = AccessType.Hidden OrElse TabinfoWin.Access = AccessType.Hidden Then
                     'Close
                     Dispatcher.BeginInvoke(
                         DispatcherPriority.Send,
@@ -108,8 +87,8 @@ Public Class UMWindowRights
             ' The order of the checks below matters: a TextBox inside a tab must take the
             ' tab's rights, so MainControl, Tab, EditButtonsControl and tab children are
             ' handled before the generic window-level case.
-            If WindowInfoLic.Access = UserRights.SchreibleseRecht Then
-                If TabinfoWin.Access = UserRights.SchreibleseRecht OrElse TabinfoWin.Access = UserRights.LeseRecht Then
+            If WindowInfoLic.Access = AccessType.Edit Then
+                If TabinfoWin.Access = AccessType.Edit OrElse TabinfoWin.Access = AccessType.ViewOnly Then
                     If obj.ObjType = UIObjType.MainControl Then
                         Dim maincontrol = CType(obj.UIElement, MainControl)
                         SetMainCtrlRights(maincontrol, WindowInfoLic, TabinfoWin)
@@ -148,7 +127,7 @@ Public Class UMWindowRights
                         obj.UIElement.IsEnabled = userEdit
                     End If
                 End If
-            ElseIf WindowInfoLic.Access = UserRights.LeseRecht AndAlso (TabinfoWin.Access = UserRights.SchreibleseRecht OrElse TabinfoWin.Access = UserRights.LeseRecht) Then
+            ElseIf WindowInfoLic.Access = AccessType.ViewOnly AndAlso (TabinfoWin.Access = AccessType.Edit OrElse TabinfoWin.Access = AccessType.ViewOnly) Then
                 If obj.ObjType = UIObjType.MainControl Then
                     Dim maincontrol = CType(obj.UIElement, MainControl)
                     SetMainCtrlRights(maincontrol, WindowInfoLic, TabinfoWin)
@@ -170,125 +149,6 @@ Public Class UMWindowRights
     End Sub
 
     ''' <summary>
-    ''' Returns the group's row for one tab of the window, or Nothing when the name is missing,
-    ''' the tab is not registered for the window, or no row exists.
-    ''' </summary>
-    Private Function GetTabInfo(UMWindowInfo As UMWindow, TabName As String,
-                        UMGroupInfo As UMGroup) As UMWindowsToGroup
-
-        If TabName Is Nothing Then Return Nothing
-
-        Dim TabItem As UMTab = Manager.UMTabs.FirstOrDefault(
-            Function(tabitm)
-                Return tabitm.WindowName = UMWindowInfo.WindowName AndAlso tabitm.TabName = TabName
-            End Function)
-
-        If TabItem Is Nothing Then Return Nothing
-
-        Dim tabInfo As UMWindowsToGroup = Manager.UMWindowsToGroups.FirstOrDefault(
-            Function(WinToGrp As UMWindowsToGroup)
-                ' TabKey.HasValue keeps window-level rows out, because comparing a Nothing key
-                ' would not yield True.
-                Return WinToGrp.GroupKey = UMGroupInfo.Key AndAlso WinToGrp.WindowKey = UMWindowInfo.Key AndAlso
-                       WinToGrp.TabKey.HasValue AndAlso WinToGrp.TabKey = TabItem.Key
-            End Function)
-
-        If tabInfo Is Nothing Then Return Nothing
-
-        Return tabInfo
-    End Function
-
-    ''' <summary>
-    ''' Picks the strongest window right the license group grants across all valid modules.
-    ''' Returns Nothing only when no module has a row.
-    ''' </summary>
-    Private Function GetHighestLicWindowAccess(LicenseGroup As UMGroup,
-                                               UMWindowInfo As UMWindow) _
-        As UMWindowsToGroup
-        If LicenseGroup Is Nothing Then Return Nothing
-
-        Dim GrpValue As UMWindowsToGroup = Nothing
-        For Each module_ In Manager.ValidModules
-            Dim CurGrp As UMWindowsToGroup = Manager.UMWindowsToGroups.FirstOrDefault(Function(licGrp)
-                                                                                          Return licGrp.GroupKey = LicenseGroup.Key AndAlso
-                                                                                                 licGrp.WindowKey = UMWindowInfo.Key AndAlso
-                                                                                                 Not licGrp.TabKey.HasValue AndAlso
-                                                                                                 licGrp.SysModuleNbr = module_.Code
-                                                                                      End Function)
-
-            If CurGrp Is Nothing Then Continue For
-
-            ' The first row found is the baseline, so a KeineRechte row is returned rather
-            ' than Nothing when nothing better exists.
-            If GrpValue Is Nothing Then GrpValue = CurGrp
-
-            If CurGrp.Access = UserRights.KeineRechte Then Continue For
-
-            ' LeseRecht only replaces KeineRechte, never an existing LeseRecht or
-            ' SchreibleseRecht.
-            If CurGrp.Access = UserRights.LeseRecht AndAlso GrpValue.Access = UserRights.KeineRechte Then
-                GrpValue = CurGrp
-
-            ElseIf CurGrp.Access = UserRights.SchreibleseRecht Then
-                ' SchreibleseRecht is the highest right, so the search stops. Example: module
-                ' A gives LeseRecht and module B gives SchreibleseRecht, so B's row is
-                ' returned.
-                If GrpValue.Access = UserRights.LeseRecht OrElse GrpValue.Access = UserRights.KeineRechte Then
-                    GrpValue = CurGrp
-                    Exit For
-                End If
-
-            End If
-        Next
-
-        Return GrpValue
-    End Function
-
-    ''' <summary>
-    ''' Same selection as GetHighestLicWindowAccess, applied to the rows of one tab.
-    ''' </summary>
-    Private Function GetHighestLicTabAccess(UMWindowInfo As UMWindow, TabName As String, LicenseGroup As UMGroup) _
-        As UMWindowsToGroup
-        If TabName Is Nothing Then Return Nothing
-
-        Dim GrpValue As UMWindowsToGroup = Nothing
-
-
-        Dim CurrTab As UMTab = Manager.UMTabs.FirstOrDefault(
-            Function(tabitm)
-                Return tabitm.WindowName = UMWindowInfo.WindowName AndAlso tabitm.TabName = TabName
-            End Function)
-
-
-        For Each module_ In Manager.ValidModules
-            Dim CurGrp As UMWindowsToGroup = Manager.UMWindowsToGroups.FirstOrDefault(
-                Function(WinToGrp As UMWindowsToGroup)
-                    Return WinToGrp.GroupKey = LicenseGroup.Key AndAlso
-                           WinToGrp.WindowKey = UMWindowInfo.Key AndAlso
-                           WinToGrp.TabKey.HasValue AndAlso
-                           WinToGrp.TabKey = CurrTab.Key
-                End Function)
-
-            If CurGrp Is Nothing Then Continue For
-
-            If GrpValue Is Nothing Then GrpValue = CurGrp
-
-            If CurGrp.Access = UserRights.KeineRechte Then Continue For
-
-            If CurGrp.Access = UserRights.LeseRecht AndAlso GrpValue.Access = UserRights.KeineRechte Then
-                GrpValue = CurGrp
-            ElseIf CurGrp.Access = UserRights.SchreibleseRecht Then
-                If GrpValue.Access = UserRights.LeseRecht OrElse GrpValue.Access = UserRights.KeineRechte Then
-                    GrpValue = CurGrp
-                    Exit For
-                End If
-            End If
-        Next
-
-        Return GrpValue
-    End Function
-
-    ''' <summary>
     ''' The effective add and delete rights are the intersection of the license setting and the
     ''' group setting. Example: license "only delete" with group "add and delete" gives delete
     ''' only.
@@ -296,38 +156,38 @@ Public Class UMWindowRights
     Private Sub SetMainCtrlRights(MainCtrl As MainControl, LicWinAccess As UMWindowsToGroup, WindowAccess As UMWindowsToGroup)
         If MainCtrl Is Nothing OrElse LicWinAccess Is Nothing OrElse WindowAccess Is Nothing Then Return
 
-        If LicWinAccess.DisableAddDelete = UMUserCanAddDelete.Kannhinzufügen_Und_Löschen Then
-            If WindowAccess.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen Then
+        If LicWinAccess.DisableAddDelete = ButtonAccess.BothEnable Then
+            If WindowAccess.DisableAddDelete = ButtonAccess.BothDisable Then
                 MainCtrl.UserCanAdd = False
                 MainCtrl.UserCanDelete = False
-            ElseIf WindowAccess.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Löschen Then
+            ElseIf WindowAccess.DisableAddDelete = ButtonAccess.DisableAddBtn Then
                 MainCtrl.UserCanAdd = False
                 MainCtrl.UserCanDelete = True
-            ElseIf WindowAccess.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Hinzufügen Then
+            ElseIf WindowAccess.DisableAddDelete = ButtonAccess.DisableDeleteBtn Then
                 MainCtrl.UserCanAdd = True
                 MainCtrl.UserCanDelete = False
-            ElseIf WindowAccess.DisableAddDelete = UMUserCanAddDelete.Kannhinzufügen_Und_Löschen Then
+            ElseIf WindowAccess.DisableAddDelete = ButtonAccess.BothEnable Then
                 MainCtrl.UserCanAdd = True
                 MainCtrl.UserCanDelete = True
             End If
-        ElseIf LicWinAccess.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Löschen Then
-            If WindowAccess.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen OrElse
-                  WindowAccess.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Hinzufügen Then
+        ElseIf LicWinAccess.DisableAddDelete = ButtonAccess.DisableAddBtn Then
+            If WindowAccess.DisableAddDelete = ButtonAccess.BothDisable OrElse
+                  WindowAccess.DisableAddDelete = ButtonAccess.DisableDeleteBtn Then
                 MainCtrl.UserCanAdd = False
                 MainCtrl.UserCanDelete = False
             Else
                 MainCtrl.UserCanAdd = False
                 MainCtrl.UserCanDelete = True
             End If
-        ElseIf LicWinAccess.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Hinzufügen Then
-            If WindowAccess.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen OrElse WindowAccess.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Löschen Then
+        ElseIf LicWinAccess.DisableAddDelete = ButtonAccess.DisableDeleteBtn Then
+            If WindowAccess.DisableAddDelete = ButtonAccess.BothDisable OrElse WindowAccess.DisableAddDelete = ButtonAccess.DisableAddBtn Then
                 MainCtrl.UserCanAdd = False
                 MainCtrl.UserCanDelete = False
             Else
                 MainCtrl.UserCanAdd = True
                 MainCtrl.UserCanDelete = False
             End If
-        ElseIf LicWinAccess.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen Then
+        ElseIf LicWinAccess.DisableAddDelete = ButtonAccess.BothDisable Then
             ' Without a license for adding or deleting, the group setting is ignored.
             MainCtrl.UserCanAdd = False
             MainCtrl.UserCanDelete = False
@@ -341,23 +201,23 @@ Public Class UMWindowRights
     ''' </summary>
     Private Sub SetTabRights(UMWindowInfo As UMWindow, obj As UIObject, UMGroupInfo As UMGroup, LicenseGroup As UMGroup)
         'Get Info for Group for Tab
-        Dim TabInfo = GetTabInfo(UMWindowInfo, obj.ObjName, UMGroupInfo)
-        Dim licTabInfo = GetHighestLicTabAccess(UMWindowInfo, obj.ObjName, LicenseGroup)
+        Dim TabInfo = _rule.GetTabInfo(UMWindowInfo, obj.ObjName, UMGroupInfo)
+        Dim licTabInfo = _rule.GetHighestLicTabAccess(UMWindowInfo, obj.ObjName, LicenseGroup)
 
         ' If either row is missing, the tab keeps its current state.
         If TabInfo Is Nothing OrElse licTabInfo Is Nothing Then Return
 
-        If licTabInfo.Access = UserRights.SchreibleseRecht Then
-            If TabInfo.Access = UserRights.KeineRechte Then
+        If licTabInfo.Access = AccessType.Edit Then
+            If TabInfo.Access = AccessType.Hidden Then
                 obj.UIElement.IsEnabled = False
-            ElseIf TabInfo.Access = UserRights.SchreibleseRecht Then
+            ElseIf TabInfo.Access = AccessType.Edit Then
                 obj.UIElement.IsEnabled = True
             End If
-        ElseIf licTabInfo.Access = UserRights.LeseRecht Then
-            If TabInfo.Access = UserRights.KeineRechte Then
+        ElseIf licTabInfo.Access = AccessType.ViewOnly Then
+            If TabInfo.Access = AccessType.Hidden Then
                 obj.UIElement.IsEnabled = False
             End If
-        ElseIf licTabInfo.Access = UserRights.KeineRechte Then
+        ElseIf licTabInfo.Access = AccessType.Hidden Then
             obj.UIElement.IsEnabled = False
         End If
     End Sub
@@ -370,44 +230,44 @@ Public Class UMWindowRights
         Dim EditButtonsCtrl = CType(obj.UIElement, EditButtonsControl)
 
         'Get Info for Group for Tab
-        Dim UMUserTabInfo = GetTabInfo(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), UMGroupInfo)
-        Dim licTabInfo = GetHighestLicTabAccess(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), LicenseGroup)
+        Dim UMUserTabInfo = _rule.GetTabInfo(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), UMGroupInfo)
+        Dim licTabInfo = _rule.GetHighestLicTabAccess(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), LicenseGroup)
 
         ' If either row is missing, the buttons keep their current settings.
         If UMUserTabInfo Is Nothing OrElse licTabInfo Is Nothing Then Return
 
-        If licTabInfo.DisableAddDelete = UMUserCanAddDelete.Kannhinzufügen_Und_Löschen Then
-            If UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen Then
+        If licTabInfo.DisableAddDelete = ButtonAccess.BothEnable Then
+            If UMUserTabInfo.DisableAddDelete = ButtonAccess.BothDisable Then
                 EditButtonsCtrl.UserCanAdd = False
                 EditButtonsCtrl.UserCanDelete = False
-            ElseIf UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Löschen Then
+            ElseIf UMUserTabInfo.DisableAddDelete = ButtonAccess.DisableAddBtn Then
                 EditButtonsCtrl.UserCanAdd = False
                 EditButtonsCtrl.UserCanDelete = True
-            ElseIf UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Hinzufügen Then
+            ElseIf UMUserTabInfo.DisableAddDelete = ButtonAccess.DisableDeleteBtn Then
                 EditButtonsCtrl.UserCanAdd = True
                 EditButtonsCtrl.UserCanDelete = False
-            ElseIf UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.Kannhinzufügen_Und_Löschen Then
+            ElseIf UMUserTabInfo.DisableAddDelete = ButtonAccess.BothEnable Then
                 EditButtonsCtrl.UserCanAdd = True
                 EditButtonsCtrl.UserCanDelete = True
             End If
-        ElseIf licTabInfo.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Löschen Then
-            If UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen OrElse
-                  UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Hinzufügen Then
+        ElseIf licTabInfo.DisableAddDelete = ButtonAccess.DisableAddBtn Then
+            If UMUserTabInfo.DisableAddDelete = ButtonAccess.BothDisable OrElse
+                  UMUserTabInfo.DisableAddDelete = ButtonAccess.DisableDeleteBtn Then
                 EditButtonsCtrl.UserCanAdd = False
                 EditButtonsCtrl.UserCanDelete = False
             Else
                 EditButtonsCtrl.UserCanAdd = False
                 EditButtonsCtrl.UserCanDelete = True
             End If
-        ElseIf licTabInfo.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Hinzufügen Then
-            If UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen OrElse UMUserTabInfo.DisableAddDelete = UMUserCanAddDelete.Kann_nur_Löschen Then
+        ElseIf licTabInfo.DisableAddDelete = ButtonAccess.DisableDeleteBtn Then
+            If UMUserTabInfo.DisableAddDelete = ButtonAccess.BothDisable OrElse UMUserTabInfo.DisableAddDelete = ButtonAccess.DisableAddBtn Then
                 EditButtonsCtrl.UserCanAdd = False
                 EditButtonsCtrl.UserCanDelete = False
             Else
                 EditButtonsCtrl.UserCanAdd = True
                 EditButtonsCtrl.UserCanDelete = False
             End If
-        ElseIf licTabInfo.DisableAddDelete = UMUserCanAddDelete.KannWederHinzufügenNochLöschen Then
+        ElseIf licTabInfo.DisableAddDelete = ButtonAccess.BothDisable Then
             EditButtonsCtrl.UserCanAdd = False
             EditButtonsCtrl.UserCanDelete = False
         End If
@@ -419,10 +279,13 @@ Public Class UMWindowRights
     ''' </summary>
     Private Sub SetElementInTabRights(UMWindowInfo As UMWindow, obj As UIObject, UMGroupInfo As UMGroup, LicenseGroup As UMGroup)
         'Get Info for Group for Tab
-        Dim UMUserTabInfo = GetTabInfo(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), UMGroupInfo)
-        Dim licTabInfo = GetHighestLicTabAccess(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), LicenseGroup)
+        Dim UMUserTabInfo = _rule.GetTabInfo(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), UMGroupInfo)
+        Dim licTabInfo = _rule.GetHighestLicTabAccess(UMWindowInfo, CommandHelper.GetTabItemName(obj.Parent), LicenseGroup)
 
-        Dim isEditable As Boolean = (UMUserTabInfo.Access = UserRights.SchreibleseRecht AndAlso licTabInfo.Access = UserRights.SchreibleseRecht)
+        ' As for the tab itself: without both rows the element keeps its state.
+        If UMUserTabInfo Is Nothing OrElse licTabInfo Is Nothing Then Return
+
+        Dim isEditable As Boolean = (UMUserTabInfo.Access = AccessType.Edit AndAlso licTabInfo.Access = AccessType.Edit)
 
         If obj.UIElement.GetType Is GetType(TextBox) Then
             CType(obj.UIElement, TextBox).IsReadOnly = Not isEditable
