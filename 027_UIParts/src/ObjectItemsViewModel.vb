@@ -142,7 +142,7 @@ Public Class ObjectItemsViewModel
 
 		If Not CurrentObjectItm Is Nothing Then
 			'Daten an den ReportServer übergeben
-			PartsManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.SelObjectKey, CurrentObjectItm.Key)
+			PartsManager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActObjectNumber, CurrentObjectItm.Key)
 		End If
 	End Sub
 
