@@ -57,6 +57,8 @@ Public Class CommandDefinitionMainControl
         If TypeOf (Sender) Is CheckBox Then
             Dim CurCheckBox As CheckBox = CType(Sender, CheckBox)
             If Me.CommandDefinitionViewModel IsNot Nothing Then
+                ' The box's row is the command whose access changed, also when the row was not selected.
+                Me.CommandDefinitionViewModel.SelectedCmd = TryCast(CurCheckBox.DataContext, Api.UMCommand)
                 Me.CommandDefinitionViewModel.ChangedCmdAccess()
             End If
         End If

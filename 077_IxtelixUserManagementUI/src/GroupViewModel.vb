@@ -431,52 +431,7 @@ Public Class GroupViewModel
                 Return
             End If
             Try
-                Dim CurrGroup = Me.CurrentGroup
-                Dim NewGrp As UMGroup = DirectCast(Me.ItemsSource, UMGroups).AddNew
-                NewGrp.Groupname = Me.NewGroupName
-                NewGrp.GroupRemarks = CurrGroup.GroupRemarks
-                NewGrp.IsGroupDefault = CurrGroup.IsGroupDefault
-                NewGrp.IsLicenseGroup = CurrGroup.IsLicenseGroup
-                ' The group is saved before the rights rows are built, and those rows take its
-                ' Key.
-                NewGrp.Save(False)
-                Me.CurrentGroup = NewGrp
-                CurrentGroupChanged()
-                ' Sets the licence baseline to the copied flag, so a later Save of this group
-                ' doesn't treat it as changed.
-                Me.IsLicenseGrpChanged = Me.CurrentGroup.IsLicenseGroup
-
-                ' Materialized before AddNew appends rows for the new group, so the loop never
-                ' walks the rows it is adding.
-                Dim GrpToCmds As List(Of UMGroupsToCommand) = (From grpTocmd In Manager.UMGroupsToCommands Where grpTocmd.GroupKey = CurrGroup.Key).ToList
-
-                For Each item In GrpToCmds
-                    If item IsNot Nothing Then
-                        Dim mNewGrpToCmd = DirectCast(Me.Manager.UMGroupsToCommands, UMGroupsToCommands).AddNew
-
-                        mNewGrpToCmd.CommandKey = item.CommandKey
-                        mNewGrpToCmd.GroupKey = NewGrp.Key
-                        mNewGrpToCmd.SysModuleNbr = item.SysModuleNbr
-                        mNewGrpToCmd.Access = item.Access
-                        mNewGrpToCmd.Save(False)
-                    End If
-                Next
-
-                Dim winToGrps As List(Of UMWindowsToGroup) = (From winTogrp In Manager.UMWindowsToGroups Where winTogrp.GroupKey = CurrGroup.Key).ToList
-
-                For Each item In winToGrps
-                    If item IsNot Nothing Then
-                        Dim mNewWinToGrp = DirectCast(Me.Manager.UMWindowsToGroups, UMWindowsToGroups).AddNew
-
-                        mNewWinToGrp.GroupKey = NewGrp.Key
-                        mNewWinToGrp.WindowKey = item.WindowKey
-                        mNewWinToGrp.TabKey = item.TabKey
-                        mNewWinToGrp.SysModuleNbr = item.SysModuleNbr
-                        mNewWinToGrp.Access = item.Access
-                        mNewWinToGrp.DisableAddDelete = item.DisableAddDelete
-                        mNewWinToGrp.Save(False)
-                    End If
-                Next
+                CopyGroup()
 
                 ' A True DialogResult makes ShowDialog in OpenCopyCurrentGroupWin return True,
                 ' which shows the success message.
@@ -489,6 +444,59 @@ Public Class GroupViewModel
             End Try
 
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Copies the current group under NewGroupName with its command and window rights, and makes
+    ''' the copy the current group. No WPF type, so the copy runs without a window.
+    ''' </summary>
+    Friend Sub CopyGroup()
+        Dim CurrGroup = Me.CurrentGroup
+        Dim NewGrp As UMGroup = DirectCast(Me.ItemsSource, UMGroups).AddNew
+        NewGrp.Groupname = Me.NewGroupName
+        NewGrp.GroupRemarks = CurrGroup.GroupRemarks
+        NewGrp.IsGroupDefault = CurrGroup.IsGroupDefault
+        NewGrp.IsLicenseGroup = CurrGroup.IsLicenseGroup
+        ' The group is saved before the rights rows are built, and those rows take its
+        ' Key.
+        NewGrp.Save(False)
+        Me.CurrentGroup = NewGrp
+        CurrentGroupChanged()
+        ' Sets the licence baseline to the copied flag, so a later Save of this group
+        ' doesn't treat it as changed.
+        Me.IsLicenseGrpChanged = Me.CurrentGroup.IsLicenseGroup
+
+        ' Materialized before AddNew appends rows for the new group, so the loop never
+        ' walks the rows it is adding.
+        Dim GrpToCmds As List(Of UMGroupsToCommand) = (From grpTocmd In Manager.UMGroupsToCommands Where grpTocmd.GroupKey = CurrGroup.Key).ToList
+
+        For Each item In GrpToCmds
+            If item IsNot Nothing Then
+                Dim mNewGrpToCmd = DirectCast(Me.Manager.UMGroupsToCommands, UMGroupsToCommands).AddNew
+
+                mNewGrpToCmd.CommandKey = item.CommandKey
+                mNewGrpToCmd.GroupKey = NewGrp.Key
+                mNewGrpToCmd.SysModuleNbr = item.SysModuleNbr
+                mNewGrpToCmd.Access = item.Access
+                mNewGrpToCmd.Save(False)
+            End If
+        Next
+
+        Dim winToGrps As List(Of UMWindowsToGroup) = (From winTogrp In Manager.UMWindowsToGroups Where winTogrp.GroupKey = CurrGroup.Key).ToList
+
+        For Each item In winToGrps
+            If item IsNot Nothing Then
+                Dim mNewWinToGrp = DirectCast(Me.Manager.UMWindowsToGroups, UMWindowsToGroups).AddNew
+
+                mNewWinToGrp.GroupKey = NewGrp.Key
+                mNewWinToGrp.WindowKey = item.WindowKey
+                mNewWinToGrp.TabKey = item.TabKey
+                mNewWinToGrp.SysModuleNbr = item.SysModuleNbr
+                mNewWinToGrp.Access = item.Access
+                mNewWinToGrp.DisableAddDelete = item.DisableAddDelete
+                mNewWinToGrp.Save(False)
+            End If
+        Next
     End Sub
 #End Region 'CopyCurrentGroupCommand
 #End Region 'Implementations

@@ -76,27 +76,42 @@ Public Class LoginViewModel
     End Sub
 
     Friend Function CheckLogin(win As Window) As Boolean
+        Dim isInactive As Boolean
+        If Not SignIn(isInactive) Then
+            If isInactive Then
+                MessageBox.Show(UserManagementStrings.MsgInactiveUser, UserManagementStrings.TitleInactiveUser, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            End If
+            Return False
+        End If
+        win.DialogResult = True
+        win.Close()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Sets LoggedUser to the user the typed login names: a directory user when it is the current
+    ''' Windows account, any other user when the password matches. An inactive user is refused
+    ''' (isInactive True). No WPF type, so the rule runs without a window.
+    ''' </summary>
+    Friend Function SignIn(ByRef isInactive As Boolean) As Boolean
+        isInactive = False
         If Not IsUserADLogin Then
             Dim usr = Manager.UMUsers.FirstOrDefault(Function(User) User.Login = UserName AndAlso User.IsADLogin)
             If usr Is Nothing OrElse Not IsCurrentWindowsAccount(usr.Login) Then Return False
             If usr.IsInactiv Then
-                MessageBox.Show(UserManagementStrings.MsgInactiveUser, UserManagementStrings.TitleInactiveUser, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                isInactive = True
                 Return False
             End If
             Manager.LoggedUser = usr
-            win.DialogResult = True
-            win.Close()
             Return True
         End If
         Dim user2 = Manager.UMUsers.FirstOrDefault(Function(User) User.Login = UserName AndAlso User.Password = UserPassword)
         If user2 Is Nothing Then Return False
         If user2.IsInactiv Then
-            MessageBox.Show(UserManagementStrings.MsgInactiveUser, UserManagementStrings.TitleInactiveUser, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            isInactive = True
             Return False
         End If
         Manager.LoggedUser = user2
-        win.DialogResult = True
-        win.Close()
         Return True
     End Function
 

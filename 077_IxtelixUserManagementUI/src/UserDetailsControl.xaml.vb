@@ -95,6 +95,8 @@ Public Class UserDetailsControl
         If TypeOf (sender) Is CheckBox AndAlso CType(sender, CheckBox).DataContext IsNot Nothing AndAlso
            TypeOf (CType(sender, CheckBox).DataContext) Is IUMRow Then
             If Me.UserViewModel IsNot Nothing Then
+                ' The box's row is the company whose access changed, also when the row was not selected.
+                Me.UserViewModel.SelectedCompany = CType(CType(sender, CheckBox).DataContext, IUMRow)
                 Me.UserViewModel.ChangeSelectionCompany()
             End If
 
