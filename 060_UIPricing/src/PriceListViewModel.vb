@@ -353,7 +353,7 @@ Public Class PriceListViewModel
     End Property
 
     Private Sub OpenCopyWin()
-        WindowsManager.OpenWindow(Of CopyPriceListDetsWindow)(Me, False, "", Nothing, Nothing)
+        Common.WindowsManager.OpenWindow(Of CopyPriceListDetsWindow)(Me, False, "", Nothing, Nothing)
         ' Presets the copy's start date to the source row's start.
         Me.NewCopyValidFrom = SelectedPriceListDet.ValidFrom
     End Sub
