@@ -1,5 +1,6 @@
 ''' <summary>
-''' Display only: the labels bind to Item, Packaging, Rent and DocumentParameter on the DataContext.
+''' The tabs of the VAT converter, one per kind of item (VatConverterViewModel.SelectedTabIndex),
+''' each showing ConverterDetailsControl.
 ''' </summary>
 Public Class VatConverterControl
 
