@@ -84,10 +84,10 @@ Public Class PriceListDet
     <Browsable(False)> _
     Public Property PartKey() As System.Nullable(Of System.Guid)
         Get
-            Return GetRowValue(Of System.Nullable(Of System.Guid))("PartKey")
+            Return GetRowValue(Of System.Nullable(Of System.Guid))("PartsKey")
         End Get
         Set(ByVal Value As System.Nullable(Of System.Guid))
-            SetRowValue(Of System.Nullable(Of System.Guid))("PartKey", Value, "Part")
+            SetRowValue(Of System.Nullable(Of System.Guid))("PartsKey", Value, "Part")
         End Set
     End Property
 
@@ -132,10 +132,10 @@ Public Class PriceListDet
     <Browsable(False)> _
     Public Property ObjectItemKey() As System.Nullable(Of System.Guid)
         Get
-            Return GetRowValue(Of System.Nullable(Of System.Guid))("ObjectItemKey")
+            Return GetRowValue(Of System.Nullable(Of System.Guid))("ObjectItemsKey")
         End Get
         Set(ByVal Value As System.Nullable(Of System.Guid))
-            SetRowValue(Of System.Nullable(Of System.Guid))("ObjectItemKey", Value, "ObjectItem")
+            SetRowValue(Of System.Nullable(Of System.Guid))("ObjectItemsKey", Value, "ObjectItem")
         End Set
     End Property
 
