@@ -5,6 +5,7 @@ Imports Ixtelix.Data.Info
 Imports Ixtelix.Core
 Module ParameterDetailExtensions
 #Region "methods"
+    <Runtime.CompilerServices.Extension>
     Friend Function CreateSqlStmntForTableCbo(parameterDetail As ParameterDetail, wrapText As Boolean) As String
         If parameterDetail Is Nothing Then
             Throw New ArgumentNullException(NameOf(parameterDetail))
@@ -305,7 +306,7 @@ Module ParameterDetailExtensions
             queryBuilder.Append(" ")
 
             If item.SelReturnVal.StartsWith("@") Then
-                If provider = ProviderName.MicrosoftDataSqlClient Then
+                If provider = ProviderName.Sql Then
                     queryBuilder.Append(item.SelReturnVal)
                 Else
                     queryBuilder.Append("?")

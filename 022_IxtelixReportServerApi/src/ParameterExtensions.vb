@@ -16,6 +16,7 @@ Friend Module ParameterExtensions
   ''' table combo box. Any failure inside is rethrown as InvalidOperationException, with the
   ''' original exception as the inner exception.
   ''' </summary>
+  <Runtime.CompilerServices.Extension>
   Public Function GetItemsSource(parameter As Parameter) As DataTable
     If parameter Is Nothing Then
       Throw New ArgumentNullException(NameOf(parameter))
@@ -97,10 +98,10 @@ Friend Module ParameterExtensions
         Else
           p.DbType = DirectCast(parameter.Manager.RepDataDBInfo.GetProviderDbType("varchar"), DbType)
         End If
-        ' Only SqlOLEDBProvider gets named parameters, using the variable name such as
+        ' Only Sql (SqlClient, whose statement names them, see CreateWhereFromDetSel) gets named parameters, using the variable name such as
         ' "@ActualDate". The other providers get "?" placeholders, so values bind by their
         ' position in the list, which follows the order of ParamDetSelections.
-        If provider = ProviderName.SqlOLEDBProvider Then
+        If provider = ProviderName.Sql Then
           p.ParameterName = sel.SelReturnVal
         Else
           p.ParameterName = "?"
@@ -118,6 +119,7 @@ Friend Module ParameterExtensions
   ''' Only table combo box types produce SQL. Every other type, a missing type or a missing detail
   ''' yields an empty string.
   ''' </summary>
+  <Runtime.CompilerServices.Extension>
   Public Function CreateSqlString(parameter As Parameter, Optional wrapText As Boolean = False) As String
     If parameter Is Nothing Then
       Throw New ArgumentNullException(NameOf(parameter))

@@ -959,7 +959,7 @@ Public Class ReportServerManager
         If _variables Is Nothing Then
             _variables = New Variables
             If Me.ParameterTypes.Count <> 0 Then
-                For Each itm As ParameterType In (From itm1 As ParameterType In Me.ParameterTypes Where itm1.ParType = ParameterType.ParameterTypes.Variable).ToList
+                For Each itm As ParameterType In (From itm1 As ParameterType In Me.ParameterTypes Where itm1.ParType = ParType.Variable).ToList
                     _variables.Add(itm.AppVarName, itm.DefaultValue)
                 Next
             End If
@@ -979,7 +979,7 @@ Public Class ReportServerManager
             'RemoveMissing
             If Me.ParameterTypes.Count > 0 Then
                 'AddMissing
-                For Each itm As ParameterType In (From itm1 As ParameterType In Me.ParameterTypes Where itm1.ParType = ParameterType.ParameterTypes.Variable).ToList
+                For Each itm As ParameterType In (From itm1 As ParameterType In Me.ParameterTypes Where itm1.ParType = ParType.Variable).ToList
                     If Not _variables.ContainsKey(itm.AppVarName) Then
                         _variables.Add(itm.AppVarName, itm.DefaultValue)
                     End If

@@ -20,7 +20,7 @@ Friend Class SourceCodeGeneration
 
 
         For Each item As ParameterType In paramsTypes
-            If item.ParType = ParameterTypeEnum.Variable Then
+            If item.ParType = ParType.Variable Then
                 Dim field1 As New CodeMemberField(enumTypeName, RemoveFirstSymbol(item.AppVarName))
                 Dim builder1 As New StringBuilder
                 builder1.AppendLine("<summary>")

@@ -32,4 +32,13 @@ Public Module TypeExtensions
         Return If(Nullable.GetUnderlyingType(t), t) Is GetType(Date)
     End Function
 
+    ''' <summary>
+    ''' Entfernt openChar am Anfang und closeChar am Ende, wenn der Text von beiden eingefasst ist.
+    ''' </summary>
+    <Extension()>
+    Public Function RemoveBrackets(value As String, openChar As Char, closeChar As Char) As String
+        If value Is Nothing OrElse value.Length < 2 OrElse value(0) <> openChar OrElse value(value.Length - 1) <> closeChar Then Return value
+        Return value.Substring(1, value.Length - 2)
+    End Function
+
 End Module
