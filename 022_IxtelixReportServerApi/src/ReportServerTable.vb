@@ -13,9 +13,18 @@ Public MustInherit Class ReportServerTable(Of T As {New, ReportServerRow})
         MyBase.New(manager, Nothing, Nothing, Nothing, noLoadData, False)
     End Sub
 
+    ''' <summary>
+    ''' A child list of sourceList. The source is loaded first: loading it while the child list reads
+    ''' it would fill the child list twice.
+    ''' </summary>
     Protected Sub New(manager As ReportServerManager, getList As Func(Of IEnumerable(Of T)), sourceList As DataTableObject(Of T))
-        MyBase.New(manager, getList, Nothing, sourceList)
+        MyBase.New(manager, getList, Nothing, Loaded(sourceList))
     End Sub
+
+    Private Shared Function Loaded(list As DataTableObject(Of T)) As DataTableObject(Of T)
+        If list IsNot Nothing AndAlso list.Count < 0 Then Return Nothing
+        Return list
+    End Function
 
     Protected Sub New(manager As ReportServerManager, filteredList As IEnumerable(Of T), sort As String, sourceList As DataTableObject(Of T))
         MyBase.New(manager, filteredList, sort, sourceList)
