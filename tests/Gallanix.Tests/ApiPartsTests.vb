@@ -1,0 +1,108 @@
+#If API_APPLICATION Then
+' Kept out of the build with ApiTests.vb until 010_Api compiles; then drop this #If/#End If pair
+' and reference 002_ApiParts/src/ApiParts.vbproj from the test project.
+Imports Api.Parts
+Imports Ixtelix.Data
+Imports Ixtelix.Data.Core
+Imports Xunit
+
+Public Class ApiPartsTests
+
+    Private Shared ReadOnly Tables As String() = {"tblParts", "tblTaxes", "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblObjectItemsToParts"}
+    Private Shared tablesCreated As Boolean
+    Private ReadOnly TaxKey As Guid = Guid.NewGuid()
+
+    Public Sub New()
+        If Not tablesCreated Then
+            TestDb.CreateTables(Tables)
+            tablesCreated = True
+        End If
+        For Each tbl In Tables
+            TestDb.Execute("DELETE FROM [" & tbl & "]")
+        Next
+        TestDb.Execute($"INSERT INTO [tblTaxes] ([Key], [TaxCode], [Pct]) VALUES ('{TaxKey}', 'N81', 8.1)")
+    End Sub
+
+    Private Shared Function Connected() As Api.Application
+        Dim app As New Api.Application()
+        Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+        Return app
+    End Function
+
+    <Fact>
+    Public Sub Part_EachPriceFollowsTheOtherThroughItsTaxRate()
+        Dim part As Part = Connected().PartsManager.Parts.AddNew()
+        part.TaxCodeER = TaxKey
+        part.EndPriceExcl = 100D
+        Assert.Equal(108.1D, part.EndPriceIncl)
+        part.EndPriceIncl = 54.05D
+        Assert.Equal(50D, part.EndPriceExcl)
+
+        ' Purchase side: inclusive prices are rounded to 5 centimes, exclusive ones to the centime.
+        part.TaxCodeA = TaxKey
+        part.CpExcl = 20D
+        Assert.Equal(21.6D, part.CpIncl)
+        part.CpIncl = 10D
+        Assert.Equal(9.25D, part.CpExcl)
+    End Sub
+
+    <Fact>
+    Public Sub ObjectItemWithLinkedPart_IsCheckedSavedReadBackAndKeepsThePartUntilUnlinked()
+        Dim typeKey = Guid.NewGuid(), itemTypeKey = Guid.NewGuid(), identKey = Guid.NewGuid()
+        TestDb.Execute($"INSERT INTO [tblObjectTypes] ([Key], [DesType]) VALUES ('{typeKey}', 'Mulde')")
+        TestDb.Execute($"INSERT INTO [tblObjectItemTypes] ([Key], [ObItemDesc]) VALUES ('{itemTypeKey}', 'Einzelbehälter')")
+        TestDb.Execute($"INSERT INTO [tblObjectIdentifiers] ([Key], [Desc]) VALUES ('{identKey}', 'RFID')")
+        Dim pm = Connected().PartsManager
+        Dim part = pm.Parts.AddNew()
+        part.PartNr = "P1"
+        part.Partdesc1D = "Leerung"
+        part.TaxCodeER = TaxKey
+        Assert.True(part.Save())
+
+        ' Type, content and identification are required.
+        Dim item = pm.ObjectItems.AddNew()
+        item.ObjectIDMan = "M001"
+        Assert.False(item.Save())
+        item.ObjectTypeKey = typeKey
+        item.ObjectItemTypeKey = itemTypeKey
+        item.ObjectIdentifierKey = identKey
+        Assert.True(item.Save())
+        item.ObjectItemsToParts.AddNew().PartKey = part.Key
+        Assert.True(item.ObjectItemsToParts.Save())
+
+        Dim pm2 = Connected().PartsManager
+        Dim back = pm2.ObjectItems.ItemByUk("M001")
+        Assert.Equal("Mulde", back.ObjectType.DesType)
+        Assert.Equal("RFID", back.ObjectIdentifier.Desc)
+        Assert.Equal("P1", back.ObjectItemsToParts.Single().Part.PartNr)
+
+        ' A second container with the same number is refused.
+        Dim twin = pm2.ObjectItems.AddNew()
+        twin.ObjectIDMan = "m001"
+        twin.ObjectTypeKey = typeKey
+        twin.ObjectItemTypeKey = itemTypeKey
+        twin.ObjectIdentifierKey = identKey
+        Assert.False(twin.Save())
+        twin.Delete()
+
+        ' The part stays while a container still lists it.
+        Dim linked = pm2.Parts.Find("P1")
+        Assert.False(CanDeleteDependencyDataHelper.CanDeleteDependencyData(linked).CanDelete)
+        back.ObjectItemsToParts.Remove(back.ObjectItemsToParts.Single())
+        Assert.True(back.ObjectItemsToParts.Save())
+        Dim deps = CanDeleteDependencyDataHelper.CanDeleteDependencyData(linked)
+        Assert.True(deps.CanDelete)
+        Assert.True(CanDeleteDependencyDataHelper.DeleteDependencyData(linked, deps))
+        Assert.Equal(0, Count("tblParts"))
+        Assert.Equal(0, Count("tblObjectItemsToParts"))
+        Assert.Equal(1, Count("tblObjectItems"))
+    End Sub
+
+    Private Shared Function Count(table As String) As Integer
+        Using conn = TestDb.Open(), cmd As New System.Data.Odbc.OdbcCommand("SELECT COUNT(*) FROM [" & table & "]", conn)
+            Return Convert.ToInt32(cmd.ExecuteScalar())
+        End Using
+    End Function
+
+End Class
+#End If
