@@ -273,6 +273,7 @@ Public Module AppSettingsHelper
 #End Region
 
 #Region "System Param 142 PartDefTaxCodeEK"
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetPartDefTaxCodeEK(ByVal appSettingsMngr As AppSettingsManager) As String
         If (appSettingsMngr Is Nothing) Then Throw New ArgumentNullException("appSettingsMngr")
         Const MybSysParamInternCode As Integer = 142
