@@ -45,7 +45,7 @@ Public Class DocDetail
       ' IsDgCellReadOnly is always the inverse of this flag, so all three must be changed
       ' together.
       Select Case LineType
-        Case LineType.Article, LineType.Manual, LineType.ObjectItem
+        Case LineType.Article, LineType.ArticleManual, LineType.ObjectItem
           Return True
         Case Else
           Return False
@@ -57,7 +57,7 @@ Public Class DocDetail
     Get
       Select Case LineType
         Case Invoice.LineType.Article,
-         Invoice.LineType.Manual,
+         Invoice.LineType.ArticleManual,
          Invoice.LineType.ObjectItem
           Return False
         Case Else
@@ -75,7 +75,7 @@ Public Class DocDetail
   Public ReadOnly Property CanSetPosiNbr As Boolean
     Get
       Select Case LineType
-        Case Invoice.LineType.Article, LineType.Manual, Invoice.LineType.ObjectItem
+        Case Invoice.LineType.Article, LineType.ArticleManual, Invoice.LineType.ObjectItem
           Return True
         Case Else
           Return False
@@ -108,6 +108,7 @@ Public Class DocDetail
 
   Private _partMngr As Api.Parts.PartsManager
   Private _myList As DocDetails
+  Private detCalcInProgress As Boolean
   ''' <summary>
   ''' This is Nothing when the row is not held in a DocDetails collection. Every list step in this
   ''' class is then skipped. A successful cast is cached. A failed one is retried on the next

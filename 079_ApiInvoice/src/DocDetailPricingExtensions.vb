@@ -29,6 +29,7 @@ Friend Module DocDetailPricingExtensions
     ''' First we try if the address has a price, if not we try if there is a global price.
     ''' If we have no price until now we use the price from the part itself.
     ''' </remarks>
+    <Runtime.CompilerServices.Extension>
     Friend Sub GetPartDocDetailPrice(docDetail As DocDetail)
         ' Any failure, including argument checks inside the helpers, leaves here as an
         ' InvalidOperationException that wraps the original. Exceptions from the address
@@ -45,7 +46,7 @@ Friend Module DocDetailPricingExtensions
             Dim invDate As Date = docDetail.DocHdr.InvDate.GetValueOrDefault
             If docDetail.Part Is Nothing Then Return
 
-            Dim priceListType As PLType = PLType.Part
+            Dim priceListType As PLType = PLType.Article
 
             ' Try using address prices
 
@@ -106,6 +107,7 @@ Friend Module DocDetailPricingExtensions
     ''' First we try if the address has a price, if not we try if there is a global price.
     ''' If we have no price until now we use the price from the object item itself.
     ''' </remarks>
+    <Runtime.CompilerServices.Extension>
     Friend Sub GetObjectItemDocDetailPrice(docDetail As DocDetail)
         Try
             If docDetail Is Nothing Then Return
@@ -478,7 +480,7 @@ Friend Module DocDetailPricingExtensions
             Case PLType.ObjectItem
                 Return GetPriceListDetsByObjItm(priceList, docDetail, invDate)
 
-            Case PLType.Part
+            Case PLType.Article
                 Return GetPriceListDetsByPart(priceList, docDetail, invDate)
 
             ' Price lists of any other PLType yield no entry, as if the list were empty.

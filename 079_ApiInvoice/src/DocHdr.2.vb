@@ -139,7 +139,7 @@ Partial Public Class DocHdr
     <DataAnnotations.Display(Name:="Key", ShortName:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
     <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsPrimaryKey:=True)>
     <DataAnnotations.Editable(True)> <Browsable(False)>
-    Public ReadOnly Property Key As Guid Implements IDocHdr.Key
+    Public ReadOnly Property Key As Guid
         Get
             Return GetRowValue(Of Guid)("Key")
         End Get
@@ -166,7 +166,7 @@ Partial Public Class DocHdr
     <DataAnnotations.Display(Name:="Dokumententypschlüssel", Description:="Doctype like Invoice, Order, deliverypaper", ShortName:="Dokumententypschlüssel", Prompt:="Schlüssel zu Dokumententyp", AutoGenerateField:=False, AutoGenerateFilter:=False, Order:=2)>
     <EntityMemberMetadata(FieldName:="DocTypeKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblDocType", PkFieldName:="Key")>
     <DataAnnotations.Editable(True)> <Browsable(True)>
-    Public ReadOnly Property [DocType] As DocType Implements IDocHdr.DocType
+    Public ReadOnly Property [DocType] As DocType
         Get
             If GetRelObject(Of DocType)("DocType") Is Nothing Then
                 ' Without a manager, Nothing is returned and nothing is cached. A later read can

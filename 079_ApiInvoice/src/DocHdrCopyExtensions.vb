@@ -125,6 +125,7 @@ Public Module DocHdrCopyExtensions
     ''' <remarks>
     ''' es wird nur der Kopf und ein Änderungsdatum ergänzt
     ''' </remarks>
+    <Runtime.CompilerServices.Extension>
     Friend Function CopyFromHist(ByVal histDoc As DocHdrHist) As DocHdr
         If histDoc Is Nothing Then Throw New ArgumentNullException(NameOf(histDoc))
 

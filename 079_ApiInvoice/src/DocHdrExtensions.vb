@@ -7,6 +7,7 @@ Module DocHdrExtensions
 
 #Region "Methods"
 
+	<Runtime.CompilerServices.Extension>
 	Friend Function GetNumber(ByVal docHdr As DocHdr) As String
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -17,6 +18,7 @@ Module DocHdrExtensions
 		Return docHdr.DocNr
 	End Function
 
+	<Runtime.CompilerServices.Extension>
 	Friend Sub CalculatePayTerm(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -31,6 +33,7 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Übernimmt die Sprache aus einem Invoice Adress Datensatzt in die Rechnungs (Doc) Kopfdaten.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub TakeLanguageFromInvAdr(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -44,6 +47,7 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Übernimmt die Header- und Footertexte aus einem Invoice Adress Datensatz in die Rechnungs (Doc) Kopfdaten.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub TakeTextsFromInvAdr(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -66,6 +70,7 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Übernimmt die Header- und Footertexte aus dem DocParam in die Rechnungs (Doc) Kopfdaten.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub TakeTextsFromDocParam(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -81,6 +86,7 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Übernimmt Versand Infos von der Invoice Adresse in den Invoice Header.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub TakeEMailFromInvAdress(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -95,6 +101,7 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Übernimmt default Werte vom Belegtyp.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub TakeValuesFromDocType(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -106,6 +113,7 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Übernimmt Zu- und Abschlag aus dem Belegparameter.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub TakeAdditionsAndDeductions(ByVal docHdr As DocHdr, docParam As DocParam)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 		If (docParam Is Nothing) Then Throw New ArgumentNullException(NameOf(docParam))
@@ -125,11 +133,12 @@ Module DocHdrExtensions
 	''' <summary>
 	''' Update der Infos für Ausgabe der Dokumente im Doc sind in der IdentReport.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub UpdateReportServerVariables(ByVal docHdr As DocHdr)
 		With docHdr.Manager.Application.ReportServer
-			.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.IdentReportNumber, docHdr.Key)
-			.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.DocActNr, docHdr.DocNr)
-			.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.InvoiceRunNbr, docHdr.InvoiceRunNbr)
+			.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActDocument, docHdr.Key)
+			.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActInvNumber, docHdr.DocNr)
+			.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActInvRunNumber, docHdr.InvoiceRunNbr)
 		End With
 	End Sub
 
@@ -157,6 +166,7 @@ Module DocHdrExtensions
 		If (docHdr.DocParam IsNot Nothing) Then docHdr.DocParam.CheckActualNumbers(resetList)
 	End Sub
 
+	<Runtime.CompilerServices.Extension>
 	Friend Function RemoveInstallFeeCharged(ByVal docHdr As DocHdr) As Boolean
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -177,6 +187,7 @@ Module DocHdrExtensions
 		Return (True)
 	End Function
 
+	<Runtime.CompilerServices.Extension>
 	Friend Function ResetInvoicedCleaneds(ByVal docHdr As DocHdr) As Boolean
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -197,6 +208,7 @@ Module DocHdrExtensions
 		Return (True)
 	End Function
 
+	<Runtime.CompilerServices.Extension>
 	Friend Function ResetInvoicedWasteDatas(ByVal docHdr As DocHdr) As Boolean
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -235,6 +247,7 @@ Module DocHdrExtensions
 	''' Each detail is recalculated and saved before the sum, because the sum reads the detail
 	''' totals and VAT amounts.
 	''' </summary>
+	<Runtime.CompilerServices.Extension>
 	Friend Sub RecalculateEverything(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
@@ -246,6 +259,7 @@ Module DocHdrExtensions
 		docHdr.Save(False)
 	End Sub
 
+	<Runtime.CompilerServices.Extension>
 	Friend Sub CalculateSum(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 

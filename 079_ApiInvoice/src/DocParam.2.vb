@@ -512,13 +512,15 @@ Partial Public Class DocParam : Inherits DataRowObject(Of InvoiceManager) : Impl
         End Set
     End Property
 
-    Public WriteOnly Property Tax3 As Object Implements IVatConvertion.Tax3
+    Public Property Tax3 As Object Implements IVatConvertion.Tax3
+        Get
+            Return AdditionsVat
+        End Get
         Set(value As Object)
             ' TryCast turns any value that is not a Tax into Nothing instead of throwing.
             ' Strings, numbers and Nothing all end up on the Guid.Empty branch.
             Dim ff As Tax = TryCast(value, Tax)
-            ' A non-Tax value stores Guid.Empty, never a null key. Tax3 has no getter, so the
-            ' only trace of the value is the key written here.
+            ' A non-Tax value stores Guid.Empty, never a null key.
             AdditionsVatKey = If(ff Is Nothing, Guid.Empty, ff.Key)
 
 

@@ -762,13 +762,13 @@ LookNotExists:
 
 #Region "Old Compatibility"
 
-    Public ReadOnly Property Name As String
+    Public ReadOnly Property Name As String Implements IVatConvertion.Name
         Get
             Return ParamName
         End Get
     End Property
 
-    Public Property Tax1 As Object
+    Public Property Tax1 As Object Implements IVatConvertion.Tax1
         Get
             Return InstFeeVAT
         End Get
@@ -778,19 +778,13 @@ LookNotExists:
         End Set
     End Property
 
-    Public Property Tax2 As Object
+    Public Property Tax2 As Object Implements IVatConvertion.Tax2
         Get
             Return DefTax
         End Get
         Set(value As Object)
             DefTaxKey = If(TryCast(value, Tax)?.Key, Guid.Empty)
         End Set
-    End Property
-
-    Public ReadOnly Property Tax3 As Object
-        Get
-            Return AdditionsVat
-        End Get
     End Property
 
 #End Region 'Old Compatibility

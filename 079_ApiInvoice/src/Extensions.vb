@@ -26,6 +26,7 @@ Module DocParamExtensions
     ''' </summary>
     ''' <param name="docParam"></param>
     ''' <returns>Debitorentyp</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetCustTypeNr(docParam As DocParam) As Integer
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
 
@@ -42,6 +43,7 @@ Module DocParamExtensions
     ''' Bestimmen des Debitorentyps aus den Applikationseinstellungen.
     ''' </summary>
     ''' <param name="docParam"></param>
+    <Runtime.CompilerServices.Extension>
     Friend Sub SetCustTypeNr(docParam As DocParam, value As Integer)
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
 
@@ -59,6 +61,7 @@ Module DocParamExtensions
     ''' </summary>
     ''' <param name="docParam"></param>
     ''' <returns>Letzte genutzte Beleg- oder Rechnungs- oder Gutschriftennummer. -1 bei Fehler</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetLastUsedNumber(docParam As DocParam, searchBy As DocSearchBy, Optional resetList As Boolean = False) As Integer
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
 
@@ -101,6 +104,7 @@ Module DocParamExtensions
     ''' <param name="searchBy"></param>
     ''' <param name="number"></param>
     ''' <returns>TRUE = Nummer existiert</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function ExistsNumber(docParam As DocParam,
                                  searchBy As DocSearchBy,
                                  number As String,
@@ -124,6 +128,7 @@ Module DocParamExtensions
     ''' <param name="searchBy"></param>
     ''' <param name="number"></param>
     ''' <returns>TRUE = Nummer existiert</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function ExistsNumberServer(docParam As DocParam, searchBy As DocSearchBy, number As String) As Boolean
         If docParam Is Nothing Then Return False
         If String.IsNullOrWhiteSpace(number) Then Return False
@@ -151,6 +156,7 @@ Module DocParamExtensions
     ''' <param name="searchBy">InvNumbers, DocNumbers, AccNumbers oder alle</param>
     ''' <param name="forGaps">True = Zeitraum der Prüfung auf übersprungene Nummern / False = Wiederholungsperiode</param>
     ''' <returns>Liste von Nummern</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetUsedNumbers(docParam As DocParam, searchBy As DocSearchBy, Optional forGaps As Boolean = False) As List(Of Integer)
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
 
@@ -249,6 +255,7 @@ Module DocParamExtensions
     ''' </summary>
     ''' <param name="docParam"></param>
     ''' <returns>Header line 1.</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetHeaderText1(docParam As DocParam) As String
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
         Dim result As String = ""
@@ -266,6 +273,7 @@ Module DocParamExtensions
     ''' </summary>
     ''' <param name="docParam"></param>
     ''' <returns>Header line 2.</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetHeaderText2(docParam As DocParam) As String
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
         Dim result As String = ""
@@ -283,6 +291,7 @@ Module DocParamExtensions
     ''' </summary>
     ''' <param name="docParam"></param>
     ''' <returns>Footer line 1.</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetFooterText1(docParam As DocParam) As String
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
         Dim footerText As String = ""
@@ -300,6 +309,7 @@ Module DocParamExtensions
     ''' </summary>
     ''' <param name="docParam"></param>
     ''' <returns>Footer line 2.</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetFooterText2(docParam As DocParam) As String
         If docParam Is Nothing Then Throw New ArgumentNullException("docParam")
         Dim footerText As String = ""
@@ -328,6 +338,7 @@ Module InvoiceRunExtensions
     ''' </summary>
     ''' <param name="invRunType">Integer</param>
     ''' <returns>String</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetInvRunTypeName(invRunType As InvoiceRunType) As String
         ' Values without a case, including undefined integers cast to the enum, show as
         ' "Unbekannt".
@@ -344,6 +355,7 @@ Module InvoiceRunExtensions
     ''' </summary>
     ''' <param name="runStatus">Integer</param>
     ''' <returns>String</returns>
+    <Runtime.CompilerServices.Extension>
     Friend Function GetInvRunStatusName(runStatus As InvRunStatus) As String
         ' Only Open and Closed have names. Every other value shows as "Unbekannt".
         Select Case runStatus
