@@ -9,6 +9,7 @@ using System.Linq;
 using System.Resources;
 using Ixtelix.Core;
 using Ixtelix.Data.Core;
+using Ixtelix.Data.Info;
 using Ixtelix.Entity.DBShema;
 
 namespace Ixtelix.Data
@@ -30,6 +31,7 @@ namespace Ixtelix.Data
         private bool _transactionOpenedConnection;
         private string _dbdfFilePath;
         private DBVersion _dbdfVersion;
+        private SysDBInfo _sysDBInfo;
 
         public event PropertyChangedEventHandler PropertyChanged;
         public event PropertyChangingEventHandler PropertyChanging;
@@ -58,6 +60,8 @@ namespace Ixtelix.Data
             {
                 if (_transaction != null) throw new InvalidOperationException("Die Verbindung kann während einer Transaktion nicht gewechselt werden.");
                 _connection?.Dispose();
+                _sysDBInfo?.Dispose();
+                _sysDBInfo = null;
                 OnPropertyChanging(nameof(ConnectionString));
                 _providerName = providerName;
                 _connectionString = connectionString;
@@ -66,6 +70,12 @@ namespace Ixtelix.Data
             }
             DestroyDS();
         }
+
+        /// <summary>
+        /// The database's info table (application versions, imported files), on the data set's
+        /// provider and connection string.
+        /// </summary>
+        public SysDBInfo SysDBInfo => _sysDBInfo ?? (_sysDBInfo = new SysDBInfo(_providerName, _connectionString));
 
         private DbConnection GetOpenableConnection()
         {
@@ -236,6 +246,40 @@ namespace Ixtelix.Data
             cmd.CommandTimeout = commandTimeout;
             cmd.Transaction = _transaction;
             return cmd.ExecuteReader(opened ? CommandBehavior.CloseConnection : CommandBehavior.Default);
+        }
+
+        /// <summary>
+        /// Runs a statement in the running transaction with the values as parameters; {0}, {1}, …
+        /// in the statement mark them. A binary value (or Nothing) is passed as binary.
+        /// </summary>
+        internal object ExecuteWithParameters(string sqlFormat, bool scalar, params object[] values)
+        {
+            DbConnection conn = GetOpenableConnection();
+            bool opened = conn.State != ConnectionState.Open;
+            if (opened) conn.Open();
+            try
+            {
+                using (DbCommand cmd = conn.CreateCommand())
+                {
+                    var markers = new object[values.Length];
+                    for (int i = 0; i < values.Length; i++)
+                    {
+                        DbParameter p = cmd.CreateParameter();
+                        p.ParameterName = "@p" + i;
+                        if (values[i] == null || values[i] is byte[]) p.DbType = DbType.Binary;
+                        p.Value = values[i] ?? DBNull.Value;
+                        cmd.Parameters.Add(p);
+                        markers[i] = _providerName == ProviderName.Sql ? p.ParameterName : "?";
+                    }
+                    cmd.CommandText = string.Format(CultureInfo.InvariantCulture, sqlFormat, markers);
+                    cmd.Transaction = _transaction;
+                    return scalar ? cmd.ExecuteScalar() : cmd.ExecuteNonQuery();
+                }
+            }
+            finally
+            {
+                if (opened) conn.Close();
+            }
         }
 
         #endregion

@@ -15,14 +15,14 @@ namespace Ixtelix.Data
     /// tracks its changes and saves, deletes and cancels them through its table's data set.
     /// A row created on its own keeps its values until a table takes it in (AddNew, Add).
     /// </summary>
-    public abstract class DataRowObject : IDataRowObject, INotifyPropertyChanged, INotifyPropertyChanging, IEditableObject, IDataErrorInfo, IDisposable
+    public abstract class DataRowObject : DataErrorInfo, IDataRowObject, INotifyPropertyChanged, INotifyPropertyChanging, IEditableObject, IDisposable
     {
         private DataRow _row;
         private Dictionary<string, object> _pending;
         private ITableOwner _table;
         private readonly Dictionary<string, object> _relObjects = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
-        private readonly Dictionary<string, string> _errors = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
         private bool _collectingErrors;
+        private bool _checkingChildren;
 
         public event PropertyChangedEventHandler PropertyChanged;
         public event PropertyChangingEventHandler PropertyChanging;
@@ -138,17 +138,57 @@ namespace Ixtelix.Data
             OnPropertyChanged(fieldName);
         }
 
-        /// <summary>Reads a binary column, e.g. a logo; Nothing when empty.</summary>
+        /// <summary>
+        /// Reads a binary column, e.g. a logo: from the database for a stored row, else the value
+        /// set on the new row; Nothing when empty.
+        /// </summary>
         public byte[] ReadBinaryData(string fieldName)
         {
-            return GetStoredValue(fieldName) as byte[];
+            if (!IsStored) return GetStoredValue(fieldName) as byte[];
+            var values = new List<object>();
+            string where = KeyCondition(values);
+            return DataSet.ExecuteWithParameters("SELECT " + BaseDataSet.Brackets(fieldName) + " FROM " + BaseDataSet.Brackets(GetType().GetDBTableName()) + " WHERE " + where, true, values.ToArray()) as byte[];
         }
 
-        /// <summary>Writes a binary column; the change is stored with the next Save.</summary>
+        /// <summary>
+        /// Writes a binary column (Nothing empties it): a stored row is written at once, in the
+        /// running transaction, and stays unchanged; a new row stores it with its next Save.
+        /// </summary>
         public bool WriteBinaryData(string fieldName, byte[] data)
         {
-            SetRowValue(fieldName, data);
+            if (!IsStored)
+            {
+                SetRowValue(fieldName, data);
+                return true;
+            }
+            var values = new List<object> { data };
+            string where = KeyCondition(values);
+            DataSet.ExecuteWithParameters("UPDATE " + BaseDataSet.Brackets(GetType().GetDBTableName()) + " SET " + BaseDataSet.Brackets(fieldName) + " = {0} WHERE " + where, false, values.ToArray());
+            DataColumn col = _row.Table.Columns[fieldName];
+            if (col != null)
+            {
+                bool unchanged = _row.RowState == DataRowState.Unchanged && !_row.HasVersion(DataRowVersion.Proposed);
+                _row[col] = (object)data ?? DBNull.Value;
+                if (unchanged) _row.AcceptChanges();
+            }
             return true;
+        }
+
+        /// <summary>True for a row that is in the database (loaded or saved, not deleted).</summary>
+        private bool IsStored => _row != null && _table != null && (_row.RowState == DataRowState.Unchanged || _row.RowState == DataRowState.Modified);
+
+        /// <summary>"[k] = {i}" for each key column of the row, its stored value added to values.</summary>
+        private string KeyCondition(List<object> values)
+        {
+            DataColumn[] pk = _row.Table.PrimaryKey;
+            if (pk.Length == 0) throw new InvalidOperationException(string.Format("Die Tabelle \"{0}\" hat keinen Primärschlüssel.", _row.Table.TableName));
+            var parts = new List<string>();
+            foreach (DataColumn col in pk)
+            {
+                values.Add(_row.HasVersion(DataRowVersion.Original) ? _row[col, DataRowVersion.Original] : _row[col]);
+                parts.Add(BaseDataSet.Brackets(col.ColumnName) + " = {" + (values.Count - 1) + "}");
+            }
+            return string.Join(" AND ", parts);
         }
 
         /// <summary>Primary key fields with their (original) values.</summary>
@@ -235,6 +275,27 @@ namespace Ixtelix.Data
             }
         }
 
+        /// <summary>The child lists cached with SetRelObject.</summary>
+        internal List<IDataTableObject> ChildTables => _relObjects.Values.OfType<IDataTableObject>().ToList();
+
+        /// <summary>True when a cached child list, or a child list of one of its rows, has changes.</summary>
+        internal bool HasChildChanges
+        {
+            get
+            {
+                if (_checkingChildren) return false;
+                _checkingChildren = true;
+                try
+                {
+                    return ChildTables.Any(t => t.HasChanges || (t as ITableOwner)?.HasChildChanges == true);
+                }
+                finally
+                {
+                    _checkingChildren = false;
+                }
+            }
+        }
+
         private void OnRelCollectionChanged(object sender, NotifyCollectionChangedEventArgs e)
         {
             string name = _relObjects.FirstOrDefault(kvp => ReferenceEquals(kvp.Value, sender)).Key;
@@ -285,12 +346,15 @@ namespace Ixtelix.Data
 
         /// <summary>
         /// Stores the row's changes: BeforeSaving, then Validating (or DeleteReferenceData for a
-        /// deleted row), the row itself and SaveReferenceData, in one transaction. False when a
-        /// handler cancels or a check fails; the errors are in GetRelErrorMsgs.
+        /// deleted row), the row itself and SaveReferenceData, and after them the changes of the
+        /// child lists the row has cached (SetRelObject; tables only, never parent rows), all in
+        /// one transaction. So a window that saves only its row also stores the links added to
+        /// the row's lists (lead's decision). False when a handler cancels or a check fails, the
+        /// children's too; the errors are in GetRelErrorMsgs.
         /// </summary>
         public virtual bool Save(bool enableRefCollectionUpdater = false)
         {
-            if (!HasChanges) return true;
+            if (!HasChanges && !HasChildChanges) return true;
             if (_table == null) throw new InvalidOperationException("Der Datensatz gehört zu keiner Tabelle und kann nicht gespeichert werden.");
             return RowStore.Save(new[] { this });
         }
@@ -356,9 +420,6 @@ namespace Ixtelix.Data
 
         internal bool RunDeleteReferenceData() => DeleteReferenceData();
 
-        /// <summary>Checks the row before it is stored; failures are reported with SetColumnError.</summary>
-        protected abstract bool Validating();
-
         /// <summary>Stores dependent data after the row was stored.</summary>
         protected abstract bool SaveReferenceData();
 
@@ -369,18 +430,20 @@ namespace Ixtelix.Data
 
         #region Errors
 
-        protected void SetColumnError(string errorMessage, string fieldName)
+        /// <summary>An error of a field is also set on the column of the row.</summary>
+        internal override void OnColumnError(string errorMessage, string fieldName)
         {
-            _errors[fieldName ?? string.Empty] = errorMessage;
             if (_row != null && fieldName != null && _row.Table.Columns.Contains(fieldName) && _row.RowState != DataRowState.Deleted)
                 _row.SetColumnError(fieldName, errorMessage);
         }
 
-        internal void ClearErrors()
+        internal override void ClearErrors()
         {
-            _errors.Clear();
+            base.ClearErrors();
             if (_row != null && _row.RowState != DataRowState.Detached) _row.ClearErrors();
         }
+
+        internal override string GetPropertyName(string fieldName) => EntityInfo.Get(GetType()).GetProperty(GetType(), fieldName)?.Name ?? fieldName;
 
         /// <summary>
         /// Errors of this row (checked again when it has changes) and of its cached child lists.
@@ -397,13 +460,7 @@ namespace Ixtelix.Data
                     ClearErrors();
                     Validating();
                 }
-                var info = EntityInfo.Get(GetType());
-                PropertyDescriptorCollection props = TypeDescriptor.GetProperties(this);
-                foreach (var kvp in _errors)
-                {
-                    string propName = info.GetProperty(GetType(), kvp.Key)?.Name ?? kvp.Key;
-                    result[GetType().Name + "." + kvp.Key] = new ErrorMsg(GetType(), props[propName], kvp.Value);
-                }
+                foreach (var kvp in ErrorMsgs) result[GetType().Name + "." + kvp.Key] = kvp.Value;
                 foreach (object rel in _relObjects.Values.ToList())
                 {
                     if (rel is IDataTableObject table) result.AddRange(table.GetRelErrorMsgs());
@@ -414,22 +471,6 @@ namespace Ixtelix.Data
                 _collectingErrors = false;
             }
             return result;
-        }
-
-        /// <summary>The row's errors from its last check, one a line.</summary>
-        public string Error => string.Join(Environment.NewLine, _errors.Values);
-
-        /// <summary>True when the last check of the row found errors.</summary>
-        public bool HasErrors => _errors.Count > 0;
-
-        string IDataErrorInfo.this[string columnName]
-        {
-            get
-            {
-                if (_errors.TryGetValue(columnName, out string msg)) return msg;
-                var prop = EntityInfo.Get(GetType()).Members.FirstOrDefault(m => string.Equals(EntityInfo.Get(GetType()).GetProperty(GetType(), m.FieldName)?.Name, columnName, StringComparison.OrdinalIgnoreCase));
-                return prop != null && _errors.TryGetValue(prop.FieldName, out msg) ? msg : null;
-            }
         }
 
         #endregion

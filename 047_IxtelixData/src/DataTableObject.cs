@@ -277,6 +277,23 @@ namespace Ixtelix.Data
             }
         }
 
+        /// <summary>
+        /// Loads the rows that pass the filter (in the SQL when the entity filters on the server),
+        /// in the sort order (Nothing: the default sort); also a table created without loading.
+        /// Without a filter all rows load.
+        /// </summary>
+        public void Select(string filterExpression = null, string sort = null)
+        {
+            _filter = filterExpression;
+            _sort = sort;
+            _noLoadData = false;
+            Load();
+            if (_getList == null && _sourceList != null) ApplyView();
+            OnPropertyChanged(nameof(Filter));
+            OnPropertyChanged(nameof(Sort));
+            DataReloaded?.Invoke(this, EventArgs.Empty);
+        }
+
         /// <summary>Filters and sorts the loaded rows again (a list of other rows asks for them again).</summary>
         public void Refresh()
         {
@@ -545,6 +562,8 @@ namespace Ixtelix.Data
             }
         }
 
+        bool ITableOwner.HasChildChanges => _isLoaded && Items.Any(i => i != null && !i.IsDeleted && i.HasChildChanges);
+
         void ITableOwner.OnRowStored(DataRowObject row, bool wasDeleted)
         {
             if (!wasDeleted) return;
@@ -556,10 +575,13 @@ namespace Ixtelix.Data
 
         #region Saving
 
-        /// <summary>Saves the changes of all rows (added, changed, deleted) in one transaction.</summary>
+        /// <summary>
+        /// Saves the changes of all rows (added, changed, deleted), and of the child lists they
+        /// have cached, in one transaction.
+        /// </summary>
         public virtual bool Save(bool enableRefCollectionUpdater = false)
         {
-            if (!HasChanges) return true;
+            if (!HasChanges && !((ITableOwner)this).HasChildChanges) return true;
             var args = new SavingCancelEventArgs();
             BeforeSaving?.Invoke(this, args);
             if (args.Cancel) return false;

@@ -98,6 +98,13 @@ namespace Ixtelix.Data
             var attr = EntityInfo.Get(type).ClassMetadata;
             return string.IsNullOrWhiteSpace(attr?.TableName) ? type.GetDataTableName() : attr.TableName;
         }
+
+        /// <summary>Default sort of an entity (row or table type); Nothing when it names none.</summary>
+        public static string GetDefaultSort(this Type type)
+        {
+            if (type == null) throw new ArgumentNullException(nameof(type));
+            return EntityInfo.Get(type).ClassMetadata?.DefaultSort;
+        }
     }
 
     /// <summary>

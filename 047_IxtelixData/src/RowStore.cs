@@ -14,20 +14,28 @@ namespace Ixtelix.Data
         void OnRowCancelled(DataRowObject row, bool wasNew, bool wasDeleted);
         void OnRowStored(DataRowObject row, bool wasDeleted);
         void ClearData(bool dispose);
+        bool HasChildChanges { get; }
     }
 
     /// <summary>Saving of a set of rows, shared by rows and tables.</summary>
     internal static class RowStore
     {
+        /// <summary>Rows whose save is running; a save they start again (e.g. through a child) leaves them out.</summary>
+        [ThreadStatic]
+        private static HashSet<DataRowObject> _saving;
+
         /// <summary>
         /// Runs the hooks of every changed row (BeforeSaving; Validating or DeleteReferenceData),
-        /// stores the rows per table and runs SaveReferenceData, all in one transaction. The rows
-        /// are accepted once the transaction is committed.
+        /// stores the rows per table, runs SaveReferenceData and saves the rows' cached child
+        /// lists, all in one transaction. The rows are accepted once the transaction is committed.
         /// </summary>
         public static bool Save(IEnumerable<DataRowObject> rows)
         {
-            List<DataRowObject> changed = rows.Where(r => r != null && r.HasChanges && r.Owner != null).Distinct().ToList();
-            if (changed.Count == 0) return true;
+            if (_saving == null) _saving = new HashSet<DataRowObject>();
+            List<DataRowObject> all = rows.Where(r => r != null && r.Owner != null && !_saving.Contains(r)).Distinct().ToList();
+            List<DataRowObject> changed = all.Where(r => r.HasChanges).ToList();
+            List<DataRowObject> parents = all.Where(r => !r.IsDeleted && r.HasChildChanges).ToList();
+            if (changed.Count == 0 && parents.Count == 0) return true;
 
             foreach (DataRowObject row in changed)
             {
@@ -44,8 +52,9 @@ namespace Ixtelix.Data
             }
             if (!valid) return false;
 
-            BaseDataSet ds = changed[0].DataSet;
+            BaseDataSet ds = (changed.FirstOrDefault() ?? parents[0]).DataSet;
             var deleted = changed.Where(r => r.IsDeleted).ToList();
+            var running = changed.Union(parents).Where(r => _saving.Add(r)).ToList();
             ds.BeginTransaction();
             try
             {
@@ -69,12 +78,21 @@ namespace Ixtelix.Data
                     ds.RollbackTransaction();
                     return false;
                 }
+                if (changed.Union(parents).Where(r => !deleted.Contains(r)).SelectMany(r => r.ChildTables).Any(t => !t.Save(false)))
+                {
+                    ds.RollbackTransaction();
+                    return false;
+                }
                 ds.CommitTransaction();
             }
             catch
             {
                 ds.RollbackTransaction();
                 throw;
+            }
+            finally
+            {
+                foreach (DataRowObject row in running) _saving.Remove(row);
             }
 
             foreach (DataRowObject row in changed)

@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports Gallanix.Dal
 Imports Ixtelix.Core
 Imports Ixtelix.Data
@@ -47,6 +48,12 @@ Public Class TCompany
         End If
         Return True
     End Function
+    Public ReadOnly Property FinYears As TTable(Of TFinYear)
+        Get
+            If GetRelObject(Of TTable(Of TFinYear))() Is Nothing Then SetRelObject("FinYears", New TTable(Of TFinYear)("[CompanyNr] = " & CompanyNr))
+            Return GetRelObject(Of TTable(Of TFinYear))()
+        End Get
+    End Property
 End Class
 
 <EntityClassMetadata(TableName:="tblFinYears", DataTableName:="FinYears", FilteringOnServer:=True)>
@@ -56,6 +63,11 @@ Public Class TFinYear
     Public ReadOnly Property FinYearNr As Integer
     <EntityMemberMetadata(FieldName:="CompanyNr", IsUnique:=True)>
     Public ReadOnly Property CompanyNr As Integer
+    Protected Overrides Function Validating() As Boolean
+        If Value(Of Integer)("FinYearNr") > 0 Then Return True
+        SetColumnError("Das Geschäftsjahr fehlt.", "FinYearNr")
+        Return False
+    End Function
 End Class
 
 <EntityClassMetadata(TableName:="tblUnits", DataTableName:="Units", FilteringOnServer:=True)>
@@ -86,6 +98,27 @@ Public Class TTable(Of T As {New, DataRowObject})
     Public Sub New(Optional filter As String = Nothing, Optional sort As String = Nothing)
         MyBase.New(filter, sort)
     End Sub
+    Public Sub New(noLoadData As Boolean)
+        MyBase.New(noLoadData)
+    End Sub
+End Class
+
+' A row of a screen that is no table row (as 028's ContainerTrackingItem).
+Public Class TEditable
+    Inherits EditableObject
+    Public Property Nbr As Integer
+        Get
+            Return GetData(Of Integer)("Nbr")
+        End Get
+        Set(value As Integer)
+            SetData("Nbr", value)
+        End Set
+    End Property
+    Protected Overrides Function Validating() As Boolean
+        If Nbr > 0 Then Return True
+        SetColumnError("Anzahl fehlt.", NameOf(Nbr))
+        Return False
+    End Function
 End Class
 
 Public Class TManager
@@ -159,6 +192,82 @@ Public Class IxtelixDataTests
         Assert.True(read.Value(Of Boolean)("Active"))
         Assert.Equal(New Byte() {1, 2, 3}, read.ReadBinaryData("Picture"))
         Assert.Null(read.Value(Of Guid?)("SalesUnitKey"))
+    End Sub
+
+    <Fact>
+    Public Sub Select_LoadsATableCreatedWithoutItsRowsByFilterAndSort()
+        DS.ExecuteNonQuery("DELETE FROM [tblUnits] WHERE [UCode] LIKE 'S%'", 30)
+        For Each code In {"SA", "SC", "SB", "XS"}
+            NewUnit(code)
+        Next
+        Dim units As New TTable(Of TUnit)(True)
+        Assert.Empty(units)
+
+        units.Select("[UCode] LIKE 'S%'", "UCode DESC")
+
+        Assert.Equal({"SC", "SB", "SA"}, units.Select(Function(u) u.Value(Of String)("UCode")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub BinaryData_OfAStoredRowIsWrittenAndReadAtOnce()
+        Dim part As TPart = New TTable(Of TPart)("1 = 0").AddNew()
+        part.SetValue("PartNr", "BIN-1")
+        Assert.True(part.Save())
+
+        Assert.True(part.WriteBinaryData("Picture", {7, 8, 9}))
+
+        Assert.False(part.HasChanges)
+        Dim other As TPart = New TTable(Of TPart)("[PartNr] = 'BIN-1'").Single()
+        Assert.Equal(New Byte() {7, 8, 9}, other.ReadBinaryData("Picture"))
+        Assert.True(other.WriteBinaryData("Picture", Nothing))
+        Assert.Null(part.ReadBinaryData("Picture"))
+    End Sub
+
+    <Fact>
+    Public Sub Save_StoresTheChildListsOfTheRowInItsTransaction()
+        DS.ExecuteNonQuery("DELETE FROM [tblFinYears] WHERE [CompanyNr] = 4714", 30)
+        Dim company As TCompany = New TTable(Of TCompany)("1 = 0").AddNew()
+        company.SetValue("CompanyNr", 4714)
+        company.SetValue("CompanyName1", "Kinder")
+        Dim year As TFinYear = company.FinYears.AddNew()
+        year.SetValue("CompanyNr", 4714)
+        Try
+            Assert.False(company.Save())
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM [tblCompanies] WHERE [CompanyNr] = 4714"))
+            year.SetValue("FinYearNr", 1)
+            Assert.True(company.Save())
+            Assert.Equal(1, Count("SELECT COUNT(*) FROM [tblFinYears] WHERE [CompanyNr] = 4714"))
+
+            ' The row itself unchanged: what was added to its list is saved.
+            Dim second As TFinYear = company.FinYears.AddNew()
+            second.SetValue("CompanyNr", 4714)
+            second.SetValue("FinYearNr", 2)
+            Assert.False(company.HasChanges)
+            Assert.True(company.Save())
+            Assert.False(company.FinYears.HasChanges)
+            Assert.Equal(2, Count("SELECT COUNT(*) FROM [tblFinYears] WHERE [CompanyNr] = 4714"))
+        Finally
+            DS.ExecuteNonQuery("DELETE FROM [tblFinYears] WHERE [CompanyNr] = 4714", 30)
+            DS.ExecuteNonQuery("DELETE FROM [tblCompanies] WHERE [CompanyNr] = 4714", 30)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditableObject_CancelsToItsLastEndEditAndReportsItsCheck()
+        Dim item As New TEditable()
+        item.EndEdit()
+        Assert.Equal("Nbr", Assert.Single(item.ErrorMsgs).Value.PropertyDescriptor.Name)
+        Assert.Equal("Anzahl fehlt.", CType(item, IDataErrorInfo)("Nbr"))
+
+        item.BeginEdit()
+        item.Nbr = 5
+        item.EndEdit()
+        Assert.False(item.HasErrors)
+        item.BeginEdit()
+        item.Nbr = 9
+        item.CancelEdit()
+
+        Assert.Equal(5, item.Nbr)
     End Sub
 
     <Fact>
@@ -254,6 +363,7 @@ Public Class IxtelixDataTests
         Assert.False(companies.Save())
         Dim errors As ErrorMsgDictionary = company.GetRelErrorMsgs()
         Assert.Equal("Der Mandantenname fehlt.", Assert.Single(errors).Value.Message)
+        Assert.Equal("Der Mandantenname fehlt.", CType(company, DataErrorInfo).ErrorMsgs("CompanyName1").Message)
         Assert.Equal(0, Count("SELECT COUNT(*) FROM [tblCompanies] WHERE [CompanyNr] = 4712"))
         company.SetValue("CompanyName1", "Gültig")
         Assert.True(companies.Save())
