@@ -1,3 +1,4 @@
+Imports System.Runtime.CompilerServices
 Imports System.Windows
 
 ''' <summary>
@@ -5,17 +6,15 @@ Imports System.Windows
 ''' 0 Classic ist der Standardstil von WPF, 1 Modern lädt die Stile aus
 ''' Ixtelix.Windows.Styles.Modern.
 ''' </summary>
-Public NotInheritable Class ThemeSelector
+Public Module ThemeSelector
 
     Private Const ModernTemplate As Integer = 1
 
-    Private Sub New()
-    End Sub
-
-    Public Shared Sub ApplyTheme(element As FrameworkElement, templateNr As Integer)
+    <Extension()>
+    Public Sub ApplyTheme(element As FrameworkElement, templateNr As Integer)
         If element Is Nothing OrElse templateNr <> ModernTemplate Then Return
         element.Resources.MergedDictionaries.Add(New ResourceDictionary With {
             .Source = New Uri("/Ixtelix.Windows.Styles.Modern;component/ModernResourceDictionary.xaml", UriKind.Relative)})
     End Sub
 
-End Class
+End Module
