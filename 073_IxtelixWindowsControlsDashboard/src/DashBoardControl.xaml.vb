@@ -43,8 +43,8 @@ Public Class DashBoardControl
     ''' One FontInfo instance is the default value of FontInfoProperty for every control, so all
     ''' controls that do not set FontInfo share it.
     ''' </summary>
-    Public Shared ReadOnly Property DefaultFontInfo As FontInfo = New FontInfo(fontFamily:=New Media.FontFamily("Segoe UI"),
-                                                                               fontsize:=10)
+    Public Shared ReadOnly Property DefaultFontInfo As FontInfo = New FontInfo(New Media.FontFamily("Segoe UI"),
+                                                                               10)
 #End Region
 #Region "Dependency properties shadowing"
     ''' <summary>
