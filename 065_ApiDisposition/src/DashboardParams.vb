@@ -31,7 +31,7 @@ Public Class DashboardParams
     End Sub
 
     Friend Sub New(manager As DispositionManager, filterExpression As String)
-        MyBase.New(manager, Nothing, filterExpression)
+        MyBase.New(manager, Nothing, filterExpression, "")
     End Sub
 
     Friend Sub New(manager As DispositionManager, getList As Func(Of IEnumerable(Of DashboardParam)), sort As String, sourceList As DashboardParams)

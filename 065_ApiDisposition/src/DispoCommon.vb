@@ -27,9 +27,9 @@ Public Class DispoOrderType
                     ' This is read before AddNew, so it reflects only edits made before this
                     ' getter ran.
                     Dim hadChanges As Boolean = Me.HasChanges
-                    ' AddNew is called through BindingList, so the new definition is created
-                    ' inside the child list and is linked to this order type by that list.
-                    SetRelObject(NameOf(UserDispoOrderTypeDef), CType(DispoOrderTypesDefs, BindingList(Of DispoOrderTypesDef)).AddNew())
+                    ' AddNew on the child list creates the new definition inside that list,
+                    ' which links it to this order type.
+                    SetRelObject(NameOf(UserDispoOrderTypeDef), DispoOrderTypesDefs.AddNew())
                     ' The row is saved only when it had no pending edits, so reading this
                     ' property never commits changes the user has not yet saved.
                     If Not hadChanges Then Save(False)

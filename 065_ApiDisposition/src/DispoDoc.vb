@@ -30,7 +30,7 @@ Public Class DispoDoc
   ''' The calendar's start. It is computed and has no column of its own, so OnPropertyChanged raises
   ''' FromDate whenever one of the four underlying columns changes.
   ''' </summary>
-  Public Property FromDate As Date Implements ISchedulableEvent.StartDate
+  Public Property FromDate As Date Implements ISchedulableEvent.FromDate
     Get
       ' The day comes from WhichDateFrom and the time of day from WhichTimeFrom. For example, a
       ' day D with 00:00 plus a time column holding 14:30 gives D 14:30. A missing column counts
@@ -49,7 +49,7 @@ Public Class DispoDoc
   ''' <summary>
   ''' The calendar's end. It is built like FromDate, from WhichDateTo and WhichTimeTo.
   ''' </summary>
-  Public Property ToDate As Date Implements ISchedulableEvent.EndDate
+  Public Property ToDate As Date Implements ISchedulableEvent.ToDate
     Get
       Return WhichDateTo.GetValueOrDefault.Date.Add(WhichTimeTo.GetValueOrDefault.TimeOfDay)
     End Get

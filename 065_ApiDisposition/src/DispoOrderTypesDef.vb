@@ -19,14 +19,14 @@ Public Class DispoOrderTypesDef
   ''' (0xFFFF0000) gives opaque red. Text that is not a whole number, or is outside the Int32 range,
   ''' makes CInt throw here.
   ''' </summary>
-  Public ReadOnly Property DispoTypeColorPreviewBrush As Windows.Media.SolidColorBrush
+  Public ReadOnly Property DispoTypeColorPreviewBrush As System.Windows.Media.SolidColorBrush
     Get
       ' Null, empty or whitespace colour text returns no brush instead of throwing.
       If Not String.IsNullOrWhiteSpace(DispoTypeColor) Then
         ' System.Drawing only unpacks the integer. The WPF brush needs a
         ' System.Windows.Media.Color, so the four channels are copied across in the next line.
         Dim tmp = System.Drawing.Color.FromArgb(CInt(DispoTypeColor))
-        Return New Windows.Media.SolidColorBrush() With {.Color = Windows.Media.Color.FromArgb(tmp.A, tmp.R, tmp.G, tmp.B)}
+        Return New System.Windows.Media.SolidColorBrush() With {.Color = System.Windows.Media.Color.FromArgb(tmp.A, tmp.R, tmp.G, tmp.B)}
       Else
         Return Nothing
       End If

@@ -19,14 +19,14 @@ Public Class DispoPrio
   ''' example "-16776961" (0xFF0000FF) for opaque blue. Non-numeric or out-of-range text makes CInt
   ''' throw.
   ''' </summary>
-  Public ReadOnly Property DispoPrioColorPreviewBrush As Windows.Media.SolidColorBrush
+  Public ReadOnly Property DispoPrioColorPreviewBrush As System.Windows.Media.SolidColorBrush
     Get
       ' The field is marked Required, yet a blank value still yields no brush instead of an
       ' exception.
       If Not String.IsNullOrWhiteSpace(DispoPrioColor) Then
         ' The channels are moved from the System.Drawing colour to the WPF colour the brush needs.
         Dim tmp = System.Drawing.Color.FromArgb(CInt(DispoPrioColor))
-        Return New Windows.Media.SolidColorBrush() With {.Color = Windows.Media.Color.FromArgb(tmp.A, tmp.R, tmp.G, tmp.B)}
+        Return New System.Windows.Media.SolidColorBrush() With {.Color = System.Windows.Media.Color.FromArgb(tmp.A, tmp.R, tmp.G, tmp.B)}
       Else
         Return Nothing
       End If

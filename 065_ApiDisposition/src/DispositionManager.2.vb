@@ -294,12 +294,12 @@ Public Class DispositionManager
 #End Region
 
   ''' <summary>
-  ''' MyBase.New must come first in a VB constructor. It is given the GallanixDataSet.GetInstance
-  ''' method as a delegate, not a dataset instance. _application is assigned only after the base
+  ''' MyBase.New must come first in a VB constructor. It is given the GallanixDataSet instance.
+  ''' _application is assigned only after the base
   ''' constructor returns, so any read of Application during base construction sees Nothing.
   ''' </summary>
   Public Sub New(application As IApplication)
-    MyBase.New(AddressOf Gallanix.Dal.GallanixDataSet.GetInstance)
+    MyBase.New(Gallanix.Dal.GallanixDataSet.GetInstance)
     _application = application
   End Sub
 

@@ -333,7 +333,7 @@ Public Class Todo
         CreateDate = DateTime.Now
     End Sub
 
-    Public Property FromDate As Date
+    Public Property FromDate As Date Implements ISchedulableEvent.FromDate
         Get
             ' Joins the date of ValidFrom with the time of day of ValidFromTime. A Nothing
             ' value counts as Date.MinValue or 00:00.
@@ -347,7 +347,7 @@ Public Class Todo
         End Set
     End Property
 
-    Public Property ToDate As Date
+    Public Property ToDate As Date Implements ISchedulableEvent.ToDate
         Get
             Return ValidTo.GetValueOrDefault.Date + ValidToTime.GetValueOrDefault.TimeOfDay
         End Get
@@ -365,11 +365,11 @@ Public Class Todo
         End Get
     End Property
 
-    Public ReadOnly Property TodoColorPreviewBrush As Windows.Media.SolidColorBrush
+    Public ReadOnly Property TodoColorPreviewBrush As System.Windows.Media.SolidColorBrush
         Get
             ' An empty type key shows a transparent brush.
             If Equals(TodoTypeKey, Guid.Empty) Then
-                Return New Windows.Media.SolidColorBrush(Windows.Media.Colors.Transparent)
+                Return New System.Windows.Media.SolidColorBrush(System.Windows.Media.Colors.Transparent)
             End If
             Return TodoType.TodoColorPreviewBrush
         End Get
@@ -379,7 +379,7 @@ Public Class Todo
         Get
             ' Uncolored entries get a thin border so they stay visible. Colored entries get
             ' none.
-            If TodoColorPreviewBrush.Color.Equals(Windows.Media.Colors.Transparent) Then
+            If TodoColorPreviewBrush.Color.Equals(System.Windows.Media.Colors.Transparent) Then
                 Return 0.5
             Else
                 Return 0.0

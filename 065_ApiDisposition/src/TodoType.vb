@@ -94,7 +94,7 @@ Public Class TodoType
 				If Manager Is Nothing OrElse
 				   Manager.Application Is Nothing OrElse
 				   Manager.Application.CrmDmsManager Is Nothing Then Return Nothing
-				SetRelObject(NameOf(NotePrio), Manager.Application.CrmDmsManager.NotePrios.FindItem(New Object() {NameOf(Item.Key), NotePrioKey}))
+				SetRelObject(NameOf(NotePrio), Manager.Application.CrmDmsManager.NotePrios.FindItem("Key", NotePrioKey))
 			End If
 			Return GetRelObject(Of DataRowObject)(NameOf(NotePrio))
 		End Get
