@@ -159,6 +159,7 @@ Public Module DataUIHelper
 	''' <param name="canNotSave"> True if data can not be saved. For example when "Yes" and "No" is not allowed. </param>
 	''' <param name="isWindowClosing"> True if window is closing, otherwise false. </param>
 	''' <returns> True if saved, otherwise False. </returns>
+	<System.Runtime.CompilerServices.Extension()>
 	Public Function TrySave(ByVal data As IDataRowObject, ByVal msgTitle As String, Optional ByVal withoutCancelButton As Boolean = False, Optional ByVal canNotSave As Boolean = False, Optional ByVal isWindowClosing As Boolean = False) As Boolean
 		Dim result As MessageBoxResult
 		'-

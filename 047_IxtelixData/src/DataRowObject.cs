@@ -296,6 +296,12 @@ namespace Ixtelix.Data
             }
         }
 
+        /// <summary>Drops all cached related objects and child lists; with dispose, disposable ones are disposed.</summary>
+        public void ResetRelObjects(bool dispose = false)
+        {
+            foreach (string name in _relObjects.Keys.ToList()) RemoveRelObject(name, dispose);
+        }
+
         private void OnRelCollectionChanged(object sender, NotifyCollectionChangedEventArgs e)
         {
             string name = _relObjects.FirstOrDefault(kvp => ReferenceEquals(kvp.Value, sender)).Key;

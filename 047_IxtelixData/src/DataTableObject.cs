@@ -430,6 +430,15 @@ namespace Ixtelix.Data
             return Items.FirstOrDefault(i => i != null && ValueConverter.AreEqual(i.GetStoredValue(fieldName), value));
         }
 
+        /// <summary>The row with the primary key value; Nothing when none has it.</summary>
+        public T Find(object key)
+        {
+            EnsureLoaded();
+            DataColumn[] pk = _dataTable?.PrimaryKey;
+            string keyField = pk != null && pk.Length == 1 ? pk[0].ColumnName : EntityInfo.Get(typeof(T)).PrimaryKeys.FirstOrDefault() ?? "Key";
+            return FindItem(keyField, key);
+        }
+
         /// <summary>
         /// Adds a new row. AddingNew may hand in the object to add; new Guid keys are filled in.
         /// </summary>
@@ -735,6 +744,8 @@ namespace Ixtelix.Data
         object IDataTableObject.FindItem(string fieldName, object value) => FindItem(fieldName, value);
 
         object IDataTableObject.AddNew() => AddNew();
+
+        object IDataTableObject.Find(object key) => Find(key);
 
         #endregion
     }

@@ -35,6 +35,8 @@ namespace Ixtelix.Data
         void Requery();
         /// <summary>The first row whose column holds the value; Nothing when none does.</summary>
         object FindItem(string fieldName, object value);
+        /// <summary>The row with the primary key value; Nothing when none has it.</summary>
+        object Find(object key);
         /// <summary>Adds a new row and returns it.</summary>
         object AddNew();
         ErrorMsgDictionary GetRelErrorMsgs();

@@ -79,6 +79,13 @@ Public NotInheritable Class UIHelper
     End Function
 
     ''' <summary>
+    ''' True für eine Buchstaben- oder Zifferntaste (A-Z, 0-9, Ziffernblock 0-9).
+    ''' </summary>
+    Public Shared Function IsLetterOrDigit(key As Key) As Boolean
+        Return (key >= Key.A AndAlso key <= Key.Z) OrElse (key >= Key.D0 AndAlso key <= Key.D9) OrElse (key >= Key.NumPad0 AndAlso key <= Key.NumPad9)
+    End Function
+
+    ''' <summary>
     ''' Fragt den Benutzer nach der Datenbankverbindung (SQL Server oder ODBC). Gibt False zurück,
     ''' wenn er abbricht; sonst stehen Provider und Verbindungszeichenfolge in den Parametern.
     ''' </summary>

@@ -1,4 +1,4 @@
-Imports System.ComponentModel
+﻿Imports System.ComponentModel
 Imports Gallanix.Dal
 Imports Ixtelix.Core
 Imports Ixtelix.Data
@@ -167,6 +167,9 @@ Public Class IxtelixDataTests
         Assert.Equal({"FC", "FB", "FA"}, units.Select(Function(u) u.Value(Of String)("UCode")).ToArray())
         units.Filter = "[UCode] = 'FB'"
         Assert.Equal("FB", Assert.Single(units).Value(Of String)("UCode"))
+        Dim fb As TUnit = units.Single()
+        Assert.Same(fb, CType(units, IDataTableObject).Find(fb.Key))
+        Assert.Null(CType(units, IDataTableObject).Find(Guid.NewGuid()))
     End Sub
 
     <Fact>
@@ -352,6 +355,10 @@ Public Class IxtelixDataTests
         Assert.Equal("REL1", part.SalesUnit.Value(Of String)("UCode"))
         part.SetValue("SalesUnitKey", t.Key, NameOf(TPart.SalesUnit))
         Assert.Equal("REL2", part.SalesUnit.Value(Of String)("UCode"))
+        part.SetValue("SalesUnitKey", kg.Key)
+        Assert.Equal("REL2", part.SalesUnit.Value(Of String)("UCode"))
+        part.ResetRelObjects()
+        Assert.Equal("REL1", part.SalesUnit.Value(Of String)("UCode"))
     End Sub
 
     <Fact>
