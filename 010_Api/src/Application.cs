@@ -376,7 +376,6 @@ namespace Api
                 return _repApp;
             }
         }
-        object IApplication.ReportServer { get => this.ReportServer; }
 
         public IWinService WinService
         {

@@ -1,5 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
+Imports Ixtelix.ReportServer.Api
 Imports Ixtelix.Windows.Controls.Core
 
 ''' <summary>
@@ -32,11 +33,7 @@ Public Interface IApplication
     ReadOnly Property StatisticManager As IStatisticManager
     ReadOnly Property TechnicalDataManager As ITechnicalDataManager
 
-    ''' <summary>
-    ''' The report server manager (Ixtelix.ReportServer.Api.ReportServerManager); callers reach its
-    ''' members late bound.
-    ''' </summary>
-    ReadOnly Property ReportServer As Object
+    ReadOnly Property ReportServer As ReportServerManager
     ReadOnly Property WinService As IWinService
     ReadOnly Property ItemsForVatConvertion As ObservableCollection(Of IVatConvertion)
     ReadOnly Property DBSchemaVersion As Integer
