@@ -115,7 +115,7 @@ Public NotInheritable Class AdditionalContentFactory
                         .ArchivePath = archivePath,
                         .TargetPath = targetPath,
                         .IncludeSubdirectories = False,
-                        .OverwriteExisting = (loadType <> LoadType.Diff)})
+                        .OverwriteExisting = (loadType <> LoadType.AddIfMissing)})
         Next
 
         Return contents
@@ -160,7 +160,7 @@ Public NotInheritable Class AdditionalContentFactory
                         .ArchivePath = archivePath,
                         .TargetPath = targetPath,
                         .IncludeSubdirectories = content.IsDirectory,
-                        .OverwriteExisting = (loadType <> LoadType.Diff)})
+                        .OverwriteExisting = (loadType <> LoadType.AddIfMissing)})
         Next
 
         Return result

@@ -37,7 +37,7 @@ Public NotInheritable Class ConnectionRequestFactory
         End If
 
         ' The database type is always SqlServer, whatever provider was read from the manager.
-        Return New DbConnectionRequest(connection, DataBaseType.SqlServer, provider)
+        Return New DbConnectionRequest(connection, DataBaseType.MSSqlServer, provider)
     End Function
 
 End Class

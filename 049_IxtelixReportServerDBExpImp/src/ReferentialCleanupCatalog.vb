@@ -75,7 +75,7 @@ Public NotInheritable Class ReferentialCleanupCatalog
       .ChildColumnName = "ReportKey",
       .ParentTableName = "tblASReports",
       .ParentColumnName = "Key",
-      .CleanupMode = ReferentialCleanupMode.DeleteOrphans
+      .CleanupMode = ReferentialCleanupMode.OrphansWithoutParent
     }
   End Function
 

@@ -51,14 +51,14 @@ Public NotInheritable Class StandardReportAutoImportService
     End Function
 
     Private Shared Function CreateConfiguration(ByVal reportServerManager As ReportServerManager, ByVal inputFilePath As String) As ImportConfiguration
-        ' StandardReports with DeleteOrInsert makes CreateImportTables apply the SystemReport = 1
+        ' StandardReports with Overwrite makes CreateImportTables apply the SystemReport = 1
         ' and NodeSecurity = 1 filters.
         Return New ImportConfiguration() With {
             .Connection = New ConnectionRequestFactory().CreateFromManager(reportServerManager),
             .InputFilePath = inputFilePath,
             .Mode = ExportMode.StandardReports,
             .ExpectedMode = ExportMode.StandardReports,
-            .LoadType = Ixtelix.DBExpImp.Api.LoadType.DeleteOrInsert,
+            .LoadType = Ixtelix.DBExpImp.Api.LoadType.Overwrite,
             .DatabaseSchemaVersion = Ixtelix.ReportServer.Api.ReportServerManager.GetDBShemaVersion().ToString(System.Globalization.CultureInfo.InvariantCulture),
             .ApplicationVersion = Ixtelix.ReportServer.Api.ReportServerManager.GetProductVersion(),
             .TargetDescription = "Standard Reports AutoImport",
@@ -84,6 +84,7 @@ Public NotInheritable Class StandardReportAutoImportService
         Return New DbExpImpIntegration(
             Function(request, owner) Task.FromException(Of Ixtelix.DBExpImp.Api.ExportResult)(New InvalidOperationException("Der Standardreport-AutoImport unterstützt keinen Export.")),
             Function(request, confirmation, owner) New Ixtelix.DBExpImp.UI.ImportUiRunner(New Ixtelix.DBExpImp.Api.ImportService()).ExecuteWithoutConfirmationAsync(request, owner),
+            Function(dumpFilePath) New Ixtelix.DBExpImp.Api.DumpInspectionService().ReadInfoAsync(dumpFilePath, Nothing, Threading.CancellationToken.None),
             New ImportPostProcessor())
     End Function
 End Class

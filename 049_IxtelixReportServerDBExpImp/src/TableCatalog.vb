@@ -71,9 +71,9 @@ Public NotInheritable Class TableCatalog
     ''' Liefert die Import-Tabellen für einen Exportmodus mit Standardladeverhalten.
     ''' </summary>
     Public Shared Function CreateImportTables(ByVal mode As ExportMode) As IReadOnlyList(Of TableInfo)
-        ' InsertOnly is not DeleteOrInsert, so this overload always returns the unfiltered report
+        ' AddIfMissing is not Overwrite, so this overload always returns the unfiltered report
         ' tables for report modes.
-        Return CreateImportTables(mode, Ixtelix.DBExpImp.Api.LoadType.InsertOnly)
+        Return CreateImportTables(mode, Ixtelix.DBExpImp.Api.LoadType.AddIfMissing)
     End Function
 
     ''' <summary>
@@ -89,7 +89,7 @@ Public NotInheritable Class TableCatalog
 
         If mode = ExportMode.Variables Then
             Return New List(Of TableInfo) From {New TableInfo("tblASParameterTypes")}
-        ElseIf loadType <> Ixtelix.DBExpImp.Api.LoadType.DeleteOrInsert Then
+        ElseIf loadType <> Ixtelix.DBExpImp.Api.LoadType.Overwrite Then
             Return CreateUnfilteredReportTables()
         End If
 
