@@ -11,7 +11,7 @@ Public Class CustReportSetting
     Inherits ReportServerRow
     Implements IExportSettings
 
-    <EntityMemberMetadata(FieldName:="ReportKey", Usage:=Usage.Hidden)>
+    <EntityMemberMetadata(FieldName:="ReportKey", Usage:=Usage.Hidden, IsForeignKey:=True, PkTableName:="tblASReports", PkFieldName:="Key")>
     Public Property ReportKey As Guid
         Get
             Return GetRowValue(Of Guid)("ReportKey")

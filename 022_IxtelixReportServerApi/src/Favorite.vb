@@ -9,7 +9,7 @@ Imports Ixtelix.Data
 Public Class Favorite
     Inherits ReportServerRow
 
-    <EntityMemberMetadata(FieldName:="ReportKey", Usage:=Usage.Hidden)>
+    <EntityMemberMetadata(FieldName:="ReportKey", Usage:=Usage.Hidden, IsForeignKey:=True, PkTableName:="tblASReports", PkFieldName:="Key")>
     Public Property ReportKey As Guid
         Get
             Return GetRowValue(Of Guid)("ReportKey")
