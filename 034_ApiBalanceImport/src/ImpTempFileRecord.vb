@@ -328,15 +328,23 @@ Public Class ImpTempFileRecord
     End Function
 
     ''' <summary>
-    ''' Returns False only when the CanNotInsert flag is set; other error flags still allow
+    ''' Returns False only when the Error flag is set; the other flags (warnings) still allow
     ''' insertion.
     ''' </summary>
     Public Function CanInsert() As Boolean
-        If ErrorCode.HasFlag(ImpErrorCodes.CanNotInsert) Then
+        If ErrorCode.HasFlag(ImpErrorCodes.Error) Then
             Return False
         Else
             Return True
         End If
+    End Function
+
+    ''' <summary>
+    ''' The record's values for the protocol, each as "Name: value" when withNames is set.
+    ''' </summary>
+    Friend Function GetLogText(withNames As Boolean) As String
+        Return String.Join(", ", Properties.Cast(Of PropertyDescriptor).Select(
+                           Function(prp) If(withNames, prp.Name & ": ", "") & Convert.ToString(prp.GetValue(Me))))
     End Function
 
     ''' <summary>

@@ -779,7 +779,7 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
         ' NoCont is set only for an empty or all-zero chip number. A chip that is present but
         ' unknown gets ContNotFound from FindCont instead.
         If String.IsNullOrWhiteSpace(impRecord.OrigObjId) OrElse impRecord.OrigObjId = "0000000000000000" Then
-            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.NoCont
+            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.EmptyId
             Log.Trace(BalanceImpStrings.LogObjIdIsEmpty)
         Else
             foundCont = FindCont(PartsManager, impRecord)
@@ -795,8 +795,8 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
             ' A double weighing needs a found container, the same chip text, the same date, and a
             ' time gap below the limit. With a limit of 5 minutes, 10:00:00 and 10:04:59 give 299
             ' s, which is under 300 s. A negative gap also counts.
-            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.DoubleWeighing
-            previousRecord.ErrorCode = previousRecord.ErrorCode Or ImpErrorCodes.DoubleWeighing
+            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.DoubleWeighings
+            previousRecord.ErrorCode = previousRecord.ErrorCode Or ImpErrorCodes.DoubleWeighings
 
             Log.InfoFormat(BalanceImpStrings.LogDoubleWeighingFound, impRecord.OrigObjId)
 
@@ -818,14 +818,14 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
 
         'Normalfall für Lochkartenwaage
         If Not String.IsNullOrWhiteSpace(impRecord.ErrorCodeOri) AndAlso String.Equals(impRecord.ErrorCodeOri, "Err", StringComparison.CurrentCultureIgnoreCase) _
-           AndAlso impRecord.NetWheightRnd = 0 AndAlso Not impRecord.ErrorCode.HasFlag(ImpErrorCodes.DoubleWeighing) Then
+           AndAlso impRecord.NetWheightRnd = 0 AndAlso Not impRecord.ErrorCode.HasFlag(ImpErrorCodes.DoubleWeighings) Then
 
             ' This branch runs only for scale code "Err" with a rounded net weight of 0 on a
             ' record that is not a double weighing. All other records are Normal with AVRStatus
             ' True.
             If Not foundCont Is Nothing Then
 
-                impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.AverageWeightUse
+                impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.CalcAverageWeight
                 Report(BalanceImpStrings.ProgAverageWeightCalculation, -1, Nothing, -1, -1, Nothing)
 
                 ' The fallback order is object number, then area, then waste type, then a fixed
@@ -890,14 +890,14 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
         ' MaxWeight comes from CheckSysParams, which must run first. Exceeding it adds a flag and
         ' a warning but not the Error flag.
         If impRecord.NetWheightRnd > MaxWeight Then
-            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.MaxWeightExceeded
+            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.WeightExceeded
             Log.WarningFormat(BalanceImpStrings.LogMaximumWeightExceeded, impRecord.NetWheightRnd, MaxWeight)
         End If
 
         ' Applies only to NoCont records, i.e. empty or all-zero chips, not to chips that were not
         ' found.
-        If TransferUnknownContainersToDB AndAlso impRecord.ErrorCode.HasFlag(ImpErrorCodes.NoCont) Then
-            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.ManualInserted
+        If TransferUnknownContainersToDB AndAlso impRecord.ErrorCode.HasFlag(ImpErrorCodes.EmptyId) Then
+            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.ImpUnknownCont
             impRecord.ObjectNbrFull = "XXXXXXXX"
             ' The placeholder number is split like a real one: 1 character for the waste type, 2
             ' for the area and the rest for the object number. "XXXXXXXX" gives "X", "XX" and
@@ -989,7 +989,7 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
                     ' Several chips matched different containers. The record is an error and no
                     ' container is returned, although the fields of the last match stay on
                     ' impRecord.
-                    impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.MoreThanOneChip Or ImpErrorCodes.Error
+                    impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.FoundMoreThanOneCont Or ImpErrorCodes.Error
                     Log.ErrorFormat(BalanceImpStrings.LogContainerNotFound, impRecord.OrigObjId)
                     cont = Nothing
 
@@ -1192,7 +1192,7 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
 
             ' A merged double weighing is not written again. Its weight is already added to the
             ' previous record.
-            If Not tmpRecord.ErrorCode.HasFlag(ImpErrorCodes.DoubleWeighing) Then
+            If Not tmpRecord.ErrorCode.HasFlag(ImpErrorCodes.DoubleWeighings) Then
 
                 WriteRecordToTempFile(tmpRecord)
                 ' Only written records become the comparison base. A third weighing is therefore
@@ -1507,7 +1507,7 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
         End If
 
 
-        Log.InitNewProtocol(TechnicalDataManager, ProtcolTypeCode.WagendatenImport,
+        Log.InitNewProtocol(TechnicalDataManager, ProtcolTypeCode.BalanceImport,
                             DBLogger.AddDateToProtName(progressText), "")
 
         _LogDescription.Clear()

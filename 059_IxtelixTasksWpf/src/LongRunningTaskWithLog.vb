@@ -62,6 +62,17 @@ Namespace Global.Ixtelix.Tasks
             Return String.Format(If(text, Wpf.GlobalStrings.RecordXofYprocessed), count, maxCount)
         End Function
 
+        ''' <summary>
+        ''' Zählt CurrentCount um step weiter und meldet den Stand mit dem Zähltext; ein zusätzlicher
+        ''' Text steht in einer Zeile darunter.
+        ''' </summary>
+        Protected Sub SetNextProgress(Optional additionalProgressText As String = Nothing, Optional [step] As Integer = 1)
+            CurrentCount += [step]
+            Dim text As String = CreateProgressText(CurrentCount, MaxCount, Nothing)
+            If Not String.IsNullOrWhiteSpace(additionalProgressText) Then text &= Environment.NewLine & additionalProgressText
+            Report(Nothing, CurrentCount, text, MaxCount)
+        End Sub
+
         Protected Overridable Sub Dispose(disposing As Boolean)
         End Sub
 
