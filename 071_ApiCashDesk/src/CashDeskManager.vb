@@ -217,6 +217,13 @@ Public Class CashDeskManager
       End Get
    End Property
 
+   ''' <summary>
+   ''' True when a journal entry with this receipt number is stored.
+   ''' </summary>
+   Public Function ExistsReceiptNr(receiptNr As Integer) As Boolean
+      Return New CashJournals(Me, receiptNr).Count > 0
+   End Function
+
    Sub New(application As IApplication)
       ' VB requires the base constructor call first; the data set is passed in here before the
       ' application reference is stored.

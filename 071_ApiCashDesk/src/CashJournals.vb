@@ -119,7 +119,7 @@ Public Class CashJournals
 
   Friend Sub New(ByVal manager As CashDeskManager, ByVal filterExpression As String)
     ' Unlike CashJournalDetails, no default sort is passed here.
-    MyBase.New(manager, Nothing, filterExpression)
+    MyBase.New(manager, Nothing, filterExpression, "")
   End Sub
 
   Friend Sub New(ByVal manager As CashDeskManager, _
