@@ -26,10 +26,6 @@ Public Class CashDevices
     MyBase.New(manager, Nothing, filterExpression, sort)
   End Sub
 
-  Public Function Find(key As Guid) As CashDevice
-    Return FindItem("Key", key)
-  End Function
-
   ''' <summary>
   ''' The device whose UsedOnDevice is this PC's name; Nothing when none is assigned to it.
   ''' </summary>

@@ -84,7 +84,7 @@ Public Class ReceiptDataDetails : Implements INotifyPropertyChanged
         Get
             ' The part's tax is looked up once by TaxCodeER and cached. Changing Part does not
             ' clear the cache; only a Tax notification does.
-            If (_tax Is Nothing AndAlso Part IsNot Nothing) Then _tax = CashDeskManager.Application.FinancialManager.Taxes.FindItem("Key", Part.TaxCodeER)
+            If (_tax Is Nothing AndAlso Part IsNot Nothing) Then _tax = CashDeskManager.Application.FinancialManager.Taxes.Find(Part.TaxCodeER)
             ' On a minimum-amount line a non-null surcharge tax replaces the cached part tax on
             ' every read. The surcharge tax then stays in the cache.
             If IsMinAmountDetails AndAlso MinAmountDetails.Tax IsNot Nothing Then _tax = MinAmountDetails.Tax
