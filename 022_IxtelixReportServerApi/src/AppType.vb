@@ -12,4 +12,8 @@ Public Enum AppType
   Columna = 25
   DBInterface = 31
   ReportServer = 99
+  ''' <summary>The programs whose standard reports the report server names (069 ExportData).</summary>
+  Kore = 101
+  ModulNachweis = 102
+  AnBu = 103
 End Enum

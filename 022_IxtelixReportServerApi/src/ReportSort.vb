@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports Ixtelix.Data
 
 ''' <summary>
-''' A sort field of a report (tblASReportSorts).
+''' A sort field of a report with its name in four languages (tblASReportSorts).
 ''' </summary>
 <DisplayName("Sortierung")>
 <EntityClassMetadata(TableName:="tblASReportSorts", DataTableName:="ReportSorts")>
@@ -36,6 +36,56 @@ Public Class ReportSort
         End Get
         Set(value As String)
             SetRowValue("FieldName", value)
+        End Set
+    End Property
+
+    <EntityMemberMetadata(FieldName:="SortNameD", Usage:=Usage.Edit, MaxLength:=100)>
+    Public Property SortNameD As String
+        Get
+            Return GetRowValue(Of String)("SortNameD")
+        End Get
+        Set(value As String)
+            SetRowValue("SortNameD", value)
+        End Set
+    End Property
+
+    <EntityMemberMetadata(FieldName:="SortNameE", Usage:=Usage.Edit, MaxLength:=100)>
+    Public Property SortNameE As String
+        Get
+            Return GetRowValue(Of String)("SortNameE")
+        End Get
+        Set(value As String)
+            SetRowValue("SortNameE", value)
+        End Set
+    End Property
+
+    <EntityMemberMetadata(FieldName:="SortNameF", Usage:=Usage.Edit, MaxLength:=100)>
+    Public Property SortNameF As String
+        Get
+            Return GetRowValue(Of String)("SortNameF")
+        End Get
+        Set(value As String)
+            SetRowValue("SortNameF", value)
+        End Set
+    End Property
+
+    <EntityMemberMetadata(FieldName:="SortNameI", Usage:=Usage.Edit, MaxLength:=100)>
+    Public Property SortNameI As String
+        Get
+            Return GetRowValue(Of String)("SortNameI")
+        End Get
+        Set(value As String)
+            SetRowValue("SortNameI", value)
+        End Set
+    End Property
+
+    ''' <summary>The sort's name in the display language.</summary>
+    Public Property DisplayName As String
+        Get
+            Return GetLangText("SortName")
+        End Get
+        Set(value As String)
+            SetLangText("SortName", value)
         End Set
     End Property
 

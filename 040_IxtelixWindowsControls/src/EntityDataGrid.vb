@@ -44,7 +44,38 @@ Public Class EntityDataGrid
         MyBase.OnAutoGeneratingColumn(e)
     End Sub
 
+    ''' <summary>
+    ''' False: the rows are not edited in the grid (read-only), e.g. where a detail panel edits them.
+    ''' </summary>
+    Public Property AllowUpdateScenarios As Boolean
+        Get
+            Return Not IsReadOnly
+        End Get
+        Set(value As Boolean)
+            IsReadOnly = Not value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Automatic: the columns come from the entity metadata when the grid defines none itself.
+    ''' </summary>
+    Public Property ColumnsCreation As ColumnsCreationMode
+
+    ''' <summary>Name of the resource holding the grid's column settings.</summary>
+    Public Property ColumnSettingResource As String
+
+    Protected Overrides Sub OnInitialized(e As EventArgs)
+        MyBase.OnInitialized(e)
+        If ColumnsCreation = ColumnsCreationMode.Automatic Then AutoGenerateColumns = (Columns.Count = 0)
+    End Sub
+
 End Class
+
+''' <summary>How an EntityDataGrid gets its columns.</summary>
+Public Enum ColumnsCreationMode
+    Manual
+    Automatic
+End Enum
 
 ''' <summary>
 ''' EntityDataGrid, dessen Spalten sich über das Kontextmenü (DgManagerWindow) anordnen und

@@ -50,15 +50,15 @@ Public Class ExportData
   ''' <summary>
   ''' Exportiert alle Rootgruppen.
   ''' </summary>
-  Public Function ExportAllAsync(owner As Window) As Threading.Tasks.Task
-    Return ExportAsync(ExportMode.All, "AlleReports", Nothing, Nothing, owner)
+  Public Function ExportAllAsync(owner As Window) As Task
+    Return ExportAsync(ExportMode.AllReports, "AlleReports", Nothing, Nothing, owner)
   End Function
 
   ''' <summary>
   ''' Exportiert alle Reports einschließlich der Untergrupen
   ''' </summary>
   ''' <param name="reportTree">Auswahl der Reportgruppe</param>
-  Public Function ExportAsync(reportTree As ReportTree, owner As Window) As Threading.Tasks.Task
+  Public Function ExportAsync(reportTree As ReportTree, owner As Window) As Task
     If reportTree Is Nothing Then Throw New ArgumentNullException("reportTree")
     ' Root standard and user trees get fixed base names. Every other tree uses its DisplayName.
     Dim mode = GetMode(reportTree), baseFileName = Me.GetBaseFileName(reportTree, mode)
@@ -69,7 +69,7 @@ Public Class ExportData
   ''' Exportiert nur den einen, einzelnen Report
   ''' </summary>
   ''' <param name="report">Auswahl des einzelnen Reports</param>        
-  Public Function ExportAsync(report As Report, owner As Window, Optional baseFileName As String = Nothing) As Threading.Tasks.Task
+  Public Function ExportAsync(report As Report, owner As Window, Optional baseFileName As String = Nothing) As Task
     If report Is Nothing Then Throw New ArgumentNullException("report")
     ' A blank or whitespace name falls back to the report's display name.
     If String.IsNullOrWhiteSpace(baseFileName) Then
@@ -81,11 +81,11 @@ Public Class ExportData
   ''' <summary>
   ''' Exportiert die Globalen Variablen des Reportservers
   ''' </summary>       
-  Public Function ExportVariablesAsync(owner As Window, Optional baseFileName As String = Nothing) As Threading.Tasks.Task
+  Public Function ExportVariablesAsync(owner As Window, Optional baseFileName As String = Nothing) As Task
     If String.IsNullOrWhiteSpace(baseFileName) Then
       baseFileName = "ReportServerVariablen"
     End If
-    Return ExportAsync(ExportMode.GlobalVariables, baseFileName, Nothing, Nothing, owner)
+    Return ExportAsync(ExportMode.Variables, baseFileName, Nothing, Nothing, owner)
   End Function
 
 #End Region
@@ -144,13 +144,13 @@ Public Class ExportData
   Private Shared Function GetMode(reportTree As ReportTree) As ExportMode
     ' Any non-root tree is a Group. A root of any other tree type also falls back to Group.
     If Not reportTree.IsRoot Then
-      Return ExportMode.Group
-    ElseIf reportTree.TreeType = ReportTreeType.Standard Then
+      Return ExportMode.ReportGroup
+    ElseIf reportTree.TreeType = ReportTreeType.DefaultTree Then
       Return ExportMode.StandardReports
-    ElseIf reportTree.TreeType = ReportTreeType.User Then
+    ElseIf reportTree.TreeType = ReportTreeType.UserTree Then
       Return ExportMode.UserReports
     End If
-    Return ExportMode.Group
+    Return ExportMode.ReportGroup
   End Function
 
   Private Function GetBaseFileName(reportTree As ReportTree, mode As ExportMode) As String
@@ -179,7 +179,7 @@ Public Class ExportData
 
   Private Function CreateSelection(mode As ExportMode, selectionSource As Object) As ExportSelection
     Select Case mode
-      Case ExportMode.Group
+      Case ExportMode.ReportGroup
         Dim ctree = TryCast(selectionSource, ReportTree)
         If ctree Is Nothing Then Throw New InvalidOperationException("Für den Gruppenexport fehlt die Reportgruppe.")
         Dim selection = New ExportSelection()
@@ -209,14 +209,14 @@ Public Class ExportData
 
   Private Function GetReports(mode As ExportMode, selectionSource As Object) As IEnumerable(Of Report)
     Select Case mode
-      Case ExportMode.All
+      Case ExportMode.AllReports
         ' ToList takes a snapshot of the reports at configuration time.
         Return RootServerManager.Reports.ToList()
       Case ExportMode.StandardReports
         Return RootServerManager.Reports.Where(Function(report) report.SystemReport).ToList()
       Case ExportMode.UserReports
         Return RootServerManager.Reports.Where(Function(report) Not report.SystemReport).ToList()
-      Case ExportMode.Group
+      Case ExportMode.ReportGroup
         Dim reportList As New List(Of Report)
         ' Gathers the same reports as AddReportTreeSelection, in the same order. A missing tree
         ' never reaches here, because CreateSelection runs first and throws.
@@ -226,7 +226,7 @@ Public Class ExportData
         ' CreateSelection has already checked that the source is a Report, so this cast can't
         ' fail.
         Return New List(Of Report) From {CType(selectionSource, Report)}
-      Case ExportMode.GlobalVariables
+      Case ExportMode.Variables
         Return Linq.Enumerable.Empty(Of Report)
       Case Else
         Throw New ArgumentOutOfRangeException("mode", mode, "Unbekannter ReportServer-Exportmodus.")
@@ -243,7 +243,7 @@ Public Class ExportData
     Next
   End Sub
 
-  Private Async Function ExportAsync(mode As ExportMode, baseFileName As String, optionCodeInfo As String, selectionSource As Object, owner As Window) As Threading.Tasks.Task
+  Private Async Function ExportAsync(mode As ExportMode, baseFileName As String, optionCodeInfo As String, selectionSource As Object, owner As Window) As Task
     Dim fileName = SelectOutputFile(baseFileName)
     ' A cancelled dialog ends quietly: no busy state and no settings change.
     If String.IsNullOrWhiteSpace(fileName) Then Return

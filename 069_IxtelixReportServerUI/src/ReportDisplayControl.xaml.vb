@@ -11,7 +11,7 @@ Partial Friend Class ReportDisplayControl
 
     Sub New()
 
-        Me.ApplyTheme(ReportServerManager.StyleTemplateNr)
+        ThemeSelector.ApplyTheme(Me, ReportServerManager.StyleTemplateNr)
         InitializeComponent()
 
     End Sub

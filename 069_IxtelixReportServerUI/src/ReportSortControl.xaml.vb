@@ -62,8 +62,8 @@ Friend Class ReportSortControl
       End If
     Next
 
-    ' create the new ReportSort using underlying BindingList.AddNew()
-    newSort = CType(Report.ReportSorts, BindingList(Of ReportSort)).AddNew()
+    ' create the new ReportSort with the list's AddNew()
+    newSort = Report.ReportSorts.AddNew()
     newSort.ReportKey = Report.Key
 
     dgReportSort.SelectedItem = newSort

@@ -76,8 +76,8 @@ Friend Class ReportTableControl
       End If
     Next
 
-    ' create the new Table (DB-Table/View) using underlying BindingList.AddNew()
-    newTable = CType(Report.Tables, BindingList(Of Table)).AddNew()
+    ' create the new Table (DB-Table/View) with the list's AddNew()
+    newTable = Report.Tables.AddNew()
     newTable.ReportKey = Report.Key
     ' New rows always start as DbTable entries.
     newTable.TableType = TableTypeEnum.DbTable

@@ -1066,4 +1066,121 @@ Public Class RptSrvUIStrings
             Return ResourceManager.GetString("WinTitleSelectLocationForExport", resourceCulture)
         End Get
     End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Programm: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property AppTypeLabel() As String
+        Get
+            Return ResourceManager.GetString("AppTypeLabel", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Das Programm, das die Variable setzt ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property AppTypeTT() As String
+        Get
+            Return ResourceManager.GetString("AppTypeTT", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Variable: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property AppVarNameLabel() As String
+        Get
+            Return ResourceManager.GetString("AppVarNameLabel", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Name der Variablen, beginnt mit @ ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property AppVarNameTT() As String
+        Get
+            Return ResourceManager.GetString("AppVarNameTT", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Standardwert: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property DefaultValueLabel() As String
+        Get
+            Return ResourceManager.GetString("DefaultValueLabel", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Wert, den der Parameter zu Beginn hat (auch eine @Variable) ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property DefaultValueTT() As String
+        Get
+            Return ResourceManager.GetString("DefaultValueTT", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Name Deutsch: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParNameD() As String
+        Get
+            Return ResourceManager.GetString("ParNameD", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Name Englisch: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParNameE() As String
+        Get
+            Return ResourceManager.GetString("ParNameE", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Name Französisch: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParNameF() As String
+        Get
+            Return ResourceManager.GetString("ParNameF", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Name Italienisch: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParNameI() As String
+        Get
+            Return ResourceManager.GetString("ParNameI", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Bezeichnung des Parametertyps in dieser Sprache ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParNameHelpTT() As String
+        Get
+            Return ResourceManager.GetString("ParNameHelpTT", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Parametertyp: ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParTypeLabel() As String
+        Get
+            Return ResourceManager.GetString("ParTypeLabel", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Wie der Parameter seinen Wert erhält ähnelt.
+    '''</summary>
+    Public Shared ReadOnly Property ParTypeTT() As String
+        Get
+            Return ResourceManager.GetString("ParTypeTT", resourceCulture)
+        End Get
+    End Property
 End Class

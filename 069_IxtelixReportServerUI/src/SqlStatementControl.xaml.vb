@@ -4,7 +4,7 @@ Imports Ixtelix.ReportServer.Api
 
 Partial Class SqlStatementControl
     Sub New()
-        Me.ApplyTheme(ReportServerManager.StyleTemplateNr)
+        ThemeSelector.ApplyTheme(Me, ReportServerManager.StyleTemplateNr)
         InitializeComponent()
     End Sub
 

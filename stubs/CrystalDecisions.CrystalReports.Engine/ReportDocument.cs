@@ -28,6 +28,8 @@ namespace CrystalDecisions.CrystalReports.Engine
         }
 
         public ParameterFields ParameterFields { get; } = new ParameterFields();
+        // The stand-in reads no report layout: a report reads no tables.
+        public Database Database { get; } = new Database();
         public PrintOptions PrintOptions { get; } = new PrintOptions();
         public ExportOptions ExportOptions { get; } = new ExportOptions();
         public FormatEngine FormatEngine { get; }
@@ -60,9 +62,13 @@ namespace CrystalDecisions.CrystalReports.Engine
             field.Value = val;
         }
 
+        // A PDF of the lines; the other formats get the lines as text.
         public void ExportToDisk(ExportFormatType formatType, string fileName)
         {
-            File.WriteAllBytes(fileName, PdfWriter.Write(Lines(), 1, int.MaxValue));
+            if (formatType == ExportFormatType.PortableDocFormat)
+                File.WriteAllBytes(fileName, PdfWriter.Write(Lines(), 1, int.MaxValue));
+            else
+                File.WriteAllLines(fileName, Lines());
         }
 
         public Stream ExportToStream(ExportFormatType formatType)
@@ -152,6 +158,20 @@ namespace CrystalDecisions.CrystalReports.Engine
                 default: return ParameterValueKind.NumberParameter;
             }
         }
+    }
+
+    public class Database
+    {
+        public Tables Tables { get; } = new Tables();
+    }
+
+    public class Tables : List<Table>
+    {
+    }
+
+    public class Table
+    {
+        public string Name { get; internal set; }
     }
 
     public class FormatEngine

@@ -33,7 +33,7 @@ namespace CrystalDecisions.Shared
         }
     }
 
-    public enum ExportFormatType { PortableDocFormat }
+    public enum ExportFormatType { PortableDocFormat, ExcelRecord, Excel, WordForWindows, CharacterSeparatedValues, Text }
 
     public enum ExportDestinationType { DiskFile }
 
