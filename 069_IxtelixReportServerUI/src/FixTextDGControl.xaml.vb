@@ -17,6 +17,15 @@ Friend Class FixTextDGControl
         End Get
     End Property
 
+    ''' <summary>The display fields are chosen from the columns of the detail's table.</summary>
+    Private Sub FixTextDGControl_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        If ParamDetail Is Nothing Then Return
+        Dim columns = ParamDetail.Manager.GetDBColumns(ParamDetail.DetTable)
+        For Each cbo In {cboDisp1, cboDisp2, cboDisp3, cboDisp4, cboDisp5}
+            cbo.ItemsSource = columns
+        Next
+    End Sub
+
     ''' <summary>
     ''' True only for Yes; No or closing the box returns False and leaves the line untouched.
     ''' </summary>

@@ -34,4 +34,15 @@ Partial Friend Class ReportDefinitionControl
         ctrlEditInfo.UpdateInfos()
     End Sub
 
+    ''' <summary>Saves the report with its parameters, sort fields, tables, texts and views; a failed save is shown and stops.</summary>
+    Private Sub CtrlEditButtons_BeforeSave(sender As Object, e As CancelRoutedEventArgs) Handles CtrlEditButtons.BeforeSave
+        If Report Is Nothing OrElse Report.Save() Then Return
+        MessageBox.Show(Report.GetRelErrorMsgs().CreateErrorText(), Windows.Tools.UIHelper.GetWindowTitle(Me), MessageBoxButton.OK, MessageBoxImage.Warning)
+        e.Cancel = True
+    End Sub
+
+    Private Sub CtrlEditButtons_CancelButtonClick(sender As Object, e As CancelRoutedEventArgs) Handles CtrlEditButtons.CancelButtonClick
+        If Report IsNot Nothing Then Report.Cancel()
+    End Sub
+
 End Class

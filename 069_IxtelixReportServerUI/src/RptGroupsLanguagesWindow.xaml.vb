@@ -34,6 +34,14 @@ Private Sub Window_Closing(sender As Object, e As System.ComponentModel.CancelEv
 WinStateSaver.Current.SetWindowSizeAndPosition(Me)
 End Sub
 
+''' <summary>
+''' Saves the group names of the ReportServerManager in DataContext and shows them in the tree.
+''' </summary>
+Private Sub cmdSave_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles cmdSave.Click
+Dim manager = TryCast(DataContext, Ixtelix.ReportServer.Api.ReportServerManager)
+If manager IsNot Nothing AndAlso manager.ReportTrees.Save(False) Then manager.ResetNodes()
+End Sub
+
 #End Region ' Methods
 
 End Class

@@ -25,7 +25,7 @@ Public Module RepSrvTestDb
             Next
         End Using
         File.Delete(schemaFile)
-        Dim manager As New ReportServerManager With {.ReportPath = Path.Combine(Path.GetTempPath(), "RepSrvTests")}
+        Dim manager As New ReportServerManager With {.ReportPath = Path.Combine(Path.GetTempPath(), "RepSrvTests"), .CurrentUser = Environment.UserName}
         Directory.CreateDirectory(manager.ReportPath)
         Assert.True(manager.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
         Assert.Equal(2, manager.Nodes.Count)
@@ -105,6 +105,23 @@ Public Class IxtelixReportServerApiTests
 
         Assert.False(rep.Save())
         Assert.Equal(0, CountRows("tblASReports"))
+    End Sub
+
+    <Fact>
+    Public Sub ExportSettings_AreSavedPerUser()
+        Dim manager = RepSrvTestDb.NewManager()
+        Dim rep = RepSrvTestDb.NewReport(manager, "Liste", ParType.Textbox)
+        Assert.True(rep.Save())
+
+        rep.ExportSettings.ExportPath = "C:\Export"
+        Assert.True(rep.Save())
+        manager.ReloadAllData()
+        Dim mine = manager.Reports.FindbyPath(rep.ReportPath).ExportSettings.ExportPath
+        manager.CurrentUser = "other"
+        manager.ReloadAllData()
+
+        Assert.Equal("C:\Export", mine)
+        Assert.Null(manager.Reports.FindbyPath(rep.ReportPath).ExportSettings.ExportPath)
     End Sub
 
     <Fact>
