@@ -1088,6 +1088,7 @@ Public Class ReportServerManager
         If AutoImportHandler(Me, impFilePath) = False Then Return False
 
         ReloadAllData()
+        Views.CreateSqlViews()
 
         DS.SysDBInfo.RegisterFileImport(DefaultReportsZipFileId, impFilePath)
         If deleteFile Then

@@ -67,7 +67,7 @@ Public Module CrRepHelpers
         If report.Manager.PrinterSettings IsNot Nothing AndAlso report.Manager.PrinterSettings.IsValid Then rep.PrintOptions.PrinterName = report.Manager.PrinterSettings.PrinterName
 
         ' rep is not closed here because the preview window keeps using it as its source.
-        Dim previewWindow As New ReportDisplayWindow With {.DataContext = rep}
+        Dim previewWindow As New ReportDisplayWindow With {.DataContext = report}
 
         previewWindow.Show()
 

@@ -39,10 +39,11 @@ Public Class ReportTreesControl
         End Get
     End Property
 
-    ''' <summary>Loads the report server's data again and shows it.</summary>
+    ''' <summary>Loads the report server's data again (e.g. after an import), creates its views and shows it.</summary>
     Public Sub RefreshTree()
         If Manager Is Nothing Then Return
         Manager.ReloadAllData()
+        Manager.Views.CreateSqlViews()
         ShowNodes()
     End Sub
 
