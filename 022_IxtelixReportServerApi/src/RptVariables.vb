@@ -56,4 +56,6 @@ Public Enum RptVariables
   Language
   SingleDoc
   Yesterday
+  InvDocTypeKey
+  PriceList
 End Enum
