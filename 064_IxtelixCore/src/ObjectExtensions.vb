@@ -1,29 +1,35 @@
-Imports System.Globalization
+Imports System.Reflection
 Imports System.Runtime.CompilerServices
 
 Public Module ObjectExtensions
 
     ''' <summary>
-    ''' Kopiert die Werte der lesbaren Eigenschaften von source auf die beschreibbaren Eigenschaften
-    ''' gleichen Namens von target, ausser den genannten; ein Wert wird in den Typ der Zieleigenschaft
-    ''' umgewandelt (Single → Double, Integer → Integer? …).
+    ''' Kopiert die Werte (Werttypen und Strings) aller gleichnamigen, les- und schreibbaren
+    ''' Eigenschaften von source nach target, ausser den in excludeProperties genannten.
     ''' </summary>
     <Extension()>
     Public Sub CopyPropertyValues(source As Object, target As Object, ParamArray excludeProperties() As String)
         If source Is Nothing Then Throw New ArgumentNullException(NameOf(source))
         If target Is Nothing Then Throw New ArgumentNullException(NameOf(target))
-        Dim excluded As New HashSet(Of String)(If(excludeProperties, {}), StringComparer.OrdinalIgnoreCase)
-        For Each srcProp In source.GetType().GetProperties()
-            If Not srcProp.CanRead OrElse srcProp.GetIndexParameters().Length > 0 OrElse excluded.Contains(srcProp.Name) Then Continue For
-            Dim tgtProp = target.GetType().GetProperty(srcProp.Name)
-            If tgtProp Is Nothing OrElse Not tgtProp.CanWrite OrElse tgtProp.GetSetMethod() Is Nothing OrElse tgtProp.GetIndexParameters().Length > 0 Then Continue For
-            Dim value As Object = srcProp.GetValue(source)
-            Dim tgtType As Type = If(Nullable.GetUnderlyingType(tgtProp.PropertyType), tgtProp.PropertyType)
-            If value IsNot Nothing AndAlso Not tgtType.IsInstanceOfType(value) Then
-                value = If(tgtType.IsEnum, [Enum].ToObject(tgtType, value), Convert.ChangeType(value, tgtType, CultureInfo.InvariantCulture))
-            End If
-            If value Is Nothing AndAlso tgtProp.PropertyType.IsValueType AndAlso Nullable.GetUnderlyingType(tgtProp.PropertyType) Is Nothing Then Continue For
-            tgtProp.SetValue(target, value)
+        Dim excluded As New HashSet(Of String)(If(excludeProperties, New String() {}), StringComparer.OrdinalIgnoreCase)
+        For Each srcProp As PropertyInfo In source.GetType().GetProperties(BindingFlags.Public Or BindingFlags.Instance)
+            If excluded.Contains(srcProp.Name) OrElse Not srcProp.CanRead OrElse srcProp.GetIndexParameters().Length > 0 Then Continue For
+            If Not (srcProp.PropertyType.IsValueType OrElse srcProp.PropertyType Is GetType(String)) Then Continue For
+            Dim trgProp As PropertyInfo = target.GetType().GetProperty(srcProp.Name, BindingFlags.Public Or BindingFlags.Instance)
+            If trgProp Is Nothing OrElse Not trgProp.CanWrite OrElse trgProp.GetSetMethod() Is Nothing OrElse trgProp.GetIndexParameters().Length > 0 Then Continue For
+            If Not trgProp.PropertyType.IsAssignableFrom(srcProp.PropertyType) Then Continue For
+            trgProp.SetValue(target, srcProp.GetValue(source, Nothing), Nothing)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Entfernt die führenden und abschliessenden Leerzeichen jedes Elements.
+    ''' </summary>
+    <Extension()>
+    Public Sub RemoveSpaces(values() As String)
+        If values Is Nothing Then Return
+        For i = 0 To values.Length - 1
+            If values(i) IsNot Nothing Then values(i) = values(i).Trim()
         Next
     End Sub
 
