@@ -108,7 +108,7 @@ Public Class BalanceManager
 
   ''' <summary>Average rounded net weight of the waste type's weighings that count for averages; 0 when none.</summary>
   Public Function GetAverageWeightByWasteType(wasteTypeKey As String) As Single
-    Return GetAverageWeight("WasteType", wasteTypeKey)
+    Return GetAverageWeight("WasteTypeKey", wasteTypeKey)
   End Function
 
   ''' <summary>

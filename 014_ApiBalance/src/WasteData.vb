@@ -44,13 +44,13 @@ Public Class WasteData
     Get
       ' An empty column reads as "X". That value also enters CreateCheckSum and the WasteType
       ' lookup.
-      Return GetRowValue(Of String)("WasteType", "X")
+      Return GetRowValue(Of String)("WasteTypeKey", "X")
     End Get
     Set(value As String)
       ' The third argument is the name under which the WasteType getter caches its related
       ' object. The hidden key and the browsable object carry the same field metadata for one
       ' column.
-      SetRowValue(Of String)("WasteType", value, "WasteType")
+      SetRowValue(Of String)("WasteTypeKey", value, "WasteType")
     End Set
   End Property
 

@@ -27,7 +27,7 @@ Public Class WasteDatas
   End Sub
 
   Public Sub New(manager As BalanceManager, parentWasteType As WasteType)
-    MyBase.New(manager, Nothing, "([WasteType] = '" & Replace(parentWasteType.WasteCode, "'", "''") & "')", "")
+    MyBase.New(manager, Nothing, "([WasteTypeKey] = '" & Replace(parentWasteType.WasteCode, "'", "''") & "')", "")
     SetParentObj("WasteType", parentWasteType)
   End Sub
 
