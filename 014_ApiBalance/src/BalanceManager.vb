@@ -112,11 +112,12 @@ Public Class BalanceManager
   End Function
 
   ''' <summary>
-  ''' Weighings not deleted and flagged AVRStatus (merged, estimated and "Err" weighings are not).
+  ''' Weighings not deleted (a Deleted never set counts as not deleted) and flagged AVRStatus
+  ''' (merged, estimated and "Err" weighings are not).
   ''' </summary>
   Private Function GetAverageWeight(fieldName As String, value As String) As Single
     If String.IsNullOrWhiteSpace(value) Then Return 0
-    Dim sql As String = String.Format("SELECT AVG([NetWheightRnd]) FROM [tblWasteData] WHERE [{0}] = {1} AND [AVRStatus] = 1 AND [Deleted] = 0",
+    Dim sql As String = String.Format("SELECT AVG([NetWheightRnd]) FROM [tblWasteData] WHERE [{0}] = {1} AND [AVRStatus] = 1 AND COALESCE([Deleted], 0) = 0",
                                       fieldName, SqlGetValueString(value, GetType(String)))
     Dim result As Object = DS.ExecuteScalar(sql)
     If result Is Nothing OrElse IsDBNull(result) Then Return 0

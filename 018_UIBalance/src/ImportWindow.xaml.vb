@@ -7,7 +7,7 @@ Imports UI.Common
 ''' <summary>
 ''' Importfenster
 ''' </summary>
-<RptButtonsSupport(True, NameOf(ResMngr.ImportWindowTitle), GetType(ResMngr))>
+<RptButtonsSupport(True, NameOf(BalanceStrings.ImportWindowTitle), GetType(ResMngr))>
 Public Class ImportWindow
     Inherits UMWindowRights
 

@@ -12,6 +12,7 @@ Public Module WasteDataExtensions
     ''' </summary>
     ''' <param name="wasteData">Wägedaten welche aktualisiert werden soll.</param>
     ''' <param name="objectItems">Alle Objektorte.</param>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub UpdateObjectNbrFull(wasteData As WasteData, objectItems As ObjectItems)
 
         If wasteData Is Nothing Then Throw New ArgumentNullException(NameOf(wasteData))

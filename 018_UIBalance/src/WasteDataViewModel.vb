@@ -205,7 +205,7 @@ Public Class WasteDataViewModel
         Dim wd = TryCast(selitm, WasteData)
 
         Dim objitms = New ObjectItemsViewModel(BalanceManager.Application) With {.Current = wd.ObjectItem}
-        WindowsManager.OpenWindow(Of ObjectItemsWindow)(objitms, False, "", Nothing, Nothing)
+        Common.WindowsManager.OpenWindow(Of ObjectItemsWindow)(objitms, False, "", Nothing, Nothing)
 
 
     End Sub
