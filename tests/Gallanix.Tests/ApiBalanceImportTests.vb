@@ -22,7 +22,7 @@ Public Class ApiBalanceImportTests
 
     Public Sub New()
         TestDb.CreateTables("tblWasteData", "tblWasteType", "tblObjectItems", "tblSystemModules", "tblSystemParameters",
-                            "tblSystemParameterData", "tblProtocols", "tblProtocolTypes", "tblProtocolDetails")
+                            "tblSystemParameterData", "tblProtocols", "tblProtocolTypes", "tblProtocolDetails", "tblObjectTypes", "tblAddresses", "tblContacts")
         Directory.CreateDirectory(dir)
         ' The scales write Swiss dates and numbers; the program reads them in its users' culture.
         CultureInfo.DefaultThreadCurrentCulture = New CultureInfo("de-CH")
@@ -35,6 +35,8 @@ Public Class ApiBalanceImportTests
         Next
         TestDb.Execute($"INSERT INTO [tblObjectItems] ([Key], [ObjectIDMan], [WigaNbr], [IsActiv]) VALUES ('{g1}', 'G1200345', '000000001234', 1), ('{p1}', 'P1300777', '000000005678', 1)")
         Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+        ' DBLogger publishes each protocol's key as a report variable (report server tables).
+        RepSrvTestDb.NewManager()
         DBLogger.Log.StoreLogFile = False
     End Sub
 
