@@ -182,14 +182,14 @@ Public Class WasteDataBulkDeleteViewModel
             If _Close Is Nothing Then
                 ' CanExecute is False without a window parameter, so the command needs the window
                 ' passed as its parameter.
-                _Close = New UMRelayCommand(Of Object)(Me.GetType().Name, Sub(win As Object) Close(TryCast(win, Windows.Window)), Function(win As Object) If(win Is Nothing, False, True), "CloseCommand")
+                _Close = New UMRelayCommand(Of Object)(Me.GetType().Name, Sub(win As Object) Close(TryCast(win, System.Windows.Window)), Function(win As Object) If(win Is Nothing, False, True), "CloseCommand")
             End If
 
             Return _Close
         End Get
     End Property
 
-    Private Sub Close(win As Windows.Window)
+    Private Sub Close(win As System.Windows.Window)
         If win IsNot Nothing Then win.Close()
     End Sub
     ''' <summary>
