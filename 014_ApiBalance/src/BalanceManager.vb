@@ -130,20 +130,16 @@ Public Class BalanceManager
   ''' </summary>
   Public Function TryRequeryCollections(force As Boolean) As Boolean
     Dim isOk As Boolean = True
-    For Each name In {"WasteDatas", "WasteDatasDeleted"}
+    For Each name In {"WasteTypes", "WasteDatas", "WasteDatasDeleted"}
+      Dim table As Object = GetCollection(name)
+      If table Is Nothing Then Continue For
       Try
-        GetCollection(Of WasteDatas)(name)?.Requery(force)
+        table.Requery(force)
       Catch ex As Exception
         System.Diagnostics.Trace.WriteLine("TryRequeryCollections: " & ex.Message)
         isOk = False
       End Try
     Next
-    Try
-      GetCollection(Of WasteTypes)("WasteTypes")?.Requery(force)
-    Catch ex As Exception
-      System.Diagnostics.Trace.WriteLine("TryRequeryCollections: " & ex.Message)
-      isOk = False
-    End Try
     Return isOk
   End Function
 
