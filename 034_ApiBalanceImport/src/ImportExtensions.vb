@@ -18,18 +18,6 @@ End Enum
 Friend Module ImportExtensions
 
     ''' <summary>
-    ''' Removes the spaces around every field of a split line, in place (a date and its time in one
-    ''' field keep the space between them).
-    ''' </summary>
-    <Extension()>
-    Friend Sub RemoveSpaces(fields As String())
-        If fields Is Nothing Then Return
-        For i As Integer = 0 To fields.Length - 1
-            If fields(i) IsNot Nothing Then fields(i) = fields(i).Trim(" "c)
-        Next
-    End Sub
-
-    ''' <summary>
     ''' True when one of the weighings has the check sum of the import record.
     ''' </summary>
     <Extension()>
