@@ -108,15 +108,16 @@ Public Class BalanceManager
 
   ''' <summary>Average rounded net weight of the waste type's weighings that count for averages; 0 when none.</summary>
   Public Function GetAverageWeightByWasteType(wasteTypeKey As String) As Single
-    Return GetAverageWeight("WasteType", wasteTypeKey)
+    Return GetAverageWeight("WasteTypeKey", wasteTypeKey)
   End Function
 
   ''' <summary>
-  ''' Weighings not deleted and flagged AVRStatus (merged, estimated and "Err" weighings are not).
+  ''' Weighings not deleted (a Deleted never set counts as not deleted) and flagged AVRStatus
+  ''' (merged, estimated and "Err" weighings are not).
   ''' </summary>
   Private Function GetAverageWeight(fieldName As String, value As String) As Single
     If String.IsNullOrWhiteSpace(value) Then Return 0
-    Dim sql As String = String.Format("SELECT AVG([NetWheightRnd]) FROM [tblWasteData] WHERE [{0}] = {1} AND [AVRStatus] = 1 AND [Deleted] = 0",
+    Dim sql As String = String.Format("SELECT AVG([NetWheightRnd]) FROM [tblWasteData] WHERE [{0}] = {1} AND [AVRStatus] = 1 AND COALESCE([Deleted], 0) = 0",
                                       fieldName, SqlGetValueString(value, GetType(String)))
     Dim result As Object = DS.ExecuteScalar(sql)
     If result Is Nothing OrElse IsDBNull(result) Then Return 0
@@ -129,20 +130,16 @@ Public Class BalanceManager
   ''' </summary>
   Public Function TryRequeryCollections(force As Boolean) As Boolean
     Dim isOk As Boolean = True
-    For Each name In {"WasteDatas", "WasteDatasDeleted"}
+    For Each name In {"WasteTypes", "WasteDatas", "WasteDatasDeleted"}
+      Dim table As Object = GetCollection(name)
+      If table Is Nothing Then Continue For
       Try
-        GetCollection(Of WasteDatas)(name)?.Requery(force)
+        table.Requery(force)
       Catch ex As Exception
         System.Diagnostics.Trace.WriteLine("TryRequeryCollections: " & ex.Message)
         isOk = False
       End Try
     Next
-    Try
-      GetCollection(Of WasteTypes)("WasteTypes")?.Requery(force)
-    Catch ex As Exception
-      System.Diagnostics.Trace.WriteLine("TryRequeryCollections: " & ex.Message)
-      isOk = False
-    End Try
     Return isOk
   End Function
 

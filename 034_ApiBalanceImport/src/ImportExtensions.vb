@@ -18,17 +18,6 @@ End Enum
 Friend Module ImportExtensions
 
     ''' <summary>
-    ''' Removes the spaces from every field of a split line, in place.
-    ''' </summary>
-    <Extension()>
-    Friend Sub RemoveSpaces(fields As String())
-        If fields Is Nothing Then Return
-        For i As Integer = 0 To fields.Length - 1
-            If fields(i) IsNot Nothing Then fields(i) = fields(i).Replace(" ", "")
-        Next
-    End Sub
-
-    ''' <summary>
     ''' True when one of the weighings has the check sum of the import record.
     ''' </summary>
     <Extension()>
