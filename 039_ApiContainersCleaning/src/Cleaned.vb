@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports System.ComponentModel.DataAnnotations
 Imports Ixtelix.Data
-Imports Ixtelix.Data.EntityMemberMetadataAttribute
 Imports Ixtelix.Data.DataRowObject
 Imports Ixtelix.Data.Usage
 Imports Gallanix.Dal

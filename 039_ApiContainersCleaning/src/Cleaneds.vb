@@ -30,7 +30,7 @@ Public Class Cleaneds
 
 #Region "Properties"
 
-    Private ReadOnly _LoadLocation As Address.ToursAdr
+    Private ReadOnly _LoadLocation As ToursAdr
 
     Private ReadOnly _SelectedCleanDate As Date
 
@@ -114,7 +114,7 @@ Public Class Cleaneds
 
 #Region "Methods"
 
-    Public ReadOnly Property LoadLocation() As Address.ToursAdr
+    Public ReadOnly Property LoadLocation() As ToursAdr
         Get
             Return Me._LoadLocation
         End Get

@@ -105,7 +105,7 @@ Partial Public Class ContToAdrTour
         If String.IsNullOrWhiteSpace(item.ScanId) Then Return ""
         ' Fails when another row in the same tour address carries this scan ID; this row is
         ' excluded by its key.
-        If Manager.ContToAdrToursNld.ExistsInTourAdr(item.ScanId, item.TourAdrKey, item.Key) Then
+        If Manager.ContToAdrToursNld(True).ExistsInTourAdr(item.ScanId, item.TourAdrKey, item.Key) Then
             Return String.Format(ContainersCleaningStrings.TwoOrMoreContainersWithSameScanIDInTourAddress, item.ScanId, item.TourAdr.TourInfo, item.TourAdr.Adr)
         Else
             Return ""
@@ -119,9 +119,9 @@ Partial Public Class ContToAdrTour
         Dim toursAdrDeputyConts As ContToAdrTours
         If String.IsNullOrWhiteSpace(item.ScanId) Then
             Return ""
-        ElseIf item.Manager.ContToAdrToursNld.Exists(item.ScanId, item.Key) Then
+        ElseIf item.Manager.ContToAdrToursNld(True).Exists(item.ScanId, item.Key) Then
             'Find all conts with ScanId
-            toursAdrDeputyConts = item.Manager.ContToAdrToursNld.FindByScanId(item.ScanId, item.Key)
+            toursAdrDeputyConts = item.Manager.ContToAdrToursNld(True).FindByScanId(item.ScanId, item.Key)
             Dim result As New StringBuilder
             For Each toursAdrDeputyCont In toursAdrDeputyConts
                 ' A match with no tour address or no address is reported with the location

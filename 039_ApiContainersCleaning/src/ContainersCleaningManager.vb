@@ -137,6 +137,34 @@ Public Class ContainersCleaningManager
     End Sub
 
     ''' <summary>
+    ''' Leaves each scan ID on one container only: of the containers (mirrors and deleted rows
+    ''' aside) that carry the same scan ID, the one placed last keeps it, and the others lose it as
+    ''' RemoveScanIdFromLocation does. Two cleaning-only places of one address may share a scan ID.
+    ''' False when the changes could not be saved.
+    ''' </summary>
+    Public Function DeleteDuplicateScanIds() As Boolean
+        Try
+            Using cs As New ContToAdrTours(Me, True)
+                cs.Select($"([IsDeleted] = 0) AND ([ScanId] <> '') AND ([MirrorKey] IS NULL OR [MirrorKey] = '{Guid.Empty}')", "ScanId")
+                For Each grp In cs.GroupBy(Function(itm) itm.ScanId.Trim(), StringComparer.CurrentCultureIgnoreCase).Where(Function(g) g.Count > 1)
+                    Dim keep As ContToAdrTour = grp.OrderByDescending(Function(itm) itm.DeputyDate.GetValueOrDefault).First
+                    For Each ct In grp
+                        If ct Is keep Then Continue For
+                        If ct.TourAdr IsNot Nothing AndAlso keep.TourAdr IsNot Nothing AndAlso ct.TourAdr.AdrKey = keep.TourAdr.AdrKey AndAlso
+                           ct.TourAdr.CleaningOnly AndAlso keep.TourAdr.CleaningOnly Then Continue For
+                        ct.LastEmptying = ct.DeputyDate
+                        ct.ScanId = ""
+                        If ct.CleanOnDemand AndAlso ct.CleanNextTime Then ct.CleanNextTime = False
+                    Next
+                Next
+                Return Not cs.HasChanges OrElse cs.Save(False)
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' This drops all cached cleaning views, including the address and date range ones, so the
     ''' next access reloads each of them from the data set.
     ''' </summary>

@@ -11,6 +11,7 @@ Module TourCopyExtension
     ''' public or not, except IsActive, plus copies of all its container assignments. Change events
     ''' stay off until the copy has been saved.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Friend Function CopyTour(tour As ToursAdr, toursList As ToursAdrs) As ToursAdr
         If tour Is Nothing Then Throw New ArgumentNullException("tour")
 

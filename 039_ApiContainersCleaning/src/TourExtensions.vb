@@ -7,6 +7,7 @@ Module TourExtensions
     Private checkAndRepairSortInProgress As Boolean
     Friend movingInProgress As Boolean
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Sub UpdateTourList(tour As Tour)
         If tour Is Nothing Then Return
 
@@ -22,12 +23,14 @@ Module TourExtensions
         tour.ResetLocations()
     End Sub
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Function GetNextToursAdrSortOrder(tour As Tour) As Integer
         If tour Is Nothing Then Throw New ArgumentNullException("tour")
 
         Return GetNextToursAdrSortOrder(tour.AllLocations)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Function GetNextToursAdrSortOrder(toursAdr As ToursAdr) As Integer
         If toursAdr Is Nothing Then Throw New ArgumentNullException("toursAdr")
         Return GetNextToursAdrSortOrder(toursAdr.ToursAdrs)
@@ -94,6 +97,7 @@ Module TourExtensions
         Return False
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Sub MoveToursAdr(tour As Tour, sourceItem As ToursAdr, oldSortOrder As Integer)
         If tour Is Nothing OrElse sourceItem Is Nothing OrElse sourceItem.IsNew Then Return
         If movingInProgress Then
@@ -106,6 +110,7 @@ Module TourExtensions
         movingInProgress = False
     End Sub
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Sub MoveToursAdr(toursAdr As ToursAdr, sourceItem As ToursAdr, oldSortOrder As Integer)
         If toursAdr Is Nothing OrElse sourceItem Is Nothing OrElse sourceItem.IsNew Then Return
         If movingInProgress Then

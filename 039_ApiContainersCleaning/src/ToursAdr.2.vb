@@ -1047,6 +1047,7 @@ Public Class ToursAdr
             If Not Manager.ValidateActiveTours(TryCast(MyCollection, ToursAdrs), TourKey.GetValueOrDefault(), AdrKey, Key) Then
                 ' The message is attached to IsActive and names the tour and the address.
                 SetColumnError(String.Format(ContainersCleaningStrings.ErrorTourCanNotDoubleActivate, Tour.ToString(), Adr.ToString()), "IsActive")
+                ok = False
             End If
         End If
 

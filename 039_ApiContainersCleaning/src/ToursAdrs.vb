@@ -112,6 +112,13 @@ Public Class ToursAdrs
         MyBase.New(parent, list, "SortOrder", source)
     End Sub
 
+    ''' <summary>
+    ''' A view of the tour's own stops (its ToursAdrs are the source).
+    ''' </summary>
+    Friend Sub New(ByVal parent As ContainersCleaningManager, ByVal tour As Tour, ByVal getList As Func(Of IEnumerable(Of ToursAdr)))
+        Me.New(parent, tour, getList, tour.ToursAdrs)
+    End Sub
+
     Friend Sub New(ByVal parent As ContainersCleaningManager, ByVal tour As Tour, ByVal getList As Func(Of IEnumerable(Of ToursAdr)), ByVal source As ToursAdrs)
         MyBase.New(parent, getList, "SortOrder", source)
         Me.SetParentObj("Tour", tour)
@@ -195,6 +202,37 @@ Public Class ToursAdrs
             Return False
         End If
     End Function
+
+    ''' <summary>
+    ''' Copies the values of a container to its master and mirrors as the other assignments of
+    ''' this list hold them (keys, link and own flags excepted, as the container's own copy does).
+    ''' </summary>
+    Friend Sub UpdateItemsWithMirror(ByVal item As ContToAdrTour)
+        If item Is Nothing OrElse item.Key = Guid.Empty Then Return
+        Dim masterKey As Guid = If(item.IsMirror, item.MirrorKey.GetValueOrDefault, item.Key)
+        For Each toursAdr In Me.Where(Function(itm) itm.Key <> item.TourAdrKey)
+            For Each ct In toursAdr.ContToAdrTours.Where(Function(itm) itm.Key <> item.Key AndAlso (itm.Key = masterKey OrElse itm.MirrorKey.GetValueOrDefault = masterKey))
+                Dim raiseChangeEvents = ct.RaiseChangeEvents
+                ct.RaiseChangeEvents = False
+                item.CopyPropertyValues(ct, NameOf(ContToAdrTour.Key), NameOf(ContToAdrTour.TourAdrKey), NameOf(ContToAdrTour.MirrorKey), NameOf(ContToAdrTour.TempLocated), NameOf(ContToAdrTour.IsDeleted))
+                ct.RaiseChangeEvents = raiseChangeEvents
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A container left its assignment: the other assignments of this list that still show one of
+    ''' its mirrors load their containers again, so the mirrors removed with it go as well.
+    ''' </summary>
+    Friend Sub RemoveItemsWithMirror(ByVal item As ContToAdrTour)
+        If item Is Nothing OrElse item.Key = Guid.Empty Then Return
+        For Each toursAdr In Me.Where(Function(itm) itm.Key <> item.TourAdrKey)
+            If toursAdr.ContToAdrTours.Any(Function(itm) itm.MirrorKey.GetValueOrDefault = item.Key) Then
+                toursAdr.ContToAdrTours.Requery()
+                toursAdr.ResetContToAdrTours()
+            End If
+        Next
+    End Sub
 
     ''' <summary>
     ''' Highest SortOrder comes first.
