@@ -241,7 +241,7 @@ Public Class DriverToDriverqualis
     ''' qualification.
     ''' </summary>
     Friend Sub New(parentManager As [CarsPoolManager], parentQuali As [DriverQuali])
-        MyBase.New(parentManager, Nothing, "([QualiKey] = '" & parentQuali.Key.ToString & "')")
+        MyBase.New(parentManager, Nothing, "([QualiKey] = '" & parentQuali.Key.ToString & "')", "")
         ' Storing the parent lets InsertItemCore stamp QualiKey on every row added to this
         ' list.
         SetParentObj(Of DriverQuali)("Quali", parentQuali)
@@ -251,7 +251,7 @@ Public Class DriverToDriverqualis
     ''' Same as the DriverQuali constructor, for DriverKey. The parent is stored under "Driver".
     ''' </summary>
     Friend Sub New(parentManager As [CarsPoolManager], parentDriver As [Driver])
-        MyBase.New(parentManager, Nothing, "([DriverKey] = '" & parentDriver.Key.ToString & "')")
+        MyBase.New(parentManager, Nothing, "([DriverKey] = '" & parentDriver.Key.ToString & "')", "")
         SetParentObj(Of Driver)("Driver", parentDriver)
     End Sub
 

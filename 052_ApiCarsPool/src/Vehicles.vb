@@ -43,7 +43,7 @@ Public Class Vehicles
     ''' parentCarType must not be Nothing, because its Key is read to build the filter.
     ''' </summary>
     Friend Sub New(parentManager As [CarsPoolManager], parentCarType As [CarType])
-        MyBase.New(parentManager, Nothing, "([CarTypeKey] = '" & parentCarType.Key.ToString & "')")
+        MyBase.New(parentManager, Nothing, "([CarTypeKey] = '" & parentCarType.Key.ToString & "')", "")
         SetParentObj(Of CarType)("CarType", parentCarType)
     End Sub
 
@@ -51,7 +51,7 @@ Public Class Vehicles
     ''' Stored as "Status", the name the Status property reads back.
     ''' </summary>
     Friend Sub New(parentManager As [CarsPoolManager], parentStatus As [CarStatus])
-        MyBase.New(parentManager, Nothing, "([StatusKey] = '" & parentStatus.Key.ToString & "')")
+        MyBase.New(parentManager, Nothing, "([StatusKey] = '" & parentStatus.Key.ToString & "')", "")
         SetParentObj(Of CarStatus)("Status", parentStatus)
     End Sub
 
@@ -60,12 +60,12 @@ Public Class Vehicles
     ''' filter column is DriverQualiKey.
     ''' </summary>
     Friend Sub New(parentManager As [CarsPoolManager], parentQuali As [DriverQuali])
-        MyBase.New(parentManager, Nothing, "([DriverQualiKey] = '" & parentQuali.Key.ToString & "')")
+        MyBase.New(parentManager, Nothing, "([DriverQualiKey] = '" & parentQuali.Key.ToString & "')", "")
         SetParentObj(Of DriverQuali)("DriverQuali", parentQuali)
     End Sub
 
     Friend Sub New(parentManager As [CarsPoolManager], parentDriver As [Driver])
-        MyBase.New(parentManager, Nothing, "([DriverKey] = '" & parentDriver.Key.ToString & "')")
+        MyBase.New(parentManager, Nothing, "([DriverKey] = '" & parentDriver.Key.ToString & "')", "")
         SetParentObj(Of Driver)("Driver", parentDriver)
     End Sub
 
