@@ -7,4 +7,19 @@ Public Enum PaymentMethod
     Cash
     Invoice
     Ignore
+    StationaryWeighingData
+    NoPayment
+    Prepayment_Only
+    Address_Only
+    Wiegen_Und_F_hrschein
+    F_hrschein_Verwenden
+    ''' <summary>
+    ''' Nothing picked yet.
+    ''' </summary>
+    Undefined = NotSelected
+    ''' <summary>
+    ''' Any payment (-FloorScaleOnly without -Cash or -Invoice): the command line sets none, the
+    ''' scale decides.
+    ''' </summary>
+    All = None
 End Enum

@@ -6,6 +6,7 @@ Module StatWeigMngrExtensions
     ''' Checks to see if weighing number is already in table.
     ''' </summary>
     ''' <returns>Returns True if weighing number is found in table.</returns>
+    <System.Runtime.CompilerServices.Extension>
     Friend Function ExistsWeighingNbr(mngr As StationaryWeighingManager, rcptNr As Integer) As Boolean
         ' A missing manager counts as not found, rather than throwing.
         If mngr Is Nothing Then Return False
