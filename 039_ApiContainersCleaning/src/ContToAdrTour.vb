@@ -224,7 +224,8 @@ Partial Public Class ContToAdrTour
         result.EndEdit()
         target.Save(False)
         ' HasMirrors is computed from this row's collection, so its listeners are notified
-        ' here.
+        ' here, once the collection holds the new mirror.
+        ContToAdrTours.Requery(False)
         MyBase.OnPropertyChanged(NameOf(HasMirrors))
         MyBase.OnPropertyChanged(NameOf(IsMirrorOrHasMirrors))
         Return result
