@@ -5,7 +5,8 @@ Public Module ObjectExtensions
 
     ''' <summary>
     ''' Kopiert die Werte (Werttypen und Strings) aller gleichnamigen, les- und schreibbaren
-    ''' Eigenschaften von source nach target, ausser den in excludeProperties genannten.
+    ''' Eigenschaften von source nach target, ausser den in excludeProperties genannten; eine Zahl
+    ''' auch in einen anderen Zahlentyp (z.B. Single nach Double).
     ''' </summary>
     <Extension()>
     Public Sub CopyPropertyValues(source As Object, target As Object, ParamArray excludeProperties() As String)
@@ -17,8 +18,12 @@ Public Module ObjectExtensions
             If Not (srcProp.PropertyType.IsValueType OrElse srcProp.PropertyType Is GetType(String)) Then Continue For
             Dim trgProp As PropertyInfo = target.GetType().GetProperty(srcProp.Name, BindingFlags.Public Or BindingFlags.Instance)
             If trgProp Is Nothing OrElse Not trgProp.CanWrite OrElse trgProp.GetSetMethod() Is Nothing OrElse trgProp.GetIndexParameters().Length > 0 Then Continue For
-            If Not trgProp.PropertyType.IsAssignableFrom(srcProp.PropertyType) Then Continue For
-            trgProp.SetValue(target, srcProp.GetValue(source, Nothing), Nothing)
+            Dim assignable As Boolean = trgProp.PropertyType.IsAssignableFrom(srcProp.PropertyType)
+            If Not assignable AndAlso Not (srcProp.PropertyType.IsNumericType() AndAlso trgProp.PropertyType.IsNumericType()) Then Continue For
+            Dim value As Object = srcProp.GetValue(source, Nothing)
+            ' Eine Zahl wird in den Zahlentyp des Ziels umgewandelt.
+            If Not assignable AndAlso value IsNot Nothing Then value = Convert.ChangeType(value, If(Nullable.GetUnderlyingType(trgProp.PropertyType), trgProp.PropertyType), Globalization.CultureInfo.InvariantCulture)
+            trgProp.SetValue(target, value, Nothing)
         Next
     End Sub
 

@@ -89,6 +89,7 @@ Public Class ApiBalanceImportTests
         Assert.Equal(New Date(2024, 5, 6), merged.Date)
         Assert.Equal(New Date(1899, 12, 30, 10, 0, 0), merged.Time)
         Assert.Equal("47.3,8.5", merged.GeoPos)
+        Assert.Equal({1000.0, 1010.0}, {merged.KmStart, merged.KmEnd})
         Assert.Equal(CStr(CInt(ImpErrorCodes.WeightExceeded)), rowsAfter(1).ErrorCode)
         Assert.NotEqual("0", CStr(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar("SELECT COUNT(*) FROM [tblProtocols]")))
 
