@@ -191,6 +191,17 @@ namespace Ixtelix.Data
             return string.Join(" AND ", parts);
         }
 
+        /// <summary>
+        /// VB callers compare rows with = and &lt;&gt;; that means the same row object, as Is does.
+        /// </summary>
+        public static bool operator ==(DataRowObject left, DataRowObject right) => ReferenceEquals(left, right);
+
+        public static bool operator !=(DataRowObject left, DataRowObject right) => !ReferenceEquals(left, right);
+
+        public override bool Equals(object obj) => ReferenceEquals(this, obj);
+
+        public override int GetHashCode() => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(this);
+
         /// <summary>Primary key fields with their (original) values.</summary>
         public Dictionary<string, object> GetPkValuesWithFldName()
         {

@@ -27,8 +27,16 @@ Public Module WpfRaiseEventHelper
         If disp Is Nothing OrElse disp.CheckAccess() Then
             action()
         Else
-            disp.Invoke(action)
+            InvokeOn(disp, action)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Kept apart so that a runtime without Dispatcher.Invoke(Action) (Mono) can still compile
+    ''' SafeRaiseEventOnDispatcher.
+    ''' </summary>
+    Private Sub InvokeOn(disp As Dispatcher, action As Action)
+        disp.Invoke(action)
     End Sub
 
 End Module
