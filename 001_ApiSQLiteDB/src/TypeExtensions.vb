@@ -27,6 +27,7 @@ Module TypeExtensions
     ''' This uses the same filter but skips the names in exclude, so an empty exclude returns every
     ''' candidate.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetPropsForCheckIsExists(type As Type, ParamArray exclude As String()) As String()
         If type Is Nothing Then Throw New ArgumentNullException(NameOf(type))
         If exclude Is Nothing Then exclude = New String() {}
