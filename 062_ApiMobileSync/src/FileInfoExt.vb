@@ -312,7 +312,7 @@ Public Class FileInfoExt
     Public Shared ReadOnly RestoredFileLable As String = MobileSyncStrings.ConstRestoredFileLable
 
     Private _deviceName As String
-    Private _type As FileType = FileType.Unknown
+    Private _type As FileType = FileType.None
     Private _status As FileStatus
     Private _importedDate As DateTime = DefaulfImportDate
     Private _errorText As String

@@ -183,11 +183,11 @@ Public Class MobileDbImport
               End If
             End If
           End If
-          Dim protType As ProtocolType = TechnicalDataManager.GetProtocolType(ProtcolTypeCode.MobileImport)
+          Dim protType As ProtocolType = TechnicalDataManager.GetProtocolType(ProtcolTypeCode.MobileLog)
           GallanixDataSet.GetInstance.BeginTransaction()
           DBLog.InfoFormat(MobileSyncStrings.LogImpDeviceInfoBefore, Me.Device.DeviceName)
           DBLog.InfoFormat(MobileSyncStrings.LogStartTime, Now())
-          Dim protocol As Protocol = Nothing
+          Dim protocol As Api.TechnicalData.Protocol = Nothing
           ' Import runs on a worker thread when started through ImportAsync, so the protocol is
           ' created and saved on the dispatcher thread.
           WpfRaiseEventHelper.SafeRaiseEventOnDispatcher(Sub()

@@ -206,7 +206,7 @@ Public Class MobileMonitorManager
         End If
 
         Try
-            Using db = New SQLiteDb(fileInfoExt.FileInfo.FullName)
+            Using db = New SQLiteDB.SQLiteDb(fileInfoExt.FileInfo.FullName)
                 fileInfoExt.ImportedDate = db.DataImportedDate
 
                 If (String.IsNullOrWhiteSpace(db.DeviceName)) Then
