@@ -20,17 +20,83 @@ Public Class ConnectionSettingsViewModel
 
 
     Property BaseUrl As String
+        Get
+            Return _BaseUrl
+        End Get
+        Set(value As String)
+            If Not Object.Equals(_BaseUrl, value) Then
+                _BaseUrl = value
+                OnPropertyChanged()
+            End If
+        End Set
+    End Property
+    Private _BaseUrl As String
     Property Database As String
+        Get
+            Return _Database
+        End Get
+        Set(value As String)
+            If Not Object.Equals(_Database, value) Then
+                _Database = value
+                OnPropertyChanged()
+            End If
+        End Set
+    End Property
+    Private _Database As String
     Property Username As String
+        Get
+            Return _Username
+        End Get
+        Set(value As String)
+            If Not Object.Equals(_Username, value) Then
+                _Username = value
+                OnPropertyChanged()
+            End If
+        End Set
+    End Property
+    Private _Username As String
     Property Password As String
+        Get
+            Return _Password
+        End Get
+        Set(value As String)
+            If Not Object.Equals(_Password, value) Then
+                _Password = value
+                OnPropertyChanged()
+            End If
+        End Set
+    End Property
+    Private _Password As String
     Property PxModule As String
+        Get
+            Return _PxModule
+        End Get
+        Set(value As String)
+            If Not Object.Equals(_PxModule, value) Then
+                _PxModule = value
+                OnPropertyChanged()
+            End If
+        End Set
+    End Property
+    Private _PxModule As String
     Property DebtorAccount As String
+        Get
+            Return _DebtorAccount
+        End Get
+        Set(value As String)
+            If Not Object.Equals(_DebtorAccount, value) Then
+                _DebtorAccount = value
+                OnPropertyChanged()
+            End If
+        End Set
+    End Property
+    Private _DebtorAccount As String
 
     ''' <summary>
     ''' The 32 hash bytes become 64 lowercase hex characters; x2 pads, so byte 10 becomes "0a".
     ''' </summary>
     Public Function ToSha256Hex(input As String) As String
-        Using sha256 = SHA256.Create()
+        Using sha256 = Global.System.Security.Cryptography.SHA256.Create()
             Dim bytes = Text.Encoding.UTF8.GetBytes(input)
             Dim hash = sha256.ComputeHash(bytes)
             Dim sb As New Text.StringBuilder(hash.Length * 2)

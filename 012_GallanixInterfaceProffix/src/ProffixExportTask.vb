@@ -133,7 +133,7 @@ Public Class ProffixExportTask
             Log.Trace("Verbindung zu Proffix wird hergestellt...")
             ' Module list from a comma string, blanks dropped and trimmed, e.g. "A, B,,C"
             ' becomes {"A","B","C"}.
-            Dim _pxModulesArray = ConnectionSettings.PxModule.Split(","c, StringSplitOptions.RemoveEmptyEntries).Select(Function(m) m.Trim()).ToArray()
+            Dim _pxModulesArray = ConnectionSettings.PxModule.Split({","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(m) m.Trim()).ToArray()
             Log.TraceFormat("PROFFIX TASK: PxModule='{0}', Parsed=[{1}]", ConnectionSettings.PxModule, String.Join(",", _pxModulesArray))
             ' Only the SHA-256 hex form of the password is sent to the login.
             Dim loginResult = Await client.LoginAsync(ConnectionSettings.Database, ConnectionSettings.Username, ConnectionSettings.ToSha256Hex(ConnectionSettings.Password), _pxModulesArray)
@@ -312,6 +312,16 @@ Public Class ProffixExportTask
                 End Try
             Next
 
+            ' The bookings that already exist are shown to the user, who has them replaced or deleted.
+            If conflictBookings.Count > 0 AndAlso Me.ResolveConflictsAsync IsNot Nothing Then
+                Dim resolution = Await Me.ResolveConflictsAsync(conflictBookings)
+                If resolution.Item1 = ExistingBookings.DialogOutcome.ExportSelected Then
+                    Log.InfoFormat("Es wurden {0} bestehende Buchungen ersetzt.", Await client.UpdateSelectedBookings(resolution.Item2))
+                ElseIf resolution.Item1 = ExistingBookings.DialogOutcome.DeleteSelected Then
+                    Log.InfoFormat("Es wurden {0} bestehende Buchungen gelöscht.", Await client.DeleteSelectedBookings(resolution.Item2))
+                End If
+            End If
+
             Log.InfoFormat("Es wurden {0} Buchungen erfolgreich zu Proffix übertragen (Rechnung: {1}  - Gutschrift: {2}).", counterPost, counterInvoice, counterCreditNote)
             Return counterPost
         End Using
@@ -325,7 +335,7 @@ Public Class ProffixExportTask
         Me.IsIndeterminate = True
 
         Using client = New ProffixClient(ConnectionSettings.BaseUrl, Log)
-            Dim _pxModulesArray2 = ConnectionSettings.PxModule.Split(","c, StringSplitOptions.RemoveEmptyEntries).Select(Function(m) m.Trim()).ToArray()
+            Dim _pxModulesArray2 = ConnectionSettings.PxModule.Split({","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(m) m.Trim()).ToArray()
             Dim loginRes = Await client.LoginAsync(ConnectionSettings.Database, ConnectionSettings.Username, ConnectionSettings.ToSha256Hex(ConnectionSettings.Password), _pxModulesArray2)
             ' Unlike the export, a failed login here is thrown without being logged first.
             If Not loginRes.Success Then Throw New InvalidOperationException($"Proffix Login Error: {loginRes.ErrorMessage}")

@@ -10,6 +10,7 @@ Public Module ProffixExtensions
     ''' <param name="docHdr">The document header.</param>
     ''' <returns></returns>
     ''' <exception cref="ArgumentNullException">docHdr</exception>
+    <Extension()>
     Public Function GetDetailsWithAmount(docHdr As DocHdr) As List(Of DocDetail)
 
         If docHdr Is Nothing Then
@@ -36,6 +37,7 @@ Public Module ProffixExtensions
     ''' <c>true</c> if the document header has not any detail; otherwise, <c>false</c>.
     ''' </returns>
     ''' <exception cref="ArgumentNullException">docHdr</exception>
+    <Extension()>
     Public Function HasNoDetails(docHdr As DocHdr) As Boolean
 
         If docHdr Is Nothing Then
@@ -57,6 +59,7 @@ Public Module ProffixExtensions
     ''' <c>true</c> if the document header has missing account number in details; otherwise, <c>false</c>.
     ''' </returns>
     ''' <exception cref="ArgumentNullException">docHdr</exception>
+    <Extension()>
     Public Function HasMissingAccountNumber(docHdr As DocHdr) As Boolean
 
         If docHdr Is Nothing Then
@@ -79,6 +82,7 @@ Public Module ProffixExtensions
     ''' <param name="isAdd">if set to <c>true</c> [is add].</param>
     ''' <returns></returns>
     ''' <exception cref="ArgumentNullException">docHdr</exception>
+    <Extension()>
     Public Function GetDeductionAddCreditAcc(docHdr As DocHdr, isAdd As Boolean) As String
 
         If docHdr Is Nothing Then
