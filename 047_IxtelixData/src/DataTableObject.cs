@@ -277,6 +277,23 @@ namespace Ixtelix.Data
             }
         }
 
+        /// <summary>
+        /// Loads the rows that pass the filter (in the SQL when the entity filters on the server),
+        /// in the sort order (Nothing: the default sort); also a table created without loading.
+        /// Without a filter all rows load.
+        /// </summary>
+        public void Select(string filterExpression = null, string sort = null)
+        {
+            _filter = filterExpression;
+            _sort = sort;
+            _noLoadData = false;
+            Load();
+            if (_getList == null && _sourceList != null) ApplyView();
+            OnPropertyChanged(nameof(Filter));
+            OnPropertyChanged(nameof(Sort));
+            DataReloaded?.Invoke(this, EventArgs.Empty);
+        }
+
         /// <summary>Filters and sorts the loaded rows again (a list of other rows asks for them again).</summary>
         public void Refresh()
         {
@@ -413,6 +430,15 @@ namespace Ixtelix.Data
             return Items.FirstOrDefault(i => i != null && ValueConverter.AreEqual(i.GetStoredValue(fieldName), value));
         }
 
+        /// <summary>The row with the primary key value; Nothing when none has it.</summary>
+        public T Find(object key)
+        {
+            EnsureLoaded();
+            DataColumn[] pk = _dataTable?.PrimaryKey;
+            string keyField = pk != null && pk.Length == 1 ? pk[0].ColumnName : EntityInfo.Get(typeof(T)).PrimaryKeys.FirstOrDefault() ?? "Key";
+            return FindItem(keyField, key);
+        }
+
         /// <summary>
         /// Adds a new row. AddingNew may hand in the object to add; new Guid keys are filled in.
         /// </summary>
@@ -545,6 +571,8 @@ namespace Ixtelix.Data
             }
         }
 
+        bool ITableOwner.HasChildChanges => _isLoaded && Items.Any(i => i != null && !i.IsDeleted && i.HasChildChanges);
+
         void ITableOwner.OnRowStored(DataRowObject row, bool wasDeleted)
         {
             if (!wasDeleted) return;
@@ -556,10 +584,13 @@ namespace Ixtelix.Data
 
         #region Saving
 
-        /// <summary>Saves the changes of all rows (added, changed, deleted) in one transaction.</summary>
+        /// <summary>
+        /// Saves the changes of all rows (added, changed, deleted), and of the child lists they
+        /// have cached, in one transaction.
+        /// </summary>
         public virtual bool Save(bool enableRefCollectionUpdater = false)
         {
-            if (!HasChanges) return true;
+            if (!HasChanges && !((ITableOwner)this).HasChildChanges) return true;
             var args = new SavingCancelEventArgs();
             BeforeSaving?.Invoke(this, args);
             if (args.Cancel) return false;
@@ -713,6 +744,8 @@ namespace Ixtelix.Data
         object IDataTableObject.FindItem(string fieldName, object value) => FindItem(fieldName, value);
 
         object IDataTableObject.AddNew() => AddNew();
+
+        object IDataTableObject.Find(object key) => Find(key);
 
         #endregion
     }
