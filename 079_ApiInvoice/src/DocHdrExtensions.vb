@@ -192,7 +192,7 @@ Module DocHdrExtensions
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
 
 		Dim sql As String = "[InvoiceNbr] = '" & Replace(GetNumber(docHdr), "'", "''") & "'"
-		Using cleaneds As New ContainersCleaning.Cleaneds(docHdr.Manager.Application.ContainersCleaningManager, sql, "")
+		Using cleaneds As New ContainersCleaning.Cleaneds(CType(docHdr.Manager.Application.ContainersCleaningManager, ContainersCleaning.ContainersCleaningManager), sql, "")
 			cleaneds.Requery()
 			If (cleaneds.Count > 0) Then
 				For Each cleaned As ContainersCleaning.Cleaned In cleaneds
