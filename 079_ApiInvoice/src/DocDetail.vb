@@ -407,13 +407,14 @@ Public Class DocDetail
   <Browsable(True)>
   Public ReadOnly Property DocHdr As DocHdr
     Get
-      ' The header is looked up once and cached as a related object. Without a Manager it
+      ' The header of the list holding the line (a new document's lines find it before it is
+      ' saved), else the one looked up by key, is cached as a related object. Without a Manager it
       ' returns Nothing and caches nothing. If the lookup yields Nothing, the next read looks up
       ' again.
       If GetRelObject(Of DocHdr)(NameOf(DocDetail.DocHdr)) Is Nothing Then
         If Manager Is Nothing Then Return Nothing
 
-        SetRelObject(NameOf(DocDetail.DocHdr), CType(Manager.DocHdrs, DataTableObject(Of DocHdr)).FindItem("Key", DocHdrKey))
+        SetRelObject(NameOf(DocDetail.DocHdr), If(MyList?.DocHdr, CType(Manager.DocHdrs, DataTableObject(Of DocHdr)).FindItem("Key", DocHdrKey)))
       End If
       Return GetRelObject(Of DocHdr)(NameOf(DocDetail.DocHdr))
     End Get

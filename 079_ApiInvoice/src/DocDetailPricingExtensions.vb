@@ -87,7 +87,7 @@ Friend Module DocDetailPricingExtensions
             ' Reached only when no address list, doc param list or own price applied, and the
             ' line's price, VAT and units are left as they were. An EndPriceExcl of 0 counts
             ' as no price, so a part priced at zero also lands here.
-            MessageBox.Show("Kein Preis für diesen Artikel gefunden!", "Price For Article Missing", MessageBoxButton.OK, MessageBoxImage.Error)
+            ShowError("Kein Preis für diesen Artikel gefunden!", "Price For Article Missing")
             Exit Sub
         Catch ex As Exception
             Throw New InvalidOperationException("Fehler beim suchen des Preises für den Behälter.", ex)
@@ -155,7 +155,7 @@ Friend Module DocDetailPricingExtensions
 
             ' Reached only when no source gave a price, and an ObjectPrice of 0 counts as no
             ' price.
-            MessageBox.Show("Kein Preis für diesen Behälter gefunden!", "Price For Container Missing", MessageBoxButton.OK, MessageBoxImage.Error)
+            ShowError("Kein Preis für diesen Behälter gefunden!", "Price For Container Missing")
             Exit Sub
         Catch ex As Exception
             Throw New InvalidOperationException("Fehler beim suchen des Preises für den Behälter.", ex)

@@ -189,10 +189,17 @@ Public Class DocDetails
         If Me.DocHdr IsNot Nothing Then
             For Each digItem In Me
 #Disable Warning CS0618 ' Type or member is obsolete
-                PropertyChangedEventManager.AddHandler(digItem, AddressOf Me.DocHdr.OnDocDetPropChanged, "")
+                ListenToLine(digItem)
 #Enable Warning CS0618 ' Type or member is obsolete
             Next
         End If
+    End Sub
+    ''' <summary>
+    ''' Kept apart from the load handler, so that a runtime without the weak event manager's
+    ''' AddHandler (Mono runs the tests) still loads an empty list.
+    ''' </summary>
+    Private Sub ListenToLine(digItem As DocDetail)
+        PropertyChangedEventManager.AddHandler(digItem, AddressOf Me.DocHdr.OnDocDetPropChanged, "")
     End Sub
 #End Region
 

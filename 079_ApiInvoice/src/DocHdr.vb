@@ -400,6 +400,8 @@ Partial Public Class DocHdr
     ''' lines.
     ''' </summary>
     Public Overrides Function Save(Optional enableRefCollectionUpdater As Boolean = False) As Boolean
+        ' A deleted document is only removed; its values can no longer be read or set.
+        If Me.IsDeleted Then Return MyBase.Save(enableRefCollectionUpdater)
         Me.CalculateSum()
         ' A completed invoice keeps its existing QR reference; only open documents get a fresh
         ' one.
@@ -422,7 +424,7 @@ Partial Public Class DocHdr
     ''' A failed number check cancels the save before the base class continues.
     ''' </summary>
     Protected Overrides Sub OnBeforeSaving(savingCancelEventArgs As SavingCancelEventArgs)
-        If Me.ValidateDocHdrNumbers = False Then savingCancelEventArgs.Cancel = True
+        If Not Me.DoNotValidateNumbers AndAlso Me.ValidateDocHdrNumbers = False Then savingCancelEventArgs.Cancel = True
         MyBase.OnBeforeSaving(savingCancelEventArgs)
     End Sub
 

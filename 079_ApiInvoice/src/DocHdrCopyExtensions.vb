@@ -132,8 +132,11 @@ Public Module DocHdrCopyExtensions
         ' The rebuilt document is a new entry in the manager's DocHdrs. The snapshot itself is
         ' left unchanged.
         Dim curDoc As DocHdr = histDoc.Manager.DocHdrs.AddNew
+        ' The parameter set goes first: taking over the addresses (DocTypeKey, InvAddressKey)
+        ' reads its customer number type.
         Dim pis As System.Reflection.PropertyInfo() = _
-                            histDoc.GetType.GetProperties(bindingFlagForCopy)
+                            histDoc.GetType.GetProperties(bindingFlagForCopy) _
+                            .OrderBy(Function(pi) pi.Name <> NameOf(DocHdrHist.DocParamKey)).ToArray()
         For Each pi In pis
             ' DocNr and InvNbr are not taken from the snapshot, so the rebuilt document does not
             ' reuse the stored numbers.

@@ -262,6 +262,8 @@ Module DocHdrExtensions
 	<Runtime.CompilerServices.Extension>
 	Friend Sub CalculateSum(ByVal docHdr As DocHdr)
 		If (docHdr Is Nothing) Then Throw New ArgumentNullException(NameOf(docHdr))
+		' A document being deleted loses its lines one by one; it has no sums to keep.
+		If (docHdr.IsDeleted) Then Exit Sub
 
 		' Vat Infos aufbereiten...
 		Dim vatInfoList As Dictionary(Of Integer, VatInfo) = CreateVatList()
@@ -460,7 +462,7 @@ Module DocHdrExtensions
 		' Without a deduction record, a manually entered percentage is applied. Example:
 		' AmountExcl 200 at 5 % gives 10. A percentage of 0 clears all deduction fields and
 		' adds no totals entry.
-		If (docHdr.InvDeductionKey = Guid.Empty) Then
+		If (docHdr.InvDeductionKey.GetValueOrDefault() = Guid.Empty) Then
 			If (docHdr.InvDeductionPct = 0) Then
 				docHdr.InvDeductionAmt = 0
 				docHdr.InvDeductionPct = 0
@@ -519,7 +521,7 @@ Module DocHdrExtensions
 
 		' Same rules as the deduction, except that the addition stays positive in the totals
 		' and in the header.
-		If (docHdr.InvAddKey = Guid.Empty) Then
+		If (docHdr.InvAddKey.GetValueOrDefault() = Guid.Empty) Then
 			If (docHdr.InvAddPct = 0) Then
 				docHdr.InvAddAmt = 0
 				docHdr.InvAddPct = 0

@@ -122,11 +122,9 @@ Partial Public Class DocParam
         ' when showErrorMessage is set.
         If showErrorMessage Then
             If startNbr > resultNr OrElse resultNr > endNbr Then
-                MessageBox.Show(
+                ShowError(
                     $"The newly generated Number ""{resultNr}"" is not contained in the range specified by the Document Parameter.",
-                    "Generated Number is outside of the valid range",
-                    MessageBoxButton.OK,
-                    MessageBoxImage.Error)
+                    "Generated Number is outside of the valid range")
             End If
         End If
 
@@ -745,6 +743,8 @@ LookNotExists:
     Public Function CopyDocParam() As DocParam
         ' A shallow copy is made, and it is added to the manager's list at once.
         Dim newDocParam = MyBase.ShallowCopy(Of DocParam)()
+        ' Only one parameter set is the default, so the copy of the default is not.
+        newDocParam.IsDefaultParam = False
 
         ' The name is cut to 28 characters before the 7-character prefix is added, so a copy's
         ' name is at most 35 characters. For example, a 40-character name becomes 35.

@@ -8,6 +8,8 @@ Public Module DocTypeExtensions
 
         Dim d As DocType
         d = DocType.ShallowCopy(Of DocType)()
+        ' Only one type is the default, so the copy of the default is not.
+        d.IsDefaultType = False
 
         ' A name longer than 23 characters keeps its first 22 characters and its last one. For
         ' example, a 30-character name loses indices 22 to 28. With the 7-character prefix, the
