@@ -190,7 +190,7 @@ Public Class ErrorCorrectionTasksViewModel
             Call ClearSuggestProperties()
             Call LoadData()
             Select Case SelectedTask.ProposalType
-                Case ProposalType.Clean
+                Case ProposalType.Cleaning
                     ' Tab 1 shows cleaning data and tab 0 shows address data, matching the
                     ' proposal type.
                     Me.SelTabIdx = 1
@@ -453,7 +453,7 @@ Public Class ErrorCorrectionTasksViewModel
                 Me.otherContAdrTours.Save()
             End If
         End If
-        If (SelectedTask.ProposalType = ProposalType.Clean) AndAlso (Me.SuggestContTrackingItem IsNot Nothing) Then
+        If (SelectedTask.ProposalType = ProposalType.Cleaning) AndAlso (Me.SuggestContTrackingItem IsNot Nothing) Then
             ContTrackingVM.UpdateOrAddNew(Me.SuggestContTrackingItem)
             ' After the cleaning item is stored, the scan ID is removed from any location that
             ' carries it.

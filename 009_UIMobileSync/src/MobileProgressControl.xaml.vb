@@ -59,7 +59,7 @@ Partial Public Class MobileProgressControl
             Dim progInfo As MobileProgressInfo = CType(DataContext, MobileProgressInfo)
             ' Only finished steps (OK or failed) go into the per-device list. Wait and skip
             ' updates change only the three step rows.
-            If Object.Equals(progInfo.Image, ProgressImage.OkImg) OrElse Object.Equals(progInfo.Image, ProgressImage.FailImg) Then
+            If Object.Equals(progInfo.Image, ProgressImage.Done) OrElse Object.Equals(progInfo.Image, ProgressImage.Fail) Then
                 ' Matched by device name. A row is added only when none exists, so each device
                 ' has at most one.
                 Dim DevProgress As MobileProgress = progressItems.Where(Function(itm As MobileProgress) itm.DeviceName = progInfo.DevName).FirstOrDefault
@@ -68,11 +68,11 @@ Partial Public Class MobileProgressControl
                     progressItems.Add(DevProgress)
                 End If
                 Select Case progInfo.Step
-                    Case MobileStep.MobileRead
+                    Case MobileStep.Step1
                         DevProgress.StatusStep1 = progInfo.Message
-                    Case MobileStep.MobileJob
+                    Case MobileStep.Step2
                         DevProgress.StatusStep2 = progInfo.Message
-                    Case MobileStep.MobileWrite
+                    Case MobileStep.Step3
                         DevProgress.StatusStep3 = progInfo.Message
                 End Select
             End If
@@ -80,7 +80,7 @@ Partial Public Class MobileProgressControl
             ' Nothing for any value ImageConveter does not map; the current icon is then kept.
             Dim bitImg As BitmapImage = ImageConveter(progInfo.Image)
             Select Case progInfo.Step
-                Case MobileStep.MobileRead
+                Case MobileStep.Step1
                     If bitImg IsNot Nothing Then
                         imgFirstProcess.Source = bitImg
                     End If
@@ -89,14 +89,14 @@ Partial Public Class MobileProgressControl
                     If Not String.IsNullOrWhiteSpace(progInfo.Message) Then
                         txtFirstProcess.Text = progInfo.Message
                     End If
-                Case MobileStep.MobileJob
+                Case MobileStep.Step2
                     If bitImg IsNot Nothing Then
                         imgSecondProcess.Source = bitImg
                     End If
                     If Not String.IsNullOrWhiteSpace(progInfo.Message) Then
                         txtSecondProcess.Text = progInfo.Message
                     End If
-                Case MobileStep.MobileWrite
+                Case MobileStep.Step3
                     If bitImg IsNot Nothing Then
                         imgThirdProcess.Source = bitImg
                     End If
@@ -133,13 +133,13 @@ Partial Public Class MobileProgressControl
     ''' </summary>
     Private Function ImageConveter(ByVal img As ProgressImage) As BitmapImage
         Select Case img
-            Case ProgressImage.WaitImg
+            Case ProgressImage.Wait
                 Return WaitImgSource
-            Case ProgressImage.OkImg
+            Case ProgressImage.Done
                 Return DoneImgSource
-            Case ProgressImage.FailImg
+            Case ProgressImage.Fail
                 Return FailImgSource
-            Case ProgressImage.SkipImg
+            Case ProgressImage.Skip
                 Return SkipImgSource
         End Select
         Return Nothing

@@ -10,4 +10,5 @@ Public Enum FileStatus
     Archive
     InProcess
     Сompleted
+    ErrorAccess
 End Enum
