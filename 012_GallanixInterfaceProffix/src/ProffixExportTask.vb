@@ -312,19 +312,24 @@ Public Class ProffixExportTask
                 End Try
             Next
 
-            ' The bookings that already exist are shown to the user, who has them replaced or deleted.
-            If conflictBookings.Count > 0 AndAlso Me.ResolveConflictsAsync IsNot Nothing Then
-                Dim resolution = Await Me.ResolveConflictsAsync(conflictBookings)
-                If resolution.Item1 = ExistingBookings.DialogOutcome.ExportSelected Then
-                    Log.InfoFormat("Es wurden {0} bestehende Buchungen ersetzt.", Await client.UpdateSelectedBookings(resolution.Item2))
-                ElseIf resolution.Item1 = ExistingBookings.DialogOutcome.DeleteSelected Then
-                    Log.InfoFormat("Es wurden {0} bestehende Buchungen gelöscht.", Await client.DeleteSelectedBookings(resolution.Item2))
-                End If
-            End If
+            If conflictBookings.Count > 0 AndAlso Me.ResolveConflictsAsync IsNot Nothing Then Await ResolveConflicts(client, conflictBookings)
 
             Log.InfoFormat("Es wurden {0} Buchungen erfolgreich zu Proffix übertragen (Rechnung: {1}  - Gutschrift: {2}).", counterPost, counterInvoice, counterCreditNote)
             Return counterPost
         End Using
+    End Function
+
+    ''' <summary>
+    ''' The bookings that already exist are shown to the user (ExistingBookings), who has them
+    ''' replaced or deleted.
+    ''' </summary>
+    Private Async Function ResolveConflicts(client As ProffixClient, conflictBookings As List(Of Booking)) As Task
+        Dim resolution = Await Me.ResolveConflictsAsync(conflictBookings)
+        If resolution.Item1 = ExistingBookings.DialogOutcome.ExportSelected Then
+            Log.InfoFormat("Es wurden {0} bestehende Buchungen ersetzt.", Await client.UpdateSelectedBookings(resolution.Item2))
+        ElseIf resolution.Item1 = ExistingBookings.DialogOutcome.DeleteSelected Then
+            Log.InfoFormat("Es wurden {0} bestehende Buchungen gelöscht.", Await client.DeleteSelectedBookings(resolution.Item2))
+        End If
     End Function
 
     ' ================================================================================================================================================
