@@ -155,7 +155,7 @@ Friend Module Extensions
 
         Dim docDetailsWithAmount As List(Of Api.Invoice.DocDetail) = GetDetailsWithAmount(docHdr)
 
-        Dim grouped As IEnumerable(Of IEnumerable(Of Api.Invoice.DocDetail)) = docDetailsWithAmount.GroupBy(Function(itm As Api.Invoice.DocDetail) New With {itm.VatCode, itm.IncAccount, itm.CostCenter, itm.ProfitCenter}, Function(itm As Api.Invoice.DocDetail) itm, Function(itmGroup, itmList) New With {.VatCode = itmGroup.VatCode, .IncAccount = itmGroup.IncAccount, .CostCenter = itmGroup.CostCenter, .ProfitCenter = itmGroup.ProfitCenter, .itmGroup = itmList}).Select(Function(itm) itm.itmGroup)
+        Dim grouped As IEnumerable(Of IEnumerable(Of Api.Invoice.DocDetail)) = docDetailsWithAmount.GroupBy(Function(itm As Api.Invoice.DocDetail) New With {Key itm.VatCode, Key itm.IncAccount, Key itm.CostCenter, Key itm.ProfitCenter}, Function(itm As Api.Invoice.DocDetail) itm, Function(itmGroup, itmList) New With {.VatCode = itmGroup.VatCode, .IncAccount = itmGroup.IncAccount, .CostCenter = itmGroup.CostCenter, .ProfitCenter = itmGroup.ProfitCenter, .itmGroup = itmList}).Select(Function(itm) itm.itmGroup)
 
         Dim locDetails As List(Of IEnumerable(Of Api.Invoice.DocDetail)) = grouped.ToList
         Dim locInvDetails As New List(Of InvDet)

@@ -1,6 +1,7 @@
 #If API_APPLICATION Then
-' Kept out of the build until 010_Api and 079_ApiInvoice compile; then drop this #If/#End If pair
-' and reference 007, 012 and 063 from the test project (as ApiTests.vb).
+' Kept out of the build until 010_Api and 079_ApiInvoice compile, and 079 loads and saves a DocHdr
+' under Mono; then drop this #If/#End If pair in the three GallanixInterface*Tests files and
+' reference 007, 012 and 063 from the test project (as ApiTests.vb).
 Imports System.IO
 Imports Gallanix.Interface.Abacus
 Imports Ixtelix.Core.Logging
@@ -29,9 +30,10 @@ Public Class GallanixInterfaceAbacusTests
         TestDb.Execute("INSERT INTO [tblDocType] ([Key], [DocNameD], [IsCredit]) VALUES ('5a1d0c52-0000-4000-8000-000000000001', 'Rechnung', 0)")
         TestDb.Execute("INSERT INTO [tblPaymentTerms] ([Key], [Name], [AlternativeName], [CashNetDays]) VALUES ('5a1d0c52-0000-4000-8000-000000000002', '30 Tage netto', '2', 30)")
         TestDb.Execute($"INSERT INTO [tblAddresses] ([Key], [Name1], [Street], [Zip], [Place], [AutoAdressNbr], [CustNrRewe]) VALUES ('{AdrKey}', 'Muster AG', 'Bahnhofstrasse 1', '8000', 'Zürich', 4711, 'K4711')")
-        Dim app As New Api.Application()
-        Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
-        Return app
+        ' Connected through a manager of its own: Application.SetConnection looks for the schema
+        ' beside the entry program, which a test run has not.
+        If Gallanix.Dal.GallanixDataSet.GetInstance.ConnectionString <> TestDb.ConnStr Then Assert.True(New Api.Address.AddressManager(Nothing).SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+        Return New Api.Application()
     End Function
 
     ''' <summary>

@@ -78,9 +78,9 @@ Public Class GallanixInterfaceProffixTests
         End Sub
     End Class
 
-    Private Shared Function ToHex(text As String) As String
-        Using sha = Security.Cryptography.SHA256.Create()
-            Return String.Concat(sha.ComputeHash(Text.Encoding.UTF8.GetBytes(text)).Select(Function(b) b.ToString("x2")))
+    Private Shared Function ToHex(value As String) As String
+        Using sha = Global.System.Security.Cryptography.SHA256.Create()
+            Return String.Concat(sha.ComputeHash(Text.Encoding.UTF8.GetBytes(value)).Select(Function(b) b.ToString("x2")))
         End Using
     End Function
 
@@ -109,9 +109,12 @@ Public Class GallanixInterfaceProffixTests
             Dim lines As JArray = booking("Buchungen")
             ' Debit 1100 with the total; credit 3200 with the grouped lines (108.10) and a
             ' rounding line of 0.05 on 3995.
-            Assert.Equal({"1100", "108.15"}, {lines(0)("SollKonto")("KontoNr"), lines(0)("Betraege")(0)("BetragSW")}.Select(Function(t) t.ToString(Newtonsoft.Json.Formatting.None).Trim(""""c)))
-            Assert.Equal({"3200", "108.10", "311", "-8.10"}, {lines(1)("HabenKonto")("KontoNr"), lines(1)("Betraege")(0)("BetragSW"), lines(1)("Steuercode")("SteuercodeNr"), lines(1)("SteuerbuchungSW")}.Select(Function(t) t.ToString(Newtonsoft.Json.Formatting.None).Trim(""""c)))
-            Assert.Equal({"3995", "0.05"}, {lines(2)("HabenKonto")("KontoNr"), lines(2)("Betraege")(0)("BetragSW")}.Select(Function(t) t.ToString(Newtonsoft.Json.Formatting.None).Trim(""""c)))
+            Assert.Equal("1100", lines(0)("SollKonto")("KontoNr").ToString())
+            Assert.Equal(108.15D, CDec(lines(0)("Betraege")(0)("BetragSW")))
+            Assert.Equal({"3200", "311"}, {lines(1)("HabenKonto")("KontoNr").ToString(), lines(1)("Steuercode")("SteuercodeNr").ToString()})
+            Assert.Equal({108.1D, -8.1D}, {CDec(lines(1)("Betraege")(0)("BetragSW")), CDec(lines(1)("SteuerbuchungSW"))})
+            Assert.Equal("3995", lines(2)("HabenKonto")("KontoNr").ToString())
+            Assert.Equal(0.05D, CDec(lines(2)("Betraege")(0)("BetragSW")))
         End Using
         Assert.True(GallanixInterfaceAbacusTests.IsDelivered("1001"))
     End Function
