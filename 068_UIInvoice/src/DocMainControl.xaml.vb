@@ -68,10 +68,10 @@ Partial Public Class InvoiceMainControl
                 cmdLockDoc.Visibility = Visibility.Hidden
                 cmdLockBillingDoc.Visibility = Visibility.Hidden
 
-                DocMainControl.CancelButtonVisibility = Visibility.Hidden
-                DocMainControl.SaveButtonVisibility = Visibility.Hidden
-                DocMainControl.DeleteButtonVisibility = Visibility.Hidden
-                DocMainControl.NewButtonVisibility = Visibility.Hidden
+                Me.CancelButtonVisibility = Visibility.Hidden
+                Me.SaveButtonVisibility = Visibility.Hidden
+                Me.DeleteButtonVisibility = Visibility.Hidden
+                Me.NewButtonVisibility = Visibility.Hidden
 
 
                 cmdSearch.IsEnabled = False
@@ -79,10 +79,10 @@ Partial Public Class InvoiceMainControl
                 cmdLockDoc.Visibility = Visibility.Visible
                 cmdLockBillingDoc.Visibility = Visibility.Visible
 
-                DocMainControl.CancelButtonVisibility = Visibility.Visible
-                DocMainControl.SaveButtonVisibility = Visibility.Visible
-                DocMainControl.DeleteButtonVisibility = Visibility.Visible
-                DocMainControl.NewButtonVisibility = Visibility.Visible
+                Me.CancelButtonVisibility = Visibility.Visible
+                Me.SaveButtonVisibility = Visibility.Visible
+                Me.DeleteButtonVisibility = Visibility.Visible
+                Me.NewButtonVisibility = Visibility.Visible
 
                 ' Reached for any DataContext other than a history view model; the subscription
                 ' expects an InvoiceViewModel here.

@@ -66,7 +66,7 @@ Partial Public Class DocParamEditor
     ''' </summary>
     Private Sub DocParamMainControl_ButtonClick(sender As Object, e As ButtonClickRoutedEventArgs) Handles Me.ButtonClick
         If Me.DocParamViewModel IsNot Nothing AndAlso Me.DocParamViewModel.CurrentDocParam IsNot Nothing Then
-            If e.Button = ButtonType.Add Then
+            If e.Button = ButtonType.New Then
                 If Me.DocParamViewModel.CurrentDocParam.UseDocNbr = True Then
                     Me.tbInvoiceParameterDetailsControl.ctrlBaseDetailsControl.chkUseDocNbr.IsChecked = True
                 End If

@@ -44,17 +44,17 @@ Partial Public Class DocTypeDetailsControl
 
 
         If PrinterSettings.InstalledPrinters.Count >= 1 Then
-            gdPrinterSettingOri.Visibility = Windows.Visibility.Visible
-            gdPrinterSettingCopy1.Visibility = Windows.Visibility.Hidden
-            gdPrinterSettingCopy2.Visibility = Windows.Visibility.Hidden
-            gdPrinterSettingPaySlip.Visibility = Windows.Visibility.Hidden
-            chkAllPageEqual.Visibility = Windows.Visibility.Visible
-            chkAllPageEqualCopy1.Visibility = Windows.Visibility.Hidden
-            chkAllPageEqualCopy2.Visibility = Windows.Visibility.Hidden
-            brdRptNameOrig.Visibility = Windows.Visibility.Visible
-            brdRptNameCopy1.Visibility = Windows.Visibility.Hidden
-            brdRptNameCopy2.Visibility = Windows.Visibility.Hidden
-            brdRptNameEZ.Visibility = Windows.Visibility.Hidden
+            gdPrinterSettingOri.Visibility = Visibility.Visible
+            gdPrinterSettingCopy1.Visibility = Visibility.Hidden
+            gdPrinterSettingCopy2.Visibility = Visibility.Hidden
+            gdPrinterSettingPaySlip.Visibility = Visibility.Hidden
+            chkAllPageEqual.Visibility = Visibility.Visible
+            chkAllPageEqualCopy1.Visibility = Visibility.Hidden
+            chkAllPageEqualCopy2.Visibility = Visibility.Hidden
+            brdRptNameOrig.Visibility = Visibility.Visible
+            brdRptNameCopy1.Visibility = Visibility.Hidden
+            brdRptNameCopy2.Visibility = Visibility.Hidden
+            brdRptNameEZ.Visibility = Visibility.Hidden
         End If
 
     End Sub
@@ -91,7 +91,7 @@ Partial Public Class DocTypeDetailsControl
                             pathDest = System.IO.Path.Combine(pathDestFolder, strFileName)
 
                             If System.IO.File.Exists(pathDest) Then
-                                Select Case MessageBox.Show(InvoiceStrings.MsgQuestionReportExistsDoYouWantToRewriteFile, GlobalStrings.MsgTitleInformation, MessageBoxButton.YesNo, MessageBoxImage.Information)
+                                Select Case MessageBox.Show(InvoiceStrings.MsgQuestionReportExistsDoYouWantToRewriteFile, Common.GlobalStrings.MsgTitleInformation, MessageBoxButton.YesNo, MessageBoxImage.Information)
                                     ' Answering No leaves the text box unchanged and copies
                                     ' nothing.
                                     Case MessageBoxResult.No
@@ -144,66 +144,66 @@ Partial Public Class DocTypeDetailsControl
 
         ' Hidden rather than Collapsed keeps the measured size, so the shared rows do not change
         ' height when focus moves.
-        gdPrinterSettingOri.Visibility = Windows.Visibility.Visible
-        gdPrinterSettingCopy1.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingCopy2.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingPaySlip.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqual.Visibility = Windows.Visibility.Visible
-        chkAllPageEqualCopy1.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqualCopy2.Visibility = Windows.Visibility.Hidden
-        brdRptNameOrig.Visibility = Windows.Visibility.Visible
-        brdRptNameCopy1.Visibility = Windows.Visibility.Hidden
-        brdRptNameCopy2.Visibility = Windows.Visibility.Hidden
-        brdRptNameEZ.Visibility = Windows.Visibility.Hidden
+        gdPrinterSettingOri.Visibility = Visibility.Visible
+        gdPrinterSettingCopy1.Visibility = Visibility.Hidden
+        gdPrinterSettingCopy2.Visibility = Visibility.Hidden
+        gdPrinterSettingPaySlip.Visibility = Visibility.Hidden
+        chkAllPageEqual.Visibility = Visibility.Visible
+        chkAllPageEqualCopy1.Visibility = Visibility.Hidden
+        chkAllPageEqualCopy2.Visibility = Visibility.Hidden
+        brdRptNameOrig.Visibility = Visibility.Visible
+        brdRptNameCopy1.Visibility = Visibility.Hidden
+        brdRptNameCopy2.Visibility = Visibility.Hidden
+        brdRptNameEZ.Visibility = Visibility.Hidden
 
     End Sub
 
     Private Sub txtReportCopy1_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtReportCopy1.GotFocus, cmdReportCopy1.GotFocus, chkAllPageEqualCopy1.GotFocus
 
-        gdPrinterSettingOri.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingCopy1.Visibility = Windows.Visibility.Visible
-        gdPrinterSettingCopy2.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingPaySlip.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqual.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqualCopy1.Visibility = Windows.Visibility.Visible
-        chkAllPageEqualCopy2.Visibility = Windows.Visibility.Hidden
-        brdRptNameOrig.Visibility = Windows.Visibility.Hidden
-        brdRptNameCopy1.Visibility = Windows.Visibility.Visible
-        brdRptNameCopy2.Visibility = Windows.Visibility.Hidden
-        brdRptNameEZ.Visibility = Windows.Visibility.Hidden
+        gdPrinterSettingOri.Visibility = Visibility.Hidden
+        gdPrinterSettingCopy1.Visibility = Visibility.Visible
+        gdPrinterSettingCopy2.Visibility = Visibility.Hidden
+        gdPrinterSettingPaySlip.Visibility = Visibility.Hidden
+        chkAllPageEqual.Visibility = Visibility.Hidden
+        chkAllPageEqualCopy1.Visibility = Visibility.Visible
+        chkAllPageEqualCopy2.Visibility = Visibility.Hidden
+        brdRptNameOrig.Visibility = Visibility.Hidden
+        brdRptNameCopy1.Visibility = Visibility.Visible
+        brdRptNameCopy2.Visibility = Visibility.Hidden
+        brdRptNameEZ.Visibility = Visibility.Hidden
 
     End Sub
 
     Private Sub txtReportCopy2_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtReportCopy2.GotFocus, cmdReportCopy2.GotFocus, chkAllPageEqualCopy2.GotFocus
 
-        gdPrinterSettingOri.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingCopy1.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingCopy2.Visibility = Windows.Visibility.Visible
-        gdPrinterSettingPaySlip.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqual.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqualCopy1.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqualCopy2.Visibility = Windows.Visibility.Visible
-        brdRptNameOrig.Visibility = Windows.Visibility.Hidden
-        brdRptNameCopy1.Visibility = Windows.Visibility.Hidden
-        brdRptNameCopy2.Visibility = Windows.Visibility.Visible
-        brdRptNameEZ.Visibility = Windows.Visibility.Hidden
+        gdPrinterSettingOri.Visibility = Visibility.Hidden
+        gdPrinterSettingCopy1.Visibility = Visibility.Hidden
+        gdPrinterSettingCopy2.Visibility = Visibility.Visible
+        gdPrinterSettingPaySlip.Visibility = Visibility.Hidden
+        chkAllPageEqual.Visibility = Visibility.Hidden
+        chkAllPageEqualCopy1.Visibility = Visibility.Hidden
+        chkAllPageEqualCopy2.Visibility = Visibility.Visible
+        brdRptNameOrig.Visibility = Visibility.Hidden
+        brdRptNameCopy1.Visibility = Visibility.Hidden
+        brdRptNameCopy2.Visibility = Visibility.Visible
+        brdRptNameEZ.Visibility = Visibility.Hidden
 
     End Sub
 
     Private Sub txtReportPaySlip_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtReportPaySlip.GotFocus, cmdReportPaySlip.GotFocus
 
         ' The payment slip has no all-pages-equal checkbox, so all three are hidden.
-        gdPrinterSettingOri.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingCopy1.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingCopy2.Visibility = Windows.Visibility.Hidden
-        gdPrinterSettingPaySlip.Visibility = Windows.Visibility.Visible
-        chkAllPageEqual.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqualCopy1.Visibility = Windows.Visibility.Hidden
-        chkAllPageEqualCopy2.Visibility = Windows.Visibility.Hidden
-        brdRptNameOrig.Visibility = Windows.Visibility.Hidden
-        brdRptNameCopy1.Visibility = Windows.Visibility.Hidden
-        brdRptNameCopy2.Visibility = Windows.Visibility.Hidden
-        brdRptNameEZ.Visibility = Windows.Visibility.Visible
+        gdPrinterSettingOri.Visibility = Visibility.Hidden
+        gdPrinterSettingCopy1.Visibility = Visibility.Hidden
+        gdPrinterSettingCopy2.Visibility = Visibility.Hidden
+        gdPrinterSettingPaySlip.Visibility = Visibility.Visible
+        chkAllPageEqual.Visibility = Visibility.Hidden
+        chkAllPageEqualCopy1.Visibility = Visibility.Hidden
+        chkAllPageEqualCopy2.Visibility = Visibility.Hidden
+        brdRptNameOrig.Visibility = Visibility.Hidden
+        brdRptNameCopy1.Visibility = Visibility.Hidden
+        brdRptNameCopy2.Visibility = Visibility.Hidden
+        brdRptNameEZ.Visibility = Visibility.Visible
 
     End Sub
 

@@ -763,9 +763,9 @@ Public Class InvoiceDetailsHistoryViewModel
 
         If CanAttachLine() Then
             If Not CanInsertLine() Then
-                AddNewPosition(LineType.ArticleManually, dg)
+                AddNewPosition(LineType.ArticleManual, dg)
             Else
-                AddNewPosition(LineType.ArticleManually, SelDocDet.PosiSort, dg)
+                AddNewPosition(LineType.ArticleManual, SelDocDet.PosiSort, dg)
             End If
 
             If Not dg Is Nothing Then
@@ -778,7 +778,7 @@ Public Class InvoiceDetailsHistoryViewModel
         UIServices.SetBusyState()
 
         If CanAttachLine() Then
-            AddNewPosition(LineType.ArticleManually, dg)
+            AddNewPosition(LineType.ArticleManual, dg)
 
             If Not dg Is Nothing Then
                 dg.TrySetFocusAndSelectCell()
@@ -848,9 +848,9 @@ Public Class InvoiceDetailsHistoryViewModel
 
         If CanAttachLine() Then
             If Not CanInsertLine() Then
-                AddNewPosition(LineType.Container, dg)
+                AddNewPosition(LineType.ObjectItem, dg)
             Else
-                AddNewPosition(LineType.Container, SelDocDet.PosiSort, dg)
+                AddNewPosition(LineType.ObjectItem, SelDocDet.PosiSort, dg)
             End If
 
             If Not dg Is Nothing Then
@@ -863,7 +863,7 @@ Public Class InvoiceDetailsHistoryViewModel
         UIServices.SetBusyState()
 
         If CanAttachLine() Then
-            AddNewPosition(LineType.Container, dg)
+            AddNewPosition(LineType.ObjectItem, dg)
 
             If Not dg Is Nothing Then
                 dg.TrySetFocusAndSelectCell()

@@ -212,7 +212,7 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
   Private Sub RemovePosition()
 
     ' A container is removed together with its whole group.
-    If SelDocDet.LineType = LineType.Container Then
+    If SelDocDet.LineType = LineType.ObjectItem Then
       Me.DocDetailsSource.RemoveGroup(SelDocDet)
     Else
       Me.DocDetailsSource.Remove(SelDocDet)
@@ -742,7 +742,7 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
     DocDetailsSource.Sort = NameOf(DocDetail.PosiSort)
     DocDetailsSource.RefreshPosiNbr()
 
-    If _SelDocDetCopy.LineType = LineType.Container Then
+    If _SelDocDetCopy.LineType = LineType.ObjectItem Then
       ' Runs only after the container is in the list and has been sorted and numbered.
       DocDetailsSource.InsertRelatedParts(_SelDocDetCopy)
     End If
@@ -881,11 +881,11 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
     If Not CanAttachLine() Then Exit Sub
     Dim newLine As DocDetail
     If Not CanInsertLine() Then
-      newLine = AddNewPosition(Api.Invoice.LineType.Manual, dg, False)
+      newLine = AddNewPosition(Api.Invoice.LineType.ArticleManual, dg, False)
     Else
       Dim selDet = Me.DocDetailsSource.GetGroupOfRow(SelDocDet)
       If selDet.Count = 0 Then Exit Sub
-      newLine = AddNewPosition(Api.Invoice.LineType.Manual, selDet(0).PosiSort, dg, False)
+      newLine = AddNewPosition(Api.Invoice.LineType.ArticleManual, selDet(0).PosiSort, dg, False)
     End If
     ' Runs after the line has its type and position.
     newLine.TakeArticleManualInfos()
@@ -894,7 +894,7 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
   Sub AttachArticleManually(dg As DataGrid)
     UIServices.SetBusyState()
     If Not CanAttachLine() Then Exit Sub
-    Dim newLine = AddNewPosition(Api.Invoice.LineType.Manual, dg, False)
+    Dim newLine = AddNewPosition(Api.Invoice.LineType.ArticleManual, dg, False)
     newLine.TakeArticleManualInfos()
     ' Focus is set again after TakeArticleManualInfos has filled the line.
     If dg IsNot Nothing Then
@@ -933,11 +933,11 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
     UIServices.SetBusyState()
     If Not CanAttachLine() Then Exit Sub
     If Not CanInsertLine() Then
-      AddNewPosition(Api.Invoice.LineType.Page, dg, False)
+      AddNewPosition(Api.Invoice.LineType.PageBreak, dg, False)
     Else
       Dim selDet = Me.DocDetailsSource.GetGroupOfRow(SelDocDet)
       If selDet.Count = 0 Then Exit Sub
-      AddNewPosition(Api.Invoice.LineType.Page, selDet(0).PosiSort, dg, False)
+      AddNewPosition(Api.Invoice.LineType.PageBreak, selDet(0).PosiSort, dg, False)
     End If
     ' After AddNewPosition, the new line is SelDocDet, and a blank page break gets a default
     ' text.
@@ -949,18 +949,18 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
     UIServices.SetBusyState()
     If Not CanAttachLine() Then Exit Sub
     If Not CanInsertLine() Then
-      AddNewPosition(Api.Invoice.LineType.Container, dg, False)
+      AddNewPosition(Api.Invoice.LineType.ObjectItem, dg, False)
     Else
       Dim selDet = Me.DocDetailsSource.GetGroupOfRow(SelDocDet)
       If selDet.Count = 0 Then Exit Sub
-      AddNewPosition(Api.Invoice.LineType.Container, selDet(0).PosiSort, dg, False)
+      AddNewPosition(Api.Invoice.LineType.ObjectItem, selDet(0).PosiSort, dg, False)
     End If
   End Sub
 
   Sub AttachContainer(dg As DataGrid)
     UIServices.SetBusyState()
     If Not CanAttachLine() Then Exit Sub
-    AddNewPosition(Api.Invoice.LineType.Container, dg, False)
+    AddNewPosition(Api.Invoice.LineType.ObjectItem, dg, False)
   End Sub
 
   Sub BackToNormalFormat()

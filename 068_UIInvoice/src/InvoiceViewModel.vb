@@ -412,9 +412,9 @@ Public Class InvoiceViewModel
 
         If Me.SelDoc IsNot Nothing Then
             ' Reports read these variables, so they must change with every new selection.
-            Me.App.ReportServer.Variables.Update(RptVariables.DocKey, Me.SelDoc.Key)
-            Me.App.ReportServer.Variables.Update(RptVariables.DocNr, Me.SelDoc.DocNr)
-            Me.App.ReportServer.Variables.Update(RptVariables.InvNbr, Me.SelDoc.InvoiceRunNbr)
+            Me.App.ReportServer.Variables.Update(RptVariables.ActDocument, Me.SelDoc.Key)
+            Me.App.ReportServer.Variables.Update(RptVariables.ActInvNumber, Me.SelDoc.DocNr)
+            Me.App.ReportServer.Variables.Update(RptVariables.ActInvRunNumber, Me.SelDoc.InvoiceRunNbr)
         End If
 
         Me.InvoiceDetailsViewModel.SelDoc = Me.SelDoc
@@ -563,7 +563,7 @@ Public Class InvoiceViewModel
 
         ' The parameters are reloaded before numbers are drawn, so GetDocInvNumbers works on
         ' the stored counters rather than on cached copies.
-        If Me.App.InvoiceManager.DocParams.CanRequery(False) Then
+        If Not Me.App.InvoiceManager.DocParams.HasChanges Then
             Me.App.InvoiceManager.DocParams.Requery()
         End If
         newDoc.GetDocInvNumbers()
@@ -700,7 +700,7 @@ Public Class InvoiceViewModel
         If result Then
             If Me.InvoiceDetailsViewModel Is Nothing Then Return result
             ' A successfully created invoice always starts with one position line.
-            Me.InvoiceDetailsViewModel.AddNewPosition(LineType.Position, Nothing, False)
+            Me.InvoiceDetailsViewModel.AddNewPosition(LineType.Article, Nothing, False)
         End If
         Return result
     End Function
