@@ -375,4 +375,35 @@ Public Class MainControl
 
 #End Region
 
+    ''' <summary>
+    ''' Sichtbarkeit der übrigen Knöpfe der Bearbeitungsleiste (Masken ohne Bearbeitung, z. B. ein
+    ''' Archivdokument, blenden sie aus); wirkt auf die Leiste, sobald die Vorlage angewendet ist.
+    ''' </summary>
+    Public Property SaveButtonVisibility As Visibility
+        Get
+            Return If(_editButtons Is Nothing, Visibility.Visible, _editButtons.SaveButtonVisibility)
+        End Get
+        Set(value As Visibility)
+            If _editButtons IsNot Nothing Then _editButtons.SaveButtonVisibility = value
+        End Set
+    End Property
+
+    Public Property CancelButtonVisibility As Visibility
+        Get
+            Return If(_editButtons Is Nothing, Visibility.Visible, _editButtons.CancelButtonVisibility)
+        End Get
+        Set(value As Visibility)
+            If _editButtons IsNot Nothing Then _editButtons.CancelButtonVisibility = value
+        End Set
+    End Property
+
+    Public Property DeleteButtonVisibility As Visibility
+        Get
+            Return If(_editButtons Is Nothing, Visibility.Visible, _editButtons.DeleteButtonVisibility)
+        End Get
+        Set(value As Visibility)
+            If _editButtons IsNot Nothing Then _editButtons.DeleteButtonVisibility = value
+        End Set
+    End Property
+
 End Class

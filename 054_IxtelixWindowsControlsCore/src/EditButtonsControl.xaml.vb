@@ -357,4 +357,31 @@ Partial Public Class EditButtonsControl
 
 #End Region
 
+    Public Property SaveButtonVisibility As Visibility
+        Get
+            Return btnSave.Visibility
+        End Get
+        Set(value As Visibility)
+            btnSave.Visibility = value
+        End Set
+    End Property
+
+    Public Property CancelButtonVisibility As Visibility
+        Get
+            Return btnCancel.Visibility
+        End Get
+        Set(value As Visibility)
+            btnCancel.Visibility = value
+        End Set
+    End Property
+
+    Public Property DeleteButtonVisibility As Visibility
+        Get
+            Return btnDelete.Visibility
+        End Get
+        Set(value As Visibility)
+            btnDelete.Visibility = value
+        End Set
+    End Property
+
 End Class

@@ -63,4 +63,19 @@ Public Class ImageButton
 
     Private _builtContent As Object
 
+    ''' <summary>
+    ''' Art des Knopfs (z. B. Copy), wie eine Maske ihn auszeichnet.
+    ''' </summary>
+    Public Shared ReadOnly ButtonTypeProperty As DependencyProperty = DependencyProperty.Register(
+        "ButtonType", GetType(ButtonType), GetType(ImageButton))
+
+    Public Property ButtonType As ButtonType
+        Get
+            Return CType(GetValue(ButtonTypeProperty), ButtonType)
+        End Get
+        Set(value As ButtonType)
+            SetValue(ButtonTypeProperty, value)
+        End Set
+    End Property
+
 End Class

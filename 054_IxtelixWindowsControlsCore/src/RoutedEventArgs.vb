@@ -43,6 +43,7 @@ Public Enum ButtonType
     Cancel
     Delete
     Close
+    Copy
 End Enum
 
 ''' <summary>

@@ -354,4 +354,58 @@ Public Class InvoiceStrings
             Return ResourceManager.GetString("TitleMissingNumberEntry", resourceCulture)
         End Get
     End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Vollbild.
+    '''</summary>
+    Public Shared ReadOnly Property FullScreen() As String
+        Get
+            Return ResourceManager.GetString("FullScreen", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Tabulator-Modus.
+    '''</summary>
+    Public Shared ReadOnly Property TabMode() As String
+        Get
+            Return ResourceManager.GetString("TabMode", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Schrift für diese Zeile.
+    '''</summary>
+    Public Shared ReadOnly Property SetFontX1() As String
+        Get
+            Return ResourceManager.GetString("SetFontX1", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Schrift für alle Zeilen.
+    '''</summary>
+    Public Shared ReadOnly Property SetFontXList() As String
+        Get
+            Return ResourceManager.GetString("SetFontXList", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Informationen.
+    '''</summary>
+    Public Shared ReadOnly Property InvoiceFooterInformationsTabText() As String
+        Get
+            Return ResourceManager.GetString("InvoiceFooterInformationsTabText", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized string similar to Notizen zum Dokument.
+    '''</summary>
+    Public Shared ReadOnly Property documentNotes_Header() As String
+        Get
+            Return ResourceManager.GetString("documentNotes_Header", resourceCulture)
+        End Get
+    End Property
 End Class

@@ -5,3 +5,5 @@ Imports System.Windows.Markup
 <Assembly: ThemeInfo(ResourceDictionaryLocation.None, ResourceDictionaryLocation.SourceAssembly)>
 ' Zur Laufzeit geladene XAML (UI.Licensing) spricht die Steuerelemente unter diesem Namen an.
 <Assembly: XmlnsDefinition("http://www.ixtelix.ch/schema/presentation", "Ixtelix.Windows.Controls")>
+' Ältere Masken (UI.Invoice) sprechen sie unter diesem Namen an.
+<Assembly: XmlnsDefinition("http://schemas.ixtelix.nl/winfx/2007/xaml", "Ixtelix.Windows.Controls")>

@@ -1,0 +1,5 @@
+''' <summary>
+''' Tab of the parameter set editor with the default accounts, units and VAT codes.
+''' </summary>
+Public Class DefaultValuesControl
+End Class
