@@ -14,7 +14,8 @@ Friend Module Extensions
     ''' C:\App\bin\Gallanix.exe gives C:\App\DBDef\GallanixDBShema.dbdf.
     ''' </summary>
     Friend Function GetSchemaFilePath() As String
-        Dim asmPath As String = Path.GetDirectoryName(Assembly.GetEntryAssembly.Location)
+        ' A host without an entry assembly (a test runner) takes its application folder.
+        Dim asmPath As String = If(Assembly.GetEntryAssembly Is Nothing, AppDomain.CurrentDomain.BaseDirectory, Path.GetDirectoryName(Assembly.GetEntryAssembly.Location))
         asmPath = Path.Combine(asmPath, "..", "DBDef", "GallanixDBShema.dbdf")
         ' Resolves the "..", so the error message shows the absolute path.
         asmPath = Path.GetFullPath(asmPath)

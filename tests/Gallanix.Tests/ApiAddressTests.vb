@@ -91,7 +91,6 @@ Public Class ApiAddressTests
         Assert.Equal(String.Empty, adr.AddressCategoryCodes)
     End Sub
 
-#If API_APPLICATION Then
     ' Braucht Api.Application (010) für die Länder des FinancialManager.
     <Fact>
     Public Sub ZipFromTheDetailsTab_SetsCountryKeyAndCountryName()
@@ -117,6 +116,5 @@ Public Class ApiAddressTests
         adr.SetFullCountry(Nothing)
         Assert.Equal(String.Empty, adr.CountryFull)
     End Sub
-#End If
 
 End Class

@@ -16,7 +16,6 @@ Public Class ApiCrmDmsTests
         If DS.ConnectionString <> TestDb.ConnStr Then Assert.True(New CrmDmsManager(Nothing).SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
     End Sub
 
-#If DMS_BINARY Then
     ' Wartet auf die Spalten DmsObj/DmsIcon von tblDmsStore im Schema (050) und darauf, dass
     ' WriteBinaryData (047) bei einem gespeicherten Datensatz sofort schreibt.
     <Fact>
@@ -43,7 +42,6 @@ Public Class ApiCrmDmsTests
         Assert.Equal("brief.txt", read.DmsStore.Single().DmsObjName)
         Assert.Equal(New Byte() {1, 2, 3, 250}, read.DmsStore.Single().DmsObjRead())
     End Sub
-#End If
 
     <Fact>
     Public Sub NotePrio_KeepsOneDefaultPerScope()

@@ -66,7 +66,6 @@ Public Class ApiStatisticTests
         Assert.Equal(rating.AdressKey, read.AdressKey)
     End Sub
 
-#If API_APPLICATION Then
     <Fact>
     Public Sub DefaultButtons_CarryTheNamesOfTheirAddresses()
         Dim app As New Api.Application()
@@ -86,6 +85,5 @@ Public Class ApiStatisticTests
         dev.DefCustBut1 = Nothing
         Assert.Equal("", dev.DefCustBut1Name)
     End Sub
-#End If
 
 End Class

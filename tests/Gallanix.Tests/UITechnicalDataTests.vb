@@ -1,6 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build with ApiTests.vb until 010_Api compiles; then drop this #If/#End If pair
-' and reference 076_UITechnicalData/src/UITechnicalData.vbproj from the test project.
 Imports Api.TechnicalData
 Imports Ixtelix.Data.Core
 Imports UI.TechnicalData
@@ -33,4 +30,3 @@ Public Class UITechnicalDataTests
     End Sub
 
 End Class
-#End If
