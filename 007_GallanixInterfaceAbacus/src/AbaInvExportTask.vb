@@ -23,55 +23,30 @@ Public Class AbaInvExportTask
     ''' Returns the number of invoices written.
     ''' </summary>
     Public Function Start() As Integer
+        Return RunFileExport("Abacus", Me.DirPath, AddressOf WriteFiles)
+    End Function
+
+    Private Function WriteFiles(invList As DocHdrs) As Integer
         Dim count As Integer
-        Try
-            Log.InfoFormat("Abacus Export gestartet am: {0}", Date.Now.ToString("G"))
+        For Each inv In invList
+            If Ct.IsCancellationRequested Then Exit For
+            SetNextProgress(inv.InvNbr)
 
-            If String.IsNullOrWhiteSpace(Me.DirPath) OrElse Not Directory.Exists(Me.DirPath) Then
-                Log.ErrorFormat("Der Ausgabeordner ""{0}"" existiert nicht.", Me.DirPath)
-                Return 0
-            End If
+            If Not CanExport(inv, AddressOf HasNoDetails, AddressOf HasMissingAccountNumber, AddressOf GetDeductionAddCreditAcc) Then Continue For
 
-            Me.IsIndeterminate = True
-            Report("Daten für export werden geladen...")
-            Dim invList As DocHdrs = GetInvoices()
-            If invList.Count = 0 Then
-                Log.Warning("Keine Daten zum exportieren gefunden.")
-                Return 0
-            End If
-            Log.InfoFormat("Es wurden {0} Buchungen für den export gefunden.", invList.Count)
+            Dim dokTypeTxt As String = GetDocTypeText(inv)
+            Dim adr As Address = CType(inv.InvAddress, Address)
+            Dim xml As New XElement("AbaConnectContainer",
+                                    New XElement("TaskCount", 1),
+                                    New XElement("Task",
+                                                 New XElement("Transaction", ToXElement(adr, inv.InvDate.GetValueOrDefault), ToXElement(inv))))
+            xml.Save(Path.Combine(Me.DirPath, $"{dokTypeTxt}_{inv.InvNbr}.xml"))
 
-            Me.IsIndeterminate = False
-            Me.CurrentCount = 0
-            Me.MaxCount = invList.Count
-
-            For Each inv In invList
-                If Ct.IsCancellationRequested Then Exit For
-                SetNextProgress(inv.InvNbr)
-
-                If Not CanExport(inv, AddressOf HasNoDetails, AddressOf HasMissingAccountNumber, AddressOf GetDeductionAddCreditAcc) Then Continue For
-
-                Dim dokTypeTxt As String = GetDocTypeText(inv)
-                Dim adr As Address = CType(inv.InvAddress, Address)
-                Dim xml As New XElement("AbaConnectContainer",
-                                        New XElement("TaskCount", 1),
-                                        New XElement("Task",
-                                                     New XElement("Transaction", ToXElement(adr, inv.InvDate.GetValueOrDefault), ToXElement(inv))))
-                xml.Save(Path.Combine(Me.DirPath, $"{dokTypeTxt}_{inv.InvNbr}.xml"))
-
-                SetDelivered(inv)
-                count += 1
-                Log.InfoFormat("{0} ""{1}"" erfolgreich zu Abacus exportiert.", dokTypeTxt, inv.InvNbr)
-            Next
-
-            Log.InfoFormat("Es wurden {0} Buchungen erfolgreich zu Abacus exportiert.", count)
-            Return count
-        Catch ex As Exception
-            Log.ErrorFormat("Fehler beim Abacus Export:  {0}", ex.Message)
-            Throw New InvalidOperationException("Fehler beim Abacus Export.", ex)
-        Finally
-            Log.InfoFormat("Abacus Export beendet am: {0}", Date.Now.ToString("G"))
-        End Try
+            SetDelivered(inv)
+            count += 1
+            Log.InfoFormat("{0} ""{1}"" erfolgreich zu Abacus exportiert.", dokTypeTxt, inv.InvNbr)
+        Next
+        Return count
     End Function
 
 End Class

@@ -28,77 +28,48 @@ Public Class GalrolorInvExportTask
     ''' Returns the number of invoices written.
     ''' </summary>
     Public Function Start() As Integer
-        Try
-            Log.InfoFormat("Galrolor Export gestartet am: {0}", Date.Now.ToString("G"))
+        Return RunFileExport("Galrolor", Me.DirPath, AddressOf WriteFile)
+    End Function
 
-            If String.IsNullOrWhiteSpace(Me.DirPath) OrElse Not Directory.Exists(Me.DirPath) Then
-                Log.ErrorFormat("Der Ausgabeordner ""{0}"" existiert nicht.", Me.DirPath)
-                Return 0
-            End If
+    Private Function WriteFile(invList As DocHdrs) As Integer
+        Dim exported As New List(Of DocHdr)
+        Dim addressLines As New List(Of String)
+        Dim postingLines As New List(Of String)
+        Dim totalDebitAmount As Decimal
 
-            Me.IsIndeterminate = True
-            Report("Daten für export werden geladen...")
-            Dim invList As DocHdrs = GetInvoices()
-            If invList.Count = 0 Then
-                Log.Warning("Keine Daten zum exportieren gefunden.")
-                Return 0
-            End If
-            Log.InfoFormat("Es wurden {0} Buchungen für den export gefunden.", invList.Count)
+        For Each inv In invList
+            If Ct.IsCancellationRequested Then Exit For
+            SetNextProgress(inv.InvNbr)
 
-            Me.IsIndeterminate = False
-            Me.CurrentCount = 0
-            Me.MaxCount = invList.Count
+            If Not CanExport(inv, AddressOf HasNoDetails, AddressOf HasMissingAccountNumber, AddressOf GetDeductionAddCreditAcc) Then Continue For
 
-            Dim exported As New List(Of DocHdr)
-            Dim addressLines As New List(Of String)
-            Dim postingLines As New List(Of String)
-            Dim totalDebitAmount As Decimal
+            ' Each address once; the street where it has no post-office box.
+            Dim adr As Address = CType(inv.InvAddress, Address)
+            Dim adrLine As String = ToNspAddressLine(adr, String.IsNullOrWhiteSpace(adr.POBox))
+            If Not addressLines.Contains(adrLine) Then addressLines.Add(adrLine)
 
-            For Each inv In invList
-                If Ct.IsCancellationRequested Then Exit For
-                SetNextProgress(inv.InvNbr)
-
-                If Not CanExport(inv, AddressOf HasNoDetails, AddressOf HasMissingAccountNumber, AddressOf GetDeductionAddCreditAcc) Then Continue For
-
-                ' Each address once; the street where it has no post-office box.
-                Dim adr As Address = CType(inv.InvAddress, Address)
-                Dim adrLine As String = ToNspAddressLine(adr, String.IsNullOrWhiteSpace(adr.POBox))
-                If Not addressLines.Contains(adrLine) Then addressLines.Add(adrLine)
-
-                postingLines.Add(ToNspDebitPostingLine(inv, Me.DebtorAccount, Me.CostCenter))
-                For Each invDet In GetInvDetails(inv)
-                    postingLines.Add(ToNspCreditPostingLine(invDet, inv, Me.CostCenter))
-                Next
-                totalDebitAmount += inv.AmountIncl
-                exported.Add(inv)
+            postingLines.Add(ToNspDebitPostingLine(inv, Me.DebtorAccount, Me.CostCenter))
+            For Each invDet In GetInvDetails(inv)
+                postingLines.Add(ToNspCreditPostingLine(invDet, inv, Me.CostCenter))
             Next
+            totalDebitAmount += inv.AmountIncl
+            exported.Add(inv)
+        Next
+        If exported.Count = 0 Then Return 0
 
-            If exported.Count = 0 Then
-                Log.Warning("Keine Buchungen zum exportieren.")
-                Return 0
-            End If
+        Dim fileName As String = Path.Combine(Me.DirPath, $"NSP_{Date.Now:yyyyMMdd_HHmmss}.txt")
+        Dim lines As New List(Of String) From {CreateHeaderLine()}
+        lines.AddRange(addressLines)
+        lines.AddRange(postingLines)
+        lines.Add(CreateFooterLine(postingLines.Count, totalDebitAmount))
+        File.WriteAllLines(fileName, lines, Text.Encoding.GetEncoding(Me.ExportCodePage))
+        Log.InfoFormat("Datei ""{0}"" geschrieben.", fileName)
 
-            Dim fileName As String = Path.Combine(Me.DirPath, $"NSP_{Date.Now:yyyyMMdd_HHmmss}.txt")
-            Dim lines As New List(Of String) From {CreateHeaderLine()}
-            lines.AddRange(addressLines)
-            lines.AddRange(postingLines)
-            lines.Add(CreateFooterLine(postingLines.Count, totalDebitAmount))
-            File.WriteAllLines(fileName, lines, Text.Encoding.GetEncoding(Me.ExportCodePage))
-            Log.InfoFormat("Datei ""{0}"" geschrieben.", fileName)
-
-            For Each inv In exported
-                SetDelivered(inv)
-                Log.InfoFormat("{0} ""{1}"" erfolgreich zu Galrolor exportiert.", GetDocTypeText(inv), inv.InvNbr)
-            Next
-
-            Log.InfoFormat("Es wurden {0} Buchungen erfolgreich zu Galrolor exportiert.", exported.Count)
-            Return exported.Count
-        Catch ex As Exception
-            Log.ErrorFormat("Fehler beim Galrolor Export:  {0}", ex.Message)
-            Throw New InvalidOperationException("Fehler beim Galrolor Export.", ex)
-        Finally
-            Log.InfoFormat("Galrolor Export beendet am: {0}", Date.Now.ToString("G"))
-        End Try
+        For Each inv In exported
+            SetDelivered(inv)
+            Log.InfoFormat("{0} ""{1}"" erfolgreich zu Galrolor exportiert.", GetDocTypeText(inv), inv.InvNbr)
+        Next
+        Return exported.Count
     End Function
 
 End Class

@@ -57,6 +57,43 @@ Namespace Global.Gallanix.Interface.Core
         End Function
 
         ''' <summary>
+        ''' Runs an export into a folder: logs its start and end, checks the folder, loads the
+        ''' invoices and sets up the progress over them; export writes them and returns how many.
+        ''' A failure is logged and thrown as InvalidOperationException.
+        ''' </summary>
+        Protected Function RunFileExport(interfaceName As String, dirPath As String, export As Func(Of DocHdrs, Integer)) As Integer
+            Try
+                Log.InfoFormat("{0} Export gestartet am: {1}", interfaceName, Date.Now.ToString("G"))
+
+                If String.IsNullOrWhiteSpace(dirPath) OrElse Not IO.Directory.Exists(dirPath) Then
+                    Log.ErrorFormat("Der Ausgabeordner ""{0}"" existiert nicht.", dirPath)
+                    Return 0
+                End If
+
+                Me.IsIndeterminate = True
+                Report("Daten für export werden geladen...")
+                Dim invList As DocHdrs = GetInvoices()
+                If invList.Count = 0 Then
+                    Log.Warning("Keine Daten zum exportieren gefunden.")
+                    Return 0
+                End If
+                Log.InfoFormat("Es wurden {0} Buchungen für den export gefunden.", invList.Count)
+
+                Me.IsIndeterminate = False
+                Me.CurrentCount = 0
+                Me.MaxCount = invList.Count
+                Dim count As Integer = export(invList)
+                Log.InfoFormat("Es wurden {0} Buchungen erfolgreich zu {1} exportiert.", count, interfaceName)
+                Return count
+            Catch ex As Exception
+                Log.ErrorFormat("Fehler beim {0} Export:  {1}", interfaceName, ex.Message)
+                Throw New InvalidOperationException($"Fehler beim {interfaceName} Export.", ex)
+            Finally
+                Log.InfoFormat("{0} Export beendet am: {1}", interfaceName, Date.Now.ToString("G"))
+            End Try
+        End Function
+
+        ''' <summary>
         ''' Every address, for an update of the addresses in the accounting.
         ''' </summary>
         Protected Function GetAddresses() As List(Of Address)
