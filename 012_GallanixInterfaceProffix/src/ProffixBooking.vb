@@ -68,6 +68,13 @@ Public Class Booking
         End If
     End Sub
 
+    ''' <summary>
+    ''' The document number and date, as the ExistingBookings window lists the booking.
+    ''' </summary>
+    Public Overrides Function ToString() As String
+        Return $"{Belegnummer} ({Belegdatum})"
+    End Function
+
     Class ProffixKondition
         Public Property KonditionNr As Int32
         Public Property Bezeichnung As String
