@@ -30,10 +30,9 @@ Public Class GallanixInterfaceAbacusTests
         TestDb.Execute("INSERT INTO [tblDocType] ([Key], [DocNameD], [IsCredit]) VALUES ('5a1d0c52-0000-4000-8000-000000000001', 'Rechnung', 0)")
         TestDb.Execute("INSERT INTO [tblPaymentTerms] ([Key], [Name], [AlternativeName], [CashNetDays]) VALUES ('5a1d0c52-0000-4000-8000-000000000002', '30 Tage netto', '2', 30)")
         TestDb.Execute($"INSERT INTO [tblAddresses] ([Key], [Name1], [Street], [Zip], [Place], [AutoAdressNbr], [CustNrRewe]) VALUES ('{AdrKey}', 'Muster AG', 'Bahnhofstrasse 1', '8000', 'Zürich', 4711, 'K4711')")
-        ' Connected through a manager of its own: Application.SetConnection looks for the schema
-        ' beside the entry program, which a test run has not.
-        If Gallanix.Dal.GallanixDataSet.GetInstance.ConnectionString <> TestDb.ConnStr Then Assert.True(New Api.Address.AddressManager(Nothing).SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
-        Return New Api.Application()
+        Dim app As New Api.Application()
+        Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+        Return app
     End Function
 
     ''' <summary>
