@@ -1,7 +1,8 @@
 #If API_APPLICATION Then
-' Kept out of the build until 010_Api and 079_ApiInvoice compile, and 079 loads and saves a DocHdr
-' under Mono; then drop this #If/#End If pair in the three GallanixInterface*Tests files and
-' reference 007, 012 and 063 from the test project (as ApiTests.vb).
+' Kept out of the build until 007 compiles (079: StringValidation.IsEMailStringValid) and 079
+' loads and saves a DocHdr under Mono (DocDetails: PropertyChangedEventManager.AddHandler;
+' DocHdr.OnBeforeSaving: ValidateDocHdrNumbers with MessageBox). Then drop the #If/#End If pair in
+' the three GallanixInterface*Tests files and reference 007, 012 and 063 from the test project.
 Imports System.IO
 Imports Gallanix.Interface.Abacus
 Imports Ixtelix.Core.Logging

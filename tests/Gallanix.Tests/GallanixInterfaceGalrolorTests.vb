@@ -1,5 +1,5 @@
 #If API_APPLICATION Then
-' Kept out of the build until 010_Api and 079_ApiInvoice compile (see GallanixInterfaceAbacusTests).
+' Kept out of the build for now: see GallanixInterfaceAbacusTests.
 Imports System.IO
 Imports Gallanix.Interface.Galrolor
 Imports Xunit
