@@ -94,7 +94,6 @@ Public Class ApiPricingTests
         Assert.Single(New PricingManager(Nothing).PriceLists.FindItem("Key", list.Key).PriceListDets)
     End Sub
 
-#If API_APPLICATION Then
     ''' <summary>
     ''' The list type follows the price codes of the settings (14 article, 15 object item, 16 waste
     ''' type, 149 object type), read through the application's settings manager.
@@ -123,6 +122,5 @@ Public Class ApiPricingTests
         Assert.Equal(PLType.WasteType, typeOfCode("B"))
         Assert.Equal(PLType.None, typeOfCode("Z"))
     End Sub
-#End If
 
 End Class
