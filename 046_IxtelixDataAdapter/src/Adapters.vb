@@ -8,12 +8,14 @@ Imports Ixtelix.Data.Core
 ''' Loading and storing of tables for the three providers. The command builder quotes names with
 ''' square brackets (Mono's ODBC builder quotes nothing unless told), and the conflict option of
 ''' the entity decides how updates and deletes find their row (OverwriteChanges: by key only).
+''' Every command is disposed when done: an ODBC statement left to the garbage collector is freed
+''' on the finalizer thread, which can cut into a statement running on the same connection.
 ''' </summary>
 Friend Module AdapterCore
 
     Friend Function LoadFromTable(dt As DataTable, adapter As DbDataAdapter, missingSchemaAction As MissingSchemaAction, acceptChanges As Boolean) As DataTable
         If dt Is Nothing Then dt = New DataTable()
-        Using adapter
+        Using adp As DbDataAdapter = adapter, cmd As DbCommand = adapter.SelectCommand
             adapter.MissingSchemaAction = missingSchemaAction
             adapter.AcceptChangesDuringFill = acceptChanges
             adapter.Fill(dt)
@@ -23,7 +25,7 @@ Friend Module AdapterCore
 
     Friend Function LoadFromTable(ds As DataSet, tableName As String, adapter As DbDataAdapter, missingSchemaAction As MissingSchemaAction, acceptChanges As Boolean) As DataSet
         If ds Is Nothing Then ds = New DataSet()
-        Using adapter
+        Using adp As DbDataAdapter = adapter, cmd As DbCommand = adapter.SelectCommand
             adapter.MissingSchemaAction = missingSchemaAction
             adapter.AcceptChangesDuringFill = acceptChanges
             adapter.Fill(ds, tableName)
@@ -39,7 +41,7 @@ Friend Module AdapterCore
         If dataTable Is Nothing Then Throw New ArgumentNullException(NameOf(dataTable))
         Dim conn As DbConnection = adapter.SelectCommand.Connection
         Dim wasClosed As Boolean = conn.State <> ConnectionState.Open
-        Using adp As DbDataAdapter = adapter, bld As DbCommandBuilder = builder
+        Using adp As DbDataAdapter = adapter, bld As DbCommandBuilder = builder, cmd As DbCommand = adapter.SelectCommand
             builder.QuotePrefix = "["
             builder.QuoteSuffix = "]"
             builder.ConflictOption = conflictOption

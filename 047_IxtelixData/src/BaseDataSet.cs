@@ -234,18 +234,21 @@ namespace Ixtelix.Data
 
         /// <summary>
         /// Runs a query in the running transaction. When the connection was closed, closing the
-        /// reader closes it again.
+        /// reader closes it again. The command is disposed at once (the reader keeps its statement),
+        /// not left to the finalizer, which would free an ODBC statement in the midst of another.
         /// </summary>
         public DbDataReader ExecuteReader(string sql, int commandTimeout)
         {
             DbConnection conn = GetOpenableConnection();
             bool opened = conn.State != ConnectionState.Open;
             if (opened) conn.Open();
-            DbCommand cmd = conn.CreateCommand();
-            cmd.CommandText = sql;
-            cmd.CommandTimeout = commandTimeout;
-            cmd.Transaction = _transaction;
-            return cmd.ExecuteReader(opened ? CommandBehavior.CloseConnection : CommandBehavior.Default);
+            using (DbCommand cmd = conn.CreateCommand())
+            {
+                cmd.CommandText = sql;
+                cmd.CommandTimeout = commandTimeout;
+                cmd.Transaction = _transaction;
+                return cmd.ExecuteReader(opened ? CommandBehavior.CloseConnection : CommandBehavior.Default);
+            }
         }
 
         /// <summary>
