@@ -48,6 +48,9 @@ namespace Ixtelix.Data
 
         internal ITableOwner Owner => _table;
 
+        /// <summary>The values a new row got in its table before anything was set (see DataTableObject.AddNew).</summary>
+        internal Dictionary<string, object> NewRowDefaults { get; set; }
+
         /// <summary>Binds the object to its row in a table; values set before are written into the row.</summary>
         internal void Attach(ITableOwner table, DataRow row)
         {
@@ -353,7 +356,8 @@ namespace Ixtelix.Data
                     ? (IEnumerable<KeyValuePair<string, object>>)_pending ?? new KeyValuePair<string, object>[0]
                     : _row.Table.Columns.Cast<DataColumn>().Select(c => new KeyValuePair<string, object>(c.ColumnName, _row[c]));
                 return values.Where(kvp => !keys.Contains(kvp.Key))
-                             .All(kvp => kvp.Value == null || kvp.Value is DBNull || (kvp.Value is string s && s.Length == 0));
+                             .All(kvp => kvp.Value == null || kvp.Value is DBNull || (kvp.Value is string s && s.Length == 0)
+                                         || (NewRowDefaults != null && NewRowDefaults.TryGetValue(kvp.Key, out object d) && Equals(d, kvp.Value)));
             }
         }
 

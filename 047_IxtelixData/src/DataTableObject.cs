@@ -34,6 +34,7 @@ namespace Ixtelix.Data
         private bool _bulkImport;
         private bool _suppressRowDelete;
         private DataTable _dataTable;
+        private Dictionary<string, object> _newRowDefaults;
         private Func<IEnumerable<T>> _getList;
         private DataTableObject<T> _sourceList;
         private readonly List<T> _originalList = new List<T>();
@@ -459,6 +460,14 @@ namespace Ixtelix.Data
             if (item.Owner != null) return;
             DataTable dt = EnsureDataTable();
             DataRow row = dt.NewRow();
+            var defaults = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+            foreach (var kvp in GetNewRowDefaults(dt))
+            {
+                object value = kvp.Value ?? DateTime.Now;
+                row[kvp.Key] = ValueConverter.ToColumn(value, dt.Columns[kvp.Key]);
+                defaults[kvp.Key] = row[kvp.Key];
+            }
+            item.NewRowDefaults = defaults;
             var info = EntityInfo.Get(typeof(T));
             foreach (DataColumn col in dt.PrimaryKey)
             {
@@ -470,6 +479,36 @@ namespace Ixtelix.Data
             dt.Rows.Add(row);
             _rowMap[row] = item;
             _originalList.Add(item);
+        }
+
+        /// <summary>
+        /// Values a new row starts with in the columns whose properties can't hold Nothing (so a
+        /// flag never set is stored as False, not as NULL): the schema's default (.dbdf), else the
+        /// type's own (False, 0). Nothing stands for now (getdate()); a date or Guid column without
+        /// a default stays empty.
+        /// </summary>
+        private Dictionary<string, object> GetNewRowDefaults(DataTable dt)
+        {
+            if (_newRowDefaults != null) return _newRowDefaults;
+            var result = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+            Entity.DBShema.Table dbdfTable = DataSet?.DbdfVersion?.Tables.Find(typeof(T).GetDBTableName());
+            foreach (var field in EntityInfo.Get(typeof(T)).ValueFields)
+            {
+                DataColumn col = dt.Columns[field.Key];
+                if (col == null || col.AutoIncrement || dt.PrimaryKey.Contains(col)) continue;
+                Entity.DBShema.Column dbCol = dbdfTable?.Columns.Find(col.ColumnName);
+                Type type = field.Value;
+                if (!string.IsNullOrWhiteSpace(dbCol?.DefaultValueExpression))
+                {
+                    if (type == typeof(DateTime) && dbCol.DefaultValueExpression.Trim('(', ')', ' ').Equals("getdate", StringComparison.OrdinalIgnoreCase))
+                        result[col.ColumnName] = null;
+                }
+                else if (!string.IsNullOrWhiteSpace(dbCol?.DefaultValue))
+                    result[col.ColumnName] = ValueConverter.ToType(dbCol.DefaultValue.Trim('(', ')', '\''), type);
+                else if (type != typeof(DateTime) && type != typeof(Guid) && type != typeof(TimeSpan) && type != typeof(DateTimeOffset))
+                    result[col.ColumnName] = Activator.CreateInstance(type);
+            }
+            return _newRowDefaults = result;
         }
 
         /// <summary>A row added to the list gets its own row in the table unless it already has one.</summary>

@@ -134,9 +134,16 @@ namespace Ixtelix.Data
                 if (meta == null || string.IsNullOrWhiteSpace(meta.FieldName)) continue;
                 Members.Add(meta);
                 if (!Fields.ContainsKey(meta.FieldName)) Fields.Add(meta.FieldName, prop);
+                bool notNullable = prop.PropertyType.IsValueType && Nullable.GetUnderlyingType(prop.PropertyType) == null;
+                if (!ValueFields.ContainsKey(meta.FieldName)) ValueFields.Add(meta.FieldName, notNullable ? prop.PropertyType : null);
+                else if (!notNullable || ValueFields[meta.FieldName] != prop.PropertyType) ValueFields[meta.FieldName] = null;
             }
             PrimaryKeys = Members.Where(m => m.IsPrimaryKey).Select(m => m.FieldName).Distinct(StringComparer.OrdinalIgnoreCase).ToArray();
+            foreach (string field in ValueFields.Where(kvp => kvp.Value == null).Select(kvp => kvp.Key).ToList()) ValueFields.Remove(field);
         }
+
+        /// <summary>Fields whose properties are all of one value type that can't hold Nothing, with that type.</summary>
+        public Dictionary<string, Type> ValueFields { get; } = new Dictionary<string, Type>(StringComparer.OrdinalIgnoreCase);
 
         public bool IsUnique(string fieldName) => Members.Any(m => m.IsUnique && string.Equals(m.FieldName, fieldName, StringComparison.OrdinalIgnoreCase));
 

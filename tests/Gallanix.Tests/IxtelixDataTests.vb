@@ -79,6 +79,12 @@ End Class
 Public Class TPart
     Inherits TRow
     Public Units As TTable(Of TUnit)
+    <EntityMemberMetadata(FieldName:="Active")>
+    Public ReadOnly Property Active As Boolean
+        Get
+            Return GetRowValue(Of Boolean)("Active")
+        End Get
+    End Property
     Public ReadOnly Property SalesUnit As TUnit
         Get
             If GetRelObject(Of TUnit)() Is Nothing Then SetRelObject("SalesUnit", Units.FindItem("Key", Value(Of Guid?)("SalesUnitKey")))
@@ -195,6 +201,16 @@ Public Class IxtelixDataTests
         Assert.True(read.Value(Of Boolean)("Active"))
         Assert.Equal(New Byte() {1, 2, 3}, read.ReadBinaryData("Picture"))
         Assert.Null(read.Value(Of Guid?)("SalesUnitKey"))
+    End Sub
+
+    <Fact>
+    Public Sub NewRow_StoresAFlagNeverSetAsFalse()
+        Dim part As TPart = New TTable(Of TPart)("1 = 0").AddNew()
+        Assert.True(part.IsEmptyRow)
+        part.SetValue("PartNr", "FLAG-0")
+        Assert.True(part.Save())
+
+        Assert.Equal(part.Key, Assert.Single(New TTable(Of TPart)("[PartNr] = 'FLAG-0' AND [Active] = 0")).Key)
     End Sub
 
     <Fact>
