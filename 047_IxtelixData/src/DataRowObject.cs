@@ -51,11 +51,15 @@ namespace Ixtelix.Data
         /// <summary>The values a new row got in its table before anything was set (see DataTableObject.AddNew).</summary>
         internal Dictionary<string, object> NewRowDefaults { get; set; }
 
-        /// <summary>Binds the object to its row in a table; values set before are written into the row.</summary>
+        /// <summary>
+        /// Binds the object to its row in a table. Values set before (e.g. by the constructor) are
+        /// written into a new row; a row read from the database keeps its stored values.
+        /// </summary>
         internal void Attach(ITableOwner table, DataRow row)
         {
             _table = table;
             _row = row;
+            if (_pending != null && row.RowState != DataRowState.Detached && row.RowState != DataRowState.Added) _pending = null;
             if (_pending != null)
             {
                 foreach (var kvp in _pending)

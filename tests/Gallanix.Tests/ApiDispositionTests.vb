@@ -86,10 +86,10 @@ Public Class ApiDispositionTests
     End Sub
 
     ''' <summary>
-    ''' Skipped until 047 keeps a loaded row's values: DataRowObject.Attach writes the values a
-    ''' constructor set (Todo.New: empty text, today) over the row read from the database.
+    ''' A to-do without text is refused; saved with its text and times, it reads back with them,
+    ''' not with the values its constructor sets (Todo.New: empty text, today).
     ''' </summary>
-    <Fact(Skip:="047: Attach applies constructor values to loaded rows")>
+    <Fact>
     Public Sub Todo_IsSavedWithItsTextAndTimes_NoTextIsRefused()
         Dim dm As New DispositionManager(Nothing)
         Dim todo As Todo = dm.Todos.AddNew()

@@ -75,6 +75,15 @@ Public Class TUnit
     Inherits TRow
 End Class
 
+' A row whose constructor gives a new row its first values (as 065's Todo).
+<EntityClassMetadata(TableName:="tblUnits", DataTableName:="Units", FilteringOnServer:=True)>
+Public Class TNamedUnit
+    Inherits TRow
+    Public Sub New()
+        SetValue("NameD", "Neu")
+    End Sub
+End Class
+
 <EntityClassMetadata(TableName:="tblParts", DataTableName:="Parts", FilteringOnServer:=True)>
 Public Class TPart
     Inherits TRow
@@ -211,6 +220,19 @@ Public Class IxtelixDataTests
         Assert.True(part.Save())
 
         Assert.Equal(part.Key, Assert.Single(New TTable(Of TPart)("[PartNr] = 'FLAG-0' AND [Active] = 0")).Key)
+    End Sub
+
+    <Fact>
+    Public Sub ConstructorValues_GoIntoANewRowButNotOverALoadedOne()
+        Dim unit As TNamedUnit = New TTable(Of TNamedUnit)("1 = 0").AddNew()
+        Assert.Equal("Neu", unit.Value(Of String)("NameD"))
+        unit.SetValue("UCode", "CTOR")
+        unit.SetValue("NameD", "Alt")
+        Assert.True(unit.Save())
+
+        Dim read As TNamedUnit = New TTable(Of TNamedUnit)("[UCode] = 'CTOR'").Single()
+        Assert.Equal("Alt", read.Value(Of String)("NameD"))
+        Assert.False(read.HasChanges)
     End Sub
 
     <Fact>
