@@ -31,6 +31,7 @@ namespace Ixtelix.Data
         private string _sqlSuffix;
         private bool _noCompanyFilter;
         private bool _isLoaded;
+        private bool _readingList;
         private bool _bulkImport;
         private bool _suppressRowDelete;
         private DataTable _dataTable;
@@ -98,7 +99,7 @@ namespace Ixtelix.Data
         private void SetSource(DataTableObject<T> sourceList)
         {
             _sourceList = sourceList;
-            if (sourceList != null) sourceList.FilledOriginalList += (s, e) => { if (_getList != null) Requery(); };
+            if (sourceList != null) sourceList.FilledOriginalList += (s, e) => { if (_getList != null && !_readingList) Requery(); };
         }
 
         private void SetList(IEnumerable<T> list)
@@ -166,8 +167,13 @@ namespace Ixtelix.Data
             _isLoaded = true;
             if (_getList != null)
             {
+                // A source that loads while it is read here announces its rows; this read takes them.
+                List<T> list;
+                _readingList = true;
+                try { list = (_getList() ?? Enumerable.Empty<T>()).ToList(); }
+                finally { _readingList = false; }
                 _originalList.Clear();
-                _originalList.AddRange(_getList() ?? Enumerable.Empty<T>());
+                _originalList.AddRange(list);
                 ApplyView();
                 FilledOriginalList?.Invoke(this, EventArgs.Empty);
                 return;

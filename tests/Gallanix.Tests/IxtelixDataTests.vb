@@ -116,6 +116,9 @@ Public Class TTable(Of T As {New, DataRowObject})
     Public Sub New(noLoadData As Boolean)
         MyBase.New(noLoadData)
     End Sub
+    Public Sub New(getList As Func(Of IEnumerable(Of T)), sourceList As TTable(Of T))
+        MyBase.New(getList, Nothing, sourceList)
+    End Sub
 End Class
 
 ' A row of a screen that is no table row (as 028's ContainerTrackingItem).
@@ -233,6 +236,20 @@ Public Class IxtelixDataTests
         Dim read As TNamedUnit = New TTable(Of TNamedUnit)("[UCode] = 'CTOR'").Single()
         Assert.Equal("Alt", read.Value(Of String)("NameD"))
         Assert.False(read.HasChanges)
+    End Sub
+
+    <Fact>
+    Public Sub ListOfOtherRows_HoldsEachRowOnceWhenItsSourceLoadsOnItsFirstRead()
+        DS.ExecuteNonQuery("DELETE FROM [tblUnits] WHERE [UCode] LIKE 'G%'", 30)
+        NewUnit("GA")
+        NewUnit("GB")
+        Dim units As New TTable(Of TUnit)("[UCode] LIKE 'G%'")
+        Dim list As New TTable(Of TUnit)(Function() units.Where(Function(u) u.Value(Of String)("UCode") <> "GB"), units)
+
+        Assert.Equal("GA", Assert.Single(list).Value(Of String)("UCode"))
+        NewUnit("GC")
+        units.Requery()
+        Assert.Equal(2, list.Count)
     End Sub
 
     <Fact>
