@@ -48,11 +48,18 @@ namespace Ixtelix.Data
 
         internal ITableOwner Owner => _table;
 
-        /// <summary>Binds the object to its row in a table; values set before are written into the row.</summary>
+        /// <summary>The values a new row got in its table before anything was set (see DataTableObject.AddNew).</summary>
+        internal Dictionary<string, object> NewRowDefaults { get; set; }
+
+        /// <summary>
+        /// Binds the object to its row in a table. Values set before (e.g. by the constructor) are
+        /// written into a new row; a row read from the database keeps its stored values.
+        /// </summary>
         internal void Attach(ITableOwner table, DataRow row)
         {
             _table = table;
             _row = row;
+            if (_pending != null && row.RowState != DataRowState.Detached && row.RowState != DataRowState.Added) _pending = null;
             if (_pending != null)
             {
                 foreach (var kvp in _pending)
@@ -353,7 +360,8 @@ namespace Ixtelix.Data
                     ? (IEnumerable<KeyValuePair<string, object>>)_pending ?? new KeyValuePair<string, object>[0]
                     : _row.Table.Columns.Cast<DataColumn>().Select(c => new KeyValuePair<string, object>(c.ColumnName, _row[c]));
                 return values.Where(kvp => !keys.Contains(kvp.Key))
-                             .All(kvp => kvp.Value == null || kvp.Value is DBNull || (kvp.Value is string s && s.Length == 0));
+                             .All(kvp => kvp.Value == null || kvp.Value is DBNull || (kvp.Value is string s && s.Length == 0)
+                                         || (NewRowDefaults != null && NewRowDefaults.TryGetValue(kvp.Key, out object d) && Equals(d, kvp.Value)));
             }
         }
 
