@@ -75,10 +75,25 @@ Public Class TUnit
     Inherits TRow
 End Class
 
+' A row whose constructor gives a new row its first values (as 065's Todo).
+<EntityClassMetadata(TableName:="tblUnits", DataTableName:="Units", FilteringOnServer:=True)>
+Public Class TNamedUnit
+    Inherits TRow
+    Public Sub New()
+        SetValue("NameD", "Neu")
+    End Sub
+End Class
+
 <EntityClassMetadata(TableName:="tblParts", DataTableName:="Parts", FilteringOnServer:=True)>
 Public Class TPart
     Inherits TRow
     Public Units As TTable(Of TUnit)
+    <EntityMemberMetadata(FieldName:="Active")>
+    Public ReadOnly Property Active As Boolean
+        Get
+            Return GetRowValue(Of Boolean)("Active")
+        End Get
+    End Property
     Public ReadOnly Property SalesUnit As TUnit
         Get
             If GetRelObject(Of TUnit)() Is Nothing Then SetRelObject("SalesUnit", Units.FindItem("Key", Value(Of Guid?)("SalesUnitKey")))
@@ -100,6 +115,9 @@ Public Class TTable(Of T As {New, DataRowObject})
     End Sub
     Public Sub New(noLoadData As Boolean)
         MyBase.New(noLoadData)
+    End Sub
+    Public Sub New(getList As Func(Of IEnumerable(Of T)), sourceList As TTable(Of T))
+        MyBase.New(getList, Nothing, sourceList)
     End Sub
 End Class
 
@@ -195,6 +213,43 @@ Public Class IxtelixDataTests
         Assert.True(read.Value(Of Boolean)("Active"))
         Assert.Equal(New Byte() {1, 2, 3}, read.ReadBinaryData("Picture"))
         Assert.Null(read.Value(Of Guid?)("SalesUnitKey"))
+    End Sub
+
+    <Fact>
+    Public Sub NewRow_StoresAFlagNeverSetAsFalse()
+        Dim part As TPart = New TTable(Of TPart)("1 = 0").AddNew()
+        Assert.True(part.IsEmptyRow)
+        part.SetValue("PartNr", "FLAG-0")
+        Assert.True(part.Save())
+
+        Assert.Equal(part.Key, Assert.Single(New TTable(Of TPart)("[PartNr] = 'FLAG-0' AND [Active] = 0")).Key)
+    End Sub
+
+    <Fact>
+    Public Sub ConstructorValues_GoIntoANewRowButNotOverALoadedOne()
+        Dim unit As TNamedUnit = New TTable(Of TNamedUnit)("1 = 0").AddNew()
+        Assert.Equal("Neu", unit.Value(Of String)("NameD"))
+        unit.SetValue("UCode", "CTOR")
+        unit.SetValue("NameD", "Alt")
+        Assert.True(unit.Save())
+
+        Dim read As TNamedUnit = New TTable(Of TNamedUnit)("[UCode] = 'CTOR'").Single()
+        Assert.Equal("Alt", read.Value(Of String)("NameD"))
+        Assert.False(read.HasChanges)
+    End Sub
+
+    <Fact>
+    Public Sub ListOfOtherRows_HoldsEachRowOnceWhenItsSourceLoadsOnItsFirstRead()
+        DS.ExecuteNonQuery("DELETE FROM [tblUnits] WHERE [UCode] LIKE 'G%'", 30)
+        NewUnit("GA")
+        NewUnit("GB")
+        Dim units As New TTable(Of TUnit)("[UCode] LIKE 'G%'")
+        Dim list As New TTable(Of TUnit)(Function() units.Where(Function(u) u.Value(Of String)("UCode") <> "GB"), units)
+
+        Assert.Equal("GA", Assert.Single(list).Value(Of String)("UCode"))
+        NewUnit("GC")
+        units.Requery()
+        Assert.Equal(2, list.Count)
     End Sub
 
     <Fact>
