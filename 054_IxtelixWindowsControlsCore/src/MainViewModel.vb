@@ -90,6 +90,18 @@ Public Class MainViewModel
         Ixtelix.Windows.Tools.UIServices.SetBusyState()
     End Sub
 
+    ''' <summary>
+    ''' Die Standardansicht von ItemsSource (die ein daran gebundenes Grid zeigt) zum Sortieren und
+    ''' Filtern; erst beim ersten Zugriff geholt, so berühren Neu, Speichern, Abbrechen und Löschen
+    ''' keinen WPF-Typ.
+    ''' </summary>
+    Public ReadOnly Property CollectionView As System.ComponentModel.ICollectionView
+        Get
+            If ItemsSource Is Nothing Then Return Nothing
+            Return System.Windows.Data.CollectionViewSource.GetDefaultView(ItemsSource)
+        End Get
+    End Property
+
     Private Function FirstItem() As Object
         If ItemsSource Is Nothing Then Return Nothing
         For Each itm As Object In ItemsSource
