@@ -1,6 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build with ApiTests.vb until 010_Api compiles; then drop this #If/#End If pair
-' and reference 034_ApiBalanceImport/src/ApiBalanceImport.vbproj from the test project.
 Imports System.Globalization
 Imports System.IO
 Imports System.Text
@@ -114,4 +111,3 @@ Public Class ApiBalanceImportTests
     End Function
 
 End Class
-#End If

@@ -1,6 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build with ApiTests.vb until 010_Api compiles; then drop this #If/#End If pair
-' and reference 002_ApiParts/src/ApiParts.vbproj from the test project.
 Imports Api.Parts
 Imports Ixtelix.Data
 Imports Ixtelix.Data.Core
@@ -8,7 +5,8 @@ Imports Xunit
 
 Public Class ApiPartsTests
 
-    Private Shared ReadOnly Tables As String() = {"tblParts", "tblTaxes", "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblObjectItemsToParts"}
+    Private Shared ReadOnly Tables As String() = {"tblParts", "tblTaxes", "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblObjectItemsToParts",
+        "tblCashJournalDetail", "tblDispoShortParts", "tblDocDetail", "tblDocDetailHist", "tblPreDefParts", "tblPreDefPartsWD", "tblPriceListDet"}
     Private Shared tablesCreated As Boolean
     Private ReadOnly TaxKey As Guid = Guid.NewGuid()
 
@@ -105,4 +103,3 @@ Public Class ApiPartsTests
     End Function
 
 End Class
-#End If

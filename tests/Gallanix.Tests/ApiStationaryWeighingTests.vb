@@ -1,6 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build until 008 builds (it waits for 002 and 071) and 010_Api with it; then drop
-' this #If/#End If pair and reference 008 and 010 from the test project.
 Imports Api.StationaryWeighing
 Imports Ixtelix.Data.Core
 Imports Xunit
@@ -54,4 +51,3 @@ Public Class ApiStationaryWeighingTests
     End Sub
 
 End Class
-#End If

@@ -1,6 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build with ApiTests.vb until 010_Api compiles; then drop this #If/#End If pair
-' and reference 035_ApiTechnicalData/src/ApiTechnicalData.vbproj from the test project.
 Imports Api.TechnicalData
 Imports Ixtelix.Data.Core
 Imports Xunit
@@ -21,6 +18,9 @@ Public Class ApiTechnicalDataTests
         Next
         Dim app As New Api.Application()
         Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+        ' The program's start connects the report server to the same database.
+        RepSrvTestDb.NewManager()
+        Assert.True(app.ReportServer.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
         Manager = app.TechnicalDataManager
         DBLogger.Log.DeleteLog()
         DBLogger.Log.CachingLogEntriesForSummary = True
@@ -71,4 +71,3 @@ Public Class ApiTechnicalDataTests
     End Function
 
 End Class
-#End If
