@@ -1,4 +1,4 @@
-using System;
+﻿using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -25,6 +25,7 @@ namespace Ixtelix.Data
     {
         private object[] _dbArgs;
         private string _filter;
+        private string _ownFilter;
         private string _sort;
         private bool _noLoadData;
         private bool _filterInMemory;
@@ -119,6 +120,7 @@ namespace Ixtelix.Data
         {
             _dbArgs = dbArgs;
             _filter = filterExpression;
+            _ownFilter = filterExpression;
             _sort = sort;
             _noLoadData = noLoadData;
             _filterInMemory = filterInMemory;
@@ -333,12 +335,17 @@ namespace Ixtelix.Data
 
         #region Properties
 
-        /// <summary>Filter expression (DataView syntax, e.g. "[IsActive] = 1"); a change filters again.</summary>
+        /// <summary>
+        /// Filter expression (DataView syntax, e.g. "[IsActive] = 1"); a change filters again, within
+        /// the filter the table was created with (a child list keeps to its parent's rows).
+        /// </summary>
         public string Filter
         {
             get => _filter;
             set
             {
+                if (!string.IsNullOrWhiteSpace(_ownFilter) && value != _ownFilter)
+                    value = string.IsNullOrWhiteSpace(value) ? _ownFilter : "(" + _ownFilter + ") AND (" + value + ")";
                 if (string.Equals(_filter, value)) return;
                 _filter = value;
                 if (_isLoaded)
@@ -529,6 +536,9 @@ namespace Ixtelix.Data
             {
                 if (_sourceList != null) _sourceList.Add(item);
                 else AttachNew(item);
+                // A list built again while the row was attached already holds it.
+                if (Items.Contains(item)) return;
+                index = Math.Min(index, Items.Count);
             }
             InsertItemCore(index, item);
         }

@@ -1,4 +1,4 @@
-﻿Imports System.ComponentModel
+Imports System.ComponentModel
 Imports Gallanix.Dal
 Imports Ixtelix.Core
 Imports Ixtelix.Data
@@ -188,6 +188,9 @@ Public Class IxtelixDataTests
         Dim fb As TUnit = units.Single()
         Assert.Same(fb, CType(units, IDataTableObject).Find(fb.Key))
         Assert.Null(CType(units, IDataTableObject).Find(Guid.NewGuid()))
+        ' A filter set later stays within the table's own filter (028 filters a tour address's containers).
+        units.Filter = ""
+        Assert.Equal(3, units.Count)
     End Sub
 
     <Fact>
