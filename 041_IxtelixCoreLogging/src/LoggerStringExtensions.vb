@@ -1007,8 +1007,9 @@ Public Module LoggerStringExtensions
 
                 sb.Append("Type: ")
                 ' This is the full name of the declaring type, namespace included, unlike the
-                ' short exception name above.
-                sb.AppendLine(frame.GetMethod().DeclaringType.FullName)
+                ' short exception name above. A frame of generated code (a compiled expression, a
+                ' runtime wrapper) has no declaring type, or no method at all, and leaves it blank.
+                sb.AppendLine(frame.GetMethod()?.DeclaringType?.FullName)
 
                 If indent > 0 Then
                     sb.Append(StrDup(indent * 2, " "c))
@@ -1016,9 +1017,9 @@ Public Module LoggerStringExtensions
 
                 ' MemberType renders as "Method" or "Constructor", and the method's ToString adds
                 ' return and parameter types, so the line reads like "Method: Void Save(Int32)".
-                sb.Append(frame.GetMethod().MemberType.ToString)
+                sb.Append(frame.GetMethod()?.MemberType.ToString)
                 sb.Append(": ")
-                sb.Append(frame.GetMethod().ToString)
+                sb.Append(frame.GetMethod()?.ToString)
 
                 ' A frame without source information stays at two lines, Type and member. With
                 ' source information, File and Linenumber follow on their own lines.

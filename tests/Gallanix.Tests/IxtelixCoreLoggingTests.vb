@@ -30,4 +30,15 @@ Public Class IxtelixCoreLoggingTests
         Directory.Delete(dir, True)
     End Sub
 
+    <Fact>
+    Public Sub CreateLogString_WritesAnExceptionThrownInCompiledCode()
+        Dim thrower As Action = Expressions.Expression.Lambda(Of Action)(Expressions.Expression.Throw(Expressions.Expression.Constant(New InvalidOperationException("Dynamisch")))).Compile()
+        Dim ex As Exception = Assert.Throws(Of InvalidOperationException)(Sub() thrower())
+
+        Dim text As String = New Exception("Aussen", ex).CreateLogString()
+
+        Assert.Contains("Message: Aussen", text)
+        Assert.Contains("  Message: Dynamisch", text)
+    End Sub
+
 End Class
