@@ -175,6 +175,8 @@ Public Class ApiInvoiceTests
         TestDb.Execute($"INSERT INTO [tblWasteData] ([Key], [Invoiced], [Closed], [InvoiceNbr], [InvoiceRunNbr]) VALUES ('{Guid.NewGuid()}', 1, 1, '5001', 7), ('{Guid.NewGuid()}', 1, 1, '5099', 7)")
         TestDb.Execute($"UPDATE [tblObjectItems] SET [IdentPriceCharged] = 1, [IdentDocHdrNbr] = '5001'")
 
+        ' The invoice screen asks first (DataUIHelper.DeleteWithMsg): the lines go with the document.
+        Assert.True(Ixtelix.Data.CanDeleteDependencyDataHelper.CanDeleteDependencyData(doc).CanDelete)
         ' As an invoice run deletes its documents.
         Assert.True(doc.Delete())
         Assert.True(doc.Save())
