@@ -616,7 +616,7 @@ Public Class AddressToursViewModel : Inherits Ixtelix.Data.BaseManager(Of Gallan
 					If SelectedContainer Is Nothing Then Return False
 
 					Return True
-				End Function
+				End Function, NameOf(RemoveContToAdrTourCommand)
 				)
 			Return _RemoveContToAdrTour
 		End Get
@@ -656,7 +656,7 @@ Public Class AddressToursViewModel : Inherits Ixtelix.Data.BaseManager(Of Gallan
 				Function(dg)
 					If Not TypeOf dg Is DataGrid Then Return False
 					Return True
-				End Function
+				End Function, NameOf(AddContToAdrTourCommand)
 				)
 			Return _AddContToAdrTour
 		End Get
@@ -687,7 +687,7 @@ Public Class AddressToursViewModel : Inherits Ixtelix.Data.BaseManager(Of Gallan
 					If ctrl Is Nothing Then Return False
 					If SelectedToursAdr Is Nothing Then Return False
 					Return True
-				End Function
+				End Function, NameOf(CopyTourCommand)
 				)
 			Return _CopyTour
 		End Get

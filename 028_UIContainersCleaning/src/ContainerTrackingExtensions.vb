@@ -8,6 +8,7 @@ Friend Module ContainerTrackingExtensions
     ''' Returns the active tour address matching both keys. An empty key of either kind returns
     ''' Nothing before the tour's addresses are searched, as does finding no active match.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Friend Function GetToursAdr(tour As Tour, adrKey As Guid, tourKey As Guid) As ToursAdr
 
         If tour Is Nothing Then

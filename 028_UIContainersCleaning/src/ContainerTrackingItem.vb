@@ -428,7 +428,7 @@ Public Class ContainerTrackingItem
             ' row's column.
             For Each err As KeyValuePair(Of String, ErrorMsg) In CType(Me.Cleaned, DataErrorInfo).ErrorMsgs
                 If err.Value.PropertyDescriptor.Name = NameOf(Api.ContainersCleaning.Cleaned.CleanID) Then
-                    Me.SetColumnError(err.Value.ErrorMsg, NameOf(Me.CleanedScanId))
+                    Me.SetColumnError(err.Value.Message, NameOf(Me.CleanedScanId))
                 End If
             Next
 

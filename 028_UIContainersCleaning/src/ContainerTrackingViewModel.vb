@@ -247,7 +247,7 @@ Public Class ContainerTrackingViewModel
                     LoadCleanedsCore()
 
                     If Not SelectedTour Is Nothing Then
-                        ContManager.Application.ReportServer.Variables.Update(RptVariables.RptVarSelToursKeys, SelectedTour.Key)
+                        ContManager.Application.ReportServer.Variables.Update(RptVariables.ActTour, SelectedTour.Key)
 
                         If Not LocationListVM Is Nothing Then
                             SelectedTour.SetShowAddresses(LocationListVM.ShowAllAddresses)
@@ -386,7 +386,7 @@ Public Class ContainerTrackingViewModel
                             Dim adrKey As Guid
                             ' Cleanings at a collection location with a collection site are
                             ' grouped under the site's address, so they match rows of that parent.
-                            If tourAdr.LocationType = LocationTypeEnum.Coll AndAlso (Not tourAdr.CollectionSite Is Nothing) Then
+                            If tourAdr.LocationType = LocationType.LoadPlace AndAlso (Not tourAdr.CollectionSite Is Nothing) Then
                                 adrKey = tourAdr.CollectionSite.AdrKey
                             Else
                                 adrKey = tourAdr.AdrKey

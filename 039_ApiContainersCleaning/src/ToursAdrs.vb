@@ -181,6 +181,15 @@ Public Class ToursAdrs
     End Sub
 
     ''' <summary>
+    ''' True when the list holds the row of the same key (028 AddressToursViewModel asks whether
+    ''' an assignment is one of a tour's locations).
+    ''' </summary>
+    Public Function Exists(item As ToursAdr) As Boolean
+        If item Is Nothing Then Return False
+        Return Me.Any(Function(itm) itm.Key = item.Key)
+    End Function
+
+    ''' <summary>
     ''' Any empty key counts as no duplicate. The record's own key is excluded, so an item being
     ''' edited is not reported as its own duplicate.
     ''' </summary>
