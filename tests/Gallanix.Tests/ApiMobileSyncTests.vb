@@ -1,6 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build until 010_Api compiles; then drop this #If/#End If pair and reference
-' 062_ApiMobileSync and 010_Api from the test project.
 Imports System.Collections.ObjectModel
 Imports System.Globalization
 Imports System.IO
@@ -235,4 +232,3 @@ Public Class ApiMobileSyncTests
     End Sub
 
 End Class
-#End If
