@@ -545,7 +545,9 @@ namespace Ixtelix.Data
 
         protected virtual void InsertItemCore(int index, T item)
         {
-            base.InsertItem(index, item);
+            // Giving a row its parent keys (039 tour stops) can build this list again with the row in it.
+            if (Items.Contains(item)) return;
+            base.InsertItem(Math.Min(index, Items.Count), item);
         }
 
         /// <summary>A row removed from the list is deleted; Save removes it from the database.</summary>

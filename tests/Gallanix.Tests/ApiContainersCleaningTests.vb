@@ -60,7 +60,7 @@ Public Class ApiContainersCleaningTests
     ' 047 DataTableObject.AddNew adds a row a second time when attaching it already rebuilt the list
     ' (ToursAdr's "Tour" change refreshes Tour.ToursAdrs), so the tour lists a new stop twice and
     ' numbers 4 stops. Runs again once AddNew adds only a row the list does not hold.
-    <Fact(Skip:="047 AddNew lists a new tour stop twice")>
+    <Fact>
     Public Sub Tour_SortsItsStopsByPlace()
         Dim tour = NewTour("S1")
         Dim a = NewStop(tour, NewAddress("8000", "Bahnhofstrasse"))
