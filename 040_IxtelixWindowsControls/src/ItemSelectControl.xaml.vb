@@ -322,4 +322,284 @@ Partial Public Class ItemSelectControl
         If e.OriginalSource Is Me Then SetFocusInTextBox()
     End Sub
 
+
+#Region "Weitere Namen aus der XAML der Module"
+
+    Public Shared ReadOnly KeyProperty As DependencyProperty = DependencyProperty.Register(
+        "Key", GetType(Object), GetType(ItemSelectControl), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf OnKeyChanged))
+    Public Shared ReadOnly ItemProperty As DependencyProperty = DependencyProperty.Register(
+        "Item", GetType(Object), GetType(ItemSelectControl), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf OnItemAliasChanged))
+    Public Shared ReadOnly SourceProperty As DependencyProperty = DependencyProperty.Register(
+        "Source", GetType(Object), GetType(ItemSelectControl), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf OnItemAliasChanged))
+    Public Shared ReadOnly AvailableItemsProperty As DependencyProperty = DependencyProperty.Register(
+        "AvailableItems", GetType(IEnumerable), GetType(ItemSelectControl), New PropertyMetadata(Nothing, AddressOf OnListAliasChanged))
+    Public Shared ReadOnly SpecializedListManagerProperty As DependencyProperty = DependencyProperty.Register(
+        "SpecializedListManager", GetType(IEnumerable), GetType(ItemSelectControl), New PropertyMetadata(Nothing, AddressOf OnListAliasChanged))
+    Public Shared ReadOnly HeaderProperty As DependencyProperty = DependencyProperty.Register("Header", GetType(Object), GetType(ItemSelectControl))
+    Public Shared ReadOnly ItemTemplateProperty As DependencyProperty = DependencyProperty.Register("ItemTemplate", GetType(DataTemplate), GetType(ItemSelectControl))
+    Public Shared ReadOnly CommandProperty As DependencyProperty = DependencyProperty.Register("Command", GetType(ICommand), GetType(ItemSelectControl))
+    Public Shared ReadOnly CommandParameterProperty As DependencyProperty = DependencyProperty.Register("CommandParameter", GetType(Object), GetType(ItemSelectControl))
+
+    Shared Sub New()
+        EventManager.RegisterClassHandler(GetType(ItemSelectControl), SelectedItemChangedEvent, New RoutedEventHandler(AddressOf OnSelectionChangedForAliases))
+        EventManager.RegisterClassHandler(GetType(ItemSelectControl), SelectedValueChangedEvent, New RoutedEventHandler(AddressOf OnSelectionChangedForAliases))
+        EventManager.RegisterClassHandler(GetType(ItemSelectControl), BrowserOpeningEvent, New RoutedEventHandler(AddressOf OnBrowserOpeningForCommand))
+    End Sub
+
+    ''' <summary>
+    ''' Schlüssel des gewählten Eintrags (SelectedValue über SelectedValuePath, sonst "Key").
+    ''' </summary>
+    Public Property Key As Object
+        Get
+            Return GetValue(KeyProperty)
+        End Get
+        Set(value As Object)
+            SetValue(KeyProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Der gewählte Eintrag (wie SelectedItem).
+    ''' </summary>
+    Public Property Item As Object
+        Get
+            Return GetValue(ItemProperty)
+        End Get
+        Set(value As Object)
+            SetValue(ItemProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Der gewählte Eintrag (wie SelectedItem).
+    ''' </summary>
+    Public Property Source As Object
+        Get
+            Return GetValue(SourceProperty)
+        End Get
+        Set(value As Object)
+            SetValue(SourceProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Die Einträge (wie ItemsSource).
+    ''' </summary>
+    Public Property AvailableItems As IEnumerable
+        Get
+            Return CType(GetValue(AvailableItemsProperty), IEnumerable)
+        End Get
+        Set(value As IEnumerable)
+            SetValue(AvailableItemsProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Die Liste einer Tabelle als Einträge (wie ItemsSource).
+    ''' </summary>
+    Public Property SpecializedListManager As IEnumerable
+        Get
+            Return CType(GetValue(SpecializedListManagerProperty), IEnumerable)
+        End Get
+        Set(value As IEnumerable)
+            SetValue(SpecializedListManagerProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Beschriftung des Feldes.
+    ''' </summary>
+    Public Property Header As Object
+        Get
+            Return GetValue(HeaderProperty)
+        End Get
+        Set(value As Object)
+            SetValue(HeaderProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Vorlage der Einträge in der Liste.
+    ''' </summary>
+    Public Property ItemTemplate As DataTemplate
+        Get
+            Return CType(GetValue(ItemTemplateProperty), DataTemplate)
+        End Get
+        Set(value As DataTemplate)
+            SetValue(ItemTemplateProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Befehl, der vor dem Öffnen der Liste mit CommandParameter ausgeführt wird.
+    ''' </summary>
+    Public Property Command As ICommand
+        Get
+            Return CType(GetValue(CommandProperty), ICommand)
+        End Get
+        Set(value As ICommand)
+            SetValue(CommandProperty, value)
+        End Set
+    End Property
+
+    Public Property CommandParameter As Object
+        Get
+            Return GetValue(CommandParameterProperty)
+        End Get
+        Set(value As Object)
+            SetValue(CommandParameterProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Anzeigetext der Einträge (wie DisplayMemberPath).
+    ''' </summary>
+    Public Property DisplayMember As String
+        Get
+            Return DisplayMemberPath
+        End Get
+        Set(value As String)
+            DisplayMemberPath = value
+        End Set
+    End Property
+
+    Public Property ItemsToDisplayMemberPath As String
+        Get
+            Return DisplayMemberPath
+        End Get
+        Set(value As String)
+            DisplayMemberPath = value
+        End Set
+    End Property
+
+    Public Property ItemTextPath As String
+        Get
+            Return DisplayMemberPath
+        End Get
+        Set(value As String)
+            DisplayMemberPath = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Wert der Einträge (wie SelectedValuePath).
+    ''' </summary>
+    Public Property ItemValuePath As String
+        Get
+            Return SelectedValuePath
+        End Get
+        Set(value As String)
+            SelectedValuePath = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Name der Liste der Einträge (z. B. "Contacts"): ohne ItemsSource wird sie beim DataContext,
+    ''' seinem Manager oder dessen Application und deren Managern unter diesem Namen gesucht.
+    ''' </summary>
+    Public Property TypeName As String
+
+    ''' <summary>
+    ''' Name der Nachschlageliste, aus der die Einträge stammen.
+    ''' </summary>
+    Public Property LookUpDescription As String
+
+    ''' <summary>
+    ''' Wann die Auswahl übernommen wird; gesucht wird bei Enter und beim Verlassen des Feldes.
+    ''' </summary>
+    Public Property SelectedItemChangedTrigger As SelectedItemChangedTrigger = SelectedItemChangedTrigger.Immediately
+
+    Public Property EditMode As ItemSelectEditMode = ItemSelectEditMode.Browser
+
+    Public Property IsEditable As Boolean = True
+
+    ''' <summary>
+    ''' Kennung des Agenten, dessen Liste der Befehl liefert.
+    ''' </summary>
+    Public Property AgentId As Guid
+
+    Private Shared Sub OnKeyChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim ctrl As ItemSelectControl = CType(d, ItemSelectControl)
+        If String.IsNullOrEmpty(ctrl.SelectedValuePath) Then ctrl.SelectedValuePath = "Key"
+        ctrl.EnsureItemsSource()
+        If Not Object.Equals(ctrl.SelectedValue, e.NewValue) Then ctrl.SelectedValue = e.NewValue
+    End Sub
+
+    Private Shared Sub OnItemAliasChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim ctrl As ItemSelectControl = CType(d, ItemSelectControl)
+        If Not Object.Equals(ctrl.SelectedItem, e.NewValue) Then ctrl.SelectedItem = e.NewValue
+    End Sub
+
+    Private Shared Sub OnListAliasChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, ItemSelectControl).ItemsSource = CType(e.NewValue, IEnumerable)
+    End Sub
+
+    Private Shared Sub OnSelectionChangedForAliases(sender As Object, e As RoutedEventArgs)
+        Dim ctrl As ItemSelectControl = TryCast(sender, ItemSelectControl)
+        If ctrl Is Nothing OrElse e.OriginalSource IsNot ctrl Then Return
+        If Not Object.Equals(ctrl.Item, ctrl.SelectedItem) Then ctrl.Item = ctrl.SelectedItem
+        If Not Object.Equals(ctrl.Source, ctrl.SelectedItem) Then ctrl.Source = ctrl.SelectedItem
+        If ctrl.SelectedItem IsNot Nothing AndAlso Not String.IsNullOrEmpty(ctrl.SelectedValuePath) Then
+            Dim value As Object = GetPathValue(ctrl.SelectedItem, ctrl.SelectedValuePath)
+            If Not Object.Equals(ctrl.Key, value) Then ctrl.Key = value
+        End If
+    End Sub
+
+    Private Shared Sub OnBrowserOpeningForCommand(sender As Object, e As RoutedEventArgs)
+        Dim ctrl As ItemSelectControl = TryCast(sender, ItemSelectControl)
+        If ctrl Is Nothing OrElse e.OriginalSource IsNot ctrl Then Return
+        ctrl.EnsureItemsSource()
+        If ctrl.Command IsNot Nothing AndAlso ctrl.Command.CanExecute(ctrl.CommandParameter) Then ctrl.Command.Execute(ctrl.CommandParameter)
+    End Sub
+
+    ''' <summary>
+    ''' Holt die Liste über TypeName, wenn keine ItemsSource gesetzt ist.
+    ''' </summary>
+    Private Sub EnsureItemsSource()
+        If ItemsSource IsNot Nothing OrElse String.IsNullOrEmpty(TypeName) OrElse DataContext Is Nothing Then Return
+        Dim manager As Object = GetPathValue(DataContext, "Manager")
+        Dim app As Object = GetPathValue(manager, "Application")
+        For Each owner As Object In {DataContext, manager, app}
+            Dim list As IEnumerable = TryCast(GetPathValue(owner, TypeName), IEnumerable)
+            If list IsNot Nothing AndAlso TypeOf list IsNot String Then
+                ItemsSource = list
+                Return
+            End If
+        Next
+        If app Is Nothing Then Return
+        For Each prop In app.GetType().GetProperties()
+            If prop.GetIndexParameters().Length > 0 OrElse Not prop.Name.EndsWith("Manager") Then Continue For
+            Dim list As IEnumerable = TryCast(GetPathValue(prop.GetValue(app), TypeName), IEnumerable)
+            If list IsNot Nothing Then
+                ItemsSource = list
+                Return
+            End If
+        Next
+    End Sub
+
+    Private Sub ItemSelectControl_DataContextChangedForTypeName(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        If Key IsNot Nothing AndAlso SelectedItem Is Nothing Then
+            EnsureItemsSource()
+            SelectedValue = Key
+        End If
+    End Sub
+
+#End Region
+
 End Class
+
+''' <summary>
+''' Wann ItemSelectControl die Auswahl übernimmt.
+''' </summary>
+Public Enum SelectedItemChangedTrigger
+    Immediately
+    AfterLostFocus
+End Enum
+
+''' <summary>
+''' Art der Auswahl in ItemSelectControl: Liste im Fenster oder aufklappend.
+''' </summary>
+Public Enum ItemSelectEditMode
+    Browser
+    Dropdown
+End Enum

@@ -13,6 +13,7 @@ Imports Ixtelix.Windows.Tools
 ''' ItemsSource und Current) oder direkt eine Tabelle (IDataTableObject); die Details erben diesen
 ''' DataContext und finden den aktuellen Datensatz in Current.
 ''' </summary>
+<System.Windows.Markup.ContentProperty("Children")>
 <TemplatePart(Name:="PART_Browser", Type:=GetType(BrowserControl))>
 <TemplatePart(Name:="PART_EditButtons", Type:=GetType(EditButtonsControl))>
 Public Class MainControl
@@ -405,5 +406,62 @@ Public Class MainControl
             If _editButtons IsNot Nothing Then _editButtons.DeleteButtonVisibility = value
         End Set
     End Property
+
+
+#Region "Zeilen und Listenvorlage aus der XAML der Module"
+
+    Private ReadOnly _children As New System.Collections.ObjectModel.Collection(Of UIElement)
+    Private ReadOnly _rowDefinitions As New System.Collections.ObjectModel.Collection(Of RowDefinition)
+
+    ''' <summary>
+    ''' Die Elemente des Inhalts, wie in der XAML angegeben: ein einzelnes wird der Inhalt, mehrere
+    ''' (oder RowDefinitions) werden in ein Grid mit diesen Zeilen gestellt.
+    ''' </summary>
+    Public ReadOnly Property Children As System.Collections.ObjectModel.Collection(Of UIElement)
+        Get
+            Return _children
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Zeilen des Inhalts-Grids (Grid.Row der Elemente gilt darin).
+    ''' </summary>
+    Public ReadOnly Property RowDefinitions As System.Collections.ObjectModel.Collection(Of RowDefinition)
+        Get
+            Return _rowDefinitions
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Vorlage der Einträge im Browser; ersetzt dessen Spalten durch eine Spalte mit dieser Vorlage.
+    ''' </summary>
+    Public Property ItemsTemplate As DataTemplate
+
+    Protected Overrides Sub OnInitialized(e As EventArgs)
+        If _children.Count = 1 AndAlso _rowDefinitions.Count = 0 Then
+            Content = _children(0)
+            _children.Clear()
+        ElseIf _children.Count > 0 OrElse _rowDefinitions.Count > 0 Then
+            Dim grd As New Grid
+            For Each rd As RowDefinition In _rowDefinitions
+                grd.RowDefinitions.Add(rd)
+            Next
+            For Each child As UIElement In _children
+                grd.Children.Add(child)
+            Next
+            _children.Clear()
+            Content = grd
+        End If
+        MyBase.OnInitialized(e)
+    End Sub
+
+    Private Sub MainControl_LoadedForItemsTemplate(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        If ItemsTemplate Is Nothing OrElse _browser Is Nothing OrElse _browser.dgItems.Columns.OfType(Of DataGridTemplateColumn).Any() Then Return
+        _browser.dgItems.AutoGenerateColumns = False
+        _browser.dgItems.Columns.Clear()
+        _browser.dgItems.Columns.Add(New DataGridTemplateColumn With {.CellTemplate = ItemsTemplate, .Width = New DataGridLength(1, DataGridLengthUnitType.Star)})
+    End Sub
+
+#End Region
 
 End Class

@@ -384,4 +384,46 @@ Partial Public Class EditButtonsControl
         End Set
     End Property
 
+
+    ''' <summary>
+    ''' Neu erlaubt (wie UserCanAdd).
+    ''' </summary>
+    Public Property AllowNew As Boolean
+        Get
+            Return UserCanAdd
+        End Get
+        Set(value As Boolean)
+            UserCanAdd = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Bearbeiten erlaubt (wie AllowEditing).
+    ''' </summary>
+    Public Property AllowEdit As Boolean
+        Get
+            Return AllowEditing
+        End Get
+        Set(value As Boolean)
+            AllowEditing = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Löschen erlaubt (wie UserCanDelete).
+    ''' </summary>
+    Public Property AllowDelete As Boolean
+        Get
+            Return UserCanDelete
+        End Get
+        Set(value As Boolean)
+            UserCanDelete = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Die Aktionen, die die Lizenz dieser Leiste abdeckt, "|"-getrennt (z. B. "Delete|Edit|Add").
+    ''' </summary>
+    Public Property LicenceMask As String
+
 End Class
