@@ -12,7 +12,7 @@ Public Class EmployeeMainControl
     Private Sub EmployeeMainControl_CurrentChanged(sender As Object, e As RoutedEventArgs) Handles MyBase.CurrentChanged
         Dim tmp As Employee = Current
         If Not tmp Is Nothing Then
-            tmp.Manager.Application.ReportServer.Variables.Update(RptVariables.EmployeeKey, tmp.Key)
+            tmp.Manager.Application.ReportServer.Variables.Update(RptVariables.ActEmployee, tmp.Key)
         End If
     End Sub
 
