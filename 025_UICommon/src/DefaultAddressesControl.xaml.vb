@@ -234,4 +234,44 @@ Partial Public Class DefaultAddressesControl
 
 #End Region
 
+
+    Public Shared ReadOnly ItemWidthProperty As DependencyProperty = DependencyProperty.Register(
+        "ItemWidth", GetType(Double), GetType(DefaultAddressesControl), New PropertyMetadata(Double.NaN, AddressOf OnItemSizeChanged))
+    Public Shared ReadOnly ItemHeightProperty As DependencyProperty = DependencyProperty.Register(
+        "ItemHeight", GetType(Double), GetType(DefaultAddressesControl), New PropertyMetadata(Double.NaN, AddressOf OnItemSizeChanged))
+
+    ''' <summary>
+    ''' Breite jedes Adressknopfs.
+    ''' </summary>
+    Public Property ItemWidth As Double
+        Get
+            Return CDbl(GetValue(ItemWidthProperty))
+        End Get
+        Set(value As Double)
+            SetValue(ItemWidthProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Höhe jedes Adressknopfs.
+    ''' </summary>
+    Public Property ItemHeight As Double
+        Get
+            Return CDbl(GetValue(ItemHeightProperty))
+        End Get
+        Set(value As Double)
+            SetValue(ItemHeightProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub OnItemSizeChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim ctrl As DefaultAddressesControl = CType(d, DefaultAddressesControl)
+        For Each grp As StackPanel In {ctrl.FirstBtnsGroup, ctrl.SecondBtnsGroup}
+            For Each btn As FrameworkElement In grp.Children
+                btn.Width = ctrl.ItemWidth
+                btn.Height = ctrl.ItemHeight
+            Next
+        Next
+    End Sub
+
 End Class

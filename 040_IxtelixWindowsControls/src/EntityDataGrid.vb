@@ -69,6 +69,54 @@ Public Class EntityDataGrid
         If ColumnsCreation = ColumnsCreationMode.Automatic Then AutoGenerateColumns = (Columns.Count = 0)
     End Sub
 
+
+    Public Shared ReadOnly ItemsSlaveProperty As DependencyProperty = DependencyProperty.Register(
+        "ItemsSlave", GetType(System.Collections.IEnumerable), GetType(EntityDataGrid), New PropertyMetadata(Nothing, AddressOf OnItemsSlaveChanged))
+
+    ''' <summary>
+    ''' Die Einträge einer Unterliste, die das Raster zeigt (wie ItemsSource).
+    ''' </summary>
+    Public Property ItemsSlave As System.Collections.IEnumerable
+        Get
+            Return CType(GetValue(ItemsSlaveProperty), System.Collections.IEnumerable)
+        End Get
+        Set(value As System.Collections.IEnumerable)
+            SetValue(ItemsSlaveProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub OnItemsSlaveChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, EntityDataGrid).ItemsSource = CType(e.NewValue, System.Collections.IEnumerable)
+    End Sub
+
+    ''' <summary>Name of the stored view (column layout) of this grid.</summary>
+    Public Property TableViewName As String
+
+    ''' <summary>Visibility of the columns given in ColumnDefinitionList that set none of their own.</summary>
+    Public Property ColumnVisibility As Visibility = Visibility.Visible
+
+    Private ReadOnly _columnDefinitionList As New System.Collections.ObjectModel.Collection(Of EntityDataGridTextColumnDefinition)
+
+    ''' <summary>
+    ''' Text columns given in XAML; they become the grid's columns when it is initialised.
+    ''' </summary>
+    Public ReadOnly Property ColumnDefinitionList As System.Collections.ObjectModel.Collection(Of EntityDataGridTextColumnDefinition)
+        Get
+            Return _columnDefinitionList
+        End Get
+    End Property
+
+    Private Sub EntityDataGrid_Initialized(sender As Object, e As EventArgs) Handles Me.Initialized
+        For Each def As EntityDataGridTextColumnDefinition In _columnDefinitionList
+            Columns.Add(New DataGridTextColumn With {
+                .Header = If(def.Header, def.PropertyName),
+                .Binding = New System.Windows.Data.Binding(def.PropertyName),
+                .Width = def.Width,
+                .IsReadOnly = def.IsReadOnly,
+                .Visibility = If(def.Visibility = Visibility.Visible, ColumnVisibility, def.Visibility)})
+        Next
+    End Sub
+
 End Class
 
 ''' <summary>How an EntityDataGrid gets its columns.</summary>
@@ -128,4 +176,15 @@ Public Class DataGridExtComboBoxColumn
         Return element
     End Function
 
+End Class
+
+''' <summary>
+''' A text column of an EntityDataGrid, given in XAML by the name of the property it shows.
+''' </summary>
+Public Class EntityDataGridTextColumnDefinition
+    Public Property PropertyName As String
+    Public Property Header As Object
+    Public Property Width As DataGridLength = DataGridLength.Auto
+    Public Property Visibility As Visibility = Visibility.Visible
+    Public Property IsReadOnly As Boolean = True
 End Class

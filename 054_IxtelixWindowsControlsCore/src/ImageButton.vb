@@ -78,4 +78,32 @@ Public Class ImageButton
         End Set
     End Property
 
+
+    Public Shared ReadOnly Is3DProperty As DependencyProperty = DependencyProperty.Register("Is3D", GetType(Boolean), GetType(ImageButton), New PropertyMetadata(False))
+    Public Shared ReadOnly ContentImageWidthProperty As DependencyProperty = DependencyProperty.Register("ContentImageWidth", GetType(Double), GetType(ImageButton), New PropertyMetadata(Double.NaN))
+
+    ''' <summary>
+    ''' True: der Knopf wird erhaben gezeichnet (für Stile, die darauf reagieren).
+    ''' </summary>
+    Public Property Is3D As Boolean
+        Get
+            Return CBool(GetValue(Is3DProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(Is3DProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Breite des Bildes im Inhalt (für Stile, die ein Bild zeigen).
+    ''' </summary>
+    Public Property ContentImageWidth As Double
+        Get
+            Return CDbl(GetValue(ContentImageWidthProperty))
+        End Get
+        Set(value As Double)
+            SetValue(ContentImageWidthProperty, value)
+        End Set
+    End Property
+
 End Class
