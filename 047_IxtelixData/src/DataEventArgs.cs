@@ -83,4 +83,15 @@ namespace Ixtelix.Data
         /// <summary>Version of the schema file after a migration ran; -1 before.</summary>
         public int ShemaVersionNr { get; set; } = -1;
     }
+
+    /// <summary>
+    /// Names a list of codes by the API assembly and type that hold it (e.g. "Api.Invoice.DocumentParameter",
+    /// "PriceCode"); screens keep one per code list as a resource.
+    /// </summary>
+    public class SpecifiedCodesEventArgs : EventArgs
+    {
+        public string ApiAssemblyName { get; set; }
+
+        public string ApiTypeName { get; set; }
+    }
 }
