@@ -37,4 +37,42 @@ Partial Public Class ClientManagementControl
 
         End If
     End Sub
+
+    ''' <summary>
+    ''' New adds a company (AddCompany keeps a single unsaved one).
+    ''' </summary>
+    Private Sub ctrlEditBtns_NewData(sender As Object, e As CancelRoutedEventArgs) Handles ctrlEditBtns.NewButtonClick
+        If ClientManagementViewModel Is Nothing Then Return
+        ClientManagementViewModel.AddCompany()
+    End Sub
+
+    ''' <summary>
+    ''' Save stores the companies and the selected company's financial years.
+    ''' </summary>
+    Private Sub ctrlEditBtns_SaveData(sender As Object, e As CancelRoutedEventArgs) Handles ctrlEditBtns.SaveButtonClick
+        Dim vm As ClientManagementViewModel = ClientManagementViewModel
+        If vm Is Nothing Then Return
+        e.Cancel = Not vm.BaseDataManager.Companies.Save() OrElse (vm.SelCompany IsNot Nothing AndAlso Not vm.SelCompany.FinYears.Save())
+    End Sub
+
+    ''' <summary>
+    ''' Cancel drops the unsaved changes of companies and the selected company's years.
+    ''' </summary>
+    Private Sub ctrlEditBtns_CancelData(sender As Object, e As CancelRoutedEventArgs) Handles ctrlEditBtns.CancelButtonClick
+        Dim vm As ClientManagementViewModel = ClientManagementViewModel
+        If vm Is Nothing Then Return
+        If vm.SelCompany IsNot Nothing Then vm.SelCompany.FinYears.Cancel()
+        vm.BaseDataManager.Companies.Cancel()
+        If vm.SelCompany IsNot Nothing AndAlso vm.SelCompany.IsNew Then vm.SelCompany = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Delete removes the selected company through the view model's command (refused while it
+    ''' has financial years).
+    ''' </summary>
+    Private Sub ctrlEditBtns_DeleteData(sender As Object, e As CancelRoutedEventArgs) Handles ctrlEditBtns.DeleteButtonClick
+        Dim vm As ClientManagementViewModel = ClientManagementViewModel
+        If vm IsNot Nothing AndAlso vm.RemoveCompanyCommand.CanExecute(Nothing) Then vm.RemoveCompanyCommand.Execute(Nothing)
+    End Sub
+
 End Class
