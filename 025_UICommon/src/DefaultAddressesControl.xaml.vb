@@ -274,4 +274,31 @@ Partial Public Class DefaultAddressesControl
         Next
     End Sub
 
+    Public Shared ReadOnly SelectDefAddressCommandProperty As DependencyProperty = DependencyProperty.Register(
+        "SelectDefAddressCommand", GetType(System.Windows.Input.ICommand), GetType(DefaultAddressesControl), New PropertyMetadata(Nothing, AddressOf OnSelectDefAddressCommandChanged))
+
+    ''' <summary>
+    ''' Runs when an address button is clicked, with the button's Tag (the address key) as parameter.
+    ''' </summary>
+    Public Property SelectDefAddressCommand As System.Windows.Input.ICommand
+        Get
+            Return CType(GetValue(SelectDefAddressCommandProperty), System.Windows.Input.ICommand)
+        End Get
+        Set(value As System.Windows.Input.ICommand)
+            SetValue(SelectDefAddressCommandProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub OnSelectDefAddressCommandChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim ctrl As DefaultAddressesControl = CType(d, DefaultAddressesControl)
+        ctrl.RemoveHandler(Primitives.ButtonBase.ClickEvent, New RoutedEventHandler(AddressOf ctrl.DefAdrButton_Click))
+        ctrl.AddHandler(Primitives.ButtonBase.ClickEvent, New RoutedEventHandler(AddressOf ctrl.DefAdrButton_Click))
+    End Sub
+
+    Private Sub DefAdrButton_Click(sender As Object, e As RoutedEventArgs)
+        Dim btn As Button = TryCast(e.OriginalSource, Button)
+        If btn Is Nothing OrElse SelectDefAddressCommand Is Nothing Then Return
+        If SelectDefAddressCommand.CanExecute(btn.Tag) Then SelectDefAddressCommand.Execute(btn.Tag)
+    End Sub
+
 End Class

@@ -37,4 +37,35 @@ Public NotInheritable Class UIServices
         End If
     End Sub
 
+    Public Shared ReadOnly AccessKeyProperty As DependencyProperty = DependencyProperty.RegisterAttached("AccessKey", GetType(String), GetType(UIServices))
+    Public Shared ReadOnly StrokeProperty As DependencyProperty = DependencyProperty.RegisterAttached(
+        "Stroke", GetType(Media.Brush), GetType(UIServices), New PropertyMetadata(Nothing, AddressOf OnStrokeChanged))
+
+    ''' <summary>
+    ''' Zugriffsnummer eines Feldes in seiner Maske (die Reihenfolge, in der es angesprochen wird).
+    ''' </summary>
+    Public Shared Function GetAccessKey(element As DependencyObject) As String
+        Return CStr(element.GetValue(AccessKeyProperty))
+    End Function
+
+    Public Shared Sub SetAccessKey(element As DependencyObject, value As String)
+        element.SetValue(AccessKeyProperty, value)
+    End Sub
+
+    ''' <summary>
+    ''' Rahmenfarbe eines Elements (z. B. einer GroupBox).
+    ''' </summary>
+    Public Shared Function GetStroke(element As DependencyObject) As Media.Brush
+        Return CType(element.GetValue(StrokeProperty), Media.Brush)
+    End Function
+
+    Public Shared Sub SetStroke(element As DependencyObject, value As Media.Brush)
+        element.SetValue(StrokeProperty, value)
+    End Sub
+
+    Private Shared Sub OnStrokeChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim ctrl As Controls.Control = TryCast(d, Controls.Control)
+        If ctrl IsNot Nothing Then ctrl.BorderBrush = CType(e.NewValue, Media.Brush)
+    End Sub
+
 End Class
