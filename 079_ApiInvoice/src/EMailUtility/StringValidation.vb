@@ -1,11 +1,34 @@
+Imports System.Runtime.CompilerServices
+Imports System.Text.RegularExpressions
+
 Namespace Global.Ixtelix.EMailUtility
 
     ''' <summary>
-    ''' Checks and splits e-mail address fields. Only the member that the invoice header calls is
-    ''' here so far; the rest of Ixtelix.EMailUtility (EmailManager, SMTPSettings) is written with
-    ''' the invoice e-mailing.
+    ''' Checks and splits e-mail address fields.
     ''' </summary>
     Public Module StringValidation
+
+        Private ReadOnly EMailPattern As New Regex("^[^@\s;,<>""]+@[^@\s;,<>""]+\.[^@\s;,<>"".]{2,}$")
+
+        ''' <summary>
+        ''' True for one address of the form name@domain.tld (blanks around it ignored).
+        ''' </summary>
+        <Extension()>
+        Public Function IsEMailStringValid(eMailAdress As String) As Boolean
+            If String.IsNullOrWhiteSpace(eMailAdress) Then Return False
+            Return EMailPattern.IsMatch(eMailAdress.Trim())
+        End Function
+
+        ''' <summary>
+        ''' True when the list holds at least one address and every entry that is not blank is a
+        ''' valid address (the blank ones are dropped when sending, see EMailAdrStringToArray).
+        ''' </summary>
+        <Extension()>
+        Public Function IsEMailStringValid(eMailAdresses As String()) As Boolean
+            If eMailAdresses Is Nothing Then Return False
+            Dim entries = eMailAdresses.Where(Function(adr) Not String.IsNullOrWhiteSpace(adr)).ToArray()
+            Return entries.Length > 0 AndAlso entries.All(Function(adr) adr.IsEMailStringValid())
+        End Function
 
         ''' <summary>
         ''' Splits a field holding several addresses separated by ";" or ",". The entries are
