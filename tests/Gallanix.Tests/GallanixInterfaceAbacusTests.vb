@@ -1,13 +1,20 @@
-#If API_APPLICATION Then
-' Kept out of the build until 007 compiles (079: StringValidation.IsEMailStringValid) and 079
-' loads and saves a DocHdr under Mono (DocDetails: PropertyChangedEventManager.AddHandler;
-' DocHdr.OnBeforeSaving: ValidateDocHdrNumbers with MessageBox). Then drop the #If/#End If pair in
-' the three GallanixInterface*Tests files and reference 007, 012 and 063 from the test project.
 Imports System.IO
 Imports Gallanix.Interface.Abacus
 Imports Ixtelix.Core.Logging
 Imports Ixtelix.Data.Core
 Imports Xunit
+
+''' <summary>
+''' A test that loads invoice lines from the database. 079 DocDetails subscribes each loaded line
+''' through WPF's PropertyChangedEventManager.AddHandler, which Mono lacks, so it runs on .NET
+''' Framework only.
+''' </summary>
+Public NotInheritable Class InvoiceLinesFactAttribute
+    Inherits FactAttribute
+    Public Sub New()
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Skip = "Loads invoice lines: Mono lacks PropertyChangedEventManager.AddHandler (079 DocDetails)"
+    End Sub
+End Class
 
 Public Class GallanixInterfaceAbacusTests
 
@@ -70,7 +77,7 @@ Public Class GallanixInterfaceAbacusTests
         Return tsk.Start()
     End Function
 
-    <Fact>
+    <InvoiceLinesFact>
     Public Sub Export_WritesCustomerAndDocument_LinesGroupedAndRoundingOnTheLargestLine()
         Dim app = NewApp()
         ' Two lines on 3200 and one on 3400; the total 162.20 is 0.05 above the rounded lines.
@@ -101,6 +108,26 @@ Public Class GallanixInterfaceAbacusTests
     End Sub
 
     <Fact>
+    Public Sub InvoiceWithoutLines_IsReportedAndSkipped_DeliveredOnesOnlyWhenAsked()
+        Dim app = NewApp()
+        AddInvoice("2001", 54.05D, False)
+        AddInvoice("2003", 54.05D, True)
+        Dim dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "gx_aba_" & Guid.NewGuid().ToString("N"))).FullName
+        Using log = NewLog(dir)
+            Assert.Equal(0, Export(app, log, dir))
+            Assert.Equal(1, log.CountOfError)
+            Assert.Contains("""2001"" wurde nicht exportiert, weil keine Positionen mit Beträgen", log.GetLogText())
+            Assert.DoesNotContain("""2003""", log.GetLogText())
+
+            Assert.Equal(0, Export(app, log, dir, onlyNotExported:=False))
+            Assert.Contains("""2003"" wurde nicht exportiert, weil keine Positionen", log.GetLogText())
+        End Using
+        Assert.Empty(Directory.GetFiles(dir, "*.xml"))
+        Assert.False(IsDelivered("2001"))
+        Directory.Delete(dir, True)
+    End Sub
+
+    <InvoiceLinesFact>
     Public Sub InvoicesWithoutAmountOrAccount_AreReportedAndSkipped_DeliveredOnesOnlyWhenAsked()
         Dim app = NewApp()
         AddInvoice("2001", 0D, False, ("3200", 0D, 0D))
@@ -124,4 +151,3 @@ Public Class GallanixInterfaceAbacusTests
     End Sub
 
 End Class
-#End If

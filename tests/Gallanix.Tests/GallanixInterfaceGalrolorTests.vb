@@ -1,12 +1,10 @@
-#If API_APPLICATION Then
-' Kept out of the build for now: see GallanixInterfaceAbacusTests.
 Imports System.IO
 Imports Gallanix.Interface.Galrolor
 Imports Xunit
 
 Public Class GallanixInterfaceGalrolorTests
 
-    <Fact>
+    <InvoiceLinesFact>
     Public Sub Export_WritesHeaderAddressDebitCreditsAndFooter_InTheChosenCodePage()
         Dim app = GallanixInterfaceAbacusTests.NewApp()
         ' Two lines on 3200 and one on 3400; the total 162.20 is 0.05 above the rounded lines.
@@ -36,4 +34,3 @@ Public Class GallanixInterfaceGalrolorTests
     End Sub
 
 End Class
-#End If

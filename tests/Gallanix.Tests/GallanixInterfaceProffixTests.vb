@@ -1,5 +1,3 @@
-#If API_APPLICATION Then
-' Kept out of the build for now: see GallanixInterfaceAbacusTests.
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -90,6 +88,25 @@ Public Class GallanixInterfaceProffixTests
     End Function
 
     <Fact>
+    Public Async Function Export_LogsIn_AndCreatesTheMissingAddress_AnInvoiceWithoutLinesIsSkipped() As Task
+        Dim app = GallanixInterfaceAbacusTests.NewApp()
+        GallanixInterfaceAbacusTests.AddInvoice("1001", 54.05D, False)
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "gx_px_" & Guid.NewGuid().ToString("N"))
+        Using server As New PxServer(), log = GallanixInterfaceAbacusTests.NewLog(dir)
+            Await NewTask(app, server, log).Start()
+
+            Assert.StartsWith("POST PRO/Login [] {""Datenbank"":{""Name"":""DEMO""},""Benutzer"":""gx""", server.Requests(0))
+            Assert.Contains("""Module"":[""FIB"",""DEB""]", server.Requests(0))
+            Assert.All(server.Requests.Skip(1), Sub(r) Assert.Contains("[px-1]", r))
+            Dim adr As JObject = server.Addresses.Single()
+            Assert.Equal({"4711", "Muster AG", "8000", "Zürich", "CH"}, {adr("AdressNr"), adr("Name"), adr("PLZ"), adr("Ort"), adr("Land")("LandNr")}.Select(Function(t) t.ToString()))
+            Assert.Empty(server.Bookings)
+            Assert.Contains("""1001"" wurde nicht exportiert, weil keine Positionen", log.GetLogText())
+        End Using
+        Assert.False(GallanixInterfaceAbacusTests.IsDelivered("1001"))
+    End Function
+
+    <InvoiceLinesFact>
     Public Async Function Export_LogsIn_CreatesTheAddress_PostsTheBooking_AndMarksTheInvoiceDelivered() As Task
         Dim app = GallanixInterfaceAbacusTests.NewApp()
         GallanixInterfaceAbacusTests.AddInvoice("1001", 108.15D, False, ("3200", 50D, 4.05D), ("3200", 50D, 4.05D))
@@ -119,7 +136,7 @@ Public Class GallanixInterfaceProffixTests
         Assert.True(GallanixInterfaceAbacusTests.IsDelivered("1001"))
     End Function
 
-    <Fact>
+    <InvoiceLinesFact>
     Public Async Function BookingThatExists_IsNotPostedAgain_ButTheInvoiceCountsAsDelivered() As Task
         ' The ExistingBookings window that then opens is WPF, which does not run here.
         Dim app = GallanixInterfaceAbacusTests.NewApp()
@@ -135,4 +152,3 @@ Public Class GallanixInterfaceProffixTests
     End Function
 
 End Class
-#End If
