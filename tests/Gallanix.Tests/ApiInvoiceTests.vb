@@ -206,6 +206,15 @@ Public Class ApiInvoiceTests
         Assert.Equal(1L, Count("SELECT COUNT(*) FROM [tblDocParams] WHERE [IsDefaultParam] = 1"))
     End Sub
 
+    <Fact>
+    Public Sub MailText_RtfOfTheDocTypeBecomesTheHtmlBody_AddressListsAreChecked()
+        Dim rtf = "{\rtf1\ansi\deff0{\fonttbl{\f0 Calibri;}}{\*\generator Riched20;}\uc1\pard\f0 Guten Tag\par Rechnung f\'fcr M\u228?rz & <A>\par}"
+        Assert.Equal("<html><body>Guten Tag<br />Rechnung f&#252;r M&#228;rz &amp; &lt;A&gt;</body></html>", Ixtelix.EMailUtility.EmailManager.RtfToHtml(rtf))
+        Assert.True(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid({"a@x.ch", " b@y.ch", ""}))
+        Assert.False(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid({"a@x.ch", "b@y"}))
+        Assert.False(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid("a b@x.ch"))
+    End Sub
+
     Private Shared Function Count(sql As String) As Long
         Return Convert.ToInt64(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar(sql))
     End Function
