@@ -161,4 +161,14 @@ Friend Module CleanedExtensions
 
 #End Region
 
+    ''' <summary>
+    ''' The address's invoice grouping for a cleaning record: the cleaning setting for a record
+    ''' that is a cleaning only, else the value material (exchange) setting.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Friend Function GetInCollective(adr As Api.Address.Address, cleanedOnly As Boolean) As InvCollective
+        If adr Is Nothing Then Throw New ArgumentNullException(NameOf(adr))
+        Return If(cleanedOnly, adr.InvCollectiveCleaning, adr.InvCollectiveValueMaterial)
+    End Function
+
 End Module

@@ -29,6 +29,7 @@ Friend Module DocHdrExtensions
     ''' rolling back when the invoice is below the minimum amount, and True once it is saved.
     ''' Every call that reaches the Try ends with the header disposed.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function TrySaveDocHdr(curDocHdr As DocHdr, docParam As DocParam, invGenSource As InvGenSource, prevItm As InvGenRecord) As Boolean
 
         If curDocHdr Is Nothing Then
@@ -88,7 +89,7 @@ Friend Module DocHdrExtensions
             curDocHdr.Dispose()
             ' The header must be a DataRowObject(Of InvoiceManager); any other type makes this
             ' cast throw from inside Finally.
-            CType(curDocHdr, DataRowObject(Of InvoiceManager)).Manager.DocHdrsNld.Clear()
+            CType(curDocHdr, DataRowObject(Of InvoiceManager)).Manager.DocHdrsNld(True).Clear()
             ' Only this by-value parameter is cleared. The caller's variable still points to
             ' the disposed header and must not be used after the call.
             curDocHdr = Nothing
@@ -100,6 +101,7 @@ Friend Module DocHdrExtensions
     ''' Returns True or throws InvalidOperationException; a failed save never comes back as
     ''' False.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function SaveWithLogging(docHdr As DocHdr) As Boolean
 
         If docHdr Is Nothing Then
@@ -123,6 +125,7 @@ Friend Module DocHdrExtensions
     ''' marshalled with the synchronous Dispatcher.Invoke, which blocks until it completes.
     ''' Without an application or dispatcher, the save runs on the current thread.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function SaveOnApplicationDispatcher(docHdr As DocHdr) As Boolean
 
         Dim dispatcher As Dispatcher = System.Windows.Application.Current?.Dispatcher
@@ -140,6 +143,7 @@ Friend Module DocHdrExtensions
     ''' including a missing argument, is rethrown wrapped in InvalidOperationException, so the
     ''' result is True whenever the method returns.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function CreateDocDetail(docHdr As DocHdr,
                                     invRunMngr As InvoiceRunManager,
                                     invGenRecord As InvGenRecord) As Boolean
@@ -260,6 +264,7 @@ Friend Module DocHdrExtensions
     ''' <summary>
     ''' Related parts erstellen.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Sub AddRelatedParts(header As DocHdr, newItem As Api.Invoice.DocDetail)
 
         If header Is Nothing Then
@@ -291,7 +296,7 @@ Friend Module DocHdrExtensions
                         .RaiseChangeEvents = False
 
                         ' Nicht abgerechneter Artikel auf Zusatzartikel definieren
-                        .LineType = Api.Invoice.LineType.RelatedPart
+                        .LineType = Api.Invoice.LineType.Article
                         .PartUnits = 0 'Gebindegrösse, wird später summiert.
                         .PartKey = objectItemsToPart.Part.Key
                         ' Ties the related-part line to the same object item as its article
@@ -319,6 +324,7 @@ Friend Module DocHdrExtensions
     ''' <summary>
     ''' Dockfee anhand der Textinfos erstellen.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function CreateDocDetailDocking(docHdr As DocHdr,
                                            invRunMngr As InvoiceRunManager,
                                            docDetInfo As DocDetailsInfo) As Boolean
@@ -351,7 +357,7 @@ Friend Module DocHdrExtensions
                 ' Änderungsbenachrichtigung für schnelle Ausführung deaktivieren.
                 .RaiseChangeEvents = False
 
-                .LineType = Api.Invoice.LineType.Manual
+                .LineType = Api.Invoice.LineType.ArticleManual
                 ' Infos des manuellen Artikels übernehmen
                 .TakeArticleManualInfos()
 
@@ -416,6 +422,7 @@ Friend Module DocHdrExtensions
     ''' <summary>
     ''' Konten für die Dockfee abfüllen.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Sub TakeDockFeeAccNumbers(docDetail As DocDetail, docParam As DocParam)
 
         If docDetail Is Nothing Then
@@ -448,6 +455,7 @@ Friend Module DocHdrExtensions
     ''' Returns False without adding a line when no install fee is found; that is the only False
     ''' result. Otherwise it adds one article line with quantity 1 and the install-fee accounts.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function CreateDocDetailInstFee(docHdr As DocHdr,
                                            invRunMngr As InvoiceRunManager,
                                            invGenRecord As InvGenRecord) As Boolean
@@ -557,6 +565,7 @@ Friend Module DocHdrExtensions
     End Function
 
 
+    <System.Runtime.CompilerServices.Extension()>
     Private Sub TakeInstFeeAccNumbers(docDetail As DocDetail, docParam As DocParam)
 
         If docDetail Is Nothing Then
@@ -588,6 +597,7 @@ Friend Module DocHdrExtensions
     ''' <summary>
     ''' Eine neue Dokumentenzeile vom Typ Titel.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function CreateDocDetailTit(docHdr As DocHdr, titText As String) As Boolean
 
         Dim result As Boolean
@@ -645,6 +655,7 @@ Friend Module DocHdrExtensions
     ''' <summary>
     ''' Eine neue Dokumentenzeile vom Typ Total erstellen.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function CreateDocDetailTot(docHdr As DocHdr, totText As String) As Boolean
 
         Dim result As Boolean
@@ -707,6 +718,7 @@ Friend Module DocHdrExtensions
     ''' <summary>
     ''' Eine neue leere Dokumentenzeile abfüllen.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function CreateDocDetailEmpty(docHdr As DocHdr) As Boolean
 
         Dim result As Boolean
@@ -729,7 +741,7 @@ Friend Module DocHdrExtensions
                 ' Änderungsbenachrichtigung für schnelle Ausführung deaktivieren.
                 .RaiseChangeEvents = False
 
-                .LineType = Api.Invoice.LineType.Empty
+                .LineType = Api.Invoice.LineType.Text
                 ' Horizontale Berechnungen durchführen
                 .CalculateHorizontal()
 
@@ -758,6 +770,7 @@ Friend Module DocHdrExtensions
     ''' Prüfen ob Text schon im Rtf-Format und gegeben falls in Format
     ''' konvertieren.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function CheckRtfText(text As String, Optional bold As Boolean = False) As String
 
         ' Kein Text, geht aber nicht.

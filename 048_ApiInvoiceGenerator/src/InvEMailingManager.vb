@@ -127,7 +127,7 @@ Public Class InvEMailingManager
             ' These two steps must come before GetRepAsStream. The report variable then holds this
             ' document's key when its PDF is rendered.
             QrReferenceExtension.UpdateQrReference(docHdr)
-            AppSettingsManager.Application.ReportServer.Variables.Update(RptVariables.KeyID_DocHdr, docHdr.Key)
+            AppSettingsManager.Application.ReportServer.Variables.Update(RptVariables.ActDocument, docHdr.Key)
             Dim stream As Stream = CrRepHelpers.GetRepAsStream(rpt)
             If (IsNothing(stream)) Then
                 Log.Warning($"Couldn't Creat An Invoice PDF File to the EmailAddress : {docHdr.InvoiceMailAdress} with the invoice number : {docHdr.InvNbr}" & "E-Mail Is Not Sent!")
@@ -316,7 +316,7 @@ Public Class InvEMailingManager
         Me.progress = progress
         Dim sendingSuccess As Boolean
         Dim sendingStartTime As DateTime = DateTime.Now
-        Log.InitNewProtocol(TechnicalDataManager, ProtcolTypeCode.EmailSending, DBLogger.AddDateToProtName(PROTOCOL_NAME), "")
+        Log.InitNewProtocol(TechnicalDataManager, ProtcolTypeCode.InvoiceEMailing, DBLogger.AddDateToProtName(PROTOCOL_NAME), "")
         LogDescription.Clear()
         InitSenderParams()
 

@@ -39,7 +39,8 @@ Module InvoiceRunExtensions
     ''' Returns the active price lists of the given PLType that are valid on currentDate, or Nothing
     ''' when none qualify, with a trace or warning naming the reason.
     ''' </summary>
-    Friend Function GetPriceLists(adr As Address,
+    <System.Runtime.CompilerServices.Extension()>
+    Friend Function GetPriceLists(adr As Address.Address,
                                   plType As PLType,
                                   currentDate As Date) _
                                   As List(Of PriceList)
@@ -109,6 +110,7 @@ Module InvoiceRunExtensions
     ''' <li>...nach dem ersten passenden Preislistendetail innerhalb der Preislisten
     ''' mit dieser PLType, also Type objekt, Menge oder Objektitem bins Abfallart.</li>
     ''' </remarks>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetPriceListDet(priceLists As List(Of PriceList),
                                     invGenRecord As InvGenRecord,
                                     invoiceRunType As InvoiceRunType,
@@ -146,7 +148,7 @@ Module InvoiceRunExtensions
     ''' <list type="bullet">
     ''' <item>Die Menge in der PriceList.PriceListDets[].WeightFrom-WeightTo liegen, 
     ''' von  der die Abholmenge oder der ObjectItem.Volume ist (je nach PLType).</item>
-    ''' <item>Bei einer PLType.ObjObjItem müssen PriceList.PriceListDets[].ObjectItemKey 
+    ''' <item>Bei einer PLType.ObjectItem müssen PriceList.PriceListDets[].ObjectItemKey 
     ''' und InvRecord.PartsManager.ObjectItem().Key oft passen, bei ObjType muss
     ''' die ObjectType-Key herhalten.</item>
     ''' </list>
@@ -158,6 +160,7 @@ Module InvoiceRunExtensions
     ''' <param name="priceListFrom">PriceListFroim()</param>
     ''' <returns>Entweder die passende PLDet() für den übergebenen Record oder
     ''' Nothing, wenn keine entsprechende gefunden worden ist.</returns>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetPriceListDet(priceList As PriceList,
                                      invGenRecord As InvGenRecord,
                                      invoiceRunType As InvoiceRunType,
@@ -179,7 +182,7 @@ Module InvoiceRunExtensions
             ' WeightFrom..WeightTo, with both ends inclusive. With ranges 0..120 and 120..200, a
             ' Number of 120 matches both, which triggers the warning below, and the first detail
             ' wins.
-            If invoiceRunType = InvoiceRunType.Disposal Then
+            If invoiceRunType = InvoiceRunType.Trash Then
                 invRecPlDetsMulti = (From itm In invRecPlDets
                                       Where itm.WeightFrom <= Convert.ToSingle(invGenRecord.[Number]) AndAlso
                                             itm.WeightTo >= Convert.ToSingle(invGenRecord.[Number])).ToList
@@ -233,6 +236,7 @@ Module InvoiceRunExtensions
     ''' zu ermiteln.</param>
     ''' <param name="langCode">Die Sprache die überprüft
     ''' und falls vorhanden für den Rechnungstext genommen wird.</param>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetPrice(priceListDet As PriceListDet,
                              langCode As String) As DocDetailsInfo
         If priceListDet Is Nothing Then Throw New ArgumentNullException(NameOf(priceListDet))
@@ -270,6 +274,7 @@ Module InvoiceRunExtensions
     ''' werden soll.</param>
     ''' <returns>Eine List(Of PriceListDet) mit den passenden PriceListDets() oder
     ''' Nothing, wenn es keine passenden PriceListDets() gibt.</returns>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function GetPriceListDets(priceList As PriceList,
                                       invGenRecord As InvGenRecord,
                                       priceListFrom As PriceListFrom) _
@@ -293,7 +298,7 @@ Module InvoiceRunExtensions
 
         ' A PLType not listed here falls through to Nothing without a log entry.
         Select Case priceList.PLType
-            Case PLType.ObjObjItem
+            Case PLType.ObjectItem
                 Return GetPriceListDetsByObjItm(priceList, invGenRecord, priceListFrom)
             Case PLType.ObjectType
                 Return GetPriceListDetsByObjType(priceList, invGenRecord, priceListFrom)
@@ -311,6 +316,7 @@ Module InvoiceRunExtensions
     ''' list and one that is present but has no detail valid on DetailDate. Requires
     ''' invGenRecord.ObjectItem to be set, since its Key is read without a check.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function GetPriceListDetsByObjItm(priceList As PriceList,
                                               invGenRecord As InvGenRecord,
                                               priceListFrom As PriceListFrom) _
@@ -362,6 +368,7 @@ Module InvoiceRunExtensions
     ''' Uses the same two passes as the container item search, but keys on the ObjectTypeKey of the
     ''' record's container item, so every item of that type gets the same detail.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function GetPriceListDetsByObjType(priceList As PriceList,
                                                invGenRecord As InvGenRecord,
                                                priceListFrom As PriceListFrom) _
@@ -411,6 +418,7 @@ Module InvoiceRunExtensions
     ''' Uses the same two passes, keyed on WasteType.Key. GetPriceListDets only calls this when
     ''' WasteType is set.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Private Function GetPriceListDetsByWasteType(priceList As PriceList,
                                                  invGenRecord As InvGenRecord,
                                                  priceListFrom As PriceListFrom) _
@@ -461,6 +469,7 @@ Module InvoiceRunExtensions
     ''' The text is appended after the price list info in log messages, hence the leading space. An
     ''' unlisted value adds nothing.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetPriceListFromText(priceListFrom As PriceListFrom) As String
         Select Case priceListFrom
             Case PriceListFrom.DocParam
@@ -478,6 +487,7 @@ Module InvoiceRunExtensions
     ''' Case Nothing on an enum matches its default (zero) value, so only that value yields True and
     ''' every other value yields False.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetIsProtWarning(priceListFrom As PriceListFrom) As Boolean
         Select Case priceListFrom
             Case Nothing
@@ -490,6 +500,7 @@ Module InvoiceRunExtensions
 
 #Region "DB-Updating"
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function SaveWithLogging(invGenSource As InvGenSource) As Boolean
         If invGenSource Is Nothing Then Throw New ArgumentNullException(NameOf(invGenSource))
 
@@ -503,6 +514,7 @@ Module InvoiceRunExtensions
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function SaveWithLogging(invoiceRun As InvoiceRun) As Boolean
         If invoiceRun Is Nothing Then Throw New ArgumentNullException(NameOf(invoiceRun))
 
@@ -518,6 +530,7 @@ Module InvoiceRunExtensions
 #End Region
 
 #Region "Protocol"
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetAreaInfo(invRunMngr As InvoiceRunManager) As String
         If invRunMngr Is Nothing Then Throw New ArgumentNullException(NameOf(invRunMngr))
 
@@ -531,6 +544,7 @@ Module InvoiceRunExtensions
             Return foundArea.ToString
         End If
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetWasteTypeInfo(invRunMngr As InvoiceRunManager) As String
         If invRunMngr Is Nothing Then Throw New ArgumentNullException(NameOf(invRunMngr))
 
@@ -542,6 +556,7 @@ Module InvoiceRunExtensions
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetAdrInfo(invRunMngr As InvoiceRunManager) As String
         If invRunMngr Is Nothing Then Throw New ArgumentNullException(NameOf(invRunMngr))
 
@@ -554,6 +569,7 @@ Module InvoiceRunExtensions
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetTourInfo(invRunMngr As InvoiceRunManager) As String
         If invRunMngr Is Nothing Then Throw New ArgumentNullException(NameOf(invRunMngr))
 
@@ -566,10 +582,11 @@ Module InvoiceRunExtensions
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetObjItemInfo(invRunMngr As InvoiceRunManager) As String
         If invRunMngr Is Nothing Then Throw New ArgumentNullException(NameOf(invRunMngr))
 
-        Dim objItem = invRunMngr.PartsManager.ObjectItemsNld().ItemByPk(invRunMngr.ObjItemKey)
+        Dim objItem = invRunMngr.PartsManager.ObjectItemsNld(True).ItemByPk(invRunMngr.ObjItemKey)
 
         If objItem Is Nothing Then
             Return ""
@@ -581,6 +598,7 @@ Module InvoiceRunExtensions
 
 #Region "Rental"
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetDefUnit(docParam As DocParam,
                                invRunType As InvoiceRunType) As Unit
         If docParam Is Nothing Then Throw New ArgumentNullException(NameOf(docParam))
@@ -589,15 +607,15 @@ Module InvoiceRunExtensions
         ' final Return Nothing. TryCast also gives Nothing when the stored unit is not a Unit.
         ' Rental and unknown run types throw instead.
         Select Case invRunType
-            Case InvoiceRunType.Recycling
+            Case InvoiceRunType.Recyclable
                 If docParam.RecycleFee Then
                     Return TryCast(docParam.RecycleFeeUnit, Unit)
                 End If
-            Case InvoiceRunType.Disposal
+            Case InvoiceRunType.Trash
                 If docParam.WasteFee Then
                     Return TryCast(docParam.WasteFeeUnit, Unit)
                 End If
-            Case InvoiceRunType.Rental
+            Case InvoiceRunType.Rent
                 Throw New NotImplementedException("GetDefUnit für Miete noch nicht implementiert!")
             Case Else
                 Throw New ArgumentException("Ubekannter InvoiceRunType.", NameOf(invRunType))
@@ -609,12 +627,13 @@ Module InvoiceRunExtensions
     ''' <summary>
     ''' Gibt die Standardeinheit für die Andockgebühr zurück.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetDefDockingUnit(docParam As DocParam,
                                       invRunType As InvoiceRunType) As Unit
         If docParam Is Nothing Then Throw New ArgumentNullException(NameOf(docParam))
 
         ' Unlike GetDefUnit, every run type other than Disposal returns Nothing without throwing.
-        If invRunType = InvoiceRunType.Disposal Then
+        If invRunType = InvoiceRunType.Trash Then
             If docParam.DockingFee Then
                 Return TryCast(docParam.DockFeeUnit, Unit)
             End If
@@ -639,7 +658,8 @@ Module InvoiceRunExtensions
     ''' <param name="adr">Die Adresse die die Rechnungsadresse
     ''' ist.</param>
     ''' <returns>Das Sprechkürzel (Code) aus LangCode oder F/D.</returns>
-    Friend Function GetAdrLangCode(adr As Address) As String
+    <System.Runtime.CompilerServices.Extension()>
+    Friend Function GetAdrLangCode(adr As Address.Address) As String
         ' A missing address gives Nothing, not the German default. Callers must handle that case
         ' separately from "D".
         If adr Is Nothing Then

@@ -366,7 +366,7 @@ Public Class InvoiceRunManager
             Me.WriteParamsToLog()
 
             'Update Waste Data Addresses with new Values
-            If Me.InvoiceRunType = InvoiceRunType.RubbishInvoice Then
+            If Me.InvoiceRunType = InvoiceRunType.Trash Then
                 Me.UpdateWasteDataAddresses(curInvSource)
             End If
 
@@ -424,7 +424,7 @@ Public Class InvoiceRunManager
                     'Determine if a new invoice should be created
                     'SO 1 Level: Group Address
                     If curGroupAdrKey <> invGenRec.GrpAdrKey Then
-                        If invGenRec.InvoicePerCode = Api.Address.InvCollective.Single Then
+                        If invGenRec.InvoicePerCode = Api.Address.InvCollective.SingleInvoice Then
                             createInv = True
                         End If
                     End If
@@ -522,7 +522,7 @@ Public Class InvoiceRunManager
                         End If
                     End If
 
-                    If (Me.InvoiceRunType = InvoiceRunType.RubbishInvoice) AndAlso (curObjItmText <> invGenRec.ObjectItemString) Then
+                    If (Me.InvoiceRunType = InvoiceRunType.Trash) AndAlso (curObjItmText <> invGenRec.ObjectItemString) Then
                         ' Blank text means no object item is open (first record, or just after a
                         ' group title), so there is nothing to close.
                         If Not String.IsNullOrWhiteSpace(curObjItmText) Then
@@ -549,7 +549,7 @@ Public Class InvoiceRunManager
 
 
                     'Create Dockingfee
-                    If (Me.InvoiceRunType = InvoiceRunType.RubbishInvoice) AndAlso (invGenRec.SrcType = SourceType.WasteDatas) Then
+                    If (Me.InvoiceRunType = InvoiceRunType.Trash) AndAlso (invGenRec.SrcType = SourceType.WasteDatas) Then
                         If Me.DocParam.DockingFee Then
                             Dim docDetInfo As DocDetailsInfo = ObjItemPricingExtensions.ExecutePricingOnApplicationDispatcher(Of DocDetailsInfo)(
                                    Function() As DocDetailsInfo
@@ -749,9 +749,9 @@ Public Class InvoiceRunManager
         Me.Report(message:=String.Format(InvoiceGeneratorStrings.LogTraceLoadData, fromDate, toDate), isIndeterminate:=True)
 
         Select Case Me.InvoiceRunType
-            Case InvoiceRunType.ContainerCleaning
+            Case InvoiceRunType.Recyclable
                 result = New InvGenSource(Me.GetCleanedsForInvoicing(fromDate, toDate), Me.TourKey, Me.AdrKey)
-            Case InvoiceRunType.RubbishInvoice
+            Case InvoiceRunType.Trash
                 ' With InstFeeAsap, object items of the area that still owe an install fee are
                 ' added to the source.
                 If Me.DocParam.InstFeeAsap Then
@@ -759,7 +759,7 @@ Public Class InvoiceRunManager
                 Else
                     result = New InvGenSource(Me.GetWasteDataForInvoicing(fromDate, toDate), Nothing, Me.AreaCode, Me.WasteTypeCode, Me.AdrKey)
                 End If
-            Case InvoiceRunType.AccountInvoice
+            Case InvoiceRunType.None
         End Select
 
         If result Is Nothing Then
@@ -791,8 +791,8 @@ Public Class InvoiceRunManager
             wh.Append("')")
             ' All adds no condition. OnlyNoCleaning and OnlyCleaning select CleanedOnly 0 or 1.
             Select Case Me.DocParam.CleaningInvoice
-                Case CleaningInvoice.All
-                Case CleaningInvoice.OnlyNoCleaning
+                Case CleaningInvoice.Both
+                Case CleaningInvoice.OnlyReplacementCleaning
                     wh.Append(" AND ")
                     wh.Append("[CleanedOnly] = ")
                     wh.Append("0")
@@ -949,26 +949,26 @@ Public Class InvoiceRunManager
         ' For cleaning runs, Single or Bygroup on either the material or the cleaning setting
         ' allows copying. Account runs never copy.
         Select Case Me.InvoiceRunType
-            Case InvoiceRunType.ContainerCleaning
+            Case InvoiceRunType.Recyclable
                 'Der Text soll immer im Material gesammelt werden
-                If invoiceAdr.InvCollectiveValueMaterial = Address.InvCollective.Single OrElse
-                   invoiceAdr.InvCollectiveValueMaterial = Address.InvCollective.Bygroup Then
+                If invoiceAdr.InvCollectiveValueMaterial = Address.InvCollective.SingleInvoice OrElse
+                   invoiceAdr.InvCollectiveValueMaterial = Address.InvCollective.InvoicePerBillingAddress Then
                     Return True
-                ElseIf invoiceAdr.InvCollectiveCleaning = Address.InvCollective.Single OrElse
-                   invoiceAdr.InvCollectiveCleaning = Address.InvCollective.Bygroup Then
+                ElseIf invoiceAdr.InvCollectiveCleaning = Address.InvCollective.SingleInvoice OrElse
+                   invoiceAdr.InvCollectiveCleaning = Address.InvCollective.InvoicePerBillingAddress Then
                     Return True
                 Else
                     Return False
                 End If
 
-            Case InvoiceRunType.RubbishInvoice
-                If invoiceAdr.InvCollectiveRubbish = Address.InvCollective.Single OrElse
-                   invoiceAdr.InvCollectiveRubbish = Address.InvCollective.Bygroup Then
+            Case InvoiceRunType.Trash
+                If invoiceAdr.InvCollectiveRubbish = Address.InvCollective.SingleInvoice OrElse
+                   invoiceAdr.InvCollectiveRubbish = Address.InvCollective.InvoicePerBillingAddress Then
                     Return True
                 Else
                     Return False
                 End If
-            Case InvoiceRunType.AccountInvoice
+            Case InvoiceRunType.None
                 Return False
 
         End Select
@@ -1311,7 +1311,7 @@ Public Class InvoiceRunManager
             Me.Report(message:=InvoiceGeneratorStrings.RepTextCloseInvRun, cancelBtnIsDisabled:=True)
             Using invRun As InvoiceRun = Me.InvManager.InvoiceRuns.ItemByUk(invRunNr)
                 If Not invRun Is Nothing Then
-                    invRun.Status = InvoiceRunStatus.Closed
+                    invRun.Status = InvRunStatus.Closed
                     invRun.ClosedDate = DateTime.Now
                     invRun.ClosedUser = Me.App.CurrentUser
                     invRun.Save(False)
@@ -1456,7 +1456,7 @@ Public Class InvoiceRunManager
             Me.Report(message:=InvoiceGeneratorStrings.RepTextReOpenInvRun, cancelBtnIsDisabled:=True)
             Dim invRun As InvoiceRun = Me.InvManager.InvoiceRuns.ItemByUk(invRunNr)
             If Not invRun Is Nothing Then
-                invRun.Status = InvoiceRunStatus.Open
+                invRun.Status = InvRunStatus.Open
                 invRun.ClosedDate = Nothing
                 invRun.ClosedUser = Nothing
                 invRun.Save(False)
@@ -1540,7 +1540,7 @@ Public Class InvoiceRunManager
         Me.protName = DBLogger.AddDateToProtName(InvoiceGeneratorStrings.LogProtocolName)
         Me.logDescrText = ""
         Me.displayEndingText = ""
-        Log.InitNewProtocol(Me.TechnicalDataManager, ProtcolTypeCode.InvoiceGenerator, Me.protName, "")
+        Log.InitNewProtocol(Me.TechnicalDataManager, ProtcolTypeCode.InvoiceRun, Me.protName, "")
         Dim result As Boolean = False
         Me.cts = New CancellationTokenSource
         ' If the token is cancelled before the task starts, Task.Run returns a cancelled task and
@@ -1552,7 +1552,7 @@ Public Class InvoiceRunManager
             ' protocol is saved under that line and not under the name given to InitNewProtocol.
             Await Log.SaveProtocolAsync(Me.logDescrText, Me.protName)
             Dim protSummaryName As String = Me.protName & " " & InvoiceGeneratorStrings.LogProtocolNameSummary
-            Await Log.CreateDBSummaryAsync(Me.TechnicalDataManager, ProtcolTypeCode.InvoiceGeneratorSummary, protSummaryName, Me.logDescrText, LogLevel.Info)
+            Await Log.CreateDBSummaryAsync(Me.TechnicalDataManager, ProtcolTypeCode.InvoiceRunSummary, protSummaryName, Me.logDescrText, LogLevel.Info)
         Else
             ' On failure or cancellation the protocol is discarded, not saved.
             Await Log.CancelProtocolAsync()
@@ -1706,7 +1706,7 @@ Public Class InvoiceRunManager
         If genRecord Is Nothing Then Exit Sub
 
         ' Only rubbish runs whose record has an object item get an install fee here.
-        If Me.InvoiceRunType = InvoiceRunType.RubbishInvoice AndAlso
+        If Me.InvoiceRunType = InvoiceRunType.Trash AndAlso
            genRecord.ObjectItem Is Nothing = False Then
 
             curDocHdr.CreateDocDetailInstFee(Me, genRecord)

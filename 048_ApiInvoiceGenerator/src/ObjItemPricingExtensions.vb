@@ -227,7 +227,7 @@ Friend Module ObjItemPricingExtensions
 			' first hit is used, and a missing tax or unit is filled from DocParam.
 			If (invGenRecord.Location IsNot Nothing) Then
 
-				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.Location, PLType.Docking, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.Address)
+				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.Location, PLType.ObjectType, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.Address)
 
 				If (docDetInfo IsNot Nothing) Then
 
@@ -244,7 +244,7 @@ Friend Module ObjItemPricingExtensions
 
 			If (invGenRecord.InvoiceAdr IsNot Nothing) Then
 
-				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.InvoiceAdr, PLType.Docking, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.InvoiceAddress)
+				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.InvoiceAdr, PLType.ObjectType, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.InvoiceAddress)
 
 				If (docDetInfo IsNot Nothing) Then
 
@@ -379,13 +379,13 @@ Friend Module ObjItemPricingExtensions
 			Dim plType As PLType
 
 			' Rent and any other run type throw before any lookup is made.
-			If (invRunMngr.InvoiceRunType = InvoiceRunType.Waste) Then
+			If (invRunMngr.InvoiceRunType = InvoiceRunType.Trash) Then
 
-				plType = PLType.Waste
+				plType = PLType.WasteType
 
-			ElseIf (invRunMngr.InvoiceRunType = InvoiceRunType.Recycle) Then
+			ElseIf (invRunMngr.InvoiceRunType = InvoiceRunType.Recyclable) Then
 
-				plType = PLType.Recycling
+				plType = PLType.ObjectItem
 
 			Else
 
@@ -509,7 +509,7 @@ Friend Module ObjItemPricingExtensions
 
 			Select Case (invoiceRunType)
 
-				Case InvoiceRunType.Recycle
+				Case InvoiceRunType.Recyclable
 
 					' When the fee is disabled, only a warning is logged and no price list is
 					' chosen.
@@ -533,7 +533,7 @@ Friend Module ObjItemPricingExtensions
 
 					End If
 
-				Case InvoiceRunType.Waste
+				Case InvoiceRunType.Trash
 
 					If (docParam.WasteFee) Then
 

@@ -4,6 +4,7 @@ Imports Api.Parts
 
 Friend Module WasteDataExtensions
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetObjectItem(ByVal wasteData As WasteData) As ObjectItem
 
         If wasteData Is Nothing Then
@@ -20,6 +21,7 @@ Friend Module WasteDataExtensions
     ''' Returns Guid.Empty when the record has no point, since Nothing is the default for a
     ''' value type.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetInvAdrKey(ByVal wasteData As WasteData) As System.Guid
 
         If wasteData Is Nothing Then
@@ -44,6 +46,7 @@ Friend Module WasteDataExtensions
     ''' Falls back to the site address when the point has no billing address; TryCast yields
     ''' Nothing if the stored object is not an Address.Address.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetInvAdr(ByVal wasteData As WasteData) As Address.Address
 
         If wasteData Is Nothing Then
@@ -65,6 +68,7 @@ Friend Module WasteDataExtensions
     ''' <summary>
     ''' True only for a separate billing address; the site-address fallback does not count.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function HasInvAdr(ByVal wasteData As WasteData) As Boolean
 
         If wasteData Is Nothing Then
@@ -83,6 +87,7 @@ Friend Module WasteDataExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetAdrKey(ByVal wasteData As WasteData) As System.Guid
 
         If wasteData Is Nothing Then
@@ -97,6 +102,7 @@ Friend Module WasteDataExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetLocation(ByVal wasteData As WasteData) As Address.Address
 
         If wasteData Is Nothing Then
@@ -117,6 +123,7 @@ Friend Module WasteDataExtensions
     ''' Goes through GetInvAdr, so a point without a billing address reports its site address's
     ''' collective setting.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetInvoicePerCode(ByVal wasteData As WasteData) As Address.InvCollective
 
         If wasteData Is Nothing Then
@@ -131,6 +138,7 @@ Friend Module WasteDataExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetLocationString(ByVal wasteData As WasteData) As String
 
         If wasteData Is Nothing Then
@@ -145,6 +153,7 @@ Friend Module WasteDataExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetInvoiceAdrString(ByVal wasteData As WasteData) As String
 
         If wasteData Is Nothing Then
@@ -159,6 +168,7 @@ Friend Module WasteDataExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetObjectTypeString(ByVal wasteData As WasteData) As String
 
         If wasteData Is Nothing Then
@@ -173,6 +183,7 @@ Friend Module WasteDataExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Friend Function GetObjectItemString(ByVal wasteData As WasteData) As String
 
         If wasteData Is Nothing Then
