@@ -330,7 +330,7 @@ Public Class InvoiceRunStartViewModel
     Public Property InvoiceRunListCompleted As ObservableCollection(Of InvoiceRunInfo)
         Get
             If _InvoiceRunListCompleted Is Nothing Then
-                _InvoiceRunListCompleted = GetInvoiceRunList(InvRunStatus.Completed)
+                _InvoiceRunListCompleted = GetInvoiceRunList(InvRunStatus.Closed)
                 OnPropertyChanged(NameOf(InvoiceRunListCompleted))
             End If
             Return _InvoiceRunListCompleted
@@ -350,10 +350,10 @@ Public Class InvoiceRunStartViewModel
         If IsInProgress Then
             Return False
         End If
-        If InvoiceRunType = InvoiceRunType.CombinedInvoiceRun Then
+        If InvoiceRunType = InvoiceRunType.Rent Then
             Return False
         End If
-        If InvoiceRunType = InvoiceRunType.Undefined Then
+        If InvoiceRunType = InvoiceRunType.None Then
             Return False
         End If
         If DocParam Is Nothing Then
@@ -362,7 +362,7 @@ Public Class InvoiceRunStartViewModel
         If Not DateFrom.HasValue OrElse Not DateTo.HasValue Then
             Return False
         End If
-        If InvoiceRunType = InvoiceRunType.SingleInvoiceRun AndAlso (String.IsNullOrWhiteSpace(SelAreaCode) And
+        If InvoiceRunType = InvoiceRunType.Trash AndAlso (String.IsNullOrWhiteSpace(SelAreaCode) And
             SelAdrKey = Guid.Empty And SelObjItemKey = Guid.Empty And String.IsNullOrWhiteSpace(SelWasteTypeCode)) Then
 
             Return False
@@ -516,7 +516,7 @@ Public Class InvoiceRunStartViewModel
         InvoiceRunList = GetInvoiceRunList(InvRunStatus.Open)
         OnPropertyChanged(NameOf(InvoiceRunList))
         If onlyOpen = False Then
-            InvoiceRunListCompleted = GetInvoiceRunList(InvRunStatus.Completed)
+            InvoiceRunListCompleted = GetInvoiceRunList(InvRunStatus.Closed)
             OnPropertyChanged(NameOf(InvoiceRunListCompleted))
         End If
     End Sub
@@ -908,7 +908,7 @@ Public Class InvoiceRunStartViewModel
     ''' value at this point, because CanStartProcess checks only DateFrom and DateTo.
     ''' </summary>
     Public Async Function StartProcess() As Task(Of Boolean)
-        If InvoiceRunType = InvoiceRunType.Undefined Then
+        If InvoiceRunType = InvoiceRunType.None Then
             Return False
         End If
         If DocParam Is Nothing Then
