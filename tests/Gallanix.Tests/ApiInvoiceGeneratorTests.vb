@@ -1,0 +1,117 @@
+Imports Api.Invoice
+Imports Api.Invoice.Generator
+Imports Ixtelix.Data.Core
+Imports Xunit
+
+''' <summary>
+''' Invoice runs of 048 against MariaDB. Starting a run (InvoiceRunManager.StartAsync) is not run
+''' here: its Start shows WPF message boxes and prices on the WPF dispatcher, and its date filters
+''' are SQL Server text; closing and re-opening save the documents through 079's number check,
+''' which shows WPF message boxes too (so does deleting, whose documents pass the same check).
+''' The run's source (the cleanings in the order they become invoices) and the run summary are
+''' run here.
+''' </summary>
+Public Class ApiInvoiceGeneratorTests
+
+    Private Shared ReadOnly Tables As String() = {
+        "tblDocHdr", "tblDocDetail", "tblDocHdrHist", "tblDocDetailHist", "tblDocParams", "tblDocType", "tblDocSource",
+        "tblDocInvNumbering", "tblDeductions", "tblInvAddition", "tblInvoiceRuns", "tblAddresses", "tblContacts", "tblParts",
+        "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblTextBlocks", "tblTaxes", "tblUnits", "tblLangCodes", "tblCleaned", "tblWasteData", "tblSystemModules",
+        "tblSystemParameters", "tblSystemParameterData"}
+    Private Shared tablesCreated As Boolean
+
+    Private ReadOnly AdrKey As Guid = Guid.NewGuid()
+    Private ReadOnly PartKey As Guid = Guid.NewGuid()
+    Private ReadOnly ParamKey As Guid = Guid.NewGuid()
+
+    Public Sub New()
+        If Not tablesCreated Then
+            TestDb.CreateTables(Tables)
+            tablesCreated = True
+        End If
+        For Each tbl In Tables
+            TestDb.Execute("DELETE FROM [" & tbl & "]")
+        Next
+        TestDb.Execute($"INSERT INTO [tblSystemModules] ([Key], [ModuleNbr], [ModulName]) VALUES ('{Guid.NewGuid()}', 1, 'System')")
+        ' Repetition periods of the three numbers, customer number type, days checked for gaps.
+        For Each param In {({154, "365"}), ({155, "365"}), ({157, "365"}), ({156, "1"}), ({160, "365"})}
+            TestDb.Execute($"INSERT INTO [tblSystemParameters] ([Key], [ModuleNbr], [SortNbr], [DisplayText], [CompNbr], [BusinessYearNbr], [ValueType], [DefaultValue], [GroupingNbr], [InternalCode], [IsPassword]) VALUES ('{Guid.NewGuid()}', 1, {param(0)}, 'P', 1, 1, 1, '{param(1)}', 0, {param(0)}, 0)")
+        Next
+        TestDb.Execute($"INSERT INTO [tblTaxes] ([Key], [TaxCode], [Pct]) VALUES ('{Guid.NewGuid()}', 'N81', 8.1)")
+        TestDb.Execute($"INSERT INTO [tblAddresses] ([Key], [Name1], [AutoAdressNbr], [Email]) VALUES ('{AdrKey}', 'Muster AG', 901, 'kunde@example.ch')")
+        TestDb.Execute($"INSERT INTO [tblParts] ([Key], [PartNr], [Partdesc1D], [EndPriceExcl], [UnitVol], [TaxCodeER]) SELECT '{PartKey}', 'P1', 'Leerung', 25.00, 1, [Key] FROM [tblTaxes]")
+        Dim typeKey = Guid.NewGuid()
+        TestDb.Execute($"INSERT INTO [tblDocType] ([Key], [DocNameD], [DocNameTxtD], [IsDefaultType], [AdrStorInDoc], [ReportOri], [EmailSubjectD], [EmailTextD]) VALUES ('{typeKey}', 'Rechnung', 'Rechnung', 1, 1, 'Rechnung.rpt', 'Ihre Rechnung', 'Guten Tag')")
+        TestDb.Execute("INSERT INTO [tblDocParams] ([Key], [ParamName], [DocTypeKey], [IsDefaultParam], [UseDocNbr], [DocNbrStart], [DocNbrEnd], " &
+                       "[UseInvNbr], [InvNbrStart], [InvNbrEnd], [UseAccNbr], [AccNbrStart], [AccNbrEnd], [BankAttnNbr], [IBANNumber], [InvLength], [AdrLength]) " &
+                       $"VALUES ('{ParamKey}', 'Standard', '{typeKey}', 1, 1, 1000, 1999, 1, 5000, 5999, 0, 0, 0, '', '', 0, 0)")
+    End Sub
+
+    Private Shared Function Connected() As Api.Application
+        Dim ds = Gallanix.Dal.GallanixDataSet.GetInstance
+        If ds.ConnectionString <> TestDb.ConnStr Then Assert.True(New Api.Address.AddressManager(Nothing).SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+        ds.DbdfFilePath = TestDb.SchemaFilePath
+        Dim app = New Api.Application()
+        app.CurrentUser = "tester"
+        Return app
+    End Function
+
+    ''' <summary>
+    ''' An invoice of the run as the run creates it (InvoiceManager.CreateInvoice for a run), with
+    ''' one article line of the given units at 25.00 and 8.1 % VAT.
+    ''' </summary>
+    Private Function NewRunInvoice(app As Api.Application, runNr As Integer, units As Single) As DocHdr
+        Dim mgr = app.InvoiceManager
+        Dim doc = mgr.CreateInvoice(mgr.DocParams.ItemByPk(ParamKey), #2024-03-01#, InvoiceRunType.Recyclable, AdrKey, Nothing, True)
+        doc.InvoiceRunNbr = runNr
+        Dim line = doc.DocDetails.AddNew()
+        line.LineType = LineType.Article
+        line.PartKey = PartKey
+        line.PartUnits = units
+        doc.DoNotValidateNumbers = True
+        Assert.True(doc.Save())
+        Return doc
+    End Function
+
+    <Fact>
+    Public Sub InvoiceRunInfo_CountsAndSumsTheDocumentsOfTheRun()
+        Dim app = Connected()
+        NewRunInvoice(app, 7, 2)
+        NewRunInvoice(app, 7, 4)
+        NewRunInvoice(app, 8, 1)
+        TestDb.Execute($"INSERT INTO [tblInvoiceRuns] ([Key], [RunNr], [RunType], [Status]) VALUES ('{Guid.NewGuid()}', 7, 1, 0)")
+
+        Dim info = New InvoiceRunInfo(Connected().InvoiceManager.InvoiceRuns.ItemByUk(7))
+
+        Assert.Equal(2, info.InvoiceCount)
+        Assert.Equal(150.0F, info.TotNetAmount)          ' 6 at 25.00
+        Assert.Equal(12.15F, info.TotAmountVat, 2)       ' 8.1 % of 50.00 and of 100.00
+        Assert.Equal("5001 - 5002", info.InvNumberRange)
+    End Sub
+
+    <Fact>
+    Public Sub CleaningRunSource_TakesTheTourOnly_OrderedByInvoiceAddress_AndGroupsByTheCleaningOrExchangeSetting()
+        Dim tourKey = Guid.NewGuid(), bravo = Guid.NewGuid(), charlie = Guid.NewGuid(), delta = Guid.NewGuid()
+        ' Muster AG bills its location Bravo: single invoices for cleanings, collective bills for exchanges.
+        TestDb.Execute($"UPDATE [tblAddresses] SET [InvCollectiveCleaning] = 1, [InvCollectiveValueMaterial] = 2 WHERE [Key] = '{AdrKey}'")
+        TestDb.Execute($"INSERT INTO [tblAddresses] ([Key], [Name1], [AutoAdressNbr]) VALUES ('{bravo}', 'Bravo', 902), ('{charlie}', 'Charlie', 800), ('{delta}', 'Delta', 903)")
+        For Each c In {({bravo, AdrKey, tourKey, "1", "2024-02-03"}), ({charlie, Nothing, tourKey, "0", "2024-02-02"}),
+                       ({bravo, AdrKey, tourKey, "0", "2024-02-01"}), ({delta, Nothing, Guid.NewGuid(), "0", "2024-02-01"})}
+            TestDb.Execute("INSERT INTO [tblCleaned] ([Key], [AdrKey], [AdrInvKey], [TourKey], [ContTypeKey], [CleanID], [NbrCleaned], [CleanDate], [CleanedOnly], [Invoiced], [Closed]) " &
+                           $"VALUES ('{Guid.NewGuid()}', '{c(0)}', {If(c(1) Is Nothing, "NULL", "'" & c(1).ToString() & "'")}, '{c(2)}', '{Guid.NewGuid()}', 'C', 1, '{c(4)}', {c(3)}, 0, 0)")
+        Next
+        Dim mgr = DirectCast(Connected().ContainersCleaningManager, Api.ContainersCleaning.ContainersCleaningManager)
+
+        Dim source = New InvGenSource(New Api.ContainersCleaning.Cleaneds(mgr, "[Invoiced] = 0", ""), tourKey, Guid.Empty)
+
+        Assert.Equal({charlie, AdrKey, AdrKey}, source.Select(Function(r) r.InvAdrKey).ToArray())
+        Assert.Equal({charlie, bravo, bravo}, source.Select(Function(r) r.GrpAdrKey).ToArray())
+        Assert.Equal({Api.Address.InvCollective.SingleInvoice, Api.Address.InvCollective.CollectiveBill}, source.Skip(1).Select(Function(r) r.InvoicePerCode).ToArray())
+        Assert.Equal(#2024-02-03#, source(1).DetailDate)
+    End Sub
+
+    Private Shared Function Count(sql As String) As Long
+        Return Convert.ToInt64(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar(sql))
+    End Function
+
+End Class
