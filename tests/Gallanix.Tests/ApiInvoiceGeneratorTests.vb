@@ -16,7 +16,7 @@ Public Class ApiInvoiceGeneratorTests
     Private Shared ReadOnly Tables As String() = {
         "tblDocHdr", "tblDocDetail", "tblDocHdrHist", "tblDocDetailHist", "tblDocParams", "tblDocType", "tblDocSource",
         "tblDocInvNumbering", "tblDeductions", "tblInvAddition", "tblInvoiceRuns", "tblAddresses", "tblContacts", "tblParts",
-        "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblTextBlocks", "tblTaxes", "tblUnits", "tblLangCodes", "tblCleaned", "tblWasteData", "tblSystemModules",
+        "tblAdrToPriceList", "tblPriceList", "tblPriceListTypes", "tblPriceListDet", "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblTextBlocks", "tblTaxes", "tblUnits", "tblLangCodes", "tblCleaned", "tblWasteData", "tblSystemModules",
         "tblSystemParameters", "tblSystemParameterData"}
     Private Shared tablesCreated As Boolean
 
@@ -108,6 +108,28 @@ Public Class ApiInvoiceGeneratorTests
         Assert.Equal({charlie, bravo, bravo}, source.Select(Function(r) r.GrpAdrKey).ToArray())
         Assert.Equal({Api.Address.InvCollective.SingleInvoice, Api.Address.InvCollective.CollectiveBill}, source.Skip(1).Select(Function(r) r.InvoicePerCode).ToArray())
         Assert.Equal(#2024-02-03#, source(1).DetailDate)
+    End Sub
+
+    <Fact>
+    Public Sub PriceLists_OfTheInvoiceAddress_AreItsActiveListsOfTheTypeValidOnTheDay()
+        ' Price list type codes of articles, containers, waste and container types.
+        For Each param In {({14, "ART"}), ({15, "OBJ"}), ({16, "WST"}), ({149, "OTY"})}
+            TestDb.Execute($"INSERT INTO [tblSystemParameters] ([Key], [ModuleNbr], [SortNbr], [DisplayText], [CompNbr], [BusinessYearNbr], [ValueType], [DefaultValue], [GroupingNbr], [InternalCode], [IsPassword]) VALUES ('{Guid.NewGuid()}', 1, {param(0)}, 'P', 1, 1, 6, '{param(1)}', 0, {param(0)}, 0)")
+        Next
+        Dim objType = Guid.NewGuid(), wstType = Guid.NewGuid()
+        TestDb.Execute($"INSERT INTO [tblPriceListTypes] ([Key], [TypeCode]) VALUES ('{objType}', 'OBJ'), ('{wstType}', 'WST')")
+        ' Name, type, valid from, valid to, assignment active.
+        For Each pl In {({"Behälter 2024", objType, "2024-01-01", "2024-12-31", "1"}), ({"Behälter 2023", objType, "2023-01-01", "2023-12-31", "1"}),
+                        ({"Abfall 2024", wstType, "2024-01-01", "2024-12-31", "1"}), ({"Behälter alt", objType, "2024-01-01", "2024-12-31", "0"})}
+            Dim listKey = Guid.NewGuid()
+            TestDb.Execute($"INSERT INTO [tblPriceList] ([Key], [PListName], [PListTypeKey], [IsActiv], [ValidFrom], [ValidTo]) VALUES ('{listKey}', '{pl(0)}', '{pl(1)}', 1, '{pl(2)}', '{pl(3)}')")
+            TestDb.Execute($"INSERT INTO [tblAdrToPriceList] ([Key], [AdrKey], [PriceListKey], [IsActive]) VALUES ('{Guid.NewGuid()}', '{AdrKey}', '{listKey}', {pl(4)})")
+        Next
+        Dim adr = DirectCast(Connected().AddressManager, Api.Address.AddressManager).Addresses.ItemByPk(AdrKey)
+
+        Assert.Equal({"Behälter 2024"}, adr.GetPriceLists(Api.Pricing.PLType.ObjectItem, #2024-12-31#).Select(Function(l) l.PListName).ToArray())
+        Assert.Equal({"Abfall 2024"}, adr.GetPriceLists(Api.Pricing.PLType.WasteType, #2024-06-01#).Select(Function(l) l.PListName).ToArray())
+        Assert.Null(adr.GetPriceLists(Api.Pricing.PLType.ObjectItem, #2025-01-01#))
     End Sub
 
     Private Shared Function Count(sql As String) As Long
