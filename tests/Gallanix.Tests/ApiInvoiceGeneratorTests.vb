@@ -8,8 +8,8 @@ Imports Xunit
 ''' here: its Start shows WPF message boxes and prices on the WPF dispatcher, and its date filters
 ''' are SQL Server text; closing and re-opening save the documents through 079's number check,
 ''' which shows WPF message boxes too (so does deleting, whose documents pass the same check).
-''' The run's source (the cleanings in the order they become invoices) and the run summary are
-''' run here.
+''' The run's source (the cleanings in the order they become invoices), its price lists, the drop
+''' of an invoice below the minimum amount and the run summary are run here.
 ''' </summary>
 Public Class ApiInvoiceGeneratorTests
 
@@ -108,6 +108,36 @@ Public Class ApiInvoiceGeneratorTests
         Assert.Equal({charlie, bravo, bravo}, source.Select(Function(r) r.GrpAdrKey).ToArray())
         Assert.Equal({Api.Address.InvCollective.SingleInvoice, Api.Address.InvCollective.CollectiveBill}, source.Skip(1).Select(Function(r) r.InvoicePerCode).ToArray())
         Assert.Equal(#2024-02-03#, source(1).DetailDate)
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceBelowTheMinimumAmount_IsDropped_AndItsRecordsAreLeftUninvoiced()
+        Dim tourKey = Guid.NewGuid()
+        For Each cleanDate In {"2024-02-01", "2024-02-02"}
+            TestDb.Execute("INSERT INTO [tblCleaned] ([Key], [AdrKey], [TourKey], [ContTypeKey], [CleanID], [NbrCleaned], [CleanDate], [CleanedOnly], [Invoiced], [Closed]) " &
+                           $"VALUES ('{Guid.NewGuid()}', '{AdrKey}', '{tourKey}', '{Guid.NewGuid()}', 'C', 1, '{cleanDate}', 1, 0, 0)")
+        Next
+        Dim app = Connected()
+        Dim source = New InvGenSource(New Api.ContainersCleaning.Cleaneds(DirectCast(app.ContainersCleaningManager, Api.ContainersCleaning.ContainersCleaningManager), "[Invoiced] = 0", ""), tourKey, Guid.Empty)
+        Dim docParam = app.InvoiceManager.DocParams.ItemByPk(ParamKey)
+        docParam.InvoiceMinAmount = 50D
+        ' As the run writes an invoice of 27.05 (one emptying at 25.00 and 8.1 % VAT) for both records.
+        Dim doc = app.InvoiceManager.CreateInvoice(docParam, #2024-03-01#, InvoiceRunType.Recyclable, AdrKey, Nothing, True)
+        Dim line = doc.DocDetails.AddNew()
+        line.LineType = LineType.Article
+        line.PartKey = PartKey
+        line.PartUnits = 1
+        For Each rec In source
+            rec.InvoiceRunNbr = 7
+            rec.InvoiceNbr = doc.GetNumber()
+            rec.Invoiced = True
+        Next
+
+        Assert.False(doc.TrySaveDocHdr(docParam, source, Nothing))
+
+        Assert.Equal(0L, Count("SELECT COUNT(*) FROM [tblDocHdr]"))
+        Assert.Equal(2, source.Count)
+        Assert.All(source, Sub(rec) Assert.False(rec.Invoiced OrElse rec.InvoiceNbr IsNot Nothing OrElse rec.InvoiceRunNbr.HasValue))
     End Sub
 
     <Fact>
