@@ -8,7 +8,7 @@ Imports Xunit
 ''' here: its Start shows WPF message boxes and prices on the WPF dispatcher, and its date filters
 ''' are SQL Server text; closing and re-opening save the documents through 079's number check,
 ''' which shows WPF message boxes too (so does deleting, whose documents pass the same check).
-''' The run's source (the cleanings in the order they become invoices), its price lists, the drop
+''' The run's sources (cleanings or weighings in the order they become invoices), its price lists, the drop
 ''' of an invoice below the minimum amount and the run summary are run here.
 ''' </summary>
 Public Class ApiInvoiceGeneratorTests
@@ -108,6 +108,26 @@ Public Class ApiInvoiceGeneratorTests
         Assert.Equal({charlie, bravo, bravo}, source.Select(Function(r) r.GrpAdrKey).ToArray())
         Assert.Equal({Api.Address.InvCollective.SingleInvoice, Api.Address.InvCollective.CollectiveBill}, source.Skip(1).Select(Function(r) r.InvoicePerCode).ToArray())
         Assert.Equal(#2024-02-03#, source(1).DetailDate)
+    End Sub
+
+    <Fact>
+    Public Sub WeighingRunSource_TakesTheArea_AndBillsTheContainersInvoiceAddress()
+        Dim bravo = Guid.NewGuid(), charlie = Guid.NewGuid(), m1 = Guid.NewGuid(), m2 = Guid.NewGuid()
+        TestDb.Execute($"INSERT INTO [tblAddresses] ([Key], [Name1], [AutoAdressNbr]) VALUES ('{bravo}', 'Bravo', 902), ('{charlie}', 'Charlie', 800)")
+        ' Container M1 stands at Bravo and is billed to Muster AG; M2 stands at and is billed to Charlie.
+        TestDb.Execute($"INSERT INTO [tblObjectItems] ([Key], [ObjectIDMan], [IsActiv], [PlaceAdrKey], [InvoiceAdrKey]) VALUES ('{m1}', 'M1', 1, '{bravo}', '{AdrKey}'), ('{m2}', 'M2', 1, '{charlie}', NULL)")
+        ' Container, area, waste type.
+        For Each w In {({m1, "A1", "KE"}), ({m2, "A1", "KE"}), ({m2, "B2", "KE"})}
+            TestDb.Execute("INSERT INTO [tblWasteData] ([Key], [ObjectItemKey], [AreaCode], [WasteType], [Date], [NetWheightRnd], [Invoiced], [Closed], [Deleted]) " &
+                           $"VALUES ('{Guid.NewGuid()}', '{w(0)}', '{w(1)}', '{w(2)}', '2024-02-01', 120, 0, 0, 0)")
+        Next
+        Dim weighings = New Api.Balance.WasteDatas(DirectCast(Connected().BalanceManager, Api.Balance.BalanceManager), "[Invoiced] = 0", "")
+
+        Dim source = New InvGenSource(weighings, Nothing, "a1", Nothing, Guid.Empty)
+
+        Assert.Equal({charlie, AdrKey}, source.Select(Function(r) r.InvAdrKey).ToArray())
+        Assert.Equal({charlie, bravo}, source.Select(Function(r) r.GrpAdrKey).ToArray())
+        Assert.Equal({120D, 120D}, source.Select(Function(r) r.Number).ToArray())
     End Sub
 
     <Fact>
