@@ -433,6 +433,19 @@ namespace Api
             return CheckGridEditable(type);
         }
 
+        /// <summary>
+        /// Drops the cached managers (after an import replaced the data); each is created again on
+        /// its next use.
+        /// </summary>
+        public void ResetManagers(bool dispose)
+        {
+            foreach (string name in new[] { "AddressManager", "AppSettingsManager", "BalanceManager", "BaseDataManager", "CarsPoolManager", "CashDeskManager", "ContainersCleaningManager", "CrmDmsManager", "DispositionManager", "FinancialManager", "InvoiceManager", "LicensingManager", "PartsManager", "PricingManager", "SecurityManager", "StationaryWeighingManager", "StatisticManager", "TechnicalDataManager" })
+            {
+                if (dispose) (this.GetManager<object>(name) as IDisposable)?.Dispose();
+                this.SetManager(name, null);
+            }
+        }
+
         public void SetDefaultStringSettings()
         {
             // Fallback font used when no text/RTF font is configured or the configured value is

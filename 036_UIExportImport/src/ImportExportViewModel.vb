@@ -304,7 +304,7 @@ Public Class ImportExportViewModel
 				If result = True Then
 
 					' zurücksetzen
-					Me._app.DS.ResetDS()
+					GallanixDataSet.GetInstance.ResetDS()
 					Me._app.ResetCollections(True)
 					Me._app.ResetManagers(True)
 
