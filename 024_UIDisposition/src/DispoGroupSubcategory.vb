@@ -22,7 +22,7 @@ Public Class DispoGroupSubcategory
             _Key = vehicle.Key
             _DisplayText = vehicle.Carname
         End If
-        _DispoGroupType = DispoGroupType.Vehicle
+        _DispoGroupType = DispoGroupType.Vehicles
     End Sub
 
     Public Sub New(type As DispoOrderType)
@@ -30,7 +30,7 @@ Public Class DispoGroupSubcategory
             _Key = type.Key
             _DisplayText = type.OrderTypeDesc
         End If
-        _DispoGroupType = DispoGroupType.Type
+        _DispoGroupType = DispoGroupType.DispoOrderTypes
     End Sub
 
     ''' <summary>
@@ -38,7 +38,7 @@ Public Class DispoGroupSubcategory
     ''' it is just N. It stays Nothing when there is no employee or no contact.
     ''' </summary>
     Public Sub New(driver As Driver)
-        _DispoGroupType = DispoGroupType.Driver
+        _DispoGroupType = DispoGroupType.Drivers
         If driver IsNot Nothing Then
             _Key = driver.Key
             Dim emp As Base.Employee = TryCast(driver.Emp, Base.Employee)

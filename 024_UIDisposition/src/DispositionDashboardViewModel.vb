@@ -486,7 +486,7 @@ Public Class DispositionDashboardViewModel
         Else
             Dim strFilter As String
             Select Case SelectedDispoGroupSubcategory.DispoGroupType
-                Case DispoGroupType.VehicleGroups
+                Case DispoGroupType.Vehicles
                     Dim docs = New DispoDocs(DispositionManager, True, Nothing)
 
                     strFilter = $"[VehiclesKey] = '{SelectedDispoGroupSubcategory.Key}'"
@@ -500,7 +500,7 @@ Public Class DispositionDashboardViewModel
 
                     lstEvents.AddRange(docs)
 
-                Case DispoGroupType.DriverGroups
+                Case DispoGroupType.Drivers
                     Dim docs = New DispoDocs(DispositionManager, True, Nothing)
                     strFilter = $"[DriversKey] = '{SelectedDispoGroupSubcategory.Key}'"
                     If SelectedDispoGroupSubcategory.Key = Guid.Empty Then
@@ -508,7 +508,7 @@ Public Class DispositionDashboardViewModel
                     End If
                     docs.Select(strFilter, "[WhichDateFrom], [WhichTimeFrom]")
                     lstEvents.AddRange(docs)
-                Case DispoGroupType.DispoOrderType
+                Case DispoGroupType.DispoOrderTypes
 
                     Dim docs = New DispoDocs(DispositionManager, True, Nothing)
                     strFilter = $"[DispoOrderTypeKey] = '{SelectedDispoGroupSubcategory.Key}'"
@@ -557,7 +557,7 @@ Public Class DispositionDashboardViewModel
             Select Case SelectedDispoGroup.InternalGroupCode
                 Case 100
                     Dim strFilter = "[Activ] = 1"
-                    lst.Add(New DispoGroupSubcategory(DispoGroupType.VehicleGroups, "Nicht zugeordnet"))
+                    lst.Add(New DispoGroupSubcategory(DispoGroupType.Vehicles, "Nicht zugeordnet"))
                     Dim vehs = New Vehicles(App.CarsPoolManager, True, Nothing)
                     vehs.Select(strFilter, "[Carname]")
                     For Each veh In vehs
@@ -566,7 +566,7 @@ Public Class DispositionDashboardViewModel
 
                 Case 200
                     Dim strFilter = "[Activ] = 1"
-                    lst.Add(New DispoGroupSubcategory(DispoGroupType.DriverGroups, "Nicht zugeordnet"))
+                    lst.Add(New DispoGroupSubcategory(DispoGroupType.Drivers, "Nicht zugeordnet"))
                     Dim driverList = New Drivers(App.CarsPoolManager, True, Nothing)
                     driverList.Select(strFilter)
                     For Each drv In driverList
@@ -575,7 +575,7 @@ Public Class DispositionDashboardViewModel
 
                 Case 300
 
-                    lst.Add(New DispoGroupSubcategory(DispoGroupType.DispoOrderType, "Nicht zugeordnet"))
+                    lst.Add(New DispoGroupSubcategory(DispoGroupType.DispoOrderTypes, "Nicht zugeordnet"))
                     For Each ordertype In DispositionManager.DispoOrderTypes
                         lst.Add(New DispoGroupSubcategory(ordertype))
                     Next
@@ -1045,7 +1045,7 @@ Public Class DispositionDashboardViewModel
         Dim defaultTodoType As Api.Disposition.TodoType = DispositionManager.TodoTypes.FirstOrDefault(Function(TodoTyp) TodoTyp.IsDefault = True)
         ' Only default priorities that apply to notes qualify. Without a match, the key stays as
         ' AddNew left it.
-        Dim defaultNotePrio As Api.CrmDms.NotePrio = App.CrmDmsManager.NotePrios.FirstOrDefault(Function(NotePrio) NotePrio.IsDefault AndAlso (NotePrio.NoteOrCrm.GetValueOrDefault = Api.CrmDms.PriorityType.Note OrElse NotePrio.NoteOrCrm.GetValueOrDefault = Api.CrmDms.PriorityType.NoteAndCRM))
+        Dim defaultNotePrio As Api.CrmDms.NotePrio = App.CrmDmsManager.NotePrios.FirstOrDefault(Function(NotePrio) NotePrio.IsDefault AndAlso (NotePrio.NoteOrCrm.GetValueOrDefault = Api.CrmDms.PriorityType.Note OrElse NotePrio.NoteOrCrm.GetValueOrDefault = Api.CrmDms.PriorityType.Both))
         If defaultTodoType IsNot Nothing Then newTodoNote.TodoTypeKey = defaultTodoType.Key
         If defaultNotePrio IsNot Nothing Then newTodoNote.NotePrioKey = defaultNotePrio.Key
 

@@ -13,7 +13,7 @@ Imports Ixtelix.Data.Windows.Tools
 
 Public Class ShortDispoCreationViewModel
     Inherits MainViewModel
-    Private _app As Application
+    Private _app As Api.Application
     Private _currentShortDisposition As DispoShort
     Private _objectManualAmount As Integer = 1
     Private _objectManualText As String
@@ -28,7 +28,7 @@ Public Class ShortDispoCreationViewModel
     Private _DeleteAddressInfoCommand As ICommand
 
 
-    Public Sub New(ByVal app As Application)
+    Public Sub New(ByVal app As Api.Application)
         MyBase.New(app.DispositionManager.DispoShorts)
 
         If app Is Nothing Then Throw New ArgumentNullException("app")
@@ -45,7 +45,7 @@ Public Class ShortDispoCreationViewModel
         ManageCurrentShortDispositionChanged()
     End Sub
 
-    Public ReadOnly Property App As Application
+    Public ReadOnly Property App As Api.Application
         Get
             Return _app
         End Get
@@ -67,7 +67,7 @@ Public Class ShortDispoCreationViewModel
             If CurrentShortDisposition Is Nothing Then Return True
 
             For Each detail As DispoShortDetail In CurrentShortDisposition.DispoShortDetails
-                If detail.EntryTypeKey = CType(EntryType.Object, Integer?) Then
+                If detail.EntryTypeKey = CType(Api.Disposition.EntryType.ObjectItem, Integer?) Then
                     If detail.DispoShortObjectKey = Guid.Empty Then
                         Return True
                     End If
@@ -86,7 +86,7 @@ Public Class ShortDispoCreationViewModel
             If CurrentShortDisposition Is Nothing Then Return True
 
             For Each detail As DispoShortDetail In CurrentShortDisposition.DispoShortDetails
-                If detail.EntryTypeKey = CType(EntryType.Part, Integer?) Then
+                If detail.EntryTypeKey = CType(Api.Disposition.EntryType.Article, Integer?) Then
                     If detail.DispoShortPartKey = Guid.Empty Then
                         Return True
                     End If
@@ -194,7 +194,7 @@ Public Class ShortDispoCreationViewModel
     ''' This removes only the first detail of this type with this key, and an empty key targets the
     ''' manual entry. With no disposition or no match, nothing happens.
     ''' </summary>
-    Friend Sub RemoveDispoShortDetail(ByVal lineType As EntryType, ByVal key As Guid)
+    Friend Sub RemoveDispoShortDetail(ByVal lineType As Api.Disposition.EntryType, ByVal key As Guid)
         If CurrentShortDisposition Is Nothing Then
             Return
         End If
@@ -203,12 +203,12 @@ Public Class ShortDispoCreationViewModel
             ' Details without an entry type never match.
             If detail.EntryTypeKey = lineType Then
                 Select Case lineType
-                    Case EntryType.Object
+                    Case Api.Disposition.EntryType.ObjectItem
                         If detail.DispoShortObjectKey = key Then
                             CurrentShortDisposition.DispoShortDetails.Remove(detail)
                             Return
                         End If
-                    Case EntryType.Part
+                    Case Api.Disposition.EntryType.Article
                         If detail.DispoShortPartKey = key Then
                             CurrentShortDisposition.DispoShortDetails.Remove(detail)
                             Return
@@ -218,7 +218,7 @@ Public Class ShortDispoCreationViewModel
         Next
     End Sub
 
-    Friend Sub CreatDispoShortDetail(ByVal lineType As EntryType, ByVal key As Guid,
+    Friend Sub CreatDispoShortDetail(ByVal lineType As Api.Disposition.EntryType, ByVal key As Guid,
                                      ByVal text As String, ByVal amount As Integer, ByVal isSingle As Boolean)
         If CurrentShortDisposition Is Nothing Then
             Return
@@ -227,16 +227,16 @@ Public Class ShortDispoCreationViewModel
         detail.EntryTypeKey = lineType
         detail.EntryText = text
         Select Case lineType
-            Case EntryType.Object
+            Case Api.Disposition.EntryType.ObjectItem
                 detail.DispoShortObjectKey = key
-            Case EntryType.Part
+            Case Api.Disposition.EntryType.Article
                 detail.DispoShortPartKey = key
         End Select
         detail.Amount = amount
 
         ' Entry types other than object and part are added without removing any other detail; only
         ' the read-only flags are refreshed.
-        If lineType <> EntryType.Part AndAlso lineType <> EntryType.Object Then
+        If lineType <> Api.Disposition.EntryType.Article AndAlso lineType <> Api.Disposition.EntryType.ObjectItem Then
             MyBase.OnPropertyChanged("IsObjectGridReadOnly")
             MyBase.OnPropertyChanged("IsPartGridReadOnly")
             Return
@@ -256,7 +256,7 @@ Public Class ShortDispoCreationViewModel
             For Each det In detailList
                 If det.EntryTypeKey = lineType Then
                     Select Case lineType
-                        Case EntryType.Object
+                        Case Api.Disposition.EntryType.ObjectItem
                             If det.DispoShortObjectKey <> key Then
                                 ' wenn ein anderes Teil dazugefügt wird soll Checkbox der vorhanden Objekte deaktiviert werden
                                 If det.DispoShortObject IsNot Nothing Then
@@ -264,7 +264,7 @@ Public Class ShortDispoCreationViewModel
                                 End If
                                 CurrentShortDisposition.DispoShortDetails.Remove(det)
                             End If
-                        Case EntryType.Part
+                        Case Api.Disposition.EntryType.Article
                             If det.DispoShortPartKey <> key Then
                                 ' wenn ein anderes Teil dazugefügt wird soll Checkbox der vorhanden Objekte deaktiviert werden
                                 If det.DispoShortPart IsNot Nothing Then
@@ -282,7 +282,7 @@ Public Class ShortDispoCreationViewModel
             For Each det In detailList
                 If det.EntryTypeKey = lineType Then
                     Select Case lineType
-                        Case EntryType.Object
+                        Case Api.Disposition.EntryType.ObjectItem
                             If det.DispoShortObjectKey <> key Then
                                 If det.DispoShortObject IsNot Nothing AndAlso det.DispoShortObject.IsSingle Then
                                     det.DispoShortObject.IsItemSelected = False
@@ -291,7 +291,7 @@ Public Class ShortDispoCreationViewModel
                                     CurrentShortDisposition.DispoShortDetails.Remove(det)
                                 End If
                             End If
-                        Case EntryType.Part
+                        Case Api.Disposition.EntryType.Article
                             If det.DispoShortPartKey <> key Then
                                 If det.DispoShortPart IsNot Nothing AndAlso det.DispoShortPart.IsSingle Then
                                     det.DispoShortPart.IsItemSelected = False
@@ -308,7 +308,7 @@ Public Class ShortDispoCreationViewModel
         MyBase.OnPropertyChanged("IsPartGridReadOnly")
     End Sub
 
-    Friend Sub ManageManualTextChanged(ByVal lineType As EntryType, ByVal text As String, ByVal amount As Integer)
+    Friend Sub ManageManualTextChanged(ByVal lineType As Api.Disposition.EntryType, ByVal text As String, ByVal amount As Integer)
         If CurrentShortDisposition Is Nothing Then
             Return
         End If
@@ -321,12 +321,12 @@ Public Class ShortDispoCreationViewModel
         ' with the current amount and replaces all other details of this type.
         For Each detail In CurrentShortDisposition.DispoShortDetails
             Select Case lineType
-                Case EntryType.Object
+                Case Api.Disposition.EntryType.ObjectItem
                     If detail.EntryTypeKey = 1 AndAlso detail.DispoShortObjectKey = Guid.Empty Then
                         detail.EntryText = text
                         Return
                     End If
-                Case EntryType.Part
+                Case Api.Disposition.EntryType.Article
                     If detail.EntryTypeKey = 2 AndAlso detail.DispoShortPartKey = Guid.Empty Then
                         detail.EntryText = text
                         Return
@@ -340,18 +340,18 @@ Public Class ShortDispoCreationViewModel
     ''' Only an existing manual detail is updated. Without manual text, the amount stays in the
     ''' field and is used once text is entered.
     ''' </summary>
-    Friend Sub ManageManualAmountChanged(ByVal lineType As EntryType, ByVal amount As Integer)
+    Friend Sub ManageManualAmountChanged(ByVal lineType As Api.Disposition.EntryType, ByVal amount As Integer)
         If CurrentShortDisposition Is Nothing Then
             Return
         End If
         For Each detail In CurrentShortDisposition.DispoShortDetails
             Select Case lineType
-                Case EntryType.Object
+                Case Api.Disposition.EntryType.ObjectItem
                     If detail.EntryTypeKey = 1 AndAlso detail.DispoShortObjectKey = Guid.Empty Then
                         detail.Amount = amount
                         Return
                     End If
-                Case EntryType.Part
+                Case Api.Disposition.EntryType.Article
                     If detail.EntryTypeKey = 2 AndAlso detail.DispoShortPartKey = Guid.Empty Then
                         detail.Amount = amount
                         Return
@@ -381,7 +381,7 @@ Public Class ShortDispoCreationViewModel
         If CurrentShortDisposition IsNot Nothing Then
             For Each detail In CurrentShortDisposition.DispoShortDetails
                 Select Case detail.EntryTypeKey
-                    Case EntryType.Object
+                    Case Api.Disposition.EntryType.ObjectItem
                         ' A detail with an empty key is the manual entry, and its text and amount
                         ' go to the manual fields. A missing amount shows as 0.
                         If detail.DispoShortObjectKey = Guid.Empty Then
@@ -392,7 +392,7 @@ Public Class ShortDispoCreationViewModel
                             detail.DispoShortObject.ItemAmount = detail.Amount.GetValueOrDefault()
                         End If
 
-                    Case EntryType.Part
+                    Case Api.Disposition.EntryType.Article
                         If detail.DispoShortPartKey = Guid.Empty Then
                             PartManualText = detail.EntryText
                             PartManualAmount = detail.Amount.GetValueOrDefault()
@@ -583,9 +583,9 @@ Public Class ShortDispoCreationViewModel
         Select Case e.PropertyName
             Case "IsItemSelected"
                 If part.IsItemSelected Then
-                    CreatDispoShortDetail(EntryType.Part, part.Key, part.Text, part.ItemAmount, part.IsSingle)
+                    CreatDispoShortDetail(Api.Disposition.EntryType.Article, part.Key, part.Text, part.ItemAmount, part.IsSingle)
                 Else
-                    RemoveDispoShortDetail(EntryType.Part, part.Key)
+                    RemoveDispoShortDetail(Api.Disposition.EntryType.Article, part.Key)
                 End If
             ' Only a ticked part has a detail, and the amount goes to the first detail with the
             ' part's key.
@@ -613,9 +613,9 @@ Public Class ShortDispoCreationViewModel
         Select Case e.PropertyName
             Case "IsItemSelected"
                 If obj.IsItemSelected Then
-                    CreatDispoShortDetail(EntryType.Object, obj.Key, obj.Text, obj.ItemAmount, obj.IsSingle)
+                    CreatDispoShortDetail(Api.Disposition.EntryType.ObjectItem, obj.Key, obj.Text, obj.ItemAmount, obj.IsSingle)
                 Else
-                    RemoveDispoShortDetail(EntryType.Object, obj.Key)
+                    RemoveDispoShortDetail(Api.Disposition.EntryType.ObjectItem, obj.Key)
                 End If
             ' Only a ticked object has a detail, and the amount goes to the first detail with the
             ' object's key.
@@ -736,26 +736,26 @@ Public Class ShortDispoCreationViewModel
                 If _isCurrentShortDispoBeingChanged Then
                     Exit Select
                 End If
-                ManageManualTextChanged(EntryType.Object, ObjectManualText, ObjectManualAmount)
+                ManageManualTextChanged(Api.Disposition.EntryType.ObjectItem, ObjectManualText, ObjectManualAmount)
                 MyBase.OnPropertyChanged("IsObjectGridReadOnly")
                 MyBase.OnPropertyChanged("IsPartGridReadOnly")
             Case "PartManualText"
                 If _isCurrentShortDispoBeingChanged Then
                     Exit Select
                 End If
-                ManageManualTextChanged(EntryType.Part, PartManualText, PartManualAmount)
+                ManageManualTextChanged(Api.Disposition.EntryType.Article, PartManualText, PartManualAmount)
                 MyBase.OnPropertyChanged("IsObjectGridReadOnly")
                 MyBase.OnPropertyChanged("IsPartGridReadOnly")
             Case "ObjectManualAmount"
                 If _isCurrentShortDispoBeingChanged Then
                     Exit Select
                 End If
-                ManageManualAmountChanged(EntryType.Object, ObjectManualAmount)
+                ManageManualAmountChanged(Api.Disposition.EntryType.ObjectItem, ObjectManualAmount)
             Case "PartManualAmount"
                 If _isCurrentShortDispoBeingChanged Then
                     Exit Select
                 End If
-                ManageManualAmountChanged(EntryType.Part, PartManualAmount)
+                ManageManualAmountChanged(Api.Disposition.EntryType.Article, PartManualAmount)
         End Select
         ' The base notification is raised for every property, after the handling above.
         MyBase.OnPropertyChanged(propertyName)

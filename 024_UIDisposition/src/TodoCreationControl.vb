@@ -39,7 +39,7 @@ Public Class TodoCreationControl
         If notePrio IsNot Nothing Then
             ' Only priorities marked Note or NoteAndCrm are offered. A null NoteOrCrm is compared
             ' as the enum's zero value.
-            e.Accepted = notePrio.NoteOrCrm.GetValueOrDefault = PriorityType.Note OrElse notePrio.NoteOrCrm.GetValueOrDefault = PriorityType.NoteAndCrm
+            e.Accepted = notePrio.NoteOrCrm.GetValueOrDefault = PriorityType.Note OrElse notePrio.NoteOrCrm.GetValueOrDefault = PriorityType.Both
         Else
             ' Items that are not NotePrio are always hidden.
             e.Accepted = False
