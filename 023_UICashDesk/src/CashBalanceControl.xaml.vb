@@ -25,8 +25,8 @@ Partial Public Class CashBalanceControl
     End Property
     Private Sub CashBalanceControl_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' Set up on Loaded, so both text boxes accept decimal input only.
-        AssignValidation(txbInitial, TxbValidationType.Decimal)
-        AssignValidation(txbCashWithdraw, TxbValidationType.Decimal)
+        AssignValidation(txbInitial, TxbValidationType.ValidateOnlyNumbersStr)
+        AssignValidation(txbCashWithdraw, TxbValidationType.ValidateOnlyNumbersStr)
     End Sub
 
     Private Sub txbInitial_LostFocus(sender As Object, e As RoutedEventArgs) Handles txbInitial.LostFocus

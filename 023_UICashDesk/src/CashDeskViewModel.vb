@@ -1846,7 +1846,7 @@ Partial Public Class CashDeskViewModel
             If part.Part IsNot Nothing Then
                 newJournalDetail.PartKey = part.Part.Key
                 If part.Part.SalesUnit IsNot Nothing Then
-                    newJournalDetail.UnitCode = part.Part.SalesUnit.UCode
+                    newJournalDetail.UnitCode = CType(part.Part.SalesUnit, Api.Base.Unit).UCode
                 End If
             End If
             newJournalDetail.RetailPrice = part.RetailPrice
@@ -2107,7 +2107,7 @@ Partial Public Class CashDeskViewModel
         If part Is Nothing Then Return weight
         If part.SalesUnit Is Nothing Then Return weight
 
-        Select Case part.SalesUnit.UCode
+        Select Case CType(part.SalesUnit, Api.Base.Unit).UCode
             Case "kg" : Return weight
             Case "gr" : Return weight * 1000
             Case "t" ' gleich einer Tonne 

@@ -128,7 +128,7 @@ Public Module CashDeviceHelper
 
         ' Frees every register tied to this machine name, so afterwards only newCashDev points
         ' here.
-        For Each device In newCashDev.Manager.CashDevices.Where(Function(dev) String.Equals(dev.UsedOnDevice, Environment.MachineName))
+        For Each device As CashDevice In newCashDev.Manager.CashDevices.Where(Function(dev) String.Equals(dev.UsedOnDevice, Environment.MachineName))
             device.UsedOnDevice = String.Empty
             device.Save(False)
         Next

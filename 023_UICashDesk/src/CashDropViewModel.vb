@@ -210,7 +210,7 @@ Public Class CashDropViewModel
         End If
 
         ' Invoice Manager
-        Dim printerSetting As Drawing.Printing.PrinterSettings = App.InvoiceManager.PrintDefsUsers.Find(CashDevice.CDevicePrinterKey.GetValueOrDefault)
+        Dim printerSetting As System.Drawing.Printing.PrinterSettings = App.InvoiceManager.PrintDefsUsers.Find(CashDevice.CDevicePrinterKey.GetValueOrDefault)
 
         ' Printer Vorhanden?
         If printerSetting Is Nothing Then

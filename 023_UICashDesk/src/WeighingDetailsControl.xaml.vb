@@ -23,8 +23,8 @@ Partial Public Class WeighingDetailsControl
 
         SetTimer()
 
-        Common.TextBoxValidations.AssignValidation(txbBrutto, Common.TextBoxValidations.TxbValidationType.Quantity)
-        Common.TextBoxValidations.AssignValidation(txbNetto, Common.TextBoxValidations.TxbValidationType.Quantity)
+        Common.TextBoxValidations.AssignValidation(txbBrutto, Common.TextBoxValidations.TxbValidationType.ValidateOnlyNumbersSng)
+        Common.TextBoxValidations.AssignValidation(txbNetto, Common.TextBoxValidations.TxbValidationType.ValidateOnlyNumbersSng)
 
     End Sub
 
