@@ -68,9 +68,9 @@ Public Module CashDeviceHelper
     End Function
 
     Friend Sub SaveIdToRegisrty(id As String, regValueName As String)
-        Using regKey = Registry.CurrentUser.OpenSubKey(regKeyName, writable:=False)
+        Using regKey = Registry.CurrentUser.CreateSubKey(regKeyName)
             If regKey Is Nothing Then Return
-            ' The key is opened read-only and used only for its full name. Registry.SetValue then
+            ' The key, created when missing, is used only for its full name. Registry.SetValue then
             ' writes by path.
             Microsoft.Win32.Registry.SetValue(regKey.Name, regValueName, id, RegistryValueKind.String)
         End Using
