@@ -12,11 +12,8 @@ Public Class ApiCarsPoolTests
     Public Sub New()
         If Not tablesCreated Then
             ' With the tables that refer to drivers (checked before a driver is deleted).
-            TestDb.CreateTables(TestDb.Schema.ActiveTables.Where(Function(t) {"tblDrivers", "tblDriverGroups", "tblDriverStat", "tblDriverQuali", "tblVehicles", "tblCarTypes"}.Contains(t.Name) OrElse
+            TestDb.CreateTables(TestDb.Schema.ActiveTables.Where(Function(t) {"tblDrivers", "tblDriverGroups", "tblDriverStat", "tblDriverQuali", "tblVehicles", "tblCarTypes", "tblCarStatus"}.Contains(t.Name) OrElse
                 t.Relations.Any(Function(r) r.PkTable IsNot Nothing AndAlso r.PkTable.Name = "tblDrivers")).Select(Function(t) t.Name).ToArray())
-            ' tblCarStatus is not in the schema file yet: the same columns as tblDriverStat.
-            TestDb.Execute("DROP TABLE IF EXISTS [tblCarStatus]")
-            TestDb.Execute(TestDb.CreateTableSql(TestDb.Schema.Tables.Find("tblDriverStat")).Replace("[tblDriverStat]", "[tblCarStatus]"))
             tablesCreated = True
         End If
         If DS.ConnectionString <> TestDb.ConnStr Then Assert.True(New CarsPoolManager(Nothing).SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
@@ -86,7 +83,7 @@ Public Class ApiCarsPoolTests
         Assert.Equal("Im Einsatz", read.Status.ToString())
     End Sub
 
-    <Fact(Skip:="Waits for the schema: FK_tblDriverToDriverquali_DriverKey with DependencyDataAction=DeleteWithWarnings")>
+    <Fact>
     Public Sub DeletingADriver_RemovesItsQualificationLinks()
         Dim mgr As New CarsPoolManager(Nothing)
         Dim drv = NewDriver(mgr, NewQuali(mgr, "Stapler"))

@@ -10,7 +10,7 @@ Public Class ApiStatisticTests
 
     Public Sub New()
         If Not tablesCreated Then
-            TestDb.CreateTables("tblRecStatisticDevice", "tblRecyclingStatistic", "tblAddresses")
+            TestDb.CreateTables("tblRecStatisticDevice", "tblRecyclingStatistic", "tblAddresses", "tblContacts")
             tablesCreated = True
         End If
         If DS.ConnectionString <> TestDb.ConnStr Then Assert.True(New StatisticManager(Nothing).SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
@@ -35,7 +35,7 @@ Public Class ApiStatisticTests
         Assert.Null(New StatisticManager(Nothing).RecStatisticDevices.FindOnCurrentDevice())
     End Sub
 
-    <Fact(Skip:="Waits for 047: a row loaded from the database takes the values its constructor sets (DataRowObject.Attach)")>
+    <Fact>
     Public Sub LoadedKiosk_KeepsItsStoredSettings_NotTheDefaultsOfANewOne()
         Dim dev As RecStatisticDevice = New StatisticManager(Nothing).RecStatisticDevices.AddNew()
         dev.TimerPopUpEnd = 9
