@@ -67,7 +67,7 @@ Public Class DriversViewModel
         If CurrentDriver IsNot Nothing Then
             ' The selected driver's key goes to the report variables so reports use it. With no
             ' selection the previous key stays.
-            CarsPoolManager.Application.ReportServer.Variables.Update(RptVariables.driverKey, CurrentDriver.Key)
+            CarsPoolManager.Application.ReportServer.Variables.Update(RptVariables.ActDriver, CurrentDriver.Key)
         End If
     End Sub
 

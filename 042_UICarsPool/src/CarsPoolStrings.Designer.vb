@@ -71,4 +71,154 @@ Public Class CarsPoolStrings
             Return ResourceManager.GetString("VehiclesWindowTitle", resourceCulture)
         End Get
     End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleRegNr() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleRegNr", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleNrRadio() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleNrRadio", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleNrIntern() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleNrIntern", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehiclePayDate() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehiclePayDate", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleRegisterDate() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleRegisterDate", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleAccKey() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleAccKey", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleCostCenterKey() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleCostCenterKey", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleProfitCenterKey() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleProfitCenterKey", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleInsuranceNr() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleInsuranceNr", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleNextCheck() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleNextCheck", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleLastCheck() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleLastCheck", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleDriverKey() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleDriverKey", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleTopConst() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleTopConst", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehiclePS() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehiclePS", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleMaxPas() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleMaxPas", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleFzTypeCode() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleFzTypeCode", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleFzStatusCode() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleFzStatusCode", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleChasisNr() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleChasisNr", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleTare() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleTare", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleTotalWeight() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleTotalWeight", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleTotalTrainWeight() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleTotalTrainWeight", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehiclePayloadWeight() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehiclePayloadWeight", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleLastInspDate() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleLastInspDate", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleLastInspReport() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleLastInspReport", resourceCulture)
+        End Get
+    End Property
+    
+    Public Shared ReadOnly Property LblTextVehicleFormDesc() As String
+        Get
+            Return ResourceManager.GetString("LblTextVehicleFormDesc", resourceCulture)
+        End Get
+    End Property
 End Class

@@ -18,7 +18,7 @@ Partial Public Class DriversMainControl
         ' Skipped when nothing or a non-Driver is current, so the report variable keeps the
         ' previous driver's key.
         If current IsNot Nothing Then
-            current.Manager.Application.ReportServer.Variables.Update(RptVariables.DriverKey, current.Key)
+            current.Manager.Application.ReportServer.Variables.Update(RptVariables.ActDriver, current.Key)
         End If
     End Sub
 

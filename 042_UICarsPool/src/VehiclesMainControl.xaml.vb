@@ -23,7 +23,7 @@ Partial Public Class VehiclesMainControl
 		Dim vehicle As Api.CarsPool.Vehicle = DirectCast(Me.Current, Api.CarsPool.Vehicle)
 		' With no current vehicle, the report variable keeps the last key stored.
 		If vehicle Is Nothing Then Exit Sub
-		vehicle.Manager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ключ_кола, vehicle.Key)
+		vehicle.Manager.Application.ReportServer.Variables.Update(Ixtelix.ReportServer.Api.RptVariables.ActCar, vehicle.Key)
 	End Sub
 
 #End Region
