@@ -62,18 +62,18 @@ Public Class RecStatisticDetailsControl
             Sub()
                 If Me.StatisticViewModel IsNot Nothing Then
                     If btnRestartTimerInc.IsPressed Then
-                        ' An unset value is passed as its type's default.
-                        Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart.GetValueOrDefault())
+                        ' The device's property itself is passed, so the step lands in it; unset counts as 0.
+                        Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart)
                     ElseIf btnRestartTimerDec.IsPressed Then
-                        Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart.GetValueOrDefault())
+                        Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart)
                     ElseIf btnTimerPopUpEndInc.IsPressed Then
-                        Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd.GetValueOrDefault())
+                        Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd)
                     ElseIf btnTimerPopUpEndDec.IsPressed Then
-                        Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd.GetValueOrDefault())
+                        Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd)
                     ElseIf btnSmileyTimerInc.IsPressed Then
-                        Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer.GetValueOrDefault())
+                        Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer)
                     ElseIf btnSmileyTimerDec.IsPressed Then
-                        Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer.GetValueOrDefault())
+                        Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer)
                     End If
                 End If
             End Sub))
@@ -94,7 +94,7 @@ Public Class RecStatisticDetailsControl
         ' Only a release before the first tick applies the one-click step here. That means a press
         ' shorter than 250 ms.
         If Not timeEventHandled AndAlso Me.StatisticViewModel IsNot Nothing AndAlso Me.StatisticViewModel.RecStatisticDevice IsNot Nothing Then
-            Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart.GetValueOrDefault())
+            Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart)
         End If
         ' Cleared on every release so the next press starts out as a single click again.
         timeEventHandled = False
@@ -107,7 +107,7 @@ Public Class RecStatisticDetailsControl
     Private Sub btnRestartTimerDec_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles btnRestartTimerDec.PreviewMouseLeftButtonUp
         aTimer.Enabled = False
         If Not timeEventHandled AndAlso Me.StatisticViewModel IsNot Nothing AndAlso Me.StatisticViewModel.RecStatisticDevice IsNot Nothing Then
-            Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart.GetValueOrDefault())
+            Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerSC2Restart)
         End If
         timeEventHandled = False
     End Sub
@@ -119,7 +119,7 @@ Public Class RecStatisticDetailsControl
     Private Sub btnTimerPopUpEndInc_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles btnTimerPopUpEndInc.PreviewMouseLeftButtonUp
         aTimer.Enabled = False
         If Not timeEventHandled AndAlso Me.StatisticViewModel IsNot Nothing AndAlso Me.StatisticViewModel.RecStatisticDevice IsNot Nothing Then
-            Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd.GetValueOrDefault())
+            Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd)
         End If
         timeEventHandled = False
     End Sub
@@ -131,7 +131,7 @@ Public Class RecStatisticDetailsControl
     Private Sub btnTimerPopUpEndDec_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles btnTimerPopUpEndDec.PreviewMouseLeftButtonUp
         aTimer.Enabled = False
         If Not timeEventHandled AndAlso Me.StatisticViewModel IsNot Nothing AndAlso Me.StatisticViewModel.RecStatisticDevice IsNot Nothing Then
-            Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd.GetValueOrDefault())
+            Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.TimerPopUpEnd)
         End If
         timeEventHandled = False
     End Sub
@@ -143,7 +143,7 @@ Public Class RecStatisticDetailsControl
     Private Sub btnSmileyTimerInc_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles btnSmileyTimerInc.PreviewMouseLeftButtonUp
         aTimer.Enabled = False
         If Not timeEventHandled AndAlso Me.StatisticViewModel IsNot Nothing AndAlso Me.StatisticViewModel.RecStatisticDevice IsNot Nothing Then
-            Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer.GetValueOrDefault())
+            Me.StatisticViewModel.IncreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer)
         End If
         timeEventHandled = False
     End Sub
@@ -155,7 +155,7 @@ Public Class RecStatisticDetailsControl
     Private Sub btnSmileyTimerDec_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles btnSmileyTimerDec.PreviewMouseLeftButtonUp
         aTimer.Enabled = False
         If Not timeEventHandled AndAlso Me.StatisticViewModel IsNot Nothing AndAlso Me.StatisticViewModel.RecStatisticDevice IsNot Nothing Then
-            Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer.GetValueOrDefault())
+            Me.StatisticViewModel.DecreaseTimer(Me.StatisticViewModel.RecStatisticDevice.SmileyTimer)
         End If
         timeEventHandled = False
     End Sub
