@@ -56,14 +56,14 @@ Public Module ConnStrExtensions
         
     Public Function GetProviderFromRegistry() As ProviderName
 		Using key As RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(constAppRegKeyPath)
-			Dim result As ProviderName = ProviderName.Undefined
+			Dim result As ProviderName = ProviderName.None
 			If key IsNot Nothing Then
 				' Case is ignored; a missing value reads as Sql, and an unparsable one as
-				' Undefined.
+				' None.
 				If [Enum].TryParse(Of ProviderName)(CStr(key.GetValue(constProviderValueName, ProviderName.Sql.ToString)), True, result) Then Return result
-				Return ProviderName.Undefined
+				Return ProviderName.None
 			End If
-			' A missing key gives Undefined, not the Sql default.
+			' A missing key gives None, not the Sql default.
 			My.Computer.Registry.CurrentUser.CreateSubKey(constAppRegKeyPath)
 			Return result
 		End Using
@@ -72,8 +72,8 @@ Public Module ConnStrExtensions
     Public Sub SetProviderToRegistry(ByVal provider As ProviderName)
 		Using key As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
 			If key IsNot Nothing Then
-				' After the value is deleted, the next read returns Sql, not Undefined.
-				If provider = Core.ProviderName.Undefined Then 
+				' After the value is deleted, the next read returns Sql, not None.
+				If provider = Core.ProviderName.None Then 
                     key.DeleteValue(constProviderValueName, False)
                 Else 
                     key.SetValue(constProviderValueName, provider.ToString)
