@@ -10,7 +10,10 @@ Public Class UICarsPoolTests
         TestDb.CreateTables("tblDrivers", "tblDriverToDriverquali")
         Dim app As New Api.Application()
         Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
-        ' The report server reads its variables from its database; here the one for the driver.
+        ' The program's start connects the report server to the same database; its variables
+        ' come from there, here the one for the driver.
+        RepSrvTestDb.NewManager()
+        Assert.True(app.ReportServer.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
         app.ReportServer.Variables("@ActDriver") = Nothing
         Dim vm As New DriversViewModel(app)
 
