@@ -5,6 +5,7 @@ Imports Ixtelix.Data.Core
 Imports Xunit
 
 Public Class UIBaseDataTests
+    Implements IDisposable
 
     Private Shared tablesCreated As Boolean
 
@@ -25,6 +26,12 @@ Public Class UIBaseDataTests
         End If
         Assert.True(App.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
         App.CompanyNr = 1
+    End Sub
+
+    ' The data set is shared: the other tests work in company 0.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        App.FinYearNr = 0
+        App.CompanyNr = 0
     End Sub
 
     ''' <summary>
