@@ -175,6 +175,8 @@ Public Class ApiInvoiceTests
         TestDb.Execute($"INSERT INTO [tblWasteData] ([Key], [Invoiced], [Closed], [InvoiceNbr], [InvoiceRunNbr]) VALUES ('{Guid.NewGuid()}', 1, 1, '5001', 7), ('{Guid.NewGuid()}', 1, 1, '5099', 7)")
         TestDb.Execute($"UPDATE [tblObjectItems] SET [IdentPriceCharged] = 1, [IdentDocHdrNbr] = '5001'")
 
+        ' The invoice screen asks first (DataUIHelper.DeleteWithMsg): the lines go with the document.
+        Assert.True(Ixtelix.Data.CanDeleteDependencyDataHelper.CanDeleteDependencyData(doc).CanDelete)
         ' As an invoice run deletes its documents.
         Assert.True(doc.Delete())
         Assert.True(doc.Save())
@@ -204,6 +206,15 @@ Public Class ApiInvoiceTests
         Assert.True(mgr.DocParams.Save())
         Assert.Equal(2L, Count("SELECT COUNT(*) FROM [tblDocParams]"))
         Assert.Equal(1L, Count("SELECT COUNT(*) FROM [tblDocParams] WHERE [IsDefaultParam] = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub MailText_RtfOfTheDocTypeBecomesTheHtmlBody_AddressListsAreChecked()
+        Dim rtf = "{\rtf1\ansi\deff0{\fonttbl{\f0 Calibri;}}{\*\generator Riched20;}\uc1\pard\f0 Guten Tag\par Rechnung f\'fcr M\u228?rz & <A>\par}"
+        Assert.Equal("<html><body>Guten Tag<br />Rechnung f&#252;r M&#228;rz &amp; &lt;A&gt;</body></html>", Ixtelix.EMailUtility.EmailManager.RtfToHtml(rtf))
+        Assert.True(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid({"a@x.ch", " b@y.ch", ""}))
+        Assert.False(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid({"a@x.ch", "b@y"}))
+        Assert.False(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid("a b@x.ch"))
     End Sub
 
     Private Shared Function Count(sql As String) As Long
