@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Mail
 Imports System.Text
+Imports Ixtelix.Windows.Tools
 
 Namespace Global.Ixtelix.EMailUtility
 
@@ -83,98 +84,9 @@ Namespace Global.Ixtelix.EMailUtility
         ''' breaks become &lt;br /&gt;, special characters are encoded; formatting is dropped.
         ''' </summary>
         Public Shared Function RtfToHtml(rtf As String) As String
-            Dim plain As String = If(rtf IsNot Nothing AndAlso rtf.TrimStart().StartsWith("{\rtf"), RtfToText(rtf), If(rtf, ""))
+            Dim plain As String = If(rtf, "").RtfToPlainText()
             Dim lines = plain.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(ControlChars.Lf)
             Return "<html><body>" & String.Join("<br />", lines.Select(Function(l) WebUtility.HtmlEncode(l))) & "</body></html>"
-        End Function
-
-        Private Shared ReadOnly SkippedDestinations As New HashSet(Of String) From {
-            "fonttbl", "colortbl", "stylesheet", "info", "pict", "header", "footer", "object", "themedata",
-            "colorschememapping", "datastore", "latentstyles", "listtable", "listoverridetable",
-            "rsidtbl", "generator", "xmlnstbl", "filetbl", "revtbl", "fldinst"}
-
-        ''' <summary>The text of an RTF document: groups such as the font table are left out.</summary>
-        Private Shared Function RtfToText(rtf As String) As String
-            Dim text As New StringBuilder()
-            Dim skipStack As New Stack(Of Boolean)
-            Dim skip As Boolean = False
-            Dim skipChars As Integer = 0
-            Dim uc As Integer = 1
-            Dim ansi As Encoding = Encoding.GetEncoding(1252)
-            Dim i As Integer = 0
-            While i < rtf.Length
-                Dim c As Char = rtf(i)
-                i += 1
-                Select Case c
-                    Case "{"c
-                        skipStack.Push(skip)
-                    Case "}"c
-                        If skipStack.Count > 0 Then skip = skipStack.Pop()
-                    Case ControlChars.Cr, ControlChars.Lf
-                    Case "\"c
-                        If i >= rtf.Length Then Exit While
-                        Dim n As Char = rtf(i)
-                        If Char.IsLetter(n) Then
-                            Dim start As Integer = i
-                            While i < rtf.Length AndAlso Char.IsLetter(rtf(i))
-                                i += 1
-                            End While
-                            Dim word As String = rtf.Substring(start, i - start)
-                            Dim numStart As Integer = i
-                            If i < rtf.Length AndAlso rtf(i) = "-"c Then i += 1
-                            While i < rtf.Length AndAlso Char.IsDigit(rtf(i))
-                                i += 1
-                            End While
-                            Dim param As Integer
-                            Dim hasParam As Boolean = Integer.TryParse(rtf.Substring(numStart, i - numStart), param)
-                            If i < rtf.Length AndAlso rtf(i) = " "c Then i += 1
-                            If SkippedDestinations.Contains(word) Then
-                                skip = True
-                            ElseIf skip Then
-                            ElseIf skipChars > 0 Then
-                                skipChars -= 1
-                            ElseIf word = "par" OrElse word = "line" Then
-                                text.Append(vbLf)
-                            ElseIf word = "tab" Then
-                                text.Append(vbTab)
-                            ElseIf word = "uc" AndAlso hasParam Then
-                                uc = param
-                            ElseIf word = "u" AndAlso hasParam Then
-                                text.Append(ChrW(If(param < 0, param + 65536, param)))
-                                skipChars = uc
-                            End If
-                        Else
-                            i += 1
-                            Select Case n
-                                Case "*"c
-                                    skip = True
-                                Case "'"c
-                                    Dim hex As String = rtf.Substring(i, Math.Min(2, rtf.Length - i))
-                                    i += hex.Length
-                                    If skip Then
-                                    ElseIf skipChars > 0 Then
-                                        skipChars -= 1
-                                    Else
-                                        text.Append(ansi.GetString({Convert.ToByte(hex, 16)}))
-                                    End If
-                                Case "~"c
-                                    If Not skip Then text.Append(ChrW(160))
-                                Case ControlChars.Cr, ControlChars.Lf
-                                    If Not skip Then text.Append(vbLf)
-                                Case "\"c, "{"c, "}"c
-                                    If Not skip Then text.Append(n)
-                            End Select
-                        End If
-                    Case Else
-                        If skip Then
-                        ElseIf skipChars > 0 Then
-                            skipChars -= 1
-                        Else
-                            text.Append(c)
-                        End If
-                End Select
-            End While
-            Return text.ToString().TrimEnd(ControlChars.Lf)
         End Function
 
     End Class
