@@ -32,7 +32,7 @@ Partial Public Class Application
         ' #74 RälsReport: StyleTemplate nicht in Registry speichern, damit je App. eigener gewählt wird
         ReportServerManager.DoNotStoreInRegistry = True
 
-        ReportServerManager.StyleTemplateNr = TemplateName.DinaGallanixTemplate
+        ReportServerManager.StyleTemplateNr = TemplateName.Modern
     End Sub
 
 #End Region '"Constructor"
@@ -69,7 +69,7 @@ Partial Public Class Application
         Dim prov As ProviderName = GallanixProvider
         ' With no stored connection string the user is asked for one; cancelling exits with code
         ' 1.
-        Dim connStr As String = GetConnStrFromRegistry()
+        Dim connStr As String = Global.Gallanix.Dal.ConnStrExtensions.GetConnStrFromRegistry()
 
         If String.IsNullOrWhiteSpace(connStr) Then
             If Not UIHelper.TryGetDataConnectionStringFromUser(prov, connStr) Then
@@ -78,8 +78,8 @@ Partial Public Class Application
             Else
                 ' Provider and string are saved before they are tested; a string that fails is
                 ' replaced through the retry loop below.
-                SetProviderToRegistry(prov)
-                SetConnStrToRegistry(connStr)
+                Global.Gallanix.Dal.ConnStrExtensions.SetProviderToRegistry(prov)
+                Global.Gallanix.Dal.ConnStrExtensions.SetConnStrToRegistry(connStr)
             End If
         End If
 
@@ -96,8 +96,8 @@ Partial Public Class Application
                     Shutdown(1)
                     Return
                 Else
-                    SetProviderToRegistry(prov)
-                    SetConnStrToRegistry(connStr)
+                    Global.Gallanix.Dal.ConnStrExtensions.SetProviderToRegistry(prov)
+                    Global.Gallanix.Dal.ConnStrExtensions.SetConnStrToRegistry(connStr)
                 End If
             End If
         Loop While Not connOk
@@ -107,6 +107,7 @@ Partial Public Class Application
 
         ' Controls
         AppMain = MainApp.Instance.Application
+        AppMain.SetWinService(WinService.Instance)
 
         If Not AppMain.LicensingManager.CheckLicense() Then
             ' Falls Lizenzdatei problematisch, zeige Meldung und schließe app.
@@ -171,7 +172,7 @@ Partial Public Class Application
         ' CheckArguments returns False only when no arguments were given; only then is the logon
         ' entry written and the main window shown.
         If Not CheckArguments(e.Args) Then
-            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.AppLogon, True,
+            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.Normal, True,
                                                           MainApp.Instance.UMManager.LoggedUser?.Login,
                                                           CInt(AppMain.LicensingManager.LicReaderManager.License?.APPCode),
                                                           "")

@@ -15,6 +15,7 @@ Public Class FavouritesControl
                     ' Matched by x:Name; a favourite key with no such button shows nothing.
                     If btn IsNot Nothing AndAlso btn.Name = favorite.MenuItemKey Then
                         btn.Visibility = Visibility.Visible
+                        btn.Content = favorite.MenuItemName
                         ' The nearest earlier TextBlock counts as the group heading, so headings
                         ' must sit before their buttons in MenuFav.
                         For i = MenuFav.Children.IndexOf(btn) To 0 Step -1
@@ -30,6 +31,12 @@ Public Class FavouritesControl
 
         End If
 
+    End Sub
+
+    ''' <summary>A click on a button opens its window or runs its action (MainApp.MenuWindows, MenuActions).</summary>
+    Private Sub MenuButton_Click(sender As Object, e As RoutedEventArgs)
+        Dim btn = TryCast(e.OriginalSource, Button)
+        If btn IsNot Nothing Then MainApp.Instance.RunMenuItem(btn.Name)
     End Sub
 
 End Class

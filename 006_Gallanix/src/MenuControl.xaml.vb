@@ -31,6 +31,13 @@ Public Class MenuControl
             btnBenutzer.Visibility = Visibility.Collapsed
             btnCommandDefinitionWindow.Visibility = Visibility.Collapsed
         End If
+        ApplyLicense()
+    End Sub
+
+    ''' <summary>A click on a button opens its window or runs its action (MainApp.MenuWindows, MenuActions).</summary>
+    Private Sub MenuButton_Click(sender As Object, e As RoutedEventArgs)
+        Dim btn = TryCast(e.OriginalSource, Button)
+        If btn IsNot Nothing Then MainApp.Instance.RunMenuItem(btn.Name)
     End Sub
 
     Public Sub ApplyLicense()
@@ -46,9 +53,9 @@ Public Class MenuControl
                 ' AccessTypeInvoice for 4000.
                 Select Case licenseManager.LicReaderManager.License.APPCode
                     Case "3000"
-                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessType = Api.AppSettings.AccessType.TableAccess)
+                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessType = Api.AppSettings.AccessType.Show_Enable)
                     Case "4000"
-                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessTypeInvoice = Api.AppSettings.AccessType.TableAccess)
+                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessTypeInvoice = Api.AppSettings.AccessType.Show_Enable)
                 End Select
 
                 Dim licenseFilters As New List(Of String)

@@ -15,4 +15,10 @@ Partial Public Class SupportWindow
         WinStateSaver.Current.SetWindowSizeAndPosition(Me)
     End Sub
 
+    ''' <summary>A click on a button opens its window or runs its action (MainApp.MenuWindows, MenuActions).</summary>
+    Private Sub SupportButton_Click(sender As Object, e As RoutedEventArgs)
+        Dim btn = TryCast(e.OriginalSource, Button)
+        If btn IsNot Nothing Then MainApp.Instance.RunMenuItem(btn.Name)
+    End Sub
+
 End Class

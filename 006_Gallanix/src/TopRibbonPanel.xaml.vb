@@ -29,6 +29,12 @@ Public Class TopRibbonPanel
         wnd.Close()
     End Sub
 
+    ''' <summary>A click on a button opens its window or runs its action (MainApp.MenuWindows, MenuActions).</summary>
+    Private Sub RibbonButton_Click(sender As Object, e As RoutedEventArgs)
+        Dim btn = TryCast(e.OriginalSource, Button)
+        If btn IsNot Nothing Then MainApp.Instance.RunMenuItem(btn.Name)
+    End Sub
+
     Private Sub TopRibbonControl_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Dim app As MainApp = TryCast(Me.DataContext, MainApp)
         ' Needs the DataContext set before Loaded; without a MainApp, both buttons stay visible.

@@ -376,6 +376,33 @@ Public Class WinService
                 End If
                 Return OpenWindow(Of UI.ContainersCleaning.CleanedDataWindow)(DataContext)
 
+                ' User management windows
+            Case "LoginWindow"
+                If DataContext Is Nothing Then
+                    DataContext = New Ixtelix.UserManagement.UI.LoginViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
+                End If
+                Return OpenWindow(Of Ixtelix.UserManagement.UI.LoginWindow)(DataContext)
+            Case "UserWindow"
+                If DataContext Is Nothing Then
+                    DataContext = New Ixtelix.UserManagement.UI.UserViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
+                End If
+                Return OpenWindow(Of Ixtelix.UserManagement.UI.UserWindow)(DataContext)
+            Case "GroupWindow"
+                If DataContext Is Nothing Then
+                    DataContext = New Ixtelix.UserManagement.UI.GroupViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
+                End If
+                Return OpenWindow(Of Ixtelix.UserManagement.UI.GroupWindow)(DataContext)
+            Case "CommandDefinitionWindow"
+                If DataContext Is Nothing Then
+                    DataContext = New Ixtelix.UserManagement.UI.CommandDefinitionViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
+                End If
+                Return OpenWindow(Of Ixtelix.UserManagement.UI.CommandDefinitionWindow)(DataContext)
+            Case "WinModuleDefinitionWindow"
+                If DataContext Is Nothing Then
+                    DataContext = New Ixtelix.UserManagement.UI.WinModuleDefViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
+                End If
+                Return OpenWindow(Of Ixtelix.UserManagement.UI.WinModuleDefinitionWindow)(DataContext)
+
             Case Else
                 ' This is reached only for names missing from the list above. The busy cursor has
                 ' already been set at this point.
