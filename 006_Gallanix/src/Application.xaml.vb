@@ -26,8 +26,8 @@ Partial Public Class Application
     Public Sub New()
         ' HACK Europäisches Datumformat etc. erzwingen, da sonst Fehlermeldung 
         ' unter POS mit dem Aufruf Navision "Kassenbuch...". 
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-CH")
-        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("de-CH")
+        System.Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-CH")
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("de-CH")
 
         ' #74 RälsReport: StyleTemplate nicht in Registry speichern, damit je App. eigener gewählt wird
         ReportServerManager.DoNotStoreInRegistry = True

@@ -46,7 +46,7 @@ Partial Public Class MainWindow
         Select Case System.Windows.Forms.MessageBox.Show(AppStrings.MsgQuestionSureWantToQuitApp, UIHelper.GetWindowTitle(Me), System.Windows.Forms.MessageBoxButtons.YesNo)
             Case System.Windows.Forms.DialogResult.Yes
                 ' Another window refusing to close keeps this one open.
-                If Not WindowsManager.CloseAllWindows() Then
+                If Not UI.Common.WindowsManager.CloseAllWindows() Then
                     e.Cancel = True
                     Return
                 End If

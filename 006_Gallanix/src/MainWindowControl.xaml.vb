@@ -27,7 +27,7 @@ Partial Public Class MainWindowControl
     ''' </summary>
     Private Sub tbpFav_Drop(sender As Object, e As DragEventArgs) Handles tbpFav.Drop
         Dim btn As Object = TryCast(e.Data, DataObject).GetData(GetType(Button))
-        If btn Is Nothing Then btn = TryCast(e.Data, DataObject).GetData(GetType(TextBlock))
+        If btn Is Nothing Then btn = TryCast(e.Data, DataObject).GetData(GetType(System.Windows.Controls.TextBlock))
 
         If btn IsNot Nothing Then
             TryCast(DataContext, MainApp).AddToFavourites(TryCast(btn, FrameworkElement))

@@ -16,8 +16,8 @@ Partial Public Class SupportWindow
     End Sub
 
     ''' <summary>A click on a button opens its window or runs its action (MainApp.MenuWindows, MenuActions).</summary>
-    Private Sub SupportButton_Click(sender As Object, e As RoutedEventArgs)
-        Dim btn = TryCast(e.OriginalSource, Button)
+    Private Sub SupportButton_Click(sender As Object, e As System.Windows.RoutedEventArgs)
+        Dim btn = TryCast(e.OriginalSource, System.Windows.Controls.Button)
         If btn IsNot Nothing Then MainApp.Instance.RunMenuItem(btn.Name)
     End Sub
 

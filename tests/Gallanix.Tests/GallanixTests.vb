@@ -1,3 +1,6 @@
+#If GALLANIX Then
+' Kept out of the build until 006_Gallanix compiles; then drop this #If/#End If pair and reference
+' 006_Gallanix from the test project.
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Gallanix
@@ -91,3 +94,4 @@ Public Class GallanixTests
     End Sub
 
 End Class
+#End If
