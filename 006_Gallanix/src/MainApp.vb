@@ -183,6 +183,15 @@ Public Class MainApp
 
 #End Region
 
+    Private _todoNotes As UI.Disposition.TodoNotesVisualizerViewModel
+    ''' <summary>The to-do notes panel of the main window, shown and hidden by the ribbon's notes button.</summary>
+    Public ReadOnly Property TodoNotes As UI.Disposition.TodoNotesVisualizerViewModel
+        Get
+            If _todoNotes Is Nothing Then _todoNotes = New UI.Disposition.TodoNotesVisualizerViewModel(Application)
+            Return _todoNotes
+        End Get
+    End Property
+
 #Region "Favourites"
 
     Private _userMenuFavorites As A.Security.UserMenuFavorites
@@ -249,6 +258,7 @@ Public Class MainApp
     ''' <summary>Buttons of the ribbon and the support window that run an action instead.</summary>
     Public Shared ReadOnly MenuActions As New Dictionary(Of String, Action(Of MainApp)) From {
         {"cmdDatabaseConnection", Sub(m) m.ChangeDatabaseConnection()},
+        {"cmdToggleNotes", Sub(m) m.TodoNotes.ToggleTodoNotesCommand.Execute(Nothing)},
         {"cmdRepSrvConnStr", Sub(m) m.ChangeReportServerConnection()},
         {"cmdCreateSQLiteDB", Sub(m) m.CreateMobileFile()},
         {"cmdImportSQLiteDB", Sub(m) m.ImportMobileFile()},

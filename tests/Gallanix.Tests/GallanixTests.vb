@@ -74,7 +74,7 @@ Public Class GallanixTests
     ''' <summary>
     ''' Every button of the menu, favourites, ribbon and support window opens a window that
     ''' WinService.OpenWindow has a case for, or runs an action. cmdClose closes the main window in
-    ''' its own handler; cmdToggleNotes has no notes view to toggle in the program.
+    ''' its own handler.
     ''' </summary>
     <Fact>
     Public Sub EveryButton_MapsToAWindowWinServiceOpens_OrToAnAction()
@@ -87,7 +87,7 @@ Public Class GallanixTests
             buttons.AddRange(Regex.Matches(File.ReadAllText(SourceFile(xaml)), "<Button\s+(?:x:)?Name\s*=\s*""(\w+)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
         Next
         Assert.True(buttons.Count > 100)
-        For Each name In buttons.Except({"cmdClose", "cmdToggleNotes"})
+        For Each name In buttons.Except({"cmdClose"})
             Assert.True(MainApp.MenuWindows.ContainsKey(name) OrElse MainApp.MenuActions.ContainsKey(name), name & " opens nothing")
         Next
     End Sub
