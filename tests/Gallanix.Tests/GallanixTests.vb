@@ -1,6 +1,3 @@
-#If GALLANIX Then
-' Kept out of the build until 006_Gallanix compiles; then drop this #If/#End If pair and reference
-' 006_Gallanix from the test project.
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Gallanix
@@ -93,4 +90,3 @@ Public Class GallanixTests
     End Sub
 
 End Class
-#End If
