@@ -38,7 +38,7 @@ Partial Public Class MainWindow
         Try
             ' Logged before the prompt, so an answer of No still leaves a close entry. Failures
             ' are ignored so logging cannot block closing.
-            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.ApplicationClose, False, MainApp.Instance.UMManager.LoggedUser?.Login, CInt(MainApp.Instance.Application.LicensingManager.LicReaderManager.License?.APPCode), "")
+            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.Normal, False, MainApp.Instance.UMManager.LoggedUser?.Login, CInt(MainApp.Instance.Application.LicensingManager.LicReaderManager.License?.APPCode), "")
         Catch ex As Exception
 
         End Try
@@ -46,7 +46,7 @@ Partial Public Class MainWindow
         Select Case System.Windows.Forms.MessageBox.Show(AppStrings.MsgQuestionSureWantToQuitApp, UIHelper.GetWindowTitle(Me), System.Windows.Forms.MessageBoxButtons.YesNo)
             Case System.Windows.Forms.DialogResult.Yes
                 ' Another window refusing to close keeps this one open.
-                If Not WindowsManager.CloseAllWindows() Then
+                If Not UI.Common.WindowsManager.CloseAllWindows() Then
                     e.Cancel = True
                     Return
                 End If
