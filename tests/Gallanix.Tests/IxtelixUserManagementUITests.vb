@@ -150,4 +150,28 @@ Public Class IxtelixUserManagementUITests
         Assert.False(rule.Load("PartsWindow"))
     End Sub
 
+    <Fact>
+    Public Sub UMRelayCommand_FollowsTheCommandRightOfTheSignedInUsersGroup()
+        Dim grp = IxtelixUserManagementApiTests.NewGroup(Manager, "Kasse")
+        Dim cmd As UMCommand = Manager.UMCommands.AddNew()
+        cmd.cmdName = "DeleteCommand"
+        cmd.ViewModelName = "PartsViewModel"
+        Assert.True(cmd.Save(False))
+        Dim right As UMGroupsToCommand = Manager.UMGroupsToCommands.AddNew()
+        right.GroupKey = grp.Key
+        right.CommandKey = cmd.Key
+        right.Access = False
+        Assert.True(right.Save(False))
+        Dim delete As New UMRelayCommand("PartsViewModel", Sub() Return, "DeleteCommand")
+
+        ' Nobody signed in: no restriction.
+        Manager.LoggedUser = Nothing
+        Assert.True(delete.CanExecute(Nothing))
+        Manager.LoggedUser = NewUser("carl", "x", grp)
+        Assert.False(delete.CanExecute(Nothing))
+        right.Access = True
+        Assert.True(delete.CanExecute(Nothing))
+        Manager.LoggedUser = Nothing
+    End Sub
+
 End Class
