@@ -16,7 +16,7 @@ Public Class ApiInvoiceGeneratorTests
     Private Shared ReadOnly Tables As String() = {
         "tblDocHdr", "tblDocDetail", "tblDocHdrHist", "tblDocDetailHist", "tblDocParams", "tblDocType", "tblDocSource",
         "tblDocInvNumbering", "tblDeductions", "tblInvAddition", "tblInvoiceRuns", "tblAddresses", "tblContacts", "tblParts",
-        "tblAdrToPriceList", "tblPriceList", "tblPriceListTypes", "tblPriceListDet", "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblTextBlocks", "tblTaxes", "tblUnits", "tblLangCodes", "tblCleaned", "tblWasteData", "tblWasteType", "tblSystemModules",
+        "tblAdrToPriceList", "tblPriceList", "tblPriceListTypes", "tblPriceListDet", "tblObjectItems", "tblObjectTypes", "tblObjectItemTypes", "tblObjectIdentifiers", "tblTextBlocks", "tblTaxes", "tblUnits", "tblLangCodes", "tblCleaned", "tblWasteData", "tblWasteType", "tblObjectItemsToParts", "tblAccounts", "tblPaymentTerms", "tblSystemModules",
         "tblSystemParameters", "tblSystemParameterData"}
     Private Shared tablesCreated As Boolean
 
