@@ -381,7 +381,10 @@ Public Class WinService
                 If DataContext Is Nothing Then
                     DataContext = New Ixtelix.UserManagement.UI.LoginViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
                 End If
-                Return OpenWindow(Of Ixtelix.UserManagement.UI.LoginWindow)(DataContext)
+                ' The login closes by setting DialogResult, which WPF allows only on a modal window.
+                Dim loginWin As New Ixtelix.UserManagement.UI.LoginWindow With {.DataContext = DataContext}
+                loginWin.ShowDialog()
+                Return loginWin
             Case "UserWindow"
                 If DataContext Is Nothing Then
                     DataContext = New Ixtelix.UserManagement.UI.UserViewModel(Ixtelix.UserManagement.Api.UserMngmtManager.Instance)
