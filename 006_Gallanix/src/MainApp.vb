@@ -93,7 +93,22 @@ Public Class MainApp
         ' The reports read the program's data.
         Application.ReportServer.RepDataProviderName = provider
         Application.ReportServer.RepDataConnectionString = connString
+        ' The start's StartAutoImport hands a standard reports' dump to 049's import.
+        Application.ReportServer.AutoImportEnabled = True
+        Application.ReportServer.AutoImportHandler = AddressOf ImportStandardReports
         Return Application.ReportServer.SetConnection(repProvider, repConnStr, ReportServerManager.GetDBMigOptions(True))
+    End Function
+
+    ''' <summary>
+    ''' Imports the standard reports' dump with its progress window; the dispatcher keeps running
+    ''' while it waits (a blocking wait on the UI thread would never see the import end).
+    ''' </summary>
+    Private Shared Function ImportStandardReports(manager As ReportServerManager, path As String) As Boolean
+        Dim import = New Ixtelix.ReportServer.DBExpImp.StandardReportAutoImportService().ImportAsync(manager, path, Nothing)
+        Dim frame As New System.Windows.Threading.DispatcherFrame()
+        import.ContinueWith(Sub(t) frame.Continue = False)
+        System.Windows.Threading.Dispatcher.PushFrame(frame)
+        Return import.Status = System.Threading.Tasks.TaskStatus.RanToCompletion
     End Function
 
     ''' <summary>
