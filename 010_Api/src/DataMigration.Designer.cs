@@ -25,7 +25,7 @@ namespace Api {
             bool flag = true;
             if (IsDataMigrationActive())
             {
-                flag = UpdateCleanedHashCode(app) && UpdatePartNameRaw(app) && UpdateWasteDataHashCode(app);
+                flag = UpdateCleanedHashCode(app);
                 if (flag)
                 {
                     DeactivateDataMigration();
@@ -125,7 +125,7 @@ namespace Api {
             {
                 return true;
             }
-            return app.BalanceManager.WasteDatas.UpdateColumnsWithExpressionColumn();
+            return false;
         }
         
         public static bool IsDataMigrationActive()

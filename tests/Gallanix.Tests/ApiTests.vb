@@ -45,9 +45,6 @@ Public Class ApiTests
         Assert.False(root.CheckGridEditable(GetType(String)))
     End Sub
 
-    ' StartDataMigration also runs UpdatePartNameRaw, whose DocDetails load calls WPF's
-    ' PropertyChangedEventManager.AddHandler (079), which Mono lacks: the cleaned rows' step and the
-    ' switch are checked here.
     <Fact>
     Public Sub DataMigration_RecomputesCleanedHashCodes_AndSwitchesItselfOff()
         TestDb.CreateTables("tblCleaned")
@@ -58,9 +55,7 @@ Public Class ApiTests
         End Using
         Dim app = Connected()
 
-        Assert.True(Api.DataMigration.IsDataMigrationActive())
-        Assert.True(Api.DataMigration.UpdateCleanedHashCode(app))
-        Api.DataMigration.DeactivateDataMigration()
+        Assert.True(Api.DataMigration.StartDataMigration(app))
         Assert.False(Api.DataMigration.IsDataMigrationActive())
 
         Dim cleaned = app.ContainersCleaningManager.Cleaneds.FindItem("Key", cleanedKey)
