@@ -20,4 +20,11 @@ Public Class WeighingDevices
         MyBase.New(manager, noLoadData)
     End Sub
 
+    ''' <summary>
+    ''' The scale with this DeviceID (the floor scale keeps a scale's DeviceID in the registry).
+    ''' </summary>
+    Public Overloads Function Find(deviceId As String) As WeighingDevice
+        Return FindItem("DeviceID", deviceId)
+    End Function
+
 End Class

@@ -38,6 +38,19 @@ Public Class ApiStationaryWeighingTests
         Assert.Equal(wd.WeighingDevice.Key, mgr.FinishedWeighingDatas.Single(Function(w) w.Key = wd.Key).WeighingDeviceKey)
     End Sub
 
+    ''' <summary>
+    ''' The floor scale keeps its scale's DeviceID in the registry and finds the scale by it at
+    ''' start (CashDeviceHelper.InitWeighingDevice).
+    ''' </summary>
+    <Fact>
+    Public Sub Find_WithTheStoredDeviceID_FindsThatScale()
+        Dim scale = NewScale()
+        scale.DeviceID = "W-08"
+        Assert.True(scale.Save(False), scale.Error)
+
+        Assert.Equal(scale.Key, New Api.Application().StationaryWeighingManager.WeighingDevices.Find("W-08").Key)
+    End Sub
+
     <Fact>
     Public Sub GetNextWeightID_TakesTheFirstFreeNumber()
         Dim scale = NewScale()
