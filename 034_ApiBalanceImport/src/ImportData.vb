@@ -300,12 +300,12 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
 
     Private Shared Function GetImpColMapping1() As Dictionary(Of String, String)
         Dim colMapping As New Dictionary(Of String, String)
-        colMapping.Add("OrigObjId", "3")
-        colMapping.Add("Date", "1")
-        colMapping.Add("Time", "2")
-        colMapping.Add("NetWheight", "4")
-        colMapping.Add("NetWheightRnd", "4")
-        colMapping.Add("ErrorCodeOri", "5")
+        colMapping.Add("OrigObjId", "2")
+        colMapping.Add("Date", "0")
+        colMapping.Add("Time", "1")
+        colMapping.Add("NetWheight", "3")
+        colMapping.Add("NetWheightRnd", "3")
+        colMapping.Add("ErrorCodeOri", "4")
 
         Return colMapping
 

@@ -99,13 +99,14 @@ Public Class ApiBalanceImportTests
     Public Async Function TargoExportAndLogFile_AreRecognised_AnErrWeighingGetsTheContainersAverage() As Task
         Await Import("Export.txt", {"sep=", ";Export von Waagendaten [2024-05-06]",
                                     String.Join(vbTab, {"0100000000005678", "C", "1500", "300", "1200", "300", "", "06.05.2024", "14:27:47", "", "GA+GU 345"})}, False)
-        Dim recs = Await Import("logDateien1.im", {"1,07.05.24,08:15:00,0100000000005678,00000.000,Err,7.7,00777"}, False)
+        Dim recs = Await Import("logDateien1.im", {"07.05.24,08:15:00,0100000000005678,00000.000,Err,7.7,00777,1"}, False)
 
         Assert.Equal(ImpErrorCodes.CalcAverageWeight, recs.Single().ErrorCode)
         Dim rowsAfter = Rows().OrderBy(Function(wd) wd.Date).ToList()
         Assert.Equal(2, rowsAfter.Count)
         Assert.Equal({1500.0F, 300.0F, 1200.0F, 300.0F}, {rowsAfter(0).GrossWheight, rowsAfter(0).NetWheight, rowsAfter(0).TareWheight, rowsAfter(0).NetWheightRnd})
         Assert.Equal(New Date(2024, 5, 7), rowsAfter(1).Date)
+        Assert.Equal(New Date(1899, 12, 30, 8, 15, 0), rowsAfter(1).Time)
         Assert.Equal(300.0F, rowsAfter(1).NetWheightRnd)
         Assert.Equal(p1, rowsAfter(1).ObjectItemKey)
     End Function
