@@ -348,6 +348,9 @@ namespace Ixtelix.Data
 
         #region Tables
 
+        /// <summary>New rows not yet saved, of every list: each list of their table finds them by key.</summary>
+        internal readonly HashSet<DataRowObject> AddedRows = new HashSet<DataRowObject>();
+
         /// <summary>
         /// Empty table with the columns of an entity's table: the row type's own schema, else the
         /// entry of the schema resource, else the columns the database returns. Keys and unique

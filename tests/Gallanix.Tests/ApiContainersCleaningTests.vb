@@ -129,18 +129,24 @@ Public Class ApiContainersCleaningTests
     Public Sub CopyTour_CopiesTheStopWithItsContainers()
         Dim adr = NewAddress("7000", "Postplatz")
         Dim tour = NewTour("K1")
+        NewStop(tour, NewAddress("7001", "Dorfweg"))
         Dim stp = NewStop(tour, adr)
+        stp.CleaningOnly = True
+        Assert.True(stp.Save(False), stp.Error)
         NewContainer(stp, "")
-        NewContainer(stp, "")
+        NewContainer(stp, "K-1")
 
-        ' The copy stands on the same tour until another is chosen (AddressToursViewModel).
+        ' The copy stands on the same tour until another is chosen (AddressToursViewModel); its
+        ' container with the scan ID finds the unsaved copy through the manager's list.
         Dim copy = stp.CopyTour(tour.ToursAdrs)
         Assert.NotEqual(stp.Key, copy.Key)
         Assert.Equal(adr.Key, copy.AdrKey)
+        Assert.Same(adr, copy.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").TourAdr.Adr)
         copy.TourKey = NewTour("K2").Key
         Assert.True(copy.Save(False), copy.Error)
         Dim read = New Api.Application().ContainersCleaningManager.ToursAdrs.Find(copy.Key)
         Assert.Equal(2, read.ContToAdrTours.Count)
+        Assert.Equal(adr.Key, read.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").TourAdr.AdrKey)
         Assert.Equal(2, stp.ContToAdrTours.Count)
     End Sub
 

@@ -403,7 +403,7 @@ Public Class IxtelixDataTests
     End Sub
 
     <Fact>
-    Public Sub RelatedObject_IsFoundThroughItsKeyAndDroppedWhenTheKeyChanges()
+    Public Sub RelatedObject_IsFoundThroughItsKeyAlsoUnsavedAndDroppedWhenTheKeyChanges()
         Dim kg As TUnit = NewUnit("REL1")
         Dim t As TUnit = NewUnit("REL2")
         Dim part As TPart = New TTable(Of TPart)("1 = 0").AddNew()
@@ -417,6 +417,15 @@ Public Class IxtelixDataTests
         Assert.Equal("REL2", part.SalesUnit.Value(Of String)("UCode"))
         part.ResetRelObjects()
         Assert.Equal("REL1", part.SalesUnit.Value(Of String)("UCode"))
+
+        ' A new row of another list of the table is found by its key until it is cancelled.
+        Dim added As TUnit = New TTable(Of TUnit)("1 = 0").AddNew()
+        part.SetValue("SalesUnitKey", added.Key, NameOf(TPart.SalesUnit))
+        Assert.Same(added, part.SalesUnit)
+        Assert.DoesNotContain(added, part.Units)
+        added.Cancel()
+        part.ResetRelObjects()
+        Assert.Null(part.SalesUnit)
     End Sub
 
     <Fact>
