@@ -302,7 +302,14 @@ Partial Public Class EditButtonsControl
 #Region "Clicks"
 
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs) Handles btnNew.Click
-        If Table IsNot Nothing Then Current = Table.AddNew()
+        ' Die neue Zeile kommt wie die neue Zeile eines Rasters in die Tabelle (AddingNew gilt Zeilen,
+        ' die der Code anlegt) und wird gewählt; dann geben ihr die NewButtonClick-Handler ihre
+        ' Vorgaben (005 SetAdrKey, solange die Notiz keine Adresse hat).
+        If Table IsNot Nothing Then
+            Dim row As Object = Activator.CreateInstance(Table.ItemType)
+            DirectCast(Table, IList).Add(row)
+            Current = row
+        End If
         If Raise(NewButtonClickEvent) Then ManageButtonsActivity(DataAction.Changed)
     End Sub
 

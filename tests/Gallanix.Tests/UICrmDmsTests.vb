@@ -8,7 +8,7 @@ Public Class UICrmDmsTests
     ' Der CRM-Reiter des Adressfensters: die Notizen der Adresse, die neueste zuerst, der Anhang
     ' der gewählten Notiz und eine neue Notiz über die Liste (Neu-Knopf der Bearbeitungsleiste).
     <Fact>
-    Public Sub CrmTab_ListsTheNotesOfTheAddressNewestFirst_ShowsTheAttachment_AndANewNoteGetsTheAddress()
+    Public Sub CrmTab_ListsTheNotesOfTheAddressNewestFirst_ShowsTheAttachment_AndANewNoteGetsTheAddressPriorityAndDates()
         TestDb.CreateTables("tblAddresses", "tblCustomerNotes", "tblDmsStore", "tblNotePrio")
         Dim app As New Api.Application()
         Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
@@ -39,6 +39,21 @@ Public Class UICrmDmsTests
         Dim added As CustomerNote = vm.CustomerNotes.AddNew()
         Assert.Equal(adr.Key, added.AdrKey)
         Assert.NotEqual(Date.MinValue, added.CreateDate)
+
+        ' Neu-Knopf: die Leiste fügt die Notiz wie das Raster an und wählt sie, dann gibt ihr
+        ' SetAdrKey (NewButtonClick) die Adresse, die Standardpriorität und das heutige Datum.
+        Dim prio As NotePrio = app.CrmDmsManager.NotePrios.AddNew()
+        prio.IsDefault = True
+        prio.NoteOrCrm = PriorityType.Note
+        Assert.True(prio.Save(False), prio.Error)
+        Dim fromBar As New CustomerNote
+        DirectCast(vm.CustomerNotes, IList).Add(fromBar)
+        vm.SelCustomerNote = fromBar
+        vm.SetAdrKey()
+        Assert.Equal(adr.Key, fromBar.AdrKey)
+        Assert.Equal(prio.Key, fromBar.NotePrioKey)
+        Assert.Equal(Date.Today, fromBar.DateAsValid.Value)
+        Assert.Equal(Date.Today, fromBar.DateValidUntil.Value)
     End Sub
 
 End Class
