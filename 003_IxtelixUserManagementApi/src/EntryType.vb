@@ -8,4 +8,8 @@ Public Enum EntryType
     Warning = 3
     [Error] = 4
     Refresh = 5
+    ''' <summary>Sign-on of a user to the program (006 at start-up).</summary>
+    AppLogon = 6
+    ''' <summary>Sign-off when the main window closes (006).</summary>
+    ApplicationClose = 7
 End Enum

@@ -38,7 +38,7 @@ Partial Public Class MainWindow
         Try
             ' Logged before the prompt, so an answer of No still leaves a close entry. Failures
             ' are ignored so logging cannot block closing.
-            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.Normal, False, MainApp.Instance.UMManager.LoggedUser?.Login, CInt(MainApp.Instance.Application.LicensingManager.LicReaderManager.License?.APPCode), "")
+            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.ApplicationClose, False, MainApp.Instance.UMManager.LoggedUser?.Login, CInt(MainApp.Instance.Application.LicensingManager.LicReaderManager.License?.APPCode), "")
         Catch ex As Exception
 
         End Try
