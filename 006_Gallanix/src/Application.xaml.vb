@@ -172,7 +172,7 @@ Partial Public Class Application
         ' CheckArguments returns False only when no arguments were given; only then is the logon
         ' entry written and the main window shown.
         If Not CheckArguments(e.Args) Then
-            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.Normal, True,
+            MainApp.Instance.UMManager.CreateLCProofEntry(EntryType.AppLogon, True,
                                                           MainApp.Instance.UMManager.LoggedUser?.Login,
                                                           CInt(AppMain.LicensingManager.LicReaderManager.License?.APPCode),
                                                           "")
