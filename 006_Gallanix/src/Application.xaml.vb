@@ -32,7 +32,7 @@ Partial Public Class Application
         ' #74 RälsReport: StyleTemplate nicht in Registry speichern, damit je App. eigener gewählt wird
         ReportServerManager.DoNotStoreInRegistry = True
 
-        ReportServerManager.StyleTemplateNr = TemplateName.Modern
+        ReportServerManager.StyleTemplateNr = TemplateName.DinaGallanixTemplate
     End Sub
 
 #End Region '"Constructor"
