@@ -126,7 +126,7 @@ Public Class CrmDmsViewModel
       SelCustomerNote.AdrKey = CurrentAddress.Key
       ' Takes the first priority flagged as default for plain or CRM notes. If none matches,
       ' NotePrioKey stays unchanged.
-      Dim defaultPrio = App.CrmDmsManager.NotePrios.FirstOrDefault(Function(NotePrio) NotePrio.IsDefault AndAlso (NotePrio.NoteOrCrm.GetValueOrDefault() = PriorityType.Note OrElse NotePrio.NoteOrCrm.GetValueOrDefault() = PriorityType.Crm))
+      Dim defaultPrio = App.CrmDmsManager.NotePrios.FirstOrDefault(Function(NotePrio) NotePrio.IsDefault AndAlso (NotePrio.NoteOrCrm.GetValueOrDefault() = PriorityType.Note OrElse NotePrio.NoteOrCrm.GetValueOrDefault() = PriorityType.CRM_Note))
       If defaultPrio IsNot Nothing Then
         SelCustomerNote.NotePrioKey = defaultPrio.Key
       End If

@@ -9,4 +9,6 @@ Public Enum PriorityType
   Both = 0
   Note = 1
   Crm = 2
+  ''' <summary>For CRM entries and notes alike, the same as Both (024 calls it NoteAndCrm).</summary>
+  CRM_Note = Both
 End Enum
