@@ -29,4 +29,8 @@ Public Enum ProtcolTypeCode
 
     <SRDescription(GetType(TechnicalDataStrings), NameOf(TechnicalDataStrings.ProtTypeInvoiceEMailing))>
     InvoiceEMailing
+
+    ''' <summary>The protocol of a mobile device's data file taken over into the database (062 MobileDbImport).</summary>
+    <SRDescription(GetType(TechnicalDataStrings), NameOf(TechnicalDataStrings.ProtTypeMobileImport))>
+    MobileImport
 End Enum

@@ -112,6 +112,15 @@ Friend Class TechnicalDataStrings
     End Property
     
     '''<summary>
+    '''  Sucht eine lokalisierte Zeichenfolge, die Mobile Übernahme ähnelt.
+    '''</summary>
+    Friend Shared ReadOnly Property ProtTypeMobileImport() As String
+        Get
+            Return ResourceManager.GetString("ProtTypeMobileImport", resourceCulture)
+        End Get
+    End Property
+    
+    '''<summary>
     '''  Sucht eine lokalisierte Zeichenfolge, die Mobile Protokollierung ähnelt.
     '''</summary>
     Friend Shared ReadOnly Property ProtTypeMobileLog() As String

@@ -183,7 +183,7 @@ Public Class MobileDbImport
               End If
             End If
           End If
-          Dim protType As ProtocolType = TechnicalDataManager.GetProtocolType(ProtcolTypeCode.MobileLog)
+          Dim protType As ProtocolType = TechnicalDataManager.GetProtocolType(ProtcolTypeCode.MobileImport)
           GallanixDataSet.GetInstance.BeginTransaction()
           DBLog.InfoFormat(MobileSyncStrings.LogImpDeviceInfoBefore, Me.Device.DeviceName)
           DBLog.InfoFormat(MobileSyncStrings.LogStartTime, Now())
