@@ -36,4 +36,13 @@ Public Enum ImpErrorCodes
 
   ''' <summary>Record with same Id and time Out has been imported previously</summary>
   AlreadyImported = 512
+
+  ''' <summary>No container: the chip number is empty or all zeros (034 CheckRecord); the same flag as EmptyId.</summary>
+  NoCont = EmptyId
+
+  ''' <summary>A NoCont record taken over with the placeholder number XXXXXXXX (system parameter 21); the same flag as ImpUnknownCont.</summary>
+  ManualInserted = ImpUnknownCont
+
+  ''' <summary>The record is not written to the database (ImpTempFileRecord.CanInsert); the same flag as Error.</summary>
+  CanNotInsert = [Error]
 End Enum

@@ -114,7 +114,7 @@ Public Class ImpTempFile
     ''' </summary>
     Public ReadOnly Property ErrorRecors As List(Of ImpTempFileRecord)
         Get
-            Return New List(Of ImpTempFileRecord)(Records.Where(Function(itm) itm.ErrorCode.HasFlag(ImpErrorCodes.Error)))
+            Return New List(Of ImpTempFileRecord)(Records.Where(Function(itm) itm.ErrorCode.HasFlag(ImpErrorCodes.CanNotInsert)))
         End Get
     End Property
 #End Region

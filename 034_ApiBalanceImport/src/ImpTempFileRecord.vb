@@ -328,11 +328,11 @@ Public Class ImpTempFileRecord
     End Function
 
     ''' <summary>
-    ''' Returns False only when the Error flag is set; the other flags (warnings) still allow
+    ''' Returns False only when the CanNotInsert flag is set; other error flags still allow
     ''' insertion.
     ''' </summary>
     Public Function CanInsert() As Boolean
-        If ErrorCode.HasFlag(ImpErrorCodes.Error) Then
+        If ErrorCode.HasFlag(ImpErrorCodes.CanNotInsert) Then
             Return False
         Else
             Return True

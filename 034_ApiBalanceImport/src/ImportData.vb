@@ -779,7 +779,7 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
         ' NoCont is set only for an empty or all-zero chip number. A chip that is present but
         ' unknown gets ContNotFound from FindCont instead.
         If String.IsNullOrWhiteSpace(impRecord.OrigObjId) OrElse impRecord.OrigObjId = "0000000000000000" Then
-            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.EmptyId
+            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.NoCont
             Log.Trace(BalanceImpStrings.LogObjIdIsEmpty)
         Else
             foundCont = FindCont(PartsManager, impRecord)
@@ -896,8 +896,8 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
 
         ' Applies only to NoCont records, i.e. empty or all-zero chips, not to chips that were not
         ' found.
-        If TransferUnknownContainersToDB AndAlso impRecord.ErrorCode.HasFlag(ImpErrorCodes.EmptyId) Then
-            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.ImpUnknownCont
+        If TransferUnknownContainersToDB AndAlso impRecord.ErrorCode.HasFlag(ImpErrorCodes.NoCont) Then
+            impRecord.ErrorCode = impRecord.ErrorCode Or ImpErrorCodes.ManualInserted
             impRecord.ObjectNbrFull = "XXXXXXXX"
             ' The placeholder number is split like a real one: 1 character for the waste type, 2
             ' for the area and the rest for the object number. "XXXXXXXX" gives "X", "XX" and
