@@ -23,21 +23,21 @@ Public Class SystemParametersDetailsControl
       ' Ninguno matches no case, so it leaves the value type unchanged.
       Select Case rdb.Name
         Case rdbPathDialog.Name
-          cboValueType.SelectedValue = SystemParameter.ValueTypes.Text
+          cboValueType.SelectedValue = SystemParameter.ValueTypes.Picture
         Case rdbFileDialog.Name
-          cboValueType.SelectedValue = SystemParameter.ValueTypes.Text
+          cboValueType.SelectedValue = SystemParameter.ValueTypes.Picture
         Case rdbPrinterDialog.Name
-          cboValueType.SelectedValue = SystemParameter.ValueTypes.Text
+          cboValueType.SelectedValue = SystemParameter.ValueTypes.Picture
         Case rdbColorDialog.Name
-          cboValueType.SelectedValue = SystemParameter.ValueTypes.Int
+          cboValueType.SelectedValue = SystemParameter.ValueTypes.Color
         Case rdbDateDialog.Name
           ' The date dialog keeps either date type already chosen and falls back to MonthYear only
           ' otherwise.
-          If Not Equals(cboValueType.SelectedValue, SystemParameter.ValueTypes.Datum) AndAlso Not Equals(cboValueType.SelectedValue, SystemParameter.ValueTypes.DateTime) Then
-            cboValueType.SelectedValue = SystemParameter.ValueTypes.Datum
+          If Not Equals(cboValueType.SelectedValue, SystemParameter.ValueTypes.MonthYear) AndAlso Not Equals(cboValueType.SelectedValue, SystemParameter.ValueTypes.FullDate) Then
+            cboValueType.SelectedValue = SystemParameter.ValueTypes.MonthYear
           End If
         Case rdbFontDialog.Name
-          cboValueType.SelectedValue = SystemParameter.ValueTypes.Text
+          cboValueType.SelectedValue = SystemParameter.ValueTypes.Picture
       End Select
 
     End If

@@ -295,14 +295,14 @@ Friend Module SourceCodeGeneration
         Dim typeCond As CodeBinaryOperatorExpression = Nothing
 
         Select Case sysParam.ValueType
-            Case SystemParameter.ValueTypes.Int, SystemParameter.ValueTypes.Dec
+            Case SystemParameter.ValueTypes.Int, SystemParameter.ValueTypes.Dec, SystemParameter.ValueTypes.Color
                 'Wenn das Lesen fehl schlägt, entweder keinen Wert oder der Default-Fehlerwert
                 Dim isNumericMet As New CodeMethodReferenceExpression(Nothing, "IsNumeric")
                 Dim isNumericExpr As New CodeMethodInvokeExpression(isNumericMet, valueMet)
 
                 typeCond = New CodeBinaryOperatorExpression(isNumericExpr, CodeBinaryOperatorType.ValueEquality, New CodePrimitiveExpression(False))
 
-            Case SystemParameter.ValueTypes.Datum, SystemParameter.ValueTypes.DateTime
+            Case SystemParameter.ValueTypes.Datum, SystemParameter.ValueTypes.DateTime, SystemParameter.ValueTypes.MonthYear, SystemParameter.ValueTypes.FullDate
 
                 'Wenn das Lesen fehl schlägt, entweder keinen Wert oder der Default-Fehlerwert
                 Dim isDateMet As New CodeMethodReferenceExpression(Nothing, "IsDate")
@@ -368,13 +368,13 @@ Friend Module SourceCodeGeneration
 
         Dim returnStmnt As CodeMethodReturnStatement
         Select Case sysParam.ValueType
-            Case SystemParameter.ValueTypes.Int
+            Case SystemParameter.ValueTypes.Int, SystemParameter.ValueTypes.Color
                 ' Int and Dec return -1 when the value is missing or fails validation. Dates
                 ' return Date.MinValue, Bool returns False and String returns Nothing.
                 returnStmnt = New CodeMethodReturnStatement(New CodePrimitiveExpression(-1))
             Case SystemParameter.ValueTypes.Dec
                 returnStmnt = New CodeMethodReturnStatement(New CodePrimitiveExpression(-1))
-            Case SystemParameter.ValueTypes.Datum, SystemParameter.ValueTypes.DateTime
+            Case SystemParameter.ValueTypes.Datum, SystemParameter.ValueTypes.DateTime, SystemParameter.ValueTypes.MonthYear, SystemParameter.ValueTypes.FullDate
                 returnStmnt = New CodeMethodReturnStatement(New CodePrimitiveExpression(Date.MinValue))
 
             Case SystemParameter.ValueTypes.Bool
@@ -395,12 +395,12 @@ Friend Module SourceCodeGeneration
 
         Dim typeRef As CodeTypeReference
         Select Case sysParam.ValueType
-            Case SystemParameter.ValueTypes.Int
+            Case SystemParameter.ValueTypes.Int, SystemParameter.ValueTypes.Color
                 typeRef = New CodeTypeReference(GetType(Integer))
             Case SystemParameter.ValueTypes.Dec
                 ' Dec values are generated as Single.
                 typeRef = New CodeTypeReference(GetType(Single))
-            Case SystemParameter.ValueTypes.Datum, SystemParameter.ValueTypes.DateTime
+            Case SystemParameter.ValueTypes.Datum, SystemParameter.ValueTypes.DateTime, SystemParameter.ValueTypes.MonthYear, SystemParameter.ValueTypes.FullDate
                 typeRef = New CodeTypeReference(GetType(Date))
 
             Case SystemParameter.ValueTypes.Bool

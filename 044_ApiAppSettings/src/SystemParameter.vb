@@ -1115,15 +1115,15 @@ Public Class SystemParameter
 #Region "Konvertierungsmethoden und Verschlüsselung"
 
   ''' <summary>
-  ''' Read direction: parses the stored string by ValueType (1 Integer, 2 Double, 3 and 4
-  ''' DateTime, 5 Boolean, anything else String). Blank or unparsable text gives Nothing instead
+  ''' Read direction: parses the stored string by ValueType (1 and 8 Integer, 2 Double, 3, 4, 9
+  ''' and 10 DateTime, 5 Boolean, anything else String). Blank or unparsable text gives Nothing instead
   ''' of an error. Callers must expect Nothing for every type except 5, which always yields a
   ''' Boolean.
   ''' </summary>
   Private Function ConvertValue(ByVal value As String) As Object
     'wird für get Value benutzt
     Select Case ValueType
-      Case 1
+      Case 1, ValueTypes.Color
         Dim ValueTemp As Integer
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
         If Integer.TryParse(value, ValueTemp) Then
@@ -1139,7 +1139,7 @@ Public Class SystemParameter
         Else
           Return Nothing
         End If
-      Case 3, 4
+      Case 3, 4, ValueTypes.MonthYear, ValueTypes.FullDate
         Dim ValueTemp As DateTime
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
         If DateTime.TryParse(value, DateTimeFormatInfo.InvariantInfo, DateTimeStyles.AllowWhiteSpaces, ValueTemp) Then
@@ -1171,7 +1171,7 @@ Public Class SystemParameter
   Private Function ConvertValue(ByVal value As Object) As String
     'Umwandeln in einen String. Kann je nach Type unterschiedlich gehandelt werden.
     Select Case ValueType
-      Case 1
+      Case 1, ValueTypes.Color
         Dim valTemp As Integer
         If value Is Nothing Then
           Return ""
@@ -1194,7 +1194,7 @@ Public Class SystemParameter
       ' Written in the invariant culture's general pattern (month/day/year, 24-hour time). The
       ' reader parses with InvariantInfo, so the text reads back regardless of the user's
       ' culture.
-      Case 3, 4
+      Case 3, 4, ValueTypes.MonthYear, ValueTypes.FullDate
         Dim valTemp As DateTime
         If value Is Nothing Then
           Return ""

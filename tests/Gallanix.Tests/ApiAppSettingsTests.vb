@@ -84,4 +84,17 @@ Public Class ApiAppSettingsTests
         Assert.Empty(NewManager(1, 2024).RootSystemModules.Find(9001).SystemModules)
     End Sub
 
+    <Fact>
+    Public Sub DialogValueTypes_KeepAColourAsItsArgbNumber_AndAMonthAsADate()
+        AddParam(9101, SystemParameter.ValueTypes.Color, "", False)
+        AddParam(9102, SystemParameter.ValueTypes.MonthYear, "", False)
+        Dim mgr = NewManager(1, 2024)
+        For Each p In {New With {.Code = 9101, .Value = CObj(-16744320)}, New With {.Code = 9102, .Value = CObj(#3/1/2024#)}}
+            Dim code = p.Code
+            Dim param As SystemParameter = mgr.SystemParameters.Single(Function(s) s.InternalCode = code)
+            param.Value = p.Value
+            param.Save(False)
+            Assert.Equal(p.Value, NewManager(1, 2024).SystemParameters.Single(Function(s) s.InternalCode = code).Value)
+        Next
+    End Sub
 End Class
