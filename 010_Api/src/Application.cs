@@ -371,7 +371,7 @@ namespace Api
                     // ReportServerManager is built, and it stays set for every later instance in
                     // the process. CurrentUser and ReportDir are copied in once at creation, so
                     // changing CurrentUser afterwards does not reach the cached report server.
-                    _repApp = new ReportServerManager() { ImplementedInApp = AppType.Gallanix, CurrentUser = CurrentUser, ReportPath = ReportDir, DefaultReportsZipFilePath = DefaultReportsZipFilePath };
+                    _repApp = new ReportServerManager() { ImplementedInApp = AppType.Windows, CurrentUser = CurrentUser, ReportPath = ReportDir, DefaultReportsZipFilePath = DefaultReportsZipFilePath };
                 }
                 return _repApp;
             }

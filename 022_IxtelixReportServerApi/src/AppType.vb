@@ -16,4 +16,9 @@ Public Enum AppType
   Kore = 101
   ModulNachweis = 102
   AnBu = 103
+  ''' <summary>
+  ''' A Windows desktop program that hosts the report server (010 Api.Application): print button
+  ''' shown, standard reports under "DefaultReports".
+  ''' </summary>
+  Windows = 104
 End Enum
