@@ -486,7 +486,7 @@ Public Class DispositionDashboardViewModel
         Else
             Dim strFilter As String
             Select Case SelectedDispoGroupSubcategory.DispoGroupType
-                Case DispoGroupType.Vehicles
+                Case DispoGroupType.VehicleGroups
                     Dim docs = New DispoDocs(DispositionManager, True, Nothing)
 
                     strFilter = $"[VehiclesKey] = '{SelectedDispoGroupSubcategory.Key}'"
@@ -500,7 +500,7 @@ Public Class DispositionDashboardViewModel
 
                     lstEvents.AddRange(docs)
 
-                Case DispoGroupType.Drivers
+                Case DispoGroupType.DriverGroups
                     Dim docs = New DispoDocs(DispositionManager, True, Nothing)
                     strFilter = $"[DriversKey] = '{SelectedDispoGroupSubcategory.Key}'"
                     If SelectedDispoGroupSubcategory.Key = Guid.Empty Then
@@ -557,7 +557,7 @@ Public Class DispositionDashboardViewModel
             Select Case SelectedDispoGroup.InternalGroupCode
                 Case 100
                     Dim strFilter = "[Activ] = 1"
-                    lst.Add(New DispoGroupSubcategory(DispoGroupType.Vehicles, "Nicht zugeordnet"))
+                    lst.Add(New DispoGroupSubcategory(DispoGroupType.VehicleGroups, "Nicht zugeordnet"))
                     Dim vehs = New Vehicles(App.CarsPoolManager, True, Nothing)
                     vehs.Select(strFilter, "[Carname]")
                     For Each veh In vehs
@@ -566,7 +566,7 @@ Public Class DispositionDashboardViewModel
 
                 Case 200
                     Dim strFilter = "[Activ] = 1"
-                    lst.Add(New DispoGroupSubcategory(DispoGroupType.Drivers, "Nicht zugeordnet"))
+                    lst.Add(New DispoGroupSubcategory(DispoGroupType.DriverGroups, "Nicht zugeordnet"))
                     Dim driverList = New Drivers(App.CarsPoolManager, True, Nothing)
                     driverList.Select(strFilter)
                     For Each drv In driverList

@@ -6,6 +6,10 @@ Public Enum DispoGroupType
 	Vehicles=100
 	Drivers=200
 	DispoOrderTypes=300
+	' 024 names the entries of the groups 100 and 200 (InternalGroupCode) by these names; the
+	' dispatch orders are filtered by VehiclesKey or DriversKey alike.
+	VehicleGroups=Vehicles
+	DriverGroups=Drivers
 End Enum
 
 ''' <summary>
