@@ -386,7 +386,7 @@ Public Class ContainerTrackingViewModel
                             Dim adrKey As Guid
                             ' Cleanings at a collection location with a collection site are
                             ' grouped under the site's address, so they match rows of that parent.
-                            If tourAdr.LocationType = LocationType.LoadPlace AndAlso (Not tourAdr.CollectionSite Is Nothing) Then
+                            If tourAdr.LocationType = LocationTypeEnum.Coll AndAlso (Not tourAdr.CollectionSite Is Nothing) Then
                                 adrKey = tourAdr.CollectionSite.AdrKey
                             Else
                                 adrKey = tourAdr.AdrKey

@@ -9,3 +9,11 @@ Public Enum LocationType
     ''' <summary>Leerungsort (Ladestandort) eines Sammelstandorts; seine Container stehen beim Sammelstandort.</summary>
     LoadPlace = 3
 End Enum
+
+''' <summary>
+''' The name 028 uses for a location type (ContainerTrackingViewModel).
+''' </summary>
+Public Enum LocationTypeEnum
+    ''' <summary>Leerungsort eines Sammelstandorts, the only type that names a collection site: LocationType.LoadPlace.</summary>
+    Coll = LocationType.LoadPlace
+End Enum
