@@ -14,3 +14,18 @@ Public Enum ParType
   ChkTextbox = 9
   ChkDatepicker = 10
 End Enum
+
+''' <summary>
+''' The names 069's variable editor (ReportManagerControl) uses for ParType values: the list types
+''' keep their items in the list editor, the single-value types their table in the details editor.
+''' </summary>
+Public Enum ParameterTypeEnum
+  ''' <summary>A list entered by hand: ParType.ManualComboBox.</summary>
+  ManualStaticList = ParType.ManualComboBox
+  ''' <summary>The list's Chk variant: ParType.ChkManualComboBox.</summary>
+  AdoDictionary = ParType.ChkManualComboBox
+  ''' <summary>One value picked from a table: ParType.TableComboBox.</summary>
+  ManualValue = ParType.TableComboBox
+  ''' <summary>Its Chk variant: ParType.ChkTableComboBox.</summary>
+  AdoValue = ParType.ChkTableComboBox
+End Enum

@@ -124,6 +124,9 @@ End Class
 Public Class ParameterTypes
     Inherits ReportServerTable(Of ParameterType)
 
+    ''' <summary>The type of internal parameters, whose value is the application variable AppVarName.</summary>
+    Public Const internal As ParType = ParType.Variable
+
     Friend Sub New(manager As ReportServerManager, Optional noLoadData As Boolean = False)
         MyBase.New(manager, noLoadData)
     End Sub

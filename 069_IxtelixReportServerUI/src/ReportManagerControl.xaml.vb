@@ -68,10 +68,10 @@ Class ReportVariableControl
                 Select Case par.ParameterType.ParType
                     ' Static lists and dictionaries edit their values in the list editor. Single
                     ' values use the details editor. Other types show neither.
-                    Case ParType.ManualComboBox, ParType.ChkManualComboBox
+                    Case ParameterTypeEnum.ManualStaticList, ParameterTypeEnum.AdoDictionary
                         Me.ctrlManualCbo.Visibility = System.Windows.Visibility.Visible
                         Me.paramDetails.Visibility = System.Windows.Visibility.Collapsed
-                    Case ParType.TableComboBox, ParType.ChkTableComboBox
+                    Case ParameterTypeEnum.ManualValue, ParameterTypeEnum.AdoValue
                         Me.ctrlManualCbo.Visibility = System.Windows.Visibility.Collapsed
                         Me.paramDetails.Visibility = System.Windows.Visibility.Visible
                     Case Else
@@ -93,10 +93,10 @@ Class ReportVariableControl
         Dim cbo As ComboBox = TryCast(sender, ComboBox)
         If Not cbo Is Nothing AndAlso cbo.SelectedItem IsNot Nothing Then
             Select Case CType(cbo.SelectedItem, ParameterType).ParType
-                Case ParType.ManualComboBox, ParType.ChkManualComboBox
+                Case ParameterTypeEnum.ManualStaticList, ParameterTypeEnum.AdoDictionary
                     Me.ctrlManualCbo.Visibility = System.Windows.Visibility.Visible
                     Me.paramDetails.Visibility = System.Windows.Visibility.Collapsed
-                Case ParType.TableComboBox, ParType.ChkTableComboBox
+                Case ParameterTypeEnum.ManualValue, ParameterTypeEnum.AdoValue
                     Me.ctrlManualCbo.Visibility = System.Windows.Visibility.Collapsed
                     Me.paramDetails.Visibility = System.Windows.Visibility.Visible
                 Case Else

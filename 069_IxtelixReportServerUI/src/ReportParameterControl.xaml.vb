@@ -75,7 +75,7 @@ Friend Class ReportParameterControl
                         ' under AppVarName; all others read their input control, so every
                         ' non-internal parameter needs a control keyed by ParName or the
                         ' dictionary lookup throws and the Catch below reports it.
-                        Dim value = If(par.ParameterType.ParType = ParType.Variable, Report.Manager.Variables(par.ParameterType.AppVarName), paramControls(par.ParName).GetValue)
+                        Dim value = If(par.ParameterType.ParType = ParameterTypes.internal, Report.Manager.Variables(par.ParameterType.AppVarName), paramControls(par.ParName).GetValue)
                         ' Each "{ParName}" placeholder is replaced case-sensitively, every
                         ' occurrence. For example, "/id {CustNo}" with CustNo = 42 becomes "/id
                         ' 42". Placeholders with no matching parameter stay as typed.
