@@ -8,5 +8,7 @@ Public Enum AccessType
     ViewOnly = 2
     ''' <summary>No access chosen yet (no window or tab selected in the rights screen).</summary>
     Disabled = -1
+    ''' <summary>No access level belongs to the row (058 Company as IUMRow).</summary>
+    None = -2
 
 End Enum

@@ -53,9 +53,9 @@ Public Class MenuControl
                 ' AccessTypeInvoice for 4000.
                 Select Case licenseManager.LicReaderManager.License.APPCode
                     Case "3000"
-                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessType = Api.AppSettings.AccessType.Show_Enable)
+                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessType = Api.AppSettings.AccessType.TableAccess)
                     Case "4000"
-                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessTypeInvoice = Api.AppSettings.AccessType.Show_Enable)
+                        modulesForAcces = licenseManager.RootSysModules.Where(Function(elem) elem.AccessTypeInvoice = Api.AppSettings.AccessType.TableAccess)
                 End Select
 
                 Dim licenseFilters As New List(Of String)

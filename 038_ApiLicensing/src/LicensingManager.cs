@@ -108,9 +108,9 @@ namespace Api.Licensing
 							if (_sys != null)
 							{
 								if (Operators.CompareString(_currApp, "3000", false) == 0)
-									_sys.AccessType = AccessType.Show_Enable;
+									_sys.AccessType = AccessType.Visible;
 								else if (Operators.CompareString(_currApp, "4000", false) == 0)
-									_sys.AccessTypeInvoice = AccessType.Show_Enable;
+									_sys.AccessTypeInvoice = AccessType.Visible;
 							}
 						}
 						return true;

@@ -167,7 +167,7 @@ Public Class Company
     ''' </summary>
     Public Property Access As Ixtelix.UserManagement.Api.AccessType Implements Ixtelix.UserManagement.Api.IUMRow.Access
         Get
-            Return Ixtelix.UserManagement.Api.AccessType.Hidden
+            Return Ixtelix.UserManagement.Api.AccessType.None
         End Get
         Set(value As Ixtelix.UserManagement.Api.AccessType)
         End Set
