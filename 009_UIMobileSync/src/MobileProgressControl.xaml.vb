@@ -68,11 +68,11 @@ Partial Public Class MobileProgressControl
                     progressItems.Add(DevProgress)
                 End If
                 Select Case progInfo.Step
-                    Case MobileStep.Step1
+                    Case MobileStep.MobileRead
                         DevProgress.StatusStep1 = progInfo.Message
-                    Case MobileStep.Step2
+                    Case MobileStep.MobileJob
                         DevProgress.StatusStep2 = progInfo.Message
-                    Case MobileStep.Step3
+                    Case MobileStep.MobileWrite
                         DevProgress.StatusStep3 = progInfo.Message
                 End Select
             End If
@@ -80,7 +80,7 @@ Partial Public Class MobileProgressControl
             ' Nothing for any value ImageConveter does not map; the current icon is then kept.
             Dim bitImg As BitmapImage = ImageConveter(progInfo.Image)
             Select Case progInfo.Step
-                Case MobileStep.Step1
+                Case MobileStep.MobileRead
                     If bitImg IsNot Nothing Then
                         imgFirstProcess.Source = bitImg
                     End If
@@ -89,14 +89,14 @@ Partial Public Class MobileProgressControl
                     If Not String.IsNullOrWhiteSpace(progInfo.Message) Then
                         txtFirstProcess.Text = progInfo.Message
                     End If
-                Case MobileStep.Step2
+                Case MobileStep.MobileJob
                     If bitImg IsNot Nothing Then
                         imgSecondProcess.Source = bitImg
                     End If
                     If Not String.IsNullOrWhiteSpace(progInfo.Message) Then
                         txtSecondProcess.Text = progInfo.Message
                     End If
-                Case MobileStep.Step3
+                Case MobileStep.MobileWrite
                     If bitImg IsNot Nothing Then
                         imgThirdProcess.Source = bitImg
                     End If

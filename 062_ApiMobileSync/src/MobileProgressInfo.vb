@@ -5,6 +5,10 @@ Public Enum MobileStep
     Step1
     Step2
     Step3
+    ' 009's names of the three rows of the progress (MobileProgressControl).
+    MobileRead = Step1
+    MobileJob = Step2
+    MobileWrite = Step3
 End Enum
 Public Enum ProgressImage
     None
