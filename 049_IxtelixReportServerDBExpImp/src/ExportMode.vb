@@ -19,4 +19,7 @@ Public Enum ExportMode
 
     ''' <summary>Nur Variablen.</summary>
     Variables = 6
+
+    ''' <summary>Die Benutzerreports eines Gallanix-Mandantendumps.</summary>
+    Gallanix = UserReports
 End Enum

@@ -71,9 +71,9 @@ Public NotInheritable Class TableCatalog
     ''' Liefert die Import-Tabellen für einen Exportmodus mit Standardladeverhalten.
     ''' </summary>
     Public Shared Function CreateImportTables(ByVal mode As ExportMode) As IReadOnlyList(Of TableInfo)
-        ' AddIfMissing is not Overwrite, so this overload always returns the unfiltered report
+        ' InsertOnly is not Overwrite, so this overload always returns the unfiltered report
         ' tables for report modes.
-        Return CreateImportTables(mode, Ixtelix.DBExpImp.Api.LoadType.AddIfMissing)
+        Return CreateImportTables(mode, Ixtelix.DBExpImp.Api.LoadType.InsertOnly)
     End Function
 
     ''' <summary>

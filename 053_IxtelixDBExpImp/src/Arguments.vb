@@ -80,7 +80,7 @@ Public Class Arguments
 		Get
 			' The default is Obolus, so DataBaseType.None fails validation only when it is
 			' given explicitly.
-			Return If(HasArgValue("dbtype"), GetArgEnumValue(Of DataBaseType)("dbtype"), DataBaseType.MSSqlServer)
+			Return If(HasArgValue("dbtype"), GetArgEnumValue(Of DataBaseType)("dbtype"), DataBaseType.Obolus)
 		End Get
 	End Property
 
@@ -164,11 +164,11 @@ Public Class Arguments
 				Case "a", "add", "append"
 					Return LoadType.Append
 				Case "o"
-					Return LoadType.Overwrite
+					Return LoadType.OnlyIfTableIsEmpty
 				Case "u"
-					Return LoadType.Update
+					Return LoadType.UpdateInsert
 				Case "n"
-					Return LoadType.AddIfMissing
+					Return LoadType.Insert
 				Case Else
 					Return (GetArgEnumValue(Of LoadType)("loadtype"))
 			End Select
@@ -556,7 +556,7 @@ Friend NotInheritable Class CommandLineRequestFactory
 	Private Shared Function GetProvider(args As Arguments) As ProviderName
 		' The provider depends only on DbType, not on -conn. Obolus always uses the SQL Server
 		' client, and every other type uses ODBC.
-		Return If(args.DbType = DataBaseType.MSSqlServer,
+		Return If(args.DbType = DataBaseType.Obolus,
 				ProviderName.Sql,
 				ProviderName.ODBC)
 	End Function

@@ -10,4 +10,8 @@ Public Enum DataBaseType
     ''' Any other database, reached through an ODBC driver.
     ''' </summary>
     Odbc
+    ''' <summary>
+    ''' An Obolus database, reached through the SQL Server client.
+    ''' </summary>
+    Obolus
 End Enum

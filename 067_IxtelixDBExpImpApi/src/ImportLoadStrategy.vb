@@ -63,7 +63,7 @@ Friend NotInheritable Class ImportLoadStrategy
 				Return ImportSqlBuilder.CreateAppendCommandText(table, ShouldOmitIdentityPrimaryKey(table) AndAlso Not Me.context.IsFullOverwrite(table))
 			Case LoadType.Update
 				Return ImportSqlBuilder.CreateUpsertCommandText(table, GetMatchColumns(table, loadType), CreateConflictMessage(table, loadType), ShouldUseTargetGeneratedIdentity(table, loadType))
-			Case LoadType.Append
+			Case LoadType.Append, LoadType.OnlyIfTableIsEmpty
 				' An append into an empty table keeps the source keys. Once the table has
 				' rows, the target generates them.
 				Return ImportSqlBuilder.CreateAppendCommandText(table, ShouldOmitIdentityPrimaryKey(table) AndAlso Me.context.TargetTableHasRows(table))

@@ -292,6 +292,11 @@ Friend Class ImportTask
                 End If
                 Continue For
             End If
+            ' OnlyIfTableIsEmpty leaves a target table that holds rows as it is.
+            If context.GetEffectiveLoadType(table) = LoadType.OnlyIfTableIsEmpty AndAlso context.DatabaseContext.GetRowCount(New TableSelectionState(table.TableName)) > 0 Then
+                log.WarningFormat(GlobalStrings.MsgSkippedDataImportForTable, table.TableName)
+                Continue For
+            End If
 
             ' An empty table gets a maximum of 1 rather than 0. For example, RowCount 0 gives
             ' SubMaxCount 1.

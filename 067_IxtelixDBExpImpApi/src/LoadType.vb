@@ -6,4 +6,14 @@ Public Enum LoadType
     Update = 2
     Append = 3
     AddIfMissing = 4
+    ''' <summary>
+    ''' Loads a table only while it holds no rows; a table with rows is left as it is.
+    ''' </summary>
+    OnlyIfTableIsEmpty = 5
+    ' Names the callers use for the load types above.
+    Replace = Overwrite
+    UpdateInsert = Update
+    Insert = AddIfMissing
+    InsertOnly = AddIfMissing
+    Create = AddIfMissing
 End Enum

@@ -98,7 +98,7 @@ Public Class ImportData
 
      cfg.Connection = (New ConnectionRequestFactory()).CreateFromManager(Me.RootServerManager)
      cfg.InputFilePath = inputFilePath
-     cfg.LoadType = Global.Ixtelix.DBExpImp.Api.LoadType.Update
+     cfg.LoadType = Global.Ixtelix.DBExpImp.Api.LoadType.Insert
      ' The invariant culture keeps the version text independent of the user's regional settings.
      cfg.DatabaseSchemaVersion = ReportServerManager.GetDBShemaVersion().ToString(System.Globalization.CultureInfo.InvariantCulture)
      cfg.ApplicationVersion = ReportServerManager.GetProductVersion()

@@ -163,7 +163,7 @@ Public Module ExportImportManager
     Private Function CreateLegacyImportRequests(dataflow As Dataflow, app As Api.Common.IApplication, dumpInfo As DumpInfo, includeReports As Boolean, productId As Integer) As IEnumerable(Of ImportRequest)
         Dim targetCompanyNumber = GetTargetCompanyNumber(dataflow, app, dumpInfo.Header, productId)
 
-        Dim request As ImportRequest = CreateBaseImportRequest(dataflow, LoadType.Overwrite)
+        Dim request As ImportRequest = CreateBaseImportRequest(dataflow, LoadType.Replace)
         ' Used only for parameter imports. ParamKey rows in tblSystemParameterData that no
         ' longer match a Key in tblSystemParameters are deleted, and constraints are checked
         ' again after the load.
@@ -171,7 +171,7 @@ Public Module ExportImportManager
         ApplySystemParameterImportIntegrity(request, productId)
 
         If targetCompanyNumber.HasValue Then
-            request.Tables.AddRange(CreateImportTableSelections(dumpInfo.Tables.Select(Function(table) table.TableName), targetCompanyNumber.Value, LoadType.Overwrite, Nothing))
+            request.Tables.AddRange(CreateImportTableSelections(dumpInfo.Tables.Select(Function(table) table.TableName), targetCompanyNumber.Value, LoadType.Replace, Nothing))
         End If
         If includeReports Then AddReportImportContent(request.AdditionalContents, app, True, True)
 
@@ -179,7 +179,7 @@ Public Module ExportImportManager
     End Function
 
     Private Function CreateFullDatabaseImportRequest(dataflow As Dataflow, app As Api.Common.IApplication, includeReports As Boolean) As ImportRequest
-        Dim request As ImportRequest = CreateBaseImportRequest(dataflow, LoadType.Overwrite)
+        Dim request As ImportRequest = CreateBaseImportRequest(dataflow, LoadType.Replace)
         If includeReports Then AddReportImportContent(request.AdditionalContents, app, True, True)
 
         Return request
@@ -200,7 +200,7 @@ Public Module ExportImportManager
             Throw New InvalidOperationException("Der Mandantendump enthält tblCompanies nicht und kann deshalb nicht als neuer Mandant importiert werden.")
         End If
 
-        Dim importLoadType As LoadType = If(dataflow.IsNewClient, LoadType.Append, LoadType.Overwrite)
+        Dim importLoadType As LoadType = If(dataflow.IsNewClient, LoadType.Insert, LoadType.Replace)
         ' A new client takes the source company name from the dump header. An existing target
         ' keeps its own current name. In both cases the name is re-stamped with the import
         ' time.
@@ -498,7 +498,7 @@ Public Module ExportImportManager
 
         ' Only for new-client imports, the report catalog tables get Create instead of Insert.
         ' The company tables above keep Insert, and Replace passes through unchanged.
-        Dim reportLoadType As LoadType = If(loadType = LoadType.Append, LoadType.AddIfMissing, loadType)
+        Dim reportLoadType As LoadType = If(loadType = LoadType.Insert, LoadType.Create, loadType)
         tables.AddRange(CreateUserReportImportTableSelections(dumpTables, reportLoadType))
         Return tables
     End Function
@@ -510,7 +510,7 @@ Public Module ExportImportManager
         For Each tableName As String In AddIfMissingReferenceTables
             ' A reference table is loaded with Create only when it is in both the dump and the
             ' current database. This per-table load type overrides the request-level one.
-            If dumpTables.Contains(tableName) AndAlso columns.ContainsKey(tableName) Then tables.Add(New TableInfo(tableName, Nothing) With {.LoadType = LoadType.AddIfMissing})
+            If dumpTables.Contains(tableName) AndAlso columns.ContainsKey(tableName) Then tables.Add(New TableInfo(tableName, Nothing) With {.LoadType = LoadType.Create})
         Next
         Return tables
     End Function
@@ -620,11 +620,11 @@ Public Module ExportImportManager
     End Function
 
     Private Function CreateUserReportTableSelections() As IEnumerable(Of TableInfo)
-        Return TableCatalog.CreateTables(ExportMode.UserReports)
+        Return TableCatalog.CreateTables(ExportMode.Gallanix)
     End Function
 
     Private Function CreateUserReportImportTableSelections(dumpTables As HashSet(Of String), loadType As LoadType) As IEnumerable(Of TableInfo)
-        Dim tables = TableCatalog.CreateImportTables(ExportMode.UserReports, loadType) _
+        Dim tables = TableCatalog.CreateImportTables(ExportMode.Gallanix, loadType) _
             .Where(Function(table) dumpTables.Contains(table.TableName)) _
             .ToList()
 

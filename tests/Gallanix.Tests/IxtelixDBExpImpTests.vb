@@ -36,6 +36,12 @@ Public Class IxtelixDBExpImpTests
         Run($"-impexname:""{dump}""", "-tblnames:dump_items", "-loadtype:o", "-silent")
 
         Assert.Equal(expected, IxtelixDBExpImpApiTests.ReadRows("dump_items"))
+
+        ' -loadtype:o loads only into an empty table: a table that holds rows is left as it is.
+        IxtelixDBExpImpApiTests.Exec("DELETE FROM [dump_items] WHERE [Name] IS NULL", "INSERT INTO [dump_items] ([Id], [Name]) VALUES ('0b6f3c1e-8d1a-4c55-9a39-2f7f2a5b1c09', 'only in the target')")
+        Dim untouched = IxtelixDBExpImpApiTests.ReadRows("dump_items")
+        Run($"-impexname:""{dump}""", "-tblnames:dump_items", "-loadtype:o", "-silent")
+        Assert.Equal(untouched, IxtelixDBExpImpApiTests.ReadRows("dump_items"))
     End Sub
 
 End Class
