@@ -29,7 +29,7 @@ Module ColumnExtensions
 
 		If Not column.AllowNull Then
 			sb.Append("NOT ")
-		ElseIf dbAppType = DBAppType.Anywhere AndAlso column.IsUniqueKey Then
+		ElseIf dbAppType = DBAppType.TestApp AndAlso column.IsUniqueKey Then
 			sb.Append("NOT ")
 		End If
 
@@ -52,7 +52,7 @@ Module ColumnExtensions
         ' Only GuiApp names the default constraint. The name DF_<table>_<column> must match the
         ' one SqlDropConstraint looks up. For example, table Orders and column State give
         ' [DF_Orders_State].
-        If dbAppType = DBAppType.MSSql Then
+        If dbAppType = DBAppType.GuiApp Then
             sb.Append(" CONSTRAINT ")
             sb.Append("["c)
             sb.Append("DF_")
@@ -66,7 +66,7 @@ Module ColumnExtensions
 
         ' TestApp writes the value bare, as DEFAULT 0; GuiApp wraps it in parentheses, as
         ' DEFAULT(0).
-        If dbAppType = DBAppType.Anywhere Then
+        If dbAppType = DBAppType.TestApp Then
             sb.Append(" ")
             sb.Append(defaultValue)
         Else
@@ -154,7 +154,7 @@ Module ColumnExtensions
 		End If
 
 		' GuiApp always gets Nothing here.
-		If dbAppType <> DBAppType.Anywhere Then Return Nothing
+		If dbAppType <> DBAppType.TestApp Then Return Nothing
 
 		If String.IsNullOrWhiteSpace(column.Description) Then Return Nothing
 
@@ -218,7 +218,7 @@ Module ColumnExtensions
 
         ' TestApp gets "current timestamp" in place of getdate(), matched ignoring case, so
         ' GETDATE() maps too. Every other default passes through unchanged.
-        If dbAppType = DBAppType.Anywhere AndAlso String.Equals(dv, "getdate()", StringComparison.InvariantCultureIgnoreCase) Then
+        If dbAppType = DBAppType.TestApp AndAlso String.Equals(dv, "getdate()", StringComparison.InvariantCultureIgnoreCase) Then
             Return "current timestamp"
         Else
             Return dv
@@ -411,7 +411,7 @@ Module ColumnExtensions
 
         ' TestApp never gets TRY_CONVERT. A value that cannot be converted there raises an error
         ' instead of becoming NULL.
-        If dbAppType = DBAppType.Anywhere Then tryConvert = False
+        If dbAppType = DBAppType.TestApp Then tryConvert = False
 
         Dim sb As New StringBuilder
         If tryConvert Then
@@ -490,7 +490,7 @@ Module ColumnExtensions
 
 		' Only GuiApp nullable uniqueidentifier targets are wrapped; everything else returns
 		' defRetString unchanged.
-		If dbAppType = DBAppType.Anywhere Then Return defRetString
+		If dbAppType = DBAppType.TestApp Then Return defRetString
 		If column.DataType <> DataType.Uniqueidentifier Then Return defRetString
 		If Not column.AllowNull Then Return defRetString
 

@@ -26,7 +26,7 @@ Public Module TableExtensions
 
 		' SQL Anywhere's OBJECT_ID takes only the name. SQL Server's 'U' argument limits the
 		' match to user tables. The name sits inside a string literal, so it is not quoted.
-		If dbAppType = DBAppType.Anywhere Then
+		If dbAppType = DBAppType.DBAsa Then
 			sqlText.Append("')")
 		Else
 			sqlText.Append("', 'U')")
@@ -86,7 +86,7 @@ Public Module TableExtensions
 		End If
 
 		Dim sqlText As New StringBuilder()
-		If dbAppType = DBAppType.Anywhere Then
+		If dbAppType = DBAppType.DBAsa Then
 			If String.IsNullOrWhiteSpace(tableName) Then
 				sqlText.Append("ALTER TABLE ")
 				sqlText.Append(DBInfoConstants.GetQuotedString(DBInfoConstants.DBSchema(dbAppType)))
@@ -542,14 +542,14 @@ Public Module TableExtensions
 		sqlText.Append(DBInfoConstants.GetQuotedString(srcTableName))
 		' SQL Anywhere needs IF ... THEN ... END IF, while SQL Server uses a bare IF in front
 		' of the single statement.
-		If dbAppType = DBAppType.Anywhere Then
+		If dbAppType = DBAppType.DBAsa Then
 			sqlText.AppendLine(") THEN")
 		Else
 			sqlText.AppendLine(")")
 		End If
 		sqlText.Append(Chr(9))
 
-		If dbAppType = DBAppType.Anywhere Then
+		If dbAppType = DBAppType.DBAsa Then
 			' The INSERT is wrapped in EXEC('...') so it is parsed only when it runs, after
 			' the IF EXISTS check. Because of this, every single quote in the source
 			' expressions must be doubled.
@@ -588,7 +588,7 @@ Public Module TableExtensions
 
 		sqlText.Append("')")
 
-		If dbAppType = DBAppType.Anywhere Then
+		If dbAppType = DBAppType.DBAsa Then
 			sqlText.AppendLine()
 			sqlText.Append("END IF")
 		End If
@@ -608,7 +608,7 @@ Public Module TableExtensions
 		If Not String.IsNullOrWhiteSpace(table.Description) Then
 			' SQL Anywhere stores descriptions with COMMENT ON. SQL Server stores them as the
 			' MS_Description extended property.
-			If dbAppType = DBAppType.Anywhere Then
+			If dbAppType = DBAppType.DBAsa Then
 				sqlText.Append(SqlAddAnyDescription(table, dbAppType))
 
 			Else
@@ -624,7 +624,7 @@ Public Module TableExtensions
 		For Each col As Column In columlist
 			i += 1
 			If Not String.IsNullOrWhiteSpace(col.Description) Then
-				If dbAppType = DBAppType.Anywhere Then
+				If dbAppType = DBAppType.DBAsa Then
 					sqlText.Append(col.SqlAddAnyDescription(dbAppType))
 
 				Else
@@ -645,7 +645,7 @@ Public Module TableExtensions
 			Throw New ArgumentNullException("table")
 		End If
 
-		If dbAppType <> DBAppType.Anywhere Then
+		If dbAppType <> DBAppType.DBAsa Then
 			Return Nothing
 		End If
 

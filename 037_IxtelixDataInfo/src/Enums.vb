@@ -3,6 +3,15 @@ Public Enum DBAppType
     MSSql = 1
     Anywhere = 2
     PostgreSQL = 3
+    ''' <summary>
+    ''' A Microsoft Access database: an import drops its foreign keys and creates them again.
+    ''' </summary>
+    Access = 4
+    ' Names the script generator and the migration use for the database kinds above.
+    GuiApp = MSSql
+    TestApp = Anywhere
+    DBAsa = Anywhere
+    Standart = Anywhere
 End Enum
 
 <System.Xml.Serialization.XmlType("AtDataType")> _
@@ -27,5 +36,8 @@ Public Enum AtDataType
     ''' </summary>
     DoubleText
     <System.Xml.Serialization.XmlEnum()> [AutoNumber] = 99
+    ' Names the dump import uses for the types above.
+    [Date] = SmallDateTime
+    Float = [Single]
 
 End Enum

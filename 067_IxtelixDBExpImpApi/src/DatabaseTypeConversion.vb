@@ -36,7 +36,7 @@ Friend NotInheritable Class DatabaseTypeConversion
             Case "float"
                 Return AtDataType.Double
             Case "real"
-                Return AtDataType.Single
+                Return AtDataType.Float
             Case "date", "datetime", "datetime2", "datetimeoffset", "time"
                 Return AtDataType.DateTime
             Case "smalldatetime"

@@ -501,7 +501,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Throw New ArgumentNullException(NameOf(tableInfos))
         End If
 
-        If Me.DBAppType = DBAppType.Anywhere AndAlso Me.DatabaseInfo.ForeignKeys.Count > 0 Then
+        If Me.DBAppType = DBAppType.Access AndAlso Me.DatabaseInfo.ForeignKeys.Count > 0 Then
             Me.DatabaseInfo.SaveForeignKeys()
         End If
 
@@ -535,7 +535,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
             Me.foreignKeysDisabledByImport = New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
         End If
 
-        If Me.DBAppType = DBAppType.Anywhere AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
+        If Me.DBAppType = DBAppType.Access AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
             Me.DatabaseInfo.LoadForeignKeys()
         End If
 
@@ -573,7 +573,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
 
         If Me.foreignKeysDisabledByImport Is Nothing Then Return True
 
-        If Me.DBAppType = DBAppType.Anywhere AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
+        If Me.DBAppType = DBAppType.Access AndAlso Me.DatabaseInfo.ForeignKeys.Count = 0 Then
             Me.DatabaseInfo.LoadForeignKeys()
         End If
 
@@ -623,7 +623,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
     Private Function CreateDisableForeignKeyQuery(ByVal foreignKey As ForeignKey) As String
         If foreignKey.IsDisabled Then Return Nothing
 
-        If Me.DBAppType = DBAppType.Anywhere Then
+        If Me.DBAppType = DBAppType.Access Then
             Return foreignKey.SqlDropRelation(Me.DBAppType)
         End If
 
@@ -633,7 +633,7 @@ Friend NotInheritable Class DbExpImpDatabaseContext
     Private Function CreateEnableForeignKeyQuery(ByVal foreignKey As ForeignKey, ByVal allowReferentialViolations As Boolean, ByVal revalidateConstraints As Boolean) As String
         If Not Me.foreignKeysDisabledByImport.Contains(foreignKey.Name) Then Return Nothing
 
-        If Me.DBAppType = DBAppType.Anywhere Then
+        If Me.DBAppType = DBAppType.Access Then
             Return foreignKey.SqlCreateRelation(Me.DatabaseInfo, False)
         ElseIf allowReferentialViolations AndAlso Not revalidateConstraints Then
             Return $"ALTER TABLE {QuoteIdentifier(foreignKey.FKTableName)} WITH NOCHECK CHECK CONSTRAINT {QuoteIdentifier(foreignKey.Name)};"

@@ -139,7 +139,7 @@ Friend Module ImportDumpRowMapper
         Select Case column.DumpDataTypeString.IdDataType
             Case AtDataType.Boolean
                 Return ParseBoolean(importValue, column)
-            Case AtDataType.SmallDateTime, AtDataType.DateTime
+            Case AtDataType.Date, AtDataType.DateTime
                 Return ParseDate(importValue, column)
             Case AtDataType.Decimal
                 Return ParseValue(Of Decimal)(importValue, column, AddressOf Decimal.TryParse)
@@ -203,7 +203,7 @@ Friend Module ImportDumpRowMapper
                 Return 0
             Case AtDataType.Boolean
                 Return False
-            Case AtDataType.SmallDateTime, AtDataType.DateTime
+            Case AtDataType.Date, AtDataType.DateTime
                 Return New Date(1900, 1, 1)
             Case AtDataType.Guid
                 Return Guid.Empty

@@ -353,7 +353,7 @@ Friend Module Main
 
     ' Standart databases are file based, so the message names the file. All others name the
     ' server.
-    If sysDBinfo.DBAppType = DBAppType.Anywhere Then
+    If sysDBinfo.DBAppType = DBAppType.Standart Then
       Return String.Format(My.Resources.MsgDBMigRequired, oldDBVersion, shemaVersion, sysDBinfo.DBName, sysDBinfo.DBFile)
     Else
       Return String.Format(My.Resources.MsgDBMigRequired, oldDBVersion, shemaVersion, sysDBinfo.DBName, sysDBinfo.DBServerName)
