@@ -168,7 +168,7 @@ Public Module DataRepairExtensions
 		Dim result As New StringBuilder
 		For Each relCol In relation.RelationColumns
 			' Cascade relations are skipped completely. Only nullable columns can be set to NULL.
-			If relation.DependencyDataAction = DependencyUpdateAction.Delete OrElse Not relCol.FkColumn.AllowNull Then Continue For
+			If relation.DependencyDataAction = DependencyUpdateAction.Cascade OrElse Not relCol.FkColumn.AllowNull Then Continue For
 			Dim sqlStmnt As String = CreateSqlFixStatement(relCol, True)
 			If String.IsNullOrWhiteSpace(sqlStmnt) Then Continue For
 
@@ -206,7 +206,7 @@ Public Module DataRepairExtensions
 
 		Dim result As New StringBuilder
 		For Each relCol In relation.RelationColumns
-			If relation.DependencyDataAction = DependencyUpdateAction.Delete OrElse Not relCol.FkColumn.AllowNull Then Continue For
+			If relation.DependencyDataAction = DependencyUpdateAction.Cascade OrElse Not relCol.FkColumn.AllowNull Then Continue For
 			Dim sqlStmnt As String = CreateSqlFixStatement(relCol, False)
 			If String.IsNullOrWhiteSpace(sqlStmnt) Then Continue For
 			If result.Length > 0 Then
@@ -278,7 +278,7 @@ Public Module DataRepairExtensions
 		If dataCheckArgs Is Nothing Then Throw New ArgumentNullException("dataCheckArgs")
 
 		' Cascade relations get neither a check query, a backup nor a DELETE.
-		If relation.DependencyDataAction = DependencyUpdateAction.Delete Then Return Nothing
+		If relation.DependencyDataAction = DependencyUpdateAction.Cascade Then Return Nothing
 
 		Dim result As New StringBuilder
 		Dim checkStmnt As New StringBuilder
@@ -350,7 +350,7 @@ Public Module DataRepairExtensions
 	Friend Function CreateDataDelStmnt(relation As Relation) As String
 		If relation Is Nothing Then Throw New ArgumentNullException("relation")
 
-		If relation.DependencyDataAction = DependencyUpdateAction.Delete Then Return Nothing
+		If relation.DependencyDataAction = DependencyUpdateAction.Cascade Then Return Nothing
 
 		Dim result As New StringBuilder
 		Dim statement As New StringBuilder

@@ -223,7 +223,7 @@ Public Module RelationExtensions
             Return noCheck
         End If
 
-        If relation.DependencyDataAction = Ixtelix.Core.DependencyUpdateAction.KeepAll Then
+        If relation.DependencyDataAction = Ixtelix.Core.DependencyUpdateAction.Nocheck Then
             Return True
         End If
 

@@ -289,8 +289,8 @@ Public Module DataUIHelper
 				End If
 			Else
 				Dim notAllowedInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.CanNotDelete)
-				Dim setEmptyInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.KeepAll)
-				' When deletion is refused, KeepAll dependencies are listed together with
+				Dim setEmptyInfos As ReadOnlyCollection(Of DependencyInfo) = depInfos.GetDependencyInfosPerAction(DependencyUpdateAction.SetEmpty)
+				' When deletion is refused, SetEmpty dependencies are listed together with
 				' CanNotDelete ones as places where the entry is still used.
 				If notAllowedInfos.Count + setEmptyInfos.Count > 0 Then
 					msg = String.Format("Der Eintrag ""{0}"" kann nicht gelöscht werden, weil dieser noch in folgenden Bereichen verwendet wird:", data.ToString())

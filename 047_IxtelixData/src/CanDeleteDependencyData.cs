@@ -53,7 +53,7 @@ namespace Ixtelix.Data
 				for (int i = depInfos.Count - 1; i >= 0; i--)
 				{
 					DependencyInfo info = depInfos[i];
-					// Entries with no rows or no statement are skipped; CanNotDelete and KeepAll
+					// Entries with no rows or no statement are skipped; NoAction and SetNull
 					// entries always carry a null statement, so they are only reported here, never
 					// executed.
 					if (info.RowCount > 0 && !string.IsNullOrWhiteSpace(info.DelSqlStatement))
@@ -140,12 +140,14 @@ namespace Ixtelix.Data
 
 					switch (rel.DependencyDataAction)
 					{
-						case DependencyUpdateAction.CanNotDelete:
+						case DependencyUpdateAction.NoAction:
 						case DependencyUpdateAction.Delete:
 						case DependencyUpdateAction.Keep:
+						case DependencyUpdateAction.SetNull:
+						// KeepAll keeps the rows and their foreign keys, so like Delete it is only counted.
 						case DependencyUpdateAction.KeepAll:
 							{
-								// These four actions only count rows and never recurse, so nothing
+								// These actions only count rows and never recurse, so nothing
 								// below this level is inspected for them.
 								int anzData = CheckHasData(dataSet, rel, values);
 
@@ -155,13 +157,13 @@ namespace Ixtelix.Data
 								// instead of deleting the rows.
 								if (rel.DependencyDataAction == DependencyUpdateAction.Keep)
 									updSqlStmnt = CreateSqlStmnt(rel, values, SqlStmntResultType.Keep);
-								else if (rel.DependencyDataAction == DependencyUpdateAction.CanNotDelete)
+								else if (rel.DependencyDataAction == DependencyUpdateAction.NoAction)
 								{
-									// CanNotDelete and KeepAll both block the delete while rows exist;
+									// NoAction and SetNull both block the delete while rows exist;
 									// Delete only records the count and produces no statement.
 									if (anzData > 0) canDelete = false;
 								}
-								else if (rel.DependencyDataAction == DependencyUpdateAction.KeepAll && anzData > 0)
+								else if (rel.DependencyDataAction == DependencyUpdateAction.SetNull && anzData > 0)
 									canDelete = false;
 
 								var info = new DependencyInfo(rel.FkTable.Name, rel.FkTable.Caption, rel.GetColumnInfo(false, true), anzData, rel.DependencyDataAction, updSqlStmnt, level);

@@ -13,4 +13,11 @@ Public Enum DependencyUpdateAction
     Delete
     <Description("Zeilem löschen mit Warnungen")>
     DeleteWithWarnings
+    <Description("Nicht löschen, solange Zeilen den Eintrag verwenden; Fremdschlüssel sind zu leeren")>
+    SetNull
+    ' Names the callers use for the actions above.
+    NoAction = CanNotDelete
+    Cascade = Delete
+    Nocheck = KeepAll
+    SetEmpty = SetNull
 End Enum
