@@ -458,7 +458,7 @@ Public Class SystemParametersViewModel
 
       ' The import gets both the folder and the file. The parameters are requeried only when it
       ' reports success.
-      If SettingsManager.StartAutoImport(Path.GetDirectoryName(dlg.FileName), dlg.FileName, False) Then
+      If SettingsManager.StartAutoImport(Path.GetDirectoryName(dlg.FileName), Path.GetFileName(dlg.FileName), False) Then
         SettingsManager.SystemParameters.Requery()
         MessageBox.Show("Systemparameter erfolgreich importiert.", AppSettingsStrings.PropertyWindowTitle, MessageBoxButton.OK, MessageBoxImage.Information)
       End If
