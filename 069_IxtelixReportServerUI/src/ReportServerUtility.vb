@@ -206,13 +206,16 @@ Namespace Global.Ixtelix.ReportServer.Utility
         ''' </summary>
         <Runtime.CompilerServices.Extension>
         Public Sub ExportTo(rep As ReportDocument, report As Report, exportTarget As ExportKind, title As String, defaultExt As String, filter As String, fileName As String)
-            If String.IsNullOrWhiteSpace(fileName) Then
-                Dim dialog As New Microsoft.Win32.SaveFileDialog With {.Title = title, .DefaultExt = defaultExt, .Filter = filter, .FileName = report.DisplayName & defaultExt}
-                If Not dialog.ShowDialog().GetValueOrDefault() Then Return
-                fileName = dialog.FileName
-            End If
-            rep.ExportToDisk(FormatType(exportTarget), fileName)
+            If String.IsNullOrWhiteSpace(fileName) Then fileName = AskFileName(report, title, defaultExt, filter)
+            If fileName Is Nothing Then Return
             Dim settings As IExportSettings = report.ExportSettings
+            With rep.ExportOptions
+                .ExportDestinationType = ExportDestinationType.DiskFile
+                .ExportFormatType = FormatType(exportTarget)
+                .ExportDestinationOptions = New DiskFileDestinationOptions With {.DiskFileName = fileName}
+                .ExportFormatOptions = FormatOptions(exportTarget, TryCast(settings, CustReportSetting))
+                rep.Export()
+            End With
             If settings IsNot Nothing AndAlso settings.ExportAutoOpen Then
                 If String.IsNullOrWhiteSpace(settings.ExportOpenWith) Then
                     Process.Start(fileName)
@@ -221,6 +224,13 @@ Namespace Global.Ixtelix.ReportServer.Utility
                 End If
             End If
         End Sub
+
+        ''' <summary>The file the user chooses in the save dialog; Nothing when cancelled (a method of its
+        ''' own, so that an export to a given file needs no WPF).</summary>
+        Private Function AskFileName(report As Report, title As String, defaultExt As String, filter As String) As String
+            Dim dialog As New Microsoft.Win32.SaveFileDialog With {.Title = title, .DefaultExt = defaultExt, .Filter = filter, .FileName = report.DisplayName & defaultExt}
+            Return If(dialog.ShowDialog().GetValueOrDefault(), dialog.FileName, Nothing)
+        End Function
 
         Private Function FormatType(exportTarget As ExportKind) As ExportFormatType
             Select Case exportTarget
@@ -231,6 +241,12 @@ Namespace Global.Ixtelix.ReportServer.Utility
                 Case ExportKind.Text : Return ExportFormatType.Text
                 Case Else : Return ExportFormatType.PortableDocFormat
             End Select
+        End Function
+
+        ''' <summary>A CSV export gets the code page and the unquote choice of the user's export settings.</summary>
+        Private Function FormatOptions(exportTarget As ExportKind, settings As CustReportSetting) As Object
+            If exportTarget <> ExportKind.CSV OrElse settings Is Nothing Then Return Nothing
+            Return New CharacterSeparatedValuesFormatOptions With {.Delimiter = If(settings.Unquote, "", """"), .CodePage = settings.CodePage}
         End Function
 
         Private Function FileExtension(exportTarget As ExportKind) As String

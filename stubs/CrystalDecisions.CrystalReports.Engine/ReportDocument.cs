@@ -76,16 +76,30 @@ namespace CrystalDecisions.CrystalReports.Engine
             return new MemoryStream(PdfWriter.Write(Lines(), 1, int.MaxValue), false);
         }
 
-        // Writes to the disk file that ExportOptions names, within the page range it sets.
+        // Writes to the disk file that ExportOptions names: a PDF within the page range it sets,
+        // the other formats as text (CSV with the quotes and code page of its CSV options).
         public void Export()
         {
             var destination = ExportOptions.ExportDestinationOptions as DiskFileDestinationOptions;
             if (destination == null || string.IsNullOrEmpty(destination.DiskFileName))
                 throw new InvalidOperationException("No export file is set.");
+            if (ExportOptions.ExportFormatType != ExportFormatType.PortableDocFormat)
+            {
+                WriteText(destination.DiskFileName, ExportOptions.ExportFormatOptions as CharacterSeparatedValuesFormatOptions);
+                return;
+            }
             var range = ExportOptions.ExportFormatOptions as PdfRtfWordFormatOptions;
             bool ranged = range != null && range.UsePageRange;
             File.WriteAllBytes(destination.DiskFileName,
                 PdfWriter.Write(Lines(), ranged ? range.FirstPageNumber : 1, ranged ? range.LastPageNumber : int.MaxValue));
+        }
+
+        // The lines, with CSV options each between their quotes and in their code page (else UTF-8).
+        private void WriteText(string fileName, CharacterSeparatedValuesFormatOptions csv)
+        {
+            string quote = csv == null ? "" : csv.Delimiter ?? "";
+            var encoding = csv == null || csv.CodePage == 0 ? new UTF8Encoding(false) : Encoding.GetEncoding(csv.CodePage);
+            File.WriteAllLines(fileName, Lines().Select(line => quote + line + quote), encoding);
         }
 
         // Prints the lines on the printer of printerSettings, the pages of its range only.

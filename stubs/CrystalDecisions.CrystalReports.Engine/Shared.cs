@@ -49,6 +49,13 @@ namespace CrystalDecisions.Shared
         public int LastPageNumber { get; set; }
     }
 
+    // A CSV export's options: the quote around each value (empty: none) and the file's code page.
+    public class CharacterSeparatedValuesFormatOptions
+    {
+        public string Delimiter { get; set; }
+        public int CodePage { get; set; }
+    }
+
     public class ExportOptions
     {
         public ExportDestinationType ExportDestinationType { get; set; }

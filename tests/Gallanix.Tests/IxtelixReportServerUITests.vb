@@ -1,3 +1,5 @@
+Imports System.IO
+Imports System.Text
 Imports Ixtelix.ReportServer.Api
 Imports Ixtelix.ReportServer.Utility
 Imports Xunit
@@ -37,6 +39,29 @@ Public Class IxtelixReportServerUITests
             Assert.Contains("fl_p_user = max", recorded)
             Assert.Contains("txt_title = Invoice", recorded)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' A CSV export is written in the code page and without the quotes that the user's stored
+    ''' export settings ask for.
+    ''' </summary>
+    <Fact>
+    Public Sub CsvExport_UsesTheStoredCodePageAndUnquote()
+        Dim manager = RepSrvTestDb.NewManager()
+        Dim rep = RepSrvTestDb.NewReport(manager, "Liste", ParType.Textbox)
+        Dim settings = DirectCast(rep.ExportSettings, CustReportSetting)
+        settings.CodePage = 1252
+        settings.Unquote = True
+        Assert.True(rep.Save())
+        manager.ReloadAllData()
+        Dim loaded = manager.Reports.FindbyPath(rep.ReportPath)
+        Dim file As String = Path.Combine(manager.ReportPath, "Liste.csv")
+
+        Using doc = ReportExtensions.CreateReportDocument(loaded, Function(par) "Müller")
+            doc.ExportTo(loaded, Ixtelix.ReportServer.UI.ExportTo.CSV, "", ".csv", "", file)
+        End Using
+
+        Assert.Contains("fl_p_Liste = Müller", IO.File.ReadAllLines(file, Encoding.GetEncoding(1252)))
     End Sub
 
 End Class
