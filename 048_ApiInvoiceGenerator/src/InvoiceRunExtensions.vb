@@ -64,7 +64,7 @@ Module InvoiceRunExtensions
         Dim activePriceLists = (From itm In adr.AdrToPriceLists
                                Where itm.IsActive AndAlso
                                      itm.PriceList IsNot Nothing AndAlso
-                                     TryCast(itm.PriceList, PriceList).PLType = plType
+                                     TryCast(itm.PriceList, PriceList).IsOfPLType(plType)
                                Select TryCast(itm.PriceList, PriceList)).ToList
 
         If activePriceLists.Count = 0 Then

@@ -227,7 +227,7 @@ Friend Module ObjItemPricingExtensions
 			' first hit is used, and a missing tax or unit is filled from DocParam.
 			If (invGenRecord.Location IsNot Nothing) Then
 
-				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.Location, PLType.ObjectType, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.Address)
+				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.Location, PLType.Docking, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.Address)
 
 				If (docDetInfo IsNot Nothing) Then
 
@@ -244,7 +244,7 @@ Friend Module ObjItemPricingExtensions
 
 			If (invGenRecord.InvoiceAdr IsNot Nothing) Then
 
-				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.InvoiceAdr, PLType.ObjectType, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.InvoiceAddress)
+				docDetInfo = GetObjectItemPriceFromAdr(invGenRecord, invGenRecord.InvoiceAdr, PLType.Docking, invRunMngr.InvoiceRunType, adrLangCode, PriceListFrom.InvoiceAddress)
 
 				If (docDetInfo IsNot Nothing) Then
 
@@ -385,7 +385,7 @@ Friend Module ObjItemPricingExtensions
 
 			ElseIf (invRunMngr.InvoiceRunType = InvoiceRunType.Recyclable) Then
 
-				plType = PLType.ObjectItem
+				plType = PLType.Recycling
 
 			Else
 

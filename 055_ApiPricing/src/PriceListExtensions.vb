@@ -14,6 +14,29 @@ Public Enum PLType
     ''' price code gives it.
     ''' </summary>
     COMPLETE = 5
+    ''' <summary>
+    ''' The line editor's (060) names of the lists keyed by container and by waste type.
+    ''' </summary>
+    WithTour = ObjectItem
+    WithoutTour = WasteType
+    ''' <summary>
+    ''' The line grid's (060) names of the four kinds, one per key column it brings to the front.
+    ''' </summary>
+    Containers = ObjectItem
+    Oil = WasteType
+    Scraps = Article
+    Textile = ObjectType
+    ''' <summary>
+    ''' The recycling run's container lists (048), which 079 and InvoiceManager.RecyclePriceLists
+    ''' also take as ObjectItem lists.
+    ''' </summary>
+    Recycling = ObjectItem
+    ''' <summary>
+    ''' Docking fee lists: those of the fixed price list type code D (Andockgebühren, see
+    ''' PriceListTypes), whose lines are keyed by container. GetPLType never gives it; IsOfPLType
+    ''' selects its lists.
+    ''' </summary>
+    Docking = 6
 End Enum
 
 Module PriceListExtensions
@@ -53,10 +76,21 @@ Module PriceListExtensions
                 Return PricingStrings.PLTypeNameObjectType
             Case PLType.WasteType
                 Return PricingStrings.PLTypeNameWasteType
-            ' None and any value outside the four named members both return the None name.
+            Case PLType.Docking
+                Return PricingStrings.PLTypeNameDocking
+            ' None and any value outside the five named members both return the None name.
             Case Else
                 Return PricingStrings.PLTypeNameNone
         End Select
+    End Function
+
+    ''' <summary>
+    ''' Docking asks for the fixed type code D, every other type for GetPLType.
+    ''' </summary>
+    <Extension>
+    Friend Function IsOfPLType(priceList As PriceList, plType As PLType) As Boolean
+        If plType = PLType.Docking Then Return IsValidCode("D", priceList.PLTypeCode)
+        Return priceList.GetPLType() = plType
     End Function
 
     'Read AppSetting and check if priceList is of type Article

@@ -40,6 +40,12 @@ Friend Class PricingStrings
         End Get
     End Property
 
+    Friend Shared ReadOnly Property PLTypeNameDocking() As String
+        Get
+            Return ResourceManager.GetString("PLTypeNameDocking", Culture)
+        End Get
+    End Property
+
     Friend Shared ReadOnly Property PLTypeNameNone() As String
         Get
             Return ResourceManager.GetString("PLTypeNameNone", Culture)

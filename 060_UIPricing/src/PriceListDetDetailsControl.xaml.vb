@@ -74,7 +74,7 @@ Public Class PriceListDetDetailsControl
 
          Select Case priceListType
 
-            Case PLType.ObjectItem
+            Case PLType.WithTour
 
                ' Assigning IsEnabled directly replaces the XAML binding to cboWeightOne for the
                ' weight boxes.
@@ -98,7 +98,7 @@ Public Class PriceListDetDetailsControl
                   iscIdentTaxKey.SelectedValue = oi.IdentTaxKey
                End If
 
-            Case PLType.WasteType
+            Case PLType.WithoutTour
 
                txtWeightFrom.IsEnabled = True
                txtWeightTo.IsEnabled = True

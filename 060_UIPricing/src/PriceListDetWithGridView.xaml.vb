@@ -94,28 +94,28 @@ Public Class PriceListDetWithGridView
             Select Case listType
                 ' Each type moves its key column to the front and hides the other key columns and
                 ' the range pair it does not use.
-                Case PLType.ObjectItem
+                Case PLType.Containers
                     dgcObjectItem.DisplayIndex = 0
                     dgcWasteType.Visibility = Visibility.Collapsed
                     dgcParts.Visibility = Visibility.Collapsed
                     dgcObjectType.Visibility = Visibility.Collapsed
                     dgcNbrFrom.Visibility = Visibility.Collapsed
                     dgcNbrTo.Visibility = Visibility.Collapsed
-                Case PLType.WasteType
+                Case PLType.Oil
                     dgcWasteType.DisplayIndex = 0
                     dgcObjectItem.Visibility = Visibility.Collapsed
                     dgcParts.Visibility = Visibility.Collapsed
                     dgcObjectType.Visibility = Visibility.Collapsed
                     dgcNbrFrom.Visibility = Visibility.Collapsed
                     dgcNbrTo.Visibility = Visibility.Collapsed
-                Case PLType.Article
+                Case PLType.Scraps
                     dgcParts.DisplayIndex = 0
                     dgcObjectItem.Visibility = Visibility.Collapsed
                     dgcWasteType.Visibility = Visibility.Collapsed
                     dgcObjectType.Visibility = Visibility.Collapsed
                     dgcWeightFrom.Visibility = Visibility.Collapsed
                     dgcWeightTo.Visibility = Visibility.Collapsed
-                Case PLType.ObjectType
+                Case PLType.Textile
                     dgcObjectType.DisplayIndex = 0
                     dgcObjectItem.Visibility = Visibility.Collapsed
                     dgcWasteType.Visibility = Visibility.Collapsed

@@ -166,11 +166,13 @@ Public Class ApiInvoiceGeneratorTests
         For Each param In {({14, "ART"}), ({15, "OBJ"}), ({16, "WST"}), ({149, "OTY"})}
             TestDb.Execute($"INSERT INTO [tblSystemParameters] ([Key], [ModuleNbr], [SortNbr], [DisplayText], [CompNbr], [BusinessYearNbr], [ValueType], [DefaultValue], [GroupingNbr], [InternalCode], [IsPassword]) VALUES ('{Guid.NewGuid()}', 1, {param(0)}, 'P', 1, 1, 6, '{param(1)}', 0, {param(0)}, 0)")
         Next
-        Dim objType = Guid.NewGuid(), wstType = Guid.NewGuid()
-        TestDb.Execute($"INSERT INTO [tblPriceListTypes] ([Key], [TypeCode]) VALUES ('{objType}', 'OBJ'), ('{wstType}', 'WST')")
+        Dim objType = Guid.NewGuid(), wstType = Guid.NewGuid(), dockType = Guid.NewGuid()
+        ' D is the fixed code of the docking fee lists.
+        TestDb.Execute($"INSERT INTO [tblPriceListTypes] ([Key], [TypeCode]) VALUES ('{objType}', 'OBJ'), ('{wstType}', 'WST'), ('{dockType}', 'D')")
         ' Name, type, valid from, valid to, assignment active.
         For Each pl In {({"Behälter 2024", objType, "2024-01-01", "2024-12-31", "1"}), ({"Behälter 2023", objType, "2023-01-01", "2023-12-31", "1"}),
-                        ({"Abfall 2024", wstType, "2024-01-01", "2024-12-31", "1"}), ({"Behälter alt", objType, "2024-01-01", "2024-12-31", "0"})}
+                        ({"Abfall 2024", wstType, "2024-01-01", "2024-12-31", "1"}), ({"Behälter alt", objType, "2024-01-01", "2024-12-31", "0"}),
+                        ({"Andock 2024", dockType, "2024-01-01", "2024-12-31", "1"})}
             Dim listKey = Guid.NewGuid()
             TestDb.Execute($"INSERT INTO [tblPriceList] ([Key], [PListName], [PListTypeKey], [IsActiv], [ValidFrom], [ValidTo]) VALUES ('{listKey}', '{pl(0)}', '{pl(1)}', 1, '{pl(2)}', '{pl(3)}')")
             TestDb.Execute($"INSERT INTO [tblAdrToPriceList] ([Key], [AdrKey], [PriceListKey], [IsActive]) VALUES ('{Guid.NewGuid()}', '{AdrKey}', '{listKey}', {pl(4)})")
@@ -180,6 +182,7 @@ Public Class ApiInvoiceGeneratorTests
         Assert.Equal({"Behälter 2024"}, adr.GetPriceLists(Api.Pricing.PLType.ObjectItem, #2024-12-31#).Select(Function(l) l.PListName).ToArray())
         Assert.Equal({"Abfall 2024"}, adr.GetPriceLists(Api.Pricing.PLType.WasteType, #2024-06-01#).Select(Function(l) l.PListName).ToArray())
         Assert.Null(adr.GetPriceLists(Api.Pricing.PLType.ObjectItem, #2025-01-01#))
+        Assert.Equal({"Andock 2024"}, adr.GetPriceLists(Api.Pricing.PLType.Docking, #2024-06-01#).Select(Function(l) l.PListName).ToArray())
     End Sub
 
     Private Shared Function Count(sql As String) As Long
