@@ -759,7 +759,7 @@ Public Class InvoiceRunManager
                 Else
                     result = New InvGenSource(Me.GetWasteDataForInvoicing(fromDate, toDate), Nothing, Me.AreaCode, Me.WasteTypeCode, Me.AdrKey)
                 End If
-            Case InvoiceRunType.None
+            Case InvoiceRunType.AccountInvoice
         End Select
 
         If result Is Nothing Then
@@ -792,7 +792,7 @@ Public Class InvoiceRunManager
             ' All adds no condition. OnlyNoCleaning and OnlyCleaning select CleanedOnly 0 or 1.
             Select Case Me.DocParam.CleaningInvoice
                 Case CleaningInvoice.Both
-                Case CleaningInvoice.OnlyReplacementCleaning
+                Case CleaningInvoice.OnlyNoCleaning
                     wh.Append(" AND ")
                     wh.Append("[CleanedOnly] = ")
                     wh.Append("0")
@@ -968,7 +968,7 @@ Public Class InvoiceRunManager
                 Else
                     Return False
                 End If
-            Case InvoiceRunType.None
+            Case InvoiceRunType.AccountInvoice
                 Return False
 
         End Select

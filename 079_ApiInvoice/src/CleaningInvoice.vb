@@ -16,6 +16,12 @@ Public Enum CleaningInvoice
     OnlyReplacementCleaning = 1 << 0 ' 001
 
     ''' <summary>
+    ''' The run's (048) name for it: no cleaning-only records ([CleanedOnly] = 0).
+    ''' </summary>
+    <ComponentModel.Description("nur Wertstoffe/Austausch")>
+    OnlyNoCleaning = OnlyReplacementCleaning
+
+    ''' <summary>
     ''' Rechnungsart: Nur Reinigung der Produktverbände.
     ''' </summary>
     <ComponentModel.Description("nur Reinigung")>

@@ -346,6 +346,9 @@ Module InvoiceRunExtensions
             Case InvoiceRunType.Recyclable : Return "Wertstoff/Reinigung"
             Case InvoiceRunType.Trash : Return "Kehricht"
             Case InvoiceRunType.Rent : Return "Miete"
+            Case InvoiceRunType.AccountInvoice : Return "Kontorechnung"
+            Case InvoiceRunType.CombinedInvoiceRun : Return "Sammelfakturalauf"
+            Case InvoiceRunType.SingleInvoiceRun : Return "Einzelfakturalauf"
             Case Else : Return "Unbekannt"
         End Select
     End Function

@@ -350,7 +350,7 @@ Public Class InvoiceRunStartViewModel
         If IsInProgress Then
             Return False
         End If
-        If InvoiceRunType = InvoiceRunType.Rent Then
+        If InvoiceRunType = InvoiceRunType.CombinedInvoiceRun Then
             Return False
         End If
         If InvoiceRunType = InvoiceRunType.None Then
@@ -362,7 +362,7 @@ Public Class InvoiceRunStartViewModel
         If Not DateFrom.HasValue OrElse Not DateTo.HasValue Then
             Return False
         End If
-        If InvoiceRunType = InvoiceRunType.Trash AndAlso (String.IsNullOrWhiteSpace(SelAreaCode) And
+        If InvoiceRunType = InvoiceRunType.SingleInvoiceRun AndAlso (String.IsNullOrWhiteSpace(SelAreaCode) And
             SelAdrKey = Guid.Empty And SelObjItemKey = Guid.Empty And String.IsNullOrWhiteSpace(SelWasteTypeCode)) Then
 
             Return False
