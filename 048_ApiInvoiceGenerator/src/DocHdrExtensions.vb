@@ -296,7 +296,7 @@ Friend Module DocHdrExtensions
                         .RaiseChangeEvents = False
 
                         ' Nicht abgerechneter Artikel auf Zusatzartikel definieren
-                        .LineType = Api.Invoice.LineType.Article
+                        .LineType = Api.Invoice.LineType.RelatedPart
                         .PartUnits = 0 'Gebindegrösse, wird später summiert.
                         .PartKey = objectItemsToPart.Part.Key
                         ' Ties the related-part line to the same object item as its article
@@ -357,7 +357,7 @@ Friend Module DocHdrExtensions
                 ' Änderungsbenachrichtigung für schnelle Ausführung deaktivieren.
                 .RaiseChangeEvents = False
 
-                .LineType = Api.Invoice.LineType.ArticleManual
+                .LineType = Api.Invoice.LineType.Manual
                 ' Infos des manuellen Artikels übernehmen
                 .TakeArticleManualInfos()
 
@@ -741,7 +741,7 @@ Friend Module DocHdrExtensions
                 ' Änderungsbenachrichtigung für schnelle Ausführung deaktivieren.
                 .RaiseChangeEvents = False
 
-                .LineType = Api.Invoice.LineType.Text
+                .LineType = Api.Invoice.LineType.Empty
                 ' Horizontale Berechnungen durchführen
                 .CalculateHorizontal()
 

@@ -36,7 +36,7 @@ Public Class InvoiceDetailsTemplateSelector
         If item IsNot Nothing AndAlso TypeOf item Is DocDetail Then
             Dim cell = DirectCast(item, DocDetail)
 
-            If Mode = Global.UI.Invoice.Mode.Display Then
+            If Mode = Api.Invoice.Mode.ReadOnly Then
                 If TextTemplate Is Nothing Then TextTemplate = DefaultTemplate
                 If ArticleSearchTemplate Is Nothing Then ArticleSearchTemplate = DefaultTemplate
                 If ArticleSearchNewTemplate Is Nothing Then ArticleSearchNewTemplate = DefaultTemplate
@@ -53,7 +53,7 @@ Public Class InvoiceDetailsTemplateSelector
             Select Case cell.LineType
                 Case LineType.Text
                     Return TextTemplate
-                Case LineType.Article
+                Case LineType.ArticleSearch
                     ' New article lines get the template whose drop-down starts closed; existing
                     ' lines get the one that opens it.
                     If cell.IsNew Then
@@ -68,7 +68,7 @@ Public Class InvoiceDetailsTemplateSelector
                 ' Title, total, page-break and any other line types use the plain fallback for the
                 ' current Mode.
                 Case Else
-                    If Mode = Global.UI.Invoice.Mode.Display Then
+                    If Mode = Api.Invoice.Mode.ReadOnly Then
                         Return DefaultTemplate
                     Else
                         Return DefaultEditingTemplate

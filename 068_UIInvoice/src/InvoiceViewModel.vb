@@ -700,7 +700,7 @@ Public Class InvoiceViewModel
         If result Then
             If Me.InvoiceDetailsViewModel Is Nothing Then Return result
             ' A successfully created invoice always starts with one position line.
-            Me.InvoiceDetailsViewModel.AddNewPosition(LineType.Article, Nothing, False)
+            Me.InvoiceDetailsViewModel.AddNewPosition(LineType.Position, Nothing, False)
         End If
         Return result
     End Function
