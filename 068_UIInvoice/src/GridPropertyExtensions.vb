@@ -11,7 +11,7 @@ Friend Module GridPropertyExtensions
     Friend Function GetPropertiesForGrid(entityType As Type) As IEnumerable(Of PropertyInfo)
         If entityType Is Nothing Then Throw New ArgumentNullException(NameOf(entityType))
         Return entityType.GetProperties(BindingFlags.Instance Or BindingFlags.Public) _
-                         .Where(Function(pi) pi.GetDisplayAttribute()?.GetAutoGenerateField().GetValueOrDefault()) _
+                         .Where(Function(pi) If(pi.GetDisplayAttribute()?.GetAutoGenerateField(), False)) _
                          .OrderBy(Function(pi) pi.GetDisplayAttribute().GetOrder().GetValueOrDefault(Integer.MaxValue)).ToList()
     End Function
 
