@@ -221,8 +221,10 @@ namespace Ixtelix.Data
         }
 
         /// <summary>
-        /// A new row of the given type with the values of this one but its key; it gets a new key
-        /// when a table takes it in. Related objects and child lists are not copied.
+        /// A new row of the given type with the values of this one, its manager and a new key (a Guid
+        /// key at once, so rows added to the copy's child lists refer to it before a table takes it
+        /// in, e.g. 079 CopyDocHdr; other keys when a table takes it in). Related objects and child
+        /// lists are not copied.
         /// </summary>
         public T ShallowCopy<T>() where T : DataRowObject, new()
         {
@@ -246,6 +248,13 @@ namespace Ixtelix.Data
                 ? _row.Table.Columns.Cast<DataColumn>().Select(c => c.ColumnName)
                 : (IEnumerable<string>)_pending?.Keys ?? new string[0];
             copy._pending = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+            if (_table != null) copy.SetManagerObject(_table.ManagerObject);
+            var info = EntityInfo.Get(copy.GetType());
+            foreach (string key in keys)
+            {
+                Type propType = info.GetProperty(copy.GetType(), key)?.PropertyType;
+                if (propType == typeof(Guid) || propType == typeof(Guid?)) copy._pending[key] = Guid.NewGuid();
+            }
             foreach (string field in fields.Where(f => !keys.Contains(f)).ToList())
             {
                 object value = GetStoredValue(field);

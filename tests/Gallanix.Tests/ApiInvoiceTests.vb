@@ -114,6 +114,25 @@ Public Class ApiInvoiceTests
         Assert.Equal(2L, Count($"SELECT COUNT(*) FROM [tblDocDetail] WHERE [DocHdrKey] = '{doc.Key}'"))
     End Sub
 
+    ''' <summary>
+    ''' As the invoice window copies (InvoiceViewModel.CopyDoc): the copy, made before it joins the
+    ''' list, takes the next numbers and is saved with copies of the lines.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyDocHdr_CopyIsSavedWithItsLines()
+        Dim app = Connected()
+        Dim doc = NewInvoice(app)
+        Dim copy = doc.CopyDocHdr()
+        app.InvoiceManager.DocHdrs.Add(copy)
+        copy.GetDocInvNumbers()
+        copy.DoNotValidateNumbers = True
+        Assert.True(copy.Save())
+
+        Assert.Equal({"1002", "5002", "7002"}, {copy.DocNr, copy.InvNbr, copy.AccNbr})
+        Assert.Equal(2L, Count($"SELECT COUNT(*) FROM [tblDocDetail] WHERE [DocHdrKey] = '{copy.Key}' AND [RetailPriceTot] IN (54, 24.7)"))
+        Assert.Equal(79.75D, Convert.ToDecimal(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar($"SELECT [AmountIncl] FROM [tblDocHdr] WHERE [Key] = '{copy.Key}'")))
+    End Sub
+
     <Fact>
     Public Sub GetNextNumber_FillsAGapFirst_AndKnowsTheNumbersTaken()
         Dim app = Connected()
