@@ -104,10 +104,10 @@ namespace Ixtelix.Data
             return _row[col];
         }
 
-        /// <summary>The column's value in the property's type; the type's default when it is empty.</summary>
+        /// <summary>The column's value in the property's type; the type's default ("" for text) when it is empty.</summary>
         protected T GetRowValue<T>(string fieldName)
         {
-            return GetRowValue(fieldName, default(T));
+            return GetRowValue(fieldName, typeof(T) == typeof(string) ? (T)(object)string.Empty : default(T));
         }
 
         /// <summary>The column's value in the property's type; defaultValue when it is empty.</summary>
@@ -117,14 +117,15 @@ namespace Ixtelix.Data
         }
 
         /// <summary>
-        /// Writes a column when the value differs and notifies the property of that name. A cached
+        /// Writes a column when the value differs (an empty Guid or "" on an empty column does not: it
+        /// reads back the same, so the column stays NULL) and notifies the property of that name. A cached
         /// related object named by relPropertyName (the row the column refers to) is dropped and
         /// notified as well.
         /// </summary>
         protected virtual void SetRowValue<T>(string fieldName, T value, string relPropertyName = null)
         {
             object current = ValueConverter.ToType(GetStoredValue(fieldName), typeof(T));
-            if (Equals(current, value) || (current == null && value is Guid g && g == Guid.Empty)) return;
+            if (Equals(current, value) || (current == null && (value is Guid g && g == Guid.Empty || value is string s && s.Length == 0))) return;
 
             OnPropertyChanging(fieldName);
             if (_row == null)

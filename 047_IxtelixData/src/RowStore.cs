@@ -25,7 +25,8 @@ namespace Ixtelix.Data
         private static HashSet<DataRowObject> _saving;
 
         /// <summary>
-        /// Runs the hooks of every changed row (BeforeSaving; Validating or DeleteReferenceData),
+        /// Runs the hooks of every changed row (BeforeSaving; Validating, which refuses a row it
+        /// leaves with a column error, or DeleteReferenceData),
         /// stores the rows per table, runs SaveReferenceData and saves the rows' cached child
         /// lists, all in one transaction. The rows are accepted once the transaction is committed.
         /// </summary>
@@ -48,7 +49,7 @@ namespace Ixtelix.Data
             foreach (DataRowObject row in changed.Where(r => !r.IsDeleted))
             {
                 row.ClearErrors();
-                if (!row.RunValidating()) valid = false;
+                if (!row.RunValidating() || row.HasErrors) valid = false;
             }
             if (!valid) return false;
 

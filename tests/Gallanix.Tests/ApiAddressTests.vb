@@ -107,7 +107,7 @@ Public Class ApiAddressTests
         Assert.True(zip.Save(False))
 
         ' Wie AddressDetailsControl bei der Wahl der Postleitzahl.
-        Dim found = app.AddressManager.Zips.FindByZip("8000", Nothing)
+        Dim found = app.AddressManager.Zips.FindByZip("8000", "")
         Dim adr As Address = app.AddressManager.Addresses.AddNew()
         adr.CountryKey = found.CountryKey
         adr.SetFullCountry(found)

@@ -157,7 +157,7 @@ Public Class ApiInvoiceGeneratorTests
 
         Assert.Equal(0L, Count("SELECT COUNT(*) FROM [tblDocHdr]"))
         Assert.Equal(2, source.Count)
-        Assert.All(source, Sub(rec) Assert.False(rec.Invoiced OrElse rec.InvoiceNbr IsNot Nothing OrElse rec.InvoiceRunNbr.HasValue))
+        Assert.All(source, Sub(rec) Assert.False(rec.Invoiced OrElse rec.InvoiceNbr <> "" OrElse rec.InvoiceRunNbr.HasValue))
     End Sub
 
     <Fact>

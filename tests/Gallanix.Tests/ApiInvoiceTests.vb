@@ -133,6 +133,24 @@ Public Class ApiInvoiceTests
         Assert.Equal(79.75D, Convert.ToDecimal(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar($"SELECT [AmountIncl] FROM [tblDocHdr] WHERE [Key] = '{copy.Key}'")))
     End Sub
 
+    ''' <summary>
+    ''' Without a bank number the reference is only as long as the invoice and address parts, so
+    ''' the set is refused with the length error; an empty text column is not stored as "".
+    ''' </summary>
+    <Fact>
+    Public Sub DocParam_WithoutBankNumber_IsRefusedWithTheReferenceLengthError()
+        Dim docParam = Connected().InvoiceManager.DocParams.AddNew()
+        docParam.ParamName = "Ohne Bank"
+        docParam.InvLength = 10
+        docParam.AdrLength = 10
+        Assert.False(docParam.Save())
+        Assert.Contains(InvoiceStrings.ErrorReferenceNumberLengthOverTheLimit, docParam.Error)
+
+        docParam.AdrLength = Nothing
+        Assert.True(docParam.Save())
+        Assert.Equal(1L, Count("SELECT COUNT(*) FROM [tblDocParams] WHERE [ParamName] = 'Ohne Bank' AND [BankAttnNbr] IS NULL AND [IBANNumber] IS NULL"))
+    End Sub
+
     <Fact>
     Public Sub GetNextNumber_FillsAGapFirst_AndKnowsTheNumbersTaken()
         Dim app = Connected()

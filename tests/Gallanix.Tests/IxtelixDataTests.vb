@@ -346,7 +346,7 @@ Public Class IxtelixDataTests
         Assert.True(loaded.Cancel())
 
         Assert.Equal("CANCEL", loaded.Value(Of String)("UCode"))
-        Assert.Null(loaded.Value(Of String)("NameD"))
+        Assert.Equal("", loaded.Value(Of String)("NameD"))
         Assert.False(units.HasChanges)
         Assert.Equal({"before", "after"}, events)
         units.AddNew()

@@ -121,7 +121,7 @@ Public Class IxtelixReportServerApiTests
         manager.ReloadAllData()
 
         Assert.Equal("C:\Export", mine)
-        Assert.Null(manager.Reports.FindbyPath(rep.ReportPath).ExportSettings.ExportPath)
+        Assert.Equal("", manager.Reports.FindbyPath(rep.ReportPath).ExportSettings.ExportPath)
     End Sub
 
     <Fact>
