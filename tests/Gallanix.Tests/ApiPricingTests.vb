@@ -95,6 +95,24 @@ Public Class ApiPricingTests
     End Sub
 
     ''' <summary>
+    ''' As the price list window deletes (DataUIHelper.DeleteWithMsg, without its question): the
+    ''' lines go with their list.
+    ''' </summary>
+    <Fact>
+    Public Sub PriceList_WithLines_IsDeletedWithThem()
+        TestDb.CreateTables("tblAdrToPriceList", "tblDocParams")
+        GallanixDataSet.GetInstance.DbdfFilePath = TestDb.SchemaFilePath
+        Dim list = NewListWithLine(New PricingManager(Nothing), "Liste Löschen", Guid.NewGuid())
+
+        Dim depInfos = Ixtelix.Data.CanDeleteDependencyDataHelper.CanDeleteDependencyData(list)
+        Assert.True(depInfos.CanDelete)
+        Assert.True(Ixtelix.Data.CanDeleteDependencyDataHelper.DeleteDependencyData(list, depInfos))
+
+        Assert.Equal(0L, Convert.ToInt64(GallanixDataSet.GetInstance.ExecuteScalar($"SELECT COUNT(*) FROM [tblPriceListDet] WHERE [PriceListKey] = '{list.Key}'")))
+        Assert.Null(New PricingManager(Nothing).PriceLists.FindItem("Key", list.Key))
+    End Sub
+
+    ''' <summary>
     ''' The list type follows the price codes of the settings (14 article, 15 object item, 16 waste
     ''' type, 149 object type), read through the application's settings manager.
     ''' </summary>
