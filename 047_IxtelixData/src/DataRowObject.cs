@@ -104,10 +104,10 @@ namespace Ixtelix.Data
             return _row[col];
         }
 
-        /// <summary>The column's value in the property's type; the type's default when it is empty.</summary>
+        /// <summary>The column's value in the property's type; the type's default ("" for text) when it is empty.</summary>
         protected T GetRowValue<T>(string fieldName)
         {
-            return GetRowValue(fieldName, default(T));
+            return GetRowValue(fieldName, typeof(T) == typeof(string) ? (T)(object)string.Empty : default(T));
         }
 
         /// <summary>The column's value in the property's type; defaultValue when it is empty.</summary>
@@ -117,14 +117,15 @@ namespace Ixtelix.Data
         }
 
         /// <summary>
-        /// Writes a column when the value differs and notifies the property of that name. A cached
+        /// Writes a column when the value differs (an empty Guid or "" on an empty column does not: it
+        /// reads back the same, so the column stays NULL) and notifies the property of that name. A cached
         /// related object named by relPropertyName (the row the column refers to) is dropped and
         /// notified as well.
         /// </summary>
         protected virtual void SetRowValue<T>(string fieldName, T value, string relPropertyName = null)
         {
             object current = ValueConverter.ToType(GetStoredValue(fieldName), typeof(T));
-            if (Equals(current, value) || (current == null && value is Guid g && g == Guid.Empty)) return;
+            if (Equals(current, value) || (current == null && (value is Guid g && g == Guid.Empty || value is string s && s.Length == 0))) return;
 
             OnPropertyChanging(fieldName);
             if (_row == null)
@@ -221,8 +222,10 @@ namespace Ixtelix.Data
         }
 
         /// <summary>
-        /// A new row of the given type with the values of this one but its key; it gets a new key
-        /// when a table takes it in. Related objects and child lists are not copied.
+        /// A new row of the given type with the values of this one, its manager and a new key (a Guid
+        /// key at once, so rows added to the copy's child lists refer to it before a table takes it
+        /// in, e.g. 079 CopyDocHdr; other keys when a table takes it in). Related objects and child
+        /// lists are not copied.
         /// </summary>
         public T ShallowCopy<T>() where T : DataRowObject, new()
         {
@@ -246,6 +249,13 @@ namespace Ixtelix.Data
                 ? _row.Table.Columns.Cast<DataColumn>().Select(c => c.ColumnName)
                 : (IEnumerable<string>)_pending?.Keys ?? new string[0];
             copy._pending = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+            if (_table != null) copy.SetManagerObject(_table.ManagerObject);
+            var info = EntityInfo.Get(copy.GetType());
+            foreach (string key in keys)
+            {
+                Type propType = info.GetProperty(copy.GetType(), key)?.PropertyType;
+                if (propType == typeof(Guid) || propType == typeof(Guid?)) copy._pending[key] = Guid.NewGuid();
+            }
             foreach (string field in fields.Where(f => !keys.Contains(f)).ToList())
             {
                 object value = GetStoredValue(field);

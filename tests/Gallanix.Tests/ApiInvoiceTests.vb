@@ -114,6 +114,43 @@ Public Class ApiInvoiceTests
         Assert.Equal(2L, Count($"SELECT COUNT(*) FROM [tblDocDetail] WHERE [DocHdrKey] = '{doc.Key}'"))
     End Sub
 
+    ''' <summary>
+    ''' As the invoice window copies (InvoiceViewModel.CopyDoc): the copy, made before it joins the
+    ''' list, takes the next numbers and is saved with copies of the lines.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyDocHdr_CopyIsSavedWithItsLines()
+        Dim app = Connected()
+        Dim doc = NewInvoice(app)
+        Dim copy = doc.CopyDocHdr()
+        app.InvoiceManager.DocHdrs.Add(copy)
+        copy.GetDocInvNumbers()
+        copy.DoNotValidateNumbers = True
+        Assert.True(copy.Save())
+
+        Assert.Equal({"1002", "5002", "7002"}, {copy.DocNr, copy.InvNbr, copy.AccNbr})
+        Assert.Equal(2L, Count($"SELECT COUNT(*) FROM [tblDocDetail] WHERE [DocHdrKey] = '{copy.Key}' AND [RetailPriceTot] IN (54, 24.7)"))
+        Assert.Equal(79.75D, Convert.ToDecimal(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar($"SELECT [AmountIncl] FROM [tblDocHdr] WHERE [Key] = '{copy.Key}'")))
+    End Sub
+
+    ''' <summary>
+    ''' Without a bank number the reference is only as long as the invoice and address parts, so
+    ''' the set is refused with the length error; an empty text column is not stored as "".
+    ''' </summary>
+    <Fact>
+    Public Sub DocParam_WithoutBankNumber_IsRefusedWithTheReferenceLengthError()
+        Dim docParam = Connected().InvoiceManager.DocParams.AddNew()
+        docParam.ParamName = "Ohne Bank"
+        docParam.InvLength = 10
+        docParam.AdrLength = 10
+        Assert.False(docParam.Save())
+        Assert.Contains(InvoiceStrings.ErrorReferenceNumberLengthOverTheLimit, docParam.Error)
+
+        docParam.AdrLength = Nothing
+        Assert.True(docParam.Save())
+        Assert.Equal(1L, Count("SELECT COUNT(*) FROM [tblDocParams] WHERE [ParamName] = 'Ohne Bank' AND [BankAttnNbr] IS NULL AND [IBANNumber] IS NULL"))
+    End Sub
+
     <Fact>
     Public Sub GetNextNumber_FillsAGapFirst_AndKnowsTheNumbersTaken()
         Dim app = Connected()
