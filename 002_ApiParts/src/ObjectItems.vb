@@ -162,7 +162,7 @@ Public Class ObjectItems
 
     ''' <summary>
     ''' Unlike Find, this compares ObjectIDMan exactly and case-sensitively. A Nothing argument
-    ''' matches rows whose ObjectIDMan is Nothing.
+    ''' matches no row, as an unset ObjectIDMan reads as "".
     ''' </summary>
     Public Function ItemByUk(objectIDMan As String) As ObjectItem
 

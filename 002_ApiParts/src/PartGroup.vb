@@ -119,7 +119,7 @@ Public Class PartGroup
 	<System.ComponentModel.Browsable(True)>
 	Public Property PartGrpDesc() As String
 		Get
-			' Unlike PartGrp there is no default here, so this returns Nothing when the
+			' Unlike PartGrp there is no default here, yet this also returns "" when the
 			' description column is null.
 			Return Me.GetRowValue(Of String)("PartGrpDesc")
 		End Get

@@ -77,7 +77,7 @@ Public Class VeVaCode
   <Browsable(True)> _
   Public Property Desc As String
     Get
-      ' Unlike Code, Desc has no fallback here, so it can read as Nothing on a new row.
+      ' Unlike Code, Desc has no fallback here, yet it reads as "" on a new row too.
       Return Me.GetRowValue(Of String)("Desc")
     End Get
     Set(ByVal value As String)

@@ -215,7 +215,7 @@ Public Class UMWindow
     <DisplayName("Fenster Title"), Description("Feld: WindowTitle. <caption=Fenster Title> <fielduse=edit> <prompt=Title des Fentster> <sort=3>"), Display(Name:="Fenster Title", ShortName:="Fenster Title", Prompt:="Title des Fentster", Order:=3, AutoGenerateField:=True, AutoGenerateFilter:=True), EntityMemberMetadata(fieldName:="WindowTitle", usage:=Usage.Edit, maxLength:=150), Editable(True), Browsable(True)>
     Public Property WindowTitle() As String
         Get
-            ' There is no fallback here, unlike WindowName, so WindowTitle can be Nothing.
+            ' There is no fallback here, unlike WindowName, yet an unset WindowTitle reads as "" too.
             Return Me.GetRowValue(Of String)("WindowTitle")
         End Get
 

@@ -975,7 +975,7 @@ Usage:=Usage.Edit)>
 	End Sub
 
 	''' <summary>
-	''' Returns WeighingDirection as stored, which can be Nothing when no direction is set.
+	''' Returns WeighingDirection as stored, which is "" when no direction is set.
 	''' </summary>
 	Public Overrides Function ToString() As String
 		Return WeighingDirection

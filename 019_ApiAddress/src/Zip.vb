@@ -74,7 +74,7 @@ Public Class Zip
 
     ''' <summary>
     ''' Extra digits that tell apart identical four-digit codes, at most five characters. The
-    ''' getter has no fallback, so the value can be Nothing. FindByZip matches on this field
+    ''' getter has no fallback, but an unset value reads as "". FindByZip matches on this field
     ''' together with ZipCode.
     ''' </summary>
     <EntityMemberMetadata(FieldName:="ZipZZ",

@@ -72,8 +72,8 @@ Public Class Zips
     End Function
 
     ''' <summary>
-    ''' String.Equals compares case-sensitively, and two Nothing values count as equal. So a
-    ''' Nothing zipZZ matches only rows whose ZipZZ is Nothing, not "". Both parts must match,
+    ''' String.Equals compares case-sensitively, and Nothing does not equal "". So a
+    ''' Nothing zipZZ matches no row, as an unset ZipZZ reads as "". Both parts must match,
     ''' because one four-digit code can appear with several extra digits.
     ''' </summary>
     Public Function FindByZip(zipCode As String, zipZZ As String) As Zip

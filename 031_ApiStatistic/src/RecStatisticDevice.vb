@@ -105,7 +105,7 @@ Public Class RecStatisticDevice
 	<Browsable(True)>
 	Public Property UsedOnDevice As String
 		Get
-			' No default is given, so this can return Nothing, unlike DevName and DevId.
+			' No default is given, yet this returns "" when unset, like DevName and DevId.
 			Return GetRowValue(Of String)("UsedOnDevice")
 		End Get
 		Set(value As String)
@@ -121,7 +121,7 @@ Public Class RecStatisticDevice
 	<Browsable(True)>
 	Public Property DevNotes As String
 		Get
-			' No default is given, so this can return Nothing. The column holds up to 1000
+			' No default is given, yet this returns "" when unset. The column holds up to 1000
 			' characters.
 			Return GetRowValue(Of String)("DevNotes")
 		End Get

@@ -258,7 +258,7 @@ Public Class ErrorCorrectionTask
 #Region "... Methods ..."
 
   ''' <summary>
-  ''' Returns LogText as is, so this can be Nothing.
+  ''' Returns LogText as is, so this is "" when it is unset.
   ''' </summary>
   Public Overrides Function ToString() As String
     Return LogText

@@ -363,7 +363,7 @@ Public Class ScanedObjectItem
   Description("Feld: OldScanId. Die Scan-ID bevor sie ersetzt wurde <caption=Vorherige Scan-ID> <fielduse=edit> <prompt=Vorherige Scan-ID> <sort=11>")>
   Public Property OldScanId() As String
     Get
-      ' Unlike ScanId, this getter passes no fallback, so callers must handle Nothing when no
+      ' Unlike ScanId, this getter passes no fallback, yet it also returns "" when no
       ' earlier barcode was kept.
       Return Me.GetRowValue(Of String)("OldScanId")
     End Get
@@ -731,7 +731,7 @@ Public Class ScanedObjectItem
   Description("Feld: ManualNotes. Notes <caption=Bemerkungen> <fielduse=view> <prompt=Manueller Eingabetext> <sort=24>")>
   Public Property ManualNotes() As String
     Get
-      ' No fallback is given, so the notes read as Nothing when none were entered.
+      ' No fallback is given, yet the notes read as "" when none were entered.
       Return Me.GetRowValue(Of String)("ManualNotes")
     End Get
     Set(ByVal value As String)

@@ -328,7 +328,7 @@ Public Class Tour
   <Browsable(True)>
   Public Property DigitalIdent As String
     Get
-      ' No default is given here, unlike TourCode and TourName, so callers must allow Nothing.
+      ' No default is given here, unlike TourCode and TourName, yet an unset value reads as "" too.
       Return GetRowValue(Of String)("DigitalIdent")
     End Get
     Set
@@ -374,7 +374,7 @@ Public Class Tour
   <Browsable(True)>
   Public Property [Desc] As String
     Get
-      ' No default is given, so callers must allow Nothing.
+      ' No default is given, yet an unset value reads as "".
       Return GetRowValue(Of String)("Desc")
     End Get
     Set

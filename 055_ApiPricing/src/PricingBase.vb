@@ -156,7 +156,7 @@ Public Class PricingBase
   End Property
 
   Public Overrides Function ToString() As String
-    ' The display text is the scheme name, which is Nothing when the field is unset.
+    ' The display text is the scheme name, which is "" when the field is unset.
     Return Scheme
   End Function
 

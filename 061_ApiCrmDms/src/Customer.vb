@@ -176,7 +176,7 @@ Public Class CustomerNote
 #Enable Warning BC42105 ' Die Function kann nicht über eine Instanzvariable zurückgeben.
 
     ''' <summary>
-    ''' Returns the note text, which may be Nothing when the column is empty.
+    ''' Returns the note text, which is "" when the column is empty.
     ''' </summary>
     Public Overrides Function ToString() As String
         Return Notes

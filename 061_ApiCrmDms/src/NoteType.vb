@@ -77,7 +77,7 @@ Public Class NoteType
   <Browsable(True)>
   Public Property NoteTypeDesc() As String
     Get
-      ' No default is given here, unlike NoteType, so a missing description may read as Nothing.
+      ' No default is given here, unlike NoteType, yet a missing description reads as "" too.
       Return GetRowValue(Of String)("NoteTypeDesc")
     End Get
     Set

@@ -47,7 +47,7 @@ Public Class DispoOrderTypesDef
   End Sub
 
   Public Overrides Function ToString() As String
-    ' Can return Nothing, because DispoTypeColor has no default value.
+    ' Returns "" when DispoTypeColor is unset; it has no default value.
     Return DispoTypeColor
   End Function
 
@@ -134,7 +134,7 @@ Public Class DispoOrderTypesDef
   <Browsable(True)>
   Public Property DispoTypeColor() As String
     Get
-      ' No default value is supplied, so an unset colour comes back as Nothing.
+      ' No default value is supplied, yet an unset colour comes back as "".
       Return GetRowValue(Of String)("DispoTypeColor")
     End Get
     Set(ByVal value As String)

@@ -146,7 +146,7 @@ Public Class DispoPrio
   <Browsable(True)>
   Public Property DispoPrioColor() As String
     Get
-      ' No default value is supplied, so an unset colour reads as Nothing despite Usage.Mandatory.
+      ' No default value is supplied; an unset colour reads as "" despite Usage.Mandatory.
       Return GetRowValue(Of String)("DispoPrioColor")
     End Get
     Set(ByVal value As String)
@@ -165,7 +165,7 @@ Public Class DispoPrio
   <Browsable(True)>
   Public Property DispoPrioComment() As String
     Get
-      ' No default value is supplied, so an unset comment reads as Nothing rather than an empty
+      ' No default value is supplied, yet an unset comment reads as an empty
       ' string.
       Return GetRowValue(Of String)("DispoPrioComment")
     End Get

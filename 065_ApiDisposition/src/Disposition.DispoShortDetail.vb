@@ -13,7 +13,7 @@ Public Class DispoShortDetail
 	Inherits DataRowObject(Of DispositionManager)
 
 	''' <summary>
-	''' EntryText has no default in its getter, so this returns Nothing for a row whose text
+	''' EntryText has no default in its getter, yet this returns "" for a row whose text
 	''' column is null.
 	''' </summary>
 	Public Overrides Function ToString() As String

@@ -54,7 +54,7 @@ Public Class DispoGroupsDef
         MyBase.OnPropertyChanged(propertyName)
     End Sub
     ''' <summary>
-    ''' This returns the raw colour text, not the group name, and can be Nothing.
+    ''' This returns the raw colour text, not the group name, and is "" when unset.
     ''' </summary>
     Public Overrides Function ToString() As String
         Return Me.GroupColor

@@ -66,7 +66,7 @@ Public Class CashJournalDetail
   ''' Get the name of the part
   ''' </summary>
   Public Overrides Function [ToString]() As String
-    ' The grid and lists show the part name. It returns Nothing when PartName is empty.
+    ' The grid and lists show the part name.
     Return PartName
   End Function
 

@@ -81,8 +81,8 @@ Public Class PreDefParts
   End Function
   '-----------------------------------------
   Public Function FindAllInGroup(groupName As String) As List(Of PreDefPart)
-    ' String.Equals compares ordinally and is case-sensitive. Nothing matches only Nothing, not
-    ' "". Parts of every device in the list are searched.
+    ' String.Equals compares ordinally and is case-sensitive. Nothing matches no part, as an
+    ' unset name reads as "". Parts of every device in the list are searched.
     Return Me.Where(Function(itm) String.Equals(itm.PartGrpName, groupName)).ToList
   End Function
   '----------------------------------------------------------------------------------

@@ -233,7 +233,7 @@ Public Class Account
     <Browsable(True)>
     Public Property AccNbr As String
         Get
-            ' An empty field reads as "", unlike AccDesc, so ToString and Name never start with a
+            ' An empty field reads as "", so ToString and Name never start with a
             ' null number.
             Return GetRowValue(Of String)("AccNbr", "")
         End Get

@@ -136,7 +136,7 @@ Public Class AccType
   <Browsable(True)>
   Public Property AccTypeShort() As String
     Get
-      ' No default is given here, unlike AccountType, so an empty field may come back as Nothing.
+      ' No default is given here, unlike AccountType, yet an empty field comes back as "" too.
       Return Me.GetRowValue(Of String)("AccTypeShort")
     End Get
     Set(value As String)

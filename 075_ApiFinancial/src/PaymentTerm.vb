@@ -93,8 +93,7 @@ Public Class PaymentTerm
   <Browsable(True)>
   Public Property DescD() As String
     Get
-      ' The four descriptions pass no fallback, unlike Name, so an empty column can come back as
-      ' Nothing. Code building invoice text has to handle that for each language.
+      ' The four descriptions pass no fallback, unlike Name, yet an empty column reads as "" too.
       Return GetRowValue(Of String)("DescD")
     End Get
     Set(ByVal value As String)

@@ -213,8 +213,7 @@ Partial Public Class DocHdr
     <DataAnnotations.Editable(True)> <Browsable(True)>
     Public Property [DocNr] As String
         Get
-            ' A missing number reads as an empty string. InvNbr and AccNbr pass no default here
-            ' and can return Nothing.
+            ' A missing number reads as an empty string.
             Return GetRowValue(Of String)("DocNr", "")
         End Get
         Set(ByVal Value As String)

@@ -322,7 +322,7 @@ Partial Public Class DocHdrHist
   <Editable(True), Browsable(True)>
   Public ReadOnly Property VatCode1Obj() As DataRowObject
     Get
-      ' Same lazy lookup as PaymentTerm: a Nothing, empty or unknown code is searched again on
+      ' Same lazy lookup as PaymentTerm: an empty or unknown code is searched again on
       ' every read.
       If GetRelObject(Of DataRowObject)("VatCode1Obj") Is Nothing Then
         If Me.Manager Is Nothing Then Return Nothing

@@ -768,7 +768,7 @@ Partial Public Class DocHdrHist
 	<Editable(True), Browsable(True)>
 	Public Property DocNr As String
 		Get
-			' DocNr reads as "" when null, while InvNbr can return Nothing.
+			' DocNr reads as "" when null.
 			Return GetRowValue(Of String)("DocNr", "")
 		End Get
 		Set(value As String)

@@ -25,8 +25,8 @@ Partial Public Class DocHdrHist
     <System.ComponentModel.Browsable(True)>
     Public Property InvoiceMailAdress() As String
         Get
-            ' No fallback is passed here, unlike the Boolean and Date columns below, so
-            ' callers must handle Nothing.
+            ' No fallback is passed here, unlike the Boolean and Date columns below, yet
+            ' an unset address reads as "".
             Return GetRowValue(Of String)("InvoiceMailAdress")
         End Get
         Set

@@ -44,8 +44,7 @@ Partial Public Class DocParam : Inherits DataRowObject(Of InvoiceManager) : Impl
    System.ComponentModel.DataAnnotations.Editable(True), Browsable(True)>
     Public Property ParamName As String
         Get
-            ' A missing name reads as "", so callers need no null check. OurRef below has no
-            ' fallback and can return Nothing.
+            ' A missing name reads as "", so callers need no null check.
             Return GetRowValue(Of String)("ParamName", "")
         End Get
         Set(value As String)

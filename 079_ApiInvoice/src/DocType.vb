@@ -27,7 +27,7 @@ Public Class DocType
     ''' <returns>name of type</returns>
     Public Overrides Function ToString() As String
         ' Returns the German name regardless of any language setting, so lists and combo boxes
-        ' that use ToString show DocNameD. It can be Nothing when the column is unset.
+        ' that use ToString show DocNameD. It is "" when the column is unset.
         Return DocNameD
     End Function
 

@@ -184,7 +184,7 @@ Public Class DocSource
     Inherits Ixtelix.Data.DataRowObject(Of InvoiceManager)
 
     Public Overrides Function ToString() As String
-        ' Returns SourceName as stored, which can be Nothing.
+        ' Returns SourceName as stored, which is "" when unset.
         Return Me.SourceName
     End Function
 

@@ -25,7 +25,7 @@ Imports Gallanix.Dal
 ''' Gibt den Namen des Objektes zurück.
 ''' </summary>
 Public overrides Function ToString() As string
-' The list and grid text is Name, which can be Nothing for a new row.
+' The list and grid text is Name, which is "" for a new row.
 Return Name
 End Function
 
