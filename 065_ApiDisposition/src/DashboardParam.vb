@@ -427,7 +427,7 @@ Public Class DashboardParam
         Get
             ' A null column gives Nothing, not the default font. The Segoe UI 10 default is used
             ' only when the stored XML cannot be read.
-            If DashboardFont Is Nothing Then Return Nothing
+            If String.IsNullOrEmpty(DashboardFont) Then Return Nothing
             Dim font As FontInfo = DefaultFontInfo
             Try
                 ' Any parse failure is swallowed and the default stays in place, so a damaged
