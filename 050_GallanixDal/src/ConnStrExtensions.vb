@@ -24,8 +24,7 @@ Public Module ConnStrExtensions
     Public ReadOnly Property GallanixProvider() As ProviderName
         Get
             If _gallanixProvider = Nothing Then
-                ' SetProviderToRegistry writes only the registry and leaves this cached value
-                ' unchanged.
+                ' SetProviderToRegistry sets this value together with the registry.
                 _gallanixProvider = GetProviderFromRegistry()
             End If
             Return _gallanixProvider
@@ -85,6 +84,7 @@ Public Module ConnStrExtensions
     End Function
 
     Public Sub SetProviderToRegistry(ByVal provider As ProviderName)
+        _gallanixProvider = provider
         Using reKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
             If reKey IsNot Nothing Then
                 ' Passing the zero value deletes the stored name, so the next read falls back to
@@ -154,6 +154,7 @@ Public Module ConnStrExtensions
     End Function
 
     Public Sub SetRepSrvProviderToRegistry(ByVal provider As ProviderName)
+        _reportSrvProvider = provider
         Using reKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
             If reKey IsNot Nothing Then
                 If provider = Nothing Then

@@ -44,6 +44,22 @@ Public Class GallanixTests
         Assert.False(MainApp.CheckDBBrowserFiltersTable(ProviderName.Odbc, wrong))
     End Sub
 
+    ''' <summary>
+    ''' The first start without a stored key, the connection dialog answered with ODBC: the start
+    ''' stores the provider, then the string, which is encrypted with that provider.
+    ''' </summary>
+    <Fact>
+    Public Sub FirstStart_TheChosenProviderEncryptsTheStoredConnectionString()
+        Global.Gallanix.Dal.ConnStrExtensions.SetProviderToRegistry(ProviderName.None)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\IXTELIX\Gallanix", False)
+        Assert.Equal("", Global.Gallanix.Dal.ConnStrExtensions.GetConnStrFromRegistry())
+        Global.Gallanix.Dal.ConnStrExtensions.SetProviderToRegistry(ProviderName.Odbc)
+        Global.Gallanix.Dal.ConnStrExtensions.SetConnStrToRegistry(TestDb.ConnStr)
+        Dim prov As ProviderName = Global.Gallanix.Dal.ConnStrExtensions.GallanixProvider
+        Assert.Equal(ProviderName.Odbc, prov)
+        Assert.True(MainApp.Instance.Application.SetConnection(prov, Global.Gallanix.Dal.ConnStrExtensions.GetConnStrFromRegistry(), Nothing))
+    End Sub
+
     <Fact>
     Public Sub FillInfoEmployees_HandsTheEmployeesWithTheirContactNamesToUserManagement()
         Dim main = MainApp.Instance
