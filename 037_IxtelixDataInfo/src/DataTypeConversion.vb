@@ -33,7 +33,7 @@ Public Module DataTypeConversion
             Case "smalldatetime" : Return AtDataType.SmallDateTime
             ' SQL Anywhere's timestamp is a date and time; SQL Server's is a row version.
             Case "timestamp" : Return If(dbAppType = DBAppType.Anywhere, AtDataType.DateTime, AtDataType.Image)
-            Case "image", "varbinary", "binary", "long binary", "rowversion" : Return AtDataType.Image
+            Case "image", "varbinary", "binary", "long binary", "rowversion", "tinyblob", "blob", "mediumblob", "longblob" : Return AtDataType.Image
             Case "uniqueidentifier" : Return AtDataType.Guid
             Case "bit" : Return AtDataType.Boolean
             Case Else : Return AtDataType.None

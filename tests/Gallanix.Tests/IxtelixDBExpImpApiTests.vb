@@ -41,9 +41,9 @@ Public Class IxtelixDBExpImpApiTests
 
     Friend Shared Sub CreateItemsTable()
         Exec("DROP TABLE IF EXISTS [dump_items]",
-             "CREATE TABLE [dump_items] ([Id] CHAR(36) NOT NULL PRIMARY KEY, [Name] VARCHAR(200) NULL, [Amount] DECIMAL(10,2) NULL, [Active] BIT NULL, [Created] DATETIME NULL, [Data] VARBINARY(100) NULL)",
-             "INSERT INTO [dump_items] VALUES ('0b6f3c1e-8d1a-4c55-9a39-2f7f2a5b1c01', 'pipe | and\r\ntwo lines\nend', 12.50, 1, '2024-03-01 10:20:30', 0x00FF10)",
-             "INSERT INTO [dump_items] VALUES ('0b6f3c1e-8d1a-4c55-9a39-2f7f2a5b1c02', NULL, NULL, 0, NULL, NULL)")
+             "CREATE TABLE [dump_items] ([Id] CHAR(36) NOT NULL PRIMARY KEY, [Name] VARCHAR(200) NULL, [Amount] DECIMAL(10,2) NULL, [Active] BIT NULL, [Created] DATETIME NULL, [Data] VARBINARY(100) NULL, [Logo] LONGBLOB NULL)",
+             "INSERT INTO [dump_items] VALUES ('0b6f3c1e-8d1a-4c55-9a39-2f7f2a5b1c01', 'pipe | and\r\ntwo lines\nend', 12.50, 1, '2024-03-01 10:20:30', 0x00FF10, 0x89504E47)",
+             "INSERT INTO [dump_items] VALUES ('0b6f3c1e-8d1a-4c55-9a39-2f7f2a5b1c02', NULL, NULL, 0, NULL, NULL, NULL)")
     End Sub
 
     Private Shared Function Connection() As DbConnectionRequest
@@ -77,7 +77,7 @@ Public Class IxtelixDBExpImpApiTests
 
         Dim exported = Export(path, Nothing, "dump_items")
         Assert.Equal(2, exported.ExportedRowCount)
-        Assert.Equal(1, exported.ExportedBinaryFileCount)
+        Assert.Equal(2, exported.ExportedBinaryFileCount)
 
         Exec("DELETE FROM [dump_items]", "INSERT INTO [dump_items] ([Id], [Name]) VALUES ('0b6f3c1e-8d1a-4c55-9a39-2f7f2a5b1c09', 'replaced')")
         Import(path, LoadType.Overwrite)
