@@ -348,8 +348,11 @@ namespace Ixtelix.Data
 
         #region Tables
 
-        /// <summary>New rows not yet saved, of every list: each list of their table finds them by key.</summary>
+        /// <summary>Rows a list added, saved or not, until deleted: each list of their table finds them by key.</summary>
         internal readonly HashSet<DataRowObject> AddedRows = new HashSet<DataRowObject>();
+
+        /// <summary>Held while AddedRows is read or changed: 035 DBLogger adds its detail rows on a thread of its own.</summary>
+        internal static readonly object AddedRowsLock = new object();
 
         /// <summary>
         /// Empty table with the columns of an entity's table: the row type's own schema, else the

@@ -439,8 +439,8 @@ namespace Ixtelix.Data
                 catch (Exception ex) when (ex is FormatException || ex is InvalidCastException) { return null; }
                 if (key is DBNull) return null;
                 DataRow row = _dataTable.Rows.Find(key);
-                // A row not in this list's table may be a new row of another list of the table.
-                if (row == null) return DataSet?.AddedRows.OfType<T>().FirstOrDefault(i => ValueConverter.AreEqual(i.GetStoredValue(fieldName), key));
+                // A row not in this list's table may be a row another list of the table added.
+                if (row == null) lock (BaseDataSet.AddedRowsLock) return DataSet?.AddedRows.OfType<T>().FirstOrDefault(i => ValueConverter.AreEqual(i.GetStoredValue(fieldName), key));
                 return row != null && _rowMap.TryGetValue(row, out T found) && Items.Contains(found) ? found : null;
             }
             return Items.FirstOrDefault(i => i != null && ValueConverter.AreEqual(i.GetStoredValue(fieldName), value));
@@ -492,7 +492,7 @@ namespace Ixtelix.Data
             }
             item.Attach(this, row);
             dt.Rows.Add(row);
-            DataSet?.AddedRows.Add(item);
+            lock (BaseDataSet.AddedRowsLock) DataSet?.AddedRows.Add(item);
             _rowMap[row] = item;
             _originalList.Add(item);
         }
@@ -584,7 +584,9 @@ namespace Ixtelix.Data
             var item = (T)row;
             if (!wasNew) _deletedItems.Add(item);
             else if (item.Row != null) _rowMap.Remove(item.Row);
-            DataSet?.AddedRows.Remove(item);
+            // A stored row deleted through any list's object of it leaves the added rows too.
+            DataColumn[] pk = _dataTable?.PrimaryKey;
+            lock (BaseDataSet.AddedRowsLock) DataSet?.AddedRows.RemoveWhere(i => i == item || !wasNew && pk?.Length == 1 && i is T && ValueConverter.AreEqual(i.GetStoredValue(pk[0].ColumnName), item.GetStoredValue(pk[0].ColumnName)));
             _originalList.Remove(item);
             int idx = Items.IndexOf(item);
             if (idx >= 0 && !_suppressRowDelete)
@@ -600,7 +602,7 @@ namespace Ixtelix.Data
             var item = (T)row;
             if (wasNew)
             {
-                DataSet?.AddedRows.Remove(item);
+                lock (BaseDataSet.AddedRowsLock) DataSet?.AddedRows.Remove(item);
                 _originalList.Remove(item);
                 int idx = Items.IndexOf(item);
                 if (idx >= 0)
@@ -623,7 +625,7 @@ namespace Ixtelix.Data
             if (_getList == null && _sourceList == null && _isLoaded)
             {
                 _isLoaded = false;
-                DataSet?.AddedRows.RemoveWhere(i => i.Owner == this);
+                lock (BaseDataSet.AddedRowsLock) DataSet?.AddedRows.RemoveWhere(i => i.Owner == this);
                 _originalList.Clear();
                 _deletedItems.Clear();
                 _rowMap.Clear();
@@ -638,7 +640,6 @@ namespace Ixtelix.Data
 
         void ITableOwner.OnRowStored(DataRowObject row, bool wasDeleted)
         {
-            DataSet?.AddedRows.Remove(row);
             if (!wasDeleted) return;
             _deletedItems.Remove((T)row);
             if (row.Row != null) _rowMap.Remove(row.Row);

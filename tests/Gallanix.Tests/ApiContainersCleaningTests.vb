@@ -137,11 +137,14 @@ Public Class ApiContainersCleaningTests
         NewContainer(stp, "K-1")
 
         ' The copy stands on the same tour until another is chosen (AddressToursViewModel); its
-        ' container with the scan ID finds the unsaved copy through the manager's list.
+        ' containers, read again when the window selects the copy, find the stored copy through
+        ' the manager's list, and one of them edited is saved with it.
         Dim copy = stp.CopyTour(tour.ToursAdrs)
+        copy.ContToAdrTours.Requery()
         Assert.NotEqual(stp.Key, copy.Key)
         Assert.Equal(adr.Key, copy.AdrKey)
         Assert.Same(adr, copy.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").TourAdr.Adr)
+        copy.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").Price1 = 5D
         copy.TourKey = NewTour("K2").Key
         Assert.True(copy.Save(False), copy.Error)
         Dim read = New Api.Application().ContainersCleaningManager.ToursAdrs.Find(copy.Key)
