@@ -39,7 +39,7 @@ namespace Ixtelix.Data
         /// <summary>While True, saving skips SaveReferenceData and DeleteReferenceData of every row.</summary>
         public static bool NoUpdateReferenceData { get; set; }
 
-        /// <summary>False: property changes raise no PropertyChanging/PropertyChanged events.</summary>
+        /// <summary>False: a property written calls neither OnPropertyChanging nor OnPropertyChanged, so the row's own change handling stays quiet and no events are raised.</summary>
         public bool RaiseChangeEvents { get; set; } = true;
 
         #region Row binding
@@ -127,7 +127,7 @@ namespace Ixtelix.Data
             object current = ValueConverter.ToType(GetStoredValue(fieldName), typeof(T));
             if (Equals(current, value) || (current == null && (value is Guid g && g == Guid.Empty || value is string s && s.Length == 0))) return;
 
-            OnPropertyChanging(fieldName);
+            if (RaiseChangeEvents) OnPropertyChanging(fieldName);
             if (_row == null)
             {
                 if (_pending == null) _pending = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
@@ -141,9 +141,9 @@ namespace Ixtelix.Data
             if (!string.IsNullOrEmpty(relPropertyName))
             {
                 RemoveRelObject(relPropertyName);
-                OnPropertyChanged(relPropertyName);
+                if (RaiseChangeEvents) OnPropertyChanged(relPropertyName);
             }
-            OnPropertyChanged(fieldName);
+            if (RaiseChangeEvents) OnPropertyChanged(fieldName);
         }
 
         /// <summary>

@@ -153,6 +153,25 @@ Public Class ApiContainersCleaningTests
         Assert.Equal(2, stp.ContToAdrTours.Count)
     End Sub
 
+    ' The address tab adds stops through its own list (AddressToursViewModel.CreateNew), so two
+    ' stops on one tour both get SortOrder 1 until UpdateTourList numbers them.
+    <Fact>
+    Public Sub UpdateTourList_NumbersStopsAddedThroughTheAddressTab()
+        Dim tour = NewTour("N1")
+        For Each street In {"Ahornweg", "Birkenweg"}
+            Dim adr = NewAddress("5000", street)
+            Dim stp As ToursAdr = New ToursAdrs(Mgr, adr.Key).AddNew()
+            stp.AdrKey = adr.Key
+            stp.IsActive = True
+            stp.TourKey = tour.Key
+            Assert.True(stp.Save(False), stp.Error)
+        Next
+        Dim read = New Api.Application().ContainersCleaningManager.Tours.Find(tour.Key)
+        read.UpdateTourList()
+        Dim stops = New Api.Application().ContainersCleaningManager.Tours.Find(tour.Key).Locations
+        Assert.Equal({1, 2}, stops.Select(Function(s) s.SortOrder).ToArray())
+    End Sub
+
     <Fact>
     Public Sub Mirror_IsTheContainerOnAnotherTour_AndFollowsIt()
         Dim adr = NewAddress("1000", "Rue du Lac")
