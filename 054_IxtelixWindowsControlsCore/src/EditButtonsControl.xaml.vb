@@ -302,9 +302,9 @@ Partial Public Class EditButtonsControl
 #Region "Clicks"
 
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs) Handles btnNew.Click
-        ' Die Leiste legt die Zeile selbst an (Add, nicht AddNew: AddingNew gilt der neuen Zeile
-        ' des Rasters) und wählt sie; dann geben ihr die NewButtonClick-Handler ihre Vorgaben
-        ' (005 SetAdrKey, solange die Notiz keine Adresse hat).
+        ' Die Leiste legt die Zeile selbst an (Add, nicht AddNew: nur AddNew löst AddingNew aus,
+        ' das den Zeilen gilt, die der Code anlegt) und wählt sie; dann geben ihr die
+        ' NewButtonClick-Handler ihre Vorgaben (005 SetAdrKey, solange die Notiz keine Adresse hat).
         If Table IsNot Nothing Then
             Dim row As Object = Activator.CreateInstance(Table.ItemType)
             DirectCast(Table, IList).Add(row)
