@@ -100,7 +100,7 @@ namespace Ixtelix.Data
         private void SetSource(DataTableObject<T> sourceList)
         {
             _sourceList = sourceList;
-            if (sourceList != null) sourceList.FilledOriginalList += (s, e) => { if (_getList != null && !_readingList) Requery(); };
+            if (sourceList != null) sourceList.FilledOriginalList += (s, e) => { if (_getList != null && !_readingList) { Load(); DataReloaded?.Invoke(this, EventArgs.Empty); } };
         }
 
         private void SetList(IEnumerable<T> list)
@@ -326,7 +326,7 @@ namespace Ixtelix.Data
                 return;
             }
             _noLoadData = false;
-            if (_sourceList != null && _getList == null) _sourceList.Requery();
+            if (_sourceList != null) _sourceList.Requery();
             else Load();
             DataReloaded?.Invoke(this, EventArgs.Empty);
         }

@@ -154,10 +154,12 @@ Public Class ApiContainersCleaningTests
     End Sub
 
     ' The address tab adds stops through its own list (AddressToursViewModel.CreateNew), so two
-    ' stops on one tour both get SortOrder 1 until UpdateTourList numbers them.
+    ' stops on one tour both get SortOrder 1; its Save reads the tour's stops again and
+    ' UpdateTourList numbers them.
     <Fact>
     Public Sub UpdateTourList_NumbersStopsAddedThroughTheAddressTab()
         Dim tour = NewTour("N1")
+        Assert.Empty(tour.Locations)
         For Each street In {"Ahornweg", "Birkenweg"}
             Dim adr = NewAddress("5000", street)
             Dim stp As ToursAdr = New ToursAdrs(Mgr, adr.Key).AddNew()
@@ -166,8 +168,8 @@ Public Class ApiContainersCleaningTests
             stp.TourKey = tour.Key
             Assert.True(stp.Save(False), stp.Error)
         Next
-        Dim read = New Api.Application().ContainersCleaningManager.Tours.Find(tour.Key)
-        read.UpdateTourList()
+        tour.Locations.Requery()
+        tour.UpdateTourList()
         Dim stops = New Api.Application().ContainersCleaningManager.Tours.Find(tour.Key).Locations
         Assert.Equal({1, 2}, stops.Select(Function(s) s.SortOrder).ToArray())
     End Sub
