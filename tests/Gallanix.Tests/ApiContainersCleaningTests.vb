@@ -137,17 +137,41 @@ Public Class ApiContainersCleaningTests
         NewContainer(stp, "K-1")
 
         ' The copy stands on the same tour until another is chosen (AddressToursViewModel); its
-        ' container with the scan ID finds the unsaved copy through the manager's list.
+        ' containers, read again when the window selects the copy, find the stored copy through
+        ' the manager's list, and one of them edited is saved with it.
         Dim copy = stp.CopyTour(tour.ToursAdrs)
+        copy.ContToAdrTours.Requery()
         Assert.NotEqual(stp.Key, copy.Key)
         Assert.Equal(adr.Key, copy.AdrKey)
         Assert.Same(adr, copy.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").TourAdr.Adr)
+        copy.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").Price1 = 5D
         copy.TourKey = NewTour("K2").Key
         Assert.True(copy.Save(False), copy.Error)
         Dim read = New Api.Application().ContainersCleaningManager.ToursAdrs.Find(copy.Key)
         Assert.Equal(2, read.ContToAdrTours.Count)
         Assert.Equal(adr.Key, read.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").TourAdr.AdrKey)
         Assert.Equal(2, stp.ContToAdrTours.Count)
+    End Sub
+
+    ' The address tab adds stops through its own list (AddressToursViewModel.CreateNew), so two
+    ' stops on one tour both get SortOrder 1; its Save reads the tour's stops again and
+    ' UpdateTourList numbers them.
+    <Fact>
+    Public Sub UpdateTourList_NumbersStopsAddedThroughTheAddressTab()
+        Dim tour = NewTour("N1")
+        Assert.Empty(tour.Locations)
+        For Each street In {"Ahornweg", "Birkenweg"}
+            Dim adr = NewAddress("5000", street)
+            Dim stp As ToursAdr = New ToursAdrs(Mgr, adr.Key).AddNew()
+            stp.AdrKey = adr.Key
+            stp.IsActive = True
+            stp.TourKey = tour.Key
+            Assert.True(stp.Save(False), stp.Error)
+        Next
+        tour.Locations.Requery()
+        tour.UpdateTourList()
+        Dim stops = New Api.Application().ContainersCleaningManager.Tours.Find(tour.Key).Locations
+        Assert.Equal({1, 2}, stops.Select(Function(s) s.SortOrder).ToArray())
     End Sub
 
     <Fact>
