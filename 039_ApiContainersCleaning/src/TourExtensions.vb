@@ -60,9 +60,8 @@ Module TourExtensions
         checkAndRepairSortInProgress = True
 
         Try
-            ' Only active items count here. If none are active, Max throws
-            ' InvalidOperationException.
-            Dim maxSortOrder As Integer = toursAdrs.Where(Function(itm) itm.IsActive).Max(Function(itm) itm.SortOrder)
+            ' Only active items count here; with none active (0) there is nothing to repair.
+            Dim maxSortOrder As Integer = toursAdrs.Where(Function(itm) itm.IsActive).Select(Function(itm) itm.SortOrder).DefaultIfEmpty().Max()
 
             ' With n active items numbered 1..n, the highest number is n. For example, three
             ' active items with a highest number of 5 means there is a gap.

@@ -147,6 +147,9 @@ Public Class ApiContainersCleaningTests
         copy.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").Price1 = 5D
         copy.TourKey = NewTour("K2").Key
         Assert.True(copy.Save(False), copy.Error)
+        ' The window's Save then reads the new tour's stops (only the inactive copy) and numbers them.
+        copy.Tour.Locations.Requery()
+        copy.Tour.UpdateTourList()
         Dim read = New Api.Application().ContainersCleaningManager.ToursAdrs.Find(copy.Key)
         Assert.Equal(2, read.ContToAdrTours.Count)
         Assert.Equal(adr.Key, read.ContToAdrTours.Single(Function(c) c.ScanId = "K-1").TourAdr.AdrKey)
