@@ -69,7 +69,7 @@ Public Class Protocol
         Set(ByVal value As String)
             If Not Object.Equals(_protocol,value) Then
                 _protocol = value
-                OnPropertyChanged("Protocol")
+                OnPropertyChanged("ProtocolText")
             End If
         End Set
     End Property
