@@ -63,9 +63,12 @@ Partial Public Class ObjectType
      End Function
      Public Function CompareTo(other As ObjectType) As Integer Implements IComparable(Of ObjectType).CompareTo
           If other Is Nothing Then Return 1
-          ' Only this instance's DesType decides the mode. When it is blank the Keys are
+          ' Items with a blank DesType sort before those with one. When both are blank the Keys are
           ' compared; otherwise the strings are, using culture-sensitive String.CompareTo.
-          If Not String.IsNullOrWhiteSpace(DesType) Then
+          Dim thisBlank As Boolean = String.IsNullOrWhiteSpace(DesType)
+          Dim otherBlank As Boolean = String.IsNullOrWhiteSpace(other.DesType)
+          If thisBlank <> otherBlank Then Return If(thisBlank, -1, 1)
+          If Not thisBlank Then
                Return DesType.CompareTo(other.DesType)
           Else
                Return Key.CompareTo(other.Key)

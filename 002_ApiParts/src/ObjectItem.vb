@@ -436,21 +436,21 @@ Public Class ObjectItem
   End Function
 
   ''' <summary>
-  ''' Ordering for sorting. Null sorts before this item (this returns 1). The branch is picked
-  ''' from this item's fields only, and the other item's ObjectIDMan, ObjectID or Key is compared
-  ''' as it stands, even if blank or zero.
+  ''' Ordering for sorting. Null sorts before this item (this returns 1). A blank ObjectIDMan
+  ''' sorts before a non-blank one, and among blank ones an ObjectID of zero before a positive one,
+  ''' so both items decide the branch.
   ''' </summary>
   Public Function CompareTo(other As ObjectItem) As Integer Implements IComparable(Of ObjectItem).CompareTo
     If other Is Nothing Then
       Return 1
     End If
 
+    If String.IsNullOrWhiteSpace(ObjectIDMan) <> String.IsNullOrWhiteSpace(other.ObjectIDMan) Then Return If(String.IsNullOrWhiteSpace(ObjectIDMan), -1, 1)
     If Not String.IsNullOrWhiteSpace(ObjectIDMan) Then
       ' String.CompareTo compares culture-aware, character by character, not numerically. "A10"
-      ' sorts before "A9" because '1' comes before '9'. A Nothing ObjectIDMan on the other item
-      ' makes this item sort after it.
+      ' sorts before "A9" because '1' comes before '9'.
       Return ObjectIDMan.CompareTo(other.ObjectIDMan)
-    ElseIf ObjectID > 0 Then
+    ElseIf ObjectID > 0 OrElse other.ObjectID > 0 Then
       Return ObjectID.CompareTo(other.ObjectID)
     Else
       Return Key.CompareTo(other.Key)
