@@ -284,15 +284,15 @@ Public Class ObjectItem
     If RentalYN = True Then
       ' defaultDate (1 Jan 1900) serves as the "no date" floor. A date on or before it counts as
       ' not entered.
-      If RentalFrom <= defaultDate Then
+      If Not RentalFrom.HasValue OrElse RentalFrom.Value <= defaultDate Then
         SetColumnError(PartsStrings.RentalFromIsNull, "RentalFrom")
         Result = False
       End If
-      If RentalTo <= defaultDate Then
+      If Not RentalTo.HasValue OrElse RentalTo.Value <= defaultDate Then
         SetColumnError(PartsStrings.RentalToIsNull, "RentalTo")
         Result = False
       End If
-      If RentalTo > RentalFrom Then
+      If RentalTo < RentalFrom Then
         SetColumnError(PartsStrings.RentalToIsbiggerThan, "RentalTo")
         Result = False
       End If

@@ -45,6 +45,26 @@ Public Class ApiPartsTests
     End Sub
 
     <Fact>
+    Public Sub ObjectItemForRent_NeedsBothDatesAndAnEndNotBeforeTheStart()
+        Dim typeKey = Guid.NewGuid(), itemTypeKey = Guid.NewGuid(), identKey = Guid.NewGuid()
+        TestDb.Execute($"INSERT INTO [tblObjectTypes] ([Key], [DesType]) VALUES ('{typeKey}', 'Mulde')")
+        TestDb.Execute($"INSERT INTO [tblObjectItemTypes] ([Key], [ObItemDesc]) VALUES ('{itemTypeKey}', 'Einzelbehälter')")
+        TestDb.Execute($"INSERT INTO [tblObjectIdentifiers] ([Key], [Desc]) VALUES ('{identKey}', 'RFID')")
+        Dim item = Connected().PartsManager.ObjectItems.AddNew()
+        item.ObjectIDMan = "R001"
+        item.ObjectTypeKey = typeKey
+        item.ObjectItemTypeKey = itemTypeKey
+        item.ObjectIdentifierKey = identKey
+        item.RentalYN = True
+        Assert.False(item.Save())
+        item.RentalFrom = #3/1/2024#
+        item.RentalTo = #2/1/2024#
+        Assert.False(item.Save())
+        item.RentalTo = #3/31/2024#
+        Assert.True(item.Save())
+    End Sub
+
+    <Fact>
     Public Sub ObjectItemWithLinkedPart_IsCheckedSavedReadBackAndKeepsThePartUntilUnlinked()
         Dim typeKey = Guid.NewGuid(), itemTypeKey = Guid.NewGuid(), identKey = Guid.NewGuid()
         TestDb.Execute($"INSERT INTO [tblObjectTypes] ([Key], [DesType]) VALUES ('{typeKey}', 'Mulde')")
