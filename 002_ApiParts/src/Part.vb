@@ -153,10 +153,13 @@ Public Class Part
         ' part, leaves the inclusive price as the only known value, so the exclusive one is
         ' derived from it. If both are 0, both stay 0.
         If EndPriceExcl <> 0 Then
-          ' The flag is not set in this case. Any EndPriceIncl change raised by this write
-          ' reaches the EndPriceIncl case unguarded, and that case derives EndPriceExcl again
-          ' from the new inclusive price.
-          If IsStatedTaxEr() Then EndPriceIncl = CalculateIncl(EndPriceExcl, CDec(TaxER.Pct))
+          ' The flag is set around this write, so the EndPriceIncl case does not derive
+          ' EndPriceExcl again from the new inclusive price.
+          If IsStatedTaxEr() Then
+            calcVkInclExclInProgress = True
+            EndPriceIncl = CalculateIncl(EndPriceExcl, CDec(TaxER.Pct))
+            calcVkInclExclInProgress = False
+          End If
         Else
           If IsStatedTaxEr() Then EndPriceExcl = CalculateExcl(EndPriceIncl, CDec(TaxER.Pct))
         End If
@@ -191,7 +194,11 @@ Public Class Part
         ' Same precedence as on the sales side: a non-zero exclusive purchase price leads,
         ' otherwise it is derived from the inclusive one.
         If CpExcl <> 0 Then
-          If IsStatedTaxA() Then CpIncl = CalculateIncl(CpExcl, CDec(TaxA.Pct))
+          If IsStatedTaxA() Then
+            calcExInclExclInProgress = True
+            CpIncl = CalculateIncl(CpExcl, CDec(TaxA.Pct))
+            calcExInclExclInProgress = False
+          End If
         Else
           If IsStatedTaxA() Then CpExcl = CalculateExcl(CpIncl, CDec(TaxA.Pct))
         End If
@@ -431,11 +438,13 @@ Public Class Part
   ''' </summary>
   Public Function CompareTo(other As Part) As Integer Implements IComparable(Of Part).CompareTo
     If other Is Nothing Then Return 1
-    ' The ordering field depends on this instance only. With a non-blank PartNr, parts compare
-    ' by PartNr using culture-sensitive string comparison. With a blank PartNr, they compare by
-    ' Key, whatever the other part holds. PartNr reads "" when the column is null, so it is
-    ' never Nothing here.
-    If Not String.IsNullOrWhiteSpace(PartNr) Then Return PartNr.CompareTo(other.PartNr)
+    ' When both PartNr values are non-blank, parts compare by PartNr using culture-sensitive
+    ' string comparison. A blank PartNr sorts before a non-blank one, and two blank ones compare
+    ' by Key. PartNr reads "" when the column is null, so it is never Nothing here.
+    Dim thisBlank As Boolean = String.IsNullOrWhiteSpace(PartNr)
+    Dim otherBlank As Boolean = String.IsNullOrWhiteSpace(other.PartNr)
+    If Not thisBlank AndAlso Not otherBlank Then Return PartNr.CompareTo(other.PartNr)
+    If thisBlank <> otherBlank Then Return If(thisBlank, -1, 1)
     Return Key.CompareTo(other.Key)
   End Function
 

@@ -45,6 +45,23 @@ Public Class ApiPartsTests
     End Sub
 
     <Fact>
+    Public Sub Part_ANewTaxCodeKeepsTheExclusivePricesAndRecalculatesTheInclusiveOnes()
+        Dim otherTax = Guid.NewGuid()
+        TestDb.Execute($"INSERT INTO [tblTaxes] ([Key], [TaxCode], [Pct]) VALUES ('{otherTax}', 'N77', 7.7)")
+        Dim part As Part = Connected().PartsManager.Parts.AddNew()
+        part.TaxCodeER = TaxKey
+        part.TaxCodeA = TaxKey
+        part.EndPriceExcl = 10D
+        part.CpExcl = 10D
+        part.TaxCodeER = otherTax
+        part.TaxCodeA = otherTax
+        Assert.Equal(10D, part.EndPriceExcl)
+        Assert.Equal(10.75D, part.EndPriceIncl)
+        Assert.Equal(10D, part.CpExcl)
+        Assert.Equal(10.75D, part.CpIncl)
+    End Sub
+
+    <Fact>
     Public Sub ObjectItemForRent_NeedsBothDatesAndAnEndNotBeforeTheStart()
         Dim typeKey = Guid.NewGuid(), itemTypeKey = Guid.NewGuid(), identKey = Guid.NewGuid()
         TestDb.Execute($"INSERT INTO [tblObjectTypes] ([Key], [DesType]) VALUES ('{typeKey}', 'Mulde')")
