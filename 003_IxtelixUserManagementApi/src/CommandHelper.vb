@@ -177,7 +177,7 @@ Public Module CommandHelper
                             'Let's update the values if they have been changed
                             'The UMCommand from database can have more than one window assigned, in case that WindowTitle is not the same as ActualWindow, We need to
                             'check if the actualWindow is already within the WindowTitle and if not we are going to add it to the Title
-                            If Not String.Equals(GetCmd.WindowTitle, window.WinTitle) AndAlso Not GetCmd.WindowTitle.Contains(window.WinTitle) Then
+                            If Not String.Equals(GetCmd.WindowTitle, window.WinTitle) AndAlso (GetCmd.WindowTitle Is Nothing OrElse Not GetCmd.WindowTitle.Contains(window.WinTitle)) Then
                                 'First Window Name comes in WindowName property, 
                                 Dim UpdateWindowName As String
                                 'In case the command has more than one window assigned to
@@ -217,7 +217,7 @@ Public Module CommandHelper
                             'If it's part of different Windows, the displayName value will be for the first window identified
                             'this is not a big problem because we are not using displayName anymore, but, so far I'm keeping it by compatibility
                             If Not Access.UIObject.DisplayName Is Nothing AndAlso Not String.Equals(GetCmd.DisplayName, Access.UIObject.DisplayName) AndAlso
-                                Not GetCmd.DisplayName.Contains(Access.UIObject.DisplayName) Then
+                                (GetCmd.DisplayName Is Nothing OrElse Not GetCmd.DisplayName.Contains(Access.UIObject.DisplayName)) Then
                                 'In case there is already value in Command.DisplayName property
                                 Dim UpdateDisplayName As String
                                 ' A stored DisplayName of "0" counts as empty and is replaced
@@ -236,7 +236,7 @@ Public Module CommandHelper
                             End If
                             Dim TabItemName As String = GetTabItemName(Access.UIObject.Parent)
 
-                            If Not TabItemName Is Nothing AndAlso Not String.Equals(GetCmd.TabName, TabItemName) AndAlso Not GetCmd.TabName.Contains(TabItemName) Then
+                            If Not TabItemName Is Nothing AndAlso Not String.Equals(GetCmd.TabName, TabItemName) AndAlso (GetCmd.TabName Is Nothing OrElse Not GetCmd.TabName.Contains(TabItemName)) Then
                                 Dim UpdateTabName As String
                                 If Not String.IsNullOrWhiteSpace(GetCmd.TabName) Then
                                     UpdateTabName = GetCmd.TabName + ", " + TabItemName
