@@ -100,6 +100,7 @@ Public Module LicWindowHelper
         ' sorts as 12. Windows without a Tag go last. A Tag that does not start with an integer
         ' makes CInt throw, and the sort fails.
         rVal.Sort(Function(x As Window, y As Window)
+                      If x.Tag Is Nothing AndAlso y.Tag Is Nothing Then Return 0
                       If x.Tag Is Nothing Then Return Int32.MaxValue
                       If y.Tag Is Nothing Then Return Int32.MinValue
                       Return CInt(x.Tag.ToString().Split("|"c).First()).CompareTo(CInt(y.Tag.ToString().Split("|"c).First()))
