@@ -398,6 +398,7 @@ Public Class UMUser
         End If
         If IsADLogin AndAlso String.Equals(ADLogin, String.Empty) Then
             setColumnError("ADLogin kann nicht leer sein", "ADLogin")
+            bRc = False
         End If
         Return bRc
     End Function
