@@ -135,7 +135,7 @@ Public Class UserMngmtManager
 
     Public ReadOnly Property DBPassword As String
         Get
-            Dim regeX As New Regex("Password=(.*)")
+            Dim regeX As New Regex("Password=([^;]*)")
             Dim matchRes As Match = regeX.Match(Me.ConnectionString)
 
             If Not matchRes.Success Then Return Nothing
