@@ -20,6 +20,7 @@ Partial Public Class CrmDmsMainControl
         If Not ComponentModel.DesignerProperties.GetIsInDesignMode(Me) Then
             ' Temp copies of attachments are removed when the host window closes, and that handler
             ' can cancel the close.
+            RemoveHandler UIHelper.GetWindow(Me).Closing, AddressOf Win_closing
             AddHandler UIHelper.GetWindow(Me).Closing, AddressOf Win_closing
             FocusNoteType()
 
