@@ -14,6 +14,10 @@ Public Module DmsFileHelper
     ''' </summary>
     Private ReadOnly OpenFiles As New List(Of Process)
 
+    <DllImport("gdi32.dll")>
+    Private Function DeleteObject(hObject As IntPtr) As Boolean
+    End Function
+
     Public Sub Open(DmsFile As DmsFile)
         ' An existing temp copy is reopened as it is; only a missing one is written from the
         ' database.
@@ -35,10 +39,18 @@ Public Module DmsFileHelper
         Using mem = New MemoryStream(IcnByteArr)
             ' Copied into a new Bitmap because a GDI+ image from a stream needs that stream open,
             ' and it is disposed next.
-            IcnBmp = New Bitmap(Image.FromStream(mem))
+            Using img = Image.FromStream(mem)
+                IcnBmp = New Bitmap(img)
+            End Using
         End Using
-        ' The result is a 32x32 WPF image.
-        Return Interop.Imaging.CreateBitmapSourceFromHBitmap(IcnBmp.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromWidthAndHeight(32, 32))
+        Dim hBmp As IntPtr = IcnBmp.GetHbitmap()
+        Try
+            ' The result is a 32x32 WPF image.
+            Return Interop.Imaging.CreateBitmapSourceFromHBitmap(hBmp, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromWidthAndHeight(32, 32))
+        Finally
+            DeleteObject(hBmp)
+            IcnBmp.Dispose()
+        End Try
 
 
     End Function
@@ -78,6 +90,19 @@ Public Module DmsFileHelper
         If custNote Is Nothing Then Throw New ArgumentNullException(NameOf(custNote))
         If String.IsNullOrWhiteSpace(path) Then Throw New ArgumentNullException(NameOf(path))
 
+        Dim f As FileInfo
+        Dim DmsObjByteArr As Byte()
+        Dim DmsIconByteArr As Byte()
+        Try
+            f = New FileInfo(path)
+            'Read the file into a bytearray
+            DmsObjByteArr = File.ReadAllBytes(path)
+            DmsIconByteArr = GetIcon(f)
+        Catch ex As Exception
+            MessageBox.Show("Error Reading File" & vbCrLf & ex.Message)
+            Return Nothing
+        End Try
+
         'DMS store is a Collection of DMS files instead of one file
         If custNote.DmsStore.Count > 0 Then
             ' Iterates a snapshot so deleting entries cannot disturb the loop.
@@ -90,14 +115,11 @@ Public Module DmsFileHelper
         Dim newDmsFile = custNote.DmsStore.AddNew()
         'Pass the file
         Try
-            Dim f As New FileInfo(path)
             newDmsFile.DmsObjName = f.Name
             newDmsFile.Save(False)
-            'Read the file into a bytearray
-            Dim DmsObjByteArr As Byte() = File.ReadAllBytes(path)
             'Write the file into the DMS storage
             newDmsFile.DmsObjWrite(DmsObjByteArr)
-            newDmsFile.DmsIconWrite(GetIcon(f))
+            newDmsFile.DmsIconWrite(DmsIconByteArr)
             custNote.Save(False)
             Return newDmsFile
             'File reading / writing failed
@@ -132,7 +154,7 @@ Public Module DmsFileHelper
             End If
 
             'Delete all files in DMS store
-            For Each discFile In Directory.GetFiles(DmsFile.TempDir)
+            For Each discFile In Directory.GetFiles(DmsFile.TempDir, "*", SearchOption.AllDirectories)
                 Try
                     ' File.Delete fails on read-only files, so the attributes are reset first.
                     File.SetAttributes(discFile, FileAttributes.Normal)
@@ -152,7 +174,7 @@ Public Module DmsFileHelper
     End Function
 
     Function GetIcon(File As FileInfo) As Byte()
-        Using Bmp = Icon.ExtractAssociatedIcon(File.FullName).ToBitmap
+        Using Icn = Icon.ExtractAssociatedIcon(File.FullName), Bmp = Icn.ToBitmap
             'Make the black background transparent
             Bmp.MakeTransparent(Color.Black)
             'Convert to bytearray to save it in the database
@@ -173,10 +195,11 @@ Public Module DmsFileHelper
         'Creates the folder for the temp files
         Directory.CreateDirectory(DmsFile.TempDir)
         'Creates a new path for the newly created temp file.
-        Dim newPath As String = Path.Combine(DmsFile.TempDir, DmsFile.DmsObjName)
+        Dim newPath As String = Path.Combine(DmsFile.TempDir, Path.GetRandomFileName(), DmsFile.DmsObjName)
         Try
-            ' The path is built from the name only, so two attachments named report.pdf both map
-            ' to TempDir\report.pdf and the later one replaces the first.
+            ' Each copy gets its own subfolder, so attachments with the same name do not replace
+            ' each other.
+            Directory.CreateDirectory(Path.GetDirectoryName(newPath))
             If File.Exists(newPath) Then
                 File.Delete(newPath)
             End If
