@@ -30,10 +30,6 @@ Partial Public Class MainWindow
         DirectoriesToDelete.Add(IO.Path.Combine(TmpDirStr, "IxtelixTemp"))
         DirectoriesToDelete.Add(IO.Path.Combine(TmpDirStr, "AtEmailTemp"))
         DirectoriesToDelete.Add(IO.Path.Combine(TmpDirStr, "AtMobile"))
-        ' Each folder is tried on its own, so one locked folder does not stop the rest.
-        For Each DirectoryPath In DirectoriesToDelete
-            TryDeleteDirectory(DirectoryPath)
-        Next
 
         Try
             ' Logged before the prompt, so an answer of No still leaves a close entry. Failures
@@ -50,6 +46,10 @@ Partial Public Class MainWindow
                     e.Cancel = True
                     Return
                 End If
+                ' Each folder is tried on its own, so one locked folder does not stop the rest.
+                For Each DirectoryPath In DirectoriesToDelete
+                    TryDeleteDirectory(DirectoryPath)
+                Next
                 Environment.Exit(0)
             Case System.Windows.Forms.DialogResult.No
                 e.Cancel = True
