@@ -58,7 +58,7 @@ Public Class OutputDirPathViewModel
                 initDir = My.Settings.LastSelectedDir
             End If
 
-            Dim cofd = New CommonOpenFileDialog With {
+            Using cofd = New CommonOpenFileDialog With {
                 .Title = "Bitte wählen Sie einen Ordner aus",
                 .EnsureFileExists = False,
                 .EnsurePathExists = True,
@@ -71,6 +71,7 @@ Public Class OutputDirPathViewModel
                 My.Settings.Save()
                 Me.DirPath = cofd.FileName
             End If
+            End Using
         Catch ex As Exception
             MsgBox($"Eine Exeption wurde ausgelöst:" _
                         & vbCrLf _
