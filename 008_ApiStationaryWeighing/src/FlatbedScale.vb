@@ -360,7 +360,7 @@ Public Class FlatbedScale
         rawWeigth = CInt(parts(2))
         ' Zero returns early, before the text is split around the last digit.
         If rawWeigth = 0 Then Return 0
-        Return CSng(parts(2).Substring(0, parts(2).Length - 1) & "." & parts(2).Substring(parts(2).Length - 1, 1))
+        Return Single.Parse(parts(2).Substring(0, parts(2).Length - 1) & "." & parts(2).Substring(parts(2).Length - 1, 1), System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
