@@ -236,8 +236,10 @@ Public Class PreDefPartsWD
         Get
             If _part2 Is Nothing Then
                 ' The lookup result is kept in _part2 and repeated only while that field is
-                ' Nothing. Setting PartKey does not reset it, so a changed key keeps returning the
-                ' earlier part once one was found.
+                ' Nothing. A change of PartKey resets it, so the next access looks up the new key.
+                If Manager Is Nothing Then Return Nothing
+                If Manager.Application Is Nothing Then Return Nothing
+                If Manager.Application.PartsManager Is Nothing Then Return Nothing
                 _part2 = Manager.Application.PartsManager.Parts.Find(PartKey)
             End If
             Return _part2
@@ -251,6 +253,8 @@ Public Class PreDefPartsWD
                 ' changed yet on this instance. Keep the capture and this call together, or the
                 ' old number goes stale.
                 Manager.PreDefPartsWDs.RefreshSortNbrs(Me, SortNbr, _oldSortNbr)
+            Case NameOf(PartKey)
+                _part2 = Nothing
             Case NameOf(PartGrpName)
                 ' After a group name change, the record takes over the picture of another record
                 ' with the same name. PartGrpPic is not a case in this Select, so setting the
