@@ -1454,6 +1454,7 @@ Public Class WeighingDevice
     Catch ex As Exception
       ' Every exception type is turned into its message text. Callers get a string to show but
       ' cannot tell the cause by type.
+      conn.Dispose()
       Return ex.Message
     End Try
     conn.Close()
