@@ -245,6 +245,11 @@ Public Class ErrorCorrectionTasksViewModel
     ''' day.
     ''' </summary>
     Private Sub CreateAddressProposal()
+        If Location Is Nothing Then
+            Me._ContNotFound = True
+            Me._InfoText = "Kein entsprechender Behälter gefunden"
+            Return
+        End If
         Me._suggestContToAdrTour = Location.ContToAdrTours.Where(Function(itm) itm.Key = SelectedScanedObjItm.ContToAdrTourKey).FirstOrDefault
         If _suggestContToAdrTour Is Nothing Then
             Me._suggestContToAdrTour = Location.ContToAdrTours.Where(Function(itm) (itm.ObjectItem IsNot Nothing) AndAlso String.Equals(itm.ScanId, SelectedScanedObjItm.ScanId, StringComparison.CurrentCultureIgnoreCase)).FirstOrDefault
