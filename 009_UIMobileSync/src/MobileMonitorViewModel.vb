@@ -740,7 +740,7 @@ Public Class MobileMonitorViewModel
                 Me.IsControlEnabled = True
                 Return
         End Select
-        Using fs = New FileStream(returnedPath, FileMode.OpenOrCreate, FileAccess.Write)
+        Using fs = New FileStream(returnedPath, FileMode.Create, FileAccess.Write)
             ' Exactly DeviceData.FileSize bytes are written. FileDataRead must return at least
             ' that many, or Write throws.
             fs.Write(selectedFile.DeviceData.FileDataRead(), 0, selectedFile.DeviceData.FileSize)
@@ -1127,7 +1127,7 @@ Public Class MobileMonitorViewModel
                 Return False
         End Select
         Log.Trace($"Started copy file ""{selectedFile.FileInfo.FullName}"" to ""{folder.full_path}""")
-        Await Task.Run(Sub() MobileMngr.CopyToDeviceAsync(devFile, folder.full_path))
+        Await Task.Run(Function() MobileMngr.CopyToDeviceAsync(devFile, folder.full_path))
         MessageBox.Show(String.Format(Api.MobileSync.MobileSyncStrings.MsgSuccessCopyToDev, selectedFile.FileInfo.Name), MobileSyncStrings.MsgTitleMobileMonitor, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Log.Trace(String.Format(Api.MobileSync.MobileSyncStrings.MsgSuccessCopyToDev, selectedFile.FileInfo.Name))
         Return True
@@ -1165,6 +1165,8 @@ Public Class MobileMonitorViewModel
             Await MobileMngr.StartImportAllAsync(tmpSelectedDevices)
             Me.IsControlEnabled = True
             UIHelper.RemoveWaitCursor()
+        Else
+            UIHelper.RemoveWaitCursor()
         End If
     End Sub
 
@@ -1178,6 +1180,8 @@ Public Class MobileMonitorViewModel
 
             Await MobileMngr.StartExportAllAsync(tmpSelectedDevices)
             Me.IsControlEnabled = True
+            UIHelper.RemoveWaitCursor()
+        Else
             UIHelper.RemoveWaitCursor()
         End If
     End Sub
