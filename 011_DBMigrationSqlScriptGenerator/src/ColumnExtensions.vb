@@ -269,20 +269,20 @@ Module ColumnExtensions
 
 		If String.IsNullOrWhiteSpace(colName) Then Throw New ArgumentException("Es muss ein Spaltenname angegeben werden", NameOf(colName))
 
-		' With equal data types the column is copied unchanged whatever the sizes, so a size
-		' change never produces a conversion expression.
+		' With equal data types the column is copied unchanged, except that an NVarchar value is
+		' cut to a smaller destination size (-1 = MAX is the largest).
 		If dstDtInfo.DataType = srcDtInfo.DataType Then
 			If dstDtInfo.Size = srcDtInfo.Size Then
 				Return DBInfoConstants.GetQuotedString(colName)
 
-			ElseIf dstDtInfo.DataType = DataType.NVarchar AndAlso dstDtInfo.Size > srcDtInfo.Size Then
+			ElseIf dstDtInfo.DataType = DataType.NVarchar AndAlso (dstDtInfo.Size = -1 OrElse (srcDtInfo.Size <> -1 AndAlso dstDtInfo.Size > srcDtInfo.Size)) Then
 				Return DBInfoConstants.GetQuotedString(colName)
 
-			ElseIf dstDtInfo.DataType = DataType.NVarchar AndAlso dstDtInfo.Size < srcDtInfo.Size Then
+			ElseIf dstDtInfo.DataType = DataType.NVarchar Then
 				Dim dstSize As Integer = dstDtInfo.Size
 				Dim srcSize = srcDtInfo.Size
 
-				Return DBInfoConstants.GetQuotedString(colName)
+				Return "LEFT(" & DBInfoConstants.GetQuotedString(colName) & ", " & dstSize.ToString() & ")"
 			Else
 				Return DBInfoConstants.GetQuotedString(colName)
 			End If

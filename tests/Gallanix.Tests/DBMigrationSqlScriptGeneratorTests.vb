@@ -46,6 +46,29 @@ Public Class DBMigrationSqlScriptGeneratorTests
         Assert.Contains(batches, Function(b) b.Contains("ADD CONSTRAINT [FK_tblFinYears_CompanyNr]") AndAlso batches.IndexOf(b) > rename)
     End Sub
 
+    ''' <summary>
+    ''' The copy batch of tblFinYears when UserEdited (nvarchar(25)) goes from oldSize to newSize
+    ''' (-1 = MAX).
+    ''' </summary>
+    Private Shared Function CopyBatchOfResizedText(oldSize As Integer, newSize As Integer) As String
+        Dim dbdf As New DBDefinitionFile(TestDb.SchemaFilePath)
+        Dim v100 As DBVersion = dbdf.GetLastVersion()
+        v100.Tables.Find("tblFinYears").Columns.Find("UserEdited").Size = oldSize
+        Dim v101 As New DBVersion With {.Number = 101}
+        dbdf.Versions.Add(v101)
+        v101.Tables.CopyTableAndAdd(v100.Tables.Find("tblFinYears")).Columns.Find("UserEdited").Size = newSize
+        Dim sql As String = v101.View.Tables.Find("tblFinYears").SqlUpdateTable(v100.View.Tables.Find("tblFinYears"), False, False, Nothing, DBAppType.MSSql)
+        Return ExecuteSqlScript.SplitBatches(sql).Single(Function(b) b.Contains("INSERT INTO [dbo].[Tmp_tblFinYears]"))
+    End Function
+
+    <Fact>
+    Public Sub SqlUpdateTable_CutsATextOnlyToASmallerSize()
+        Assert.Contains("LEFT([UserEdited], 10)", CopyBatchOfResizedText(25, 10))
+        Assert.Contains("LEFT([UserEdited], 25)", CopyBatchOfResizedText(-1, 25))
+        Assert.DoesNotContain("LEFT(", CopyBatchOfResizedText(25, 50))
+        Assert.DoesNotContain("LEFT(", CopyBatchOfResizedText(25, -1))
+    End Sub
+
     <Fact>
     Public Sub CheckTable_FindsTheChangedColumnBetweenVersions()
         Dim dbdf As New DBDefinitionFile(TestDb.SchemaFilePath)
