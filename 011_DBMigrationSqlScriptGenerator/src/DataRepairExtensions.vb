@@ -102,11 +102,12 @@ Public Module DataRepairExtensions
 
 			' Only active tables of the latest version with all tables are checked.
 			Dim tables As ReadOnlyCollection(Of Table) = dbdf.LastVersionWithAllTables.ActiveTables
-			Dim cmd As DbCommand = dbInfo.CreateDbCommand(300)
+			Using cmd As DbCommand = dbInfo.CreateDbCommand(300)
 			cmd.CommandType = CommandType.Text
 			' CreateDataFixStmnt and CreateDataDelStmnt execute queries on this command while the
 			' script is generated, so the connection must be open first.
 			dbInfo.Connection.Open()
+			Try
 
 			sw.WriteLine("--" & StrDup(80, "-"c))
 			sw.WriteLine("-- Korrekturen ausführen")
@@ -147,6 +148,10 @@ Public Module DataRepairExtensions
 				Next
 			Next
 			sw.Flush()
+			Finally
+				dbInfo.Connection.Close()
+			End Try
+			End Using
 		End Using
 	End Sub
 
@@ -605,7 +610,7 @@ Public Module DataRepairExtensions
 						sb.Append(""""c)
 						' Line breaks are removed so each row stays on one line. A DBNull that
 						' reaches this branch is written as an empty quoted value.
-						sb.Append(row(i).ToString.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, ""))
+						sb.Append(row(i).ToString.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, "").Replace("""", """"""))
 						sb.Append(""""c)
 					End If
 				Next

@@ -70,6 +70,17 @@ Public Class DBMigrationSqlScriptGeneratorTests
     End Sub
 
     <Fact>
+    Public Sub ExportToCsv_DoublesTheQuotesInsideAText()
+        Dim dt As New Data.DataTable()
+        dt.Columns.Add("Name", GetType(String))
+        dt.Columns.Add("Nr", GetType(Integer))
+        dt.Rows.Add("Kiosk ""Zum Eck""", 7)
+        Dim csv As String = IO.Path.GetTempFileName()
+        dt.ExportToCsv(csv)
+        Assert.Equal({"Name;Nr", """Kiosk """"Zum Eck"""""";7"}, IO.File.ReadAllLines(csv))
+    End Sub
+
+    <Fact>
     Public Sub CheckTable_FindsTheChangedColumnBetweenVersions()
         Dim dbdf As New DBDefinitionFile(TestDb.SchemaFilePath)
         Dim oldTbl As Table = dbdf.GetLastVersion().Tables.Find("tblFinYears")
