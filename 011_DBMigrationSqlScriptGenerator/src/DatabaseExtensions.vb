@@ -33,13 +33,13 @@ Public Module DatabaseExtensions
                 Dim value As String = foreignKey.SqlDropRelation(dbInfo.DBAppType)
                 If String.IsNullOrWhiteSpace(value) Then Continue For
 
-                sb.Append(value)
-
                 ' GO separates the drop statements, and none follows the final foreign key.
-                If i < fks.Count Then
+                If sb.Length > 0 Then
                     sb.AppendLine()
                     sb.AppendLine("GO")
                 End If
+
+                sb.Append(value)
             Next
 
             Return sb.ToString
