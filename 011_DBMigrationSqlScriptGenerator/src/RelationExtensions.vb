@@ -144,10 +144,10 @@ Public Module RelationExtensions
         For Each column As RelationColumn In relation.RelationColumns
             i += 1
             If Not column.FkColumn Is Nothing Then
-                sb.Append(DBInfoConstants.GetQuotedString(column.FkColumn.Name))
-                If i < count Then
+                If sb.Chars(sb.Length - 1) <> "("c Then
                     sb.Append(",")
                 End If
+                sb.Append(DBInfoConstants.GetQuotedString(column.FkColumn.Name))
             End If
         Next
         sb.AppendLine(")")
@@ -162,10 +162,10 @@ Public Module RelationExtensions
         For Each column As RelationColumn In relation.RelationColumns
             i += 1
             If Not column.PkColumn Is Nothing Then
-                sb.Append(DBInfoConstants.GetQuotedString(column.PkColumn.Name))
-                If i < count Then
+                If sb.Chars(sb.Length - 1) <> "("c Then
                     sb.Append(",")
                 End If
+                sb.Append(DBInfoConstants.GetQuotedString(column.PkColumn.Name))
             End If
         Next
         sb.AppendLine(")")
