@@ -269,9 +269,9 @@ Public Module TableExtensions
 		End If
 
 		Dim pkColumns As ReadOnlyCollection(Of Column) = Nothing
-		' When CompositeKey is set, the key is only the single column that Columns.Find(0)
+		' When CompositeKey is not set, the key is only the single column that Columns.Find(0)
 		' returns. Otherwise it is made of all active IsKey columns, ordered by Number.
-		If table.CompositeKey Then
+		If Not table.CompositeKey Then
 			Dim key As Column = table.Columns.Find(0)
 			If key IsNot Nothing Then
 				pkColumns = New ReadOnlyCollection(Of Column)(New Column() {key})
@@ -503,10 +503,22 @@ Public Module TableExtensions
 		' Rows are inserted in the order of the new primary key columns. With no key columns
 		' there is no ORDER BY.
 		For Each col As Column In GetPKColumns(newTable)
+			Dim oldKeyCol As Column = oldTable.Columns.ItemById(col.Id)
+			If oldKeyCol Is Nothing OrElse oldKeyCol.Deleted Then
+				Continue For
+			End If
+			Dim srcName As String = oldKeyCol.Name
+			If dbInfo IsNot Nothing Then
+				If dbInfo.GetColumn(oldTable.Name, col.Name) IsNot Nothing Then
+					srcName = col.Name
+				ElseIf dbInfo.GetColumn(oldTable.Name, oldKeyCol.Name) Is Nothing Then
+					Continue For
+				End If
+			End If
 			If colNamesForOrder.Length > 0 Then
 				colNamesForOrder.Append(", ")
 			End If
-			colNamesForOrder.Append(DBInfoConstants.GetQuotedString(col.Name))
+			colNamesForOrder.Append(DBInfoConstants.GetQuotedString(srcName))
 		Next
 		Return SqlCreateCopyDataStatement(CreateTempName(newTable), oldTable.Name, colNamesToInsert, colNamesFromTable, colNamesForOrder, dbAppType)
 	End Function

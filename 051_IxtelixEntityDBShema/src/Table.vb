@@ -57,7 +57,7 @@ Public Class Table
   End Property
 
   ''' <summary>
-  ''' Der Primärschlüssel ist die eine Spalte mit der Nummer 0.
+  ''' Der Primärschlüssel besteht aus allen Schlüsselspalten (IsKey); ohne CompositeKey ist er die eine Spalte mit der Nummer 0.
   ''' </summary>
   <XmlAttribute()>
   <DefaultValue(False)>
