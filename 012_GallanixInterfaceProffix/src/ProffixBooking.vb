@@ -23,11 +23,12 @@ Public Class Booking
 
         For Each line In Me.Buchungen
             For Each betrag In line.Betraege
-                ' A line with both accounts counts as debit only; lines with neither are
+                ' A line with both accounts counts on both sides; lines with neither are
                 ' ignored.
                 If line.SollKonto IsNot Nothing Then
                     debitTotal += betrag.BetragSW
-                ElseIf line.HabenKonto IsNot Nothing Then
+                End If
+                If line.HabenKonto IsNot Nothing Then
                     creditTotal += betrag.BetragSW
                 End If
             Next

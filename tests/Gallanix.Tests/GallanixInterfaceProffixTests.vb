@@ -151,4 +151,17 @@ Public Class GallanixInterfaceProffixTests
         Assert.True(GallanixInterfaceAbacusTests.IsDelivered("1001"))
     End Function
 
+    <Fact>
+    Public Sub AutoBalance_CountsALineWithBothAccountsOnBothSides_AndBooksOnlyTheRoundingGap()
+        Dim line = Function(soll As String, haben As String, amount As Decimal) New BookingLine With {
+            .SollKonto = If(soll Is Nothing, Nothing, New Konto With {.KontoNr = soll}),
+            .HabenKonto = If(haben Is Nothing, Nothing, New Konto With {.KontoNr = haben}),
+            .Betraege = {New Betraege With {.BetragSW = amount}}}
+        Dim booking As New Booking With {.Buchungen = New List(Of BookingLine) From {line("1100", Nothing, 100D), line(Nothing, "3200", 99.97D), line("1020", "1100", 40D)}}
+        booking.AutoBalance()
+        Assert.Equal(4, booking.Buchungen.Count)
+        Assert.Equal("3995", booking.Buchungen(3).HabenKonto.KontoNr)
+        Assert.Equal(0.03D, booking.Buchungen(3).Betraege(0).BetragSW)
+    End Sub
+
 End Class
