@@ -476,15 +476,16 @@ Public Class ProffixClient
             log.Trace($"Checking if booking {belegnummer} exists")
 
             Dim existingResponse = Await _http.GetAsync($"{_baseUrl}/DEB/Buchung?filter=Belegnummer == {belegnummer}")
+            existingResponse.EnsureSuccessStatusCode()
             Dim resultString = Await existingResponse.Content.ReadAsStringAsync()
 
-            ' Only a body of exactly "[]" counts as no bookings. Any other body, including an
-            ' error response, gives a list, possibly empty, which callers treat as an existing
-            ' booking.
+            ' Only a body of exactly "[]" counts as no bookings. An error status throws to the
+            ' caller. Any other body gives a list, possibly empty, which callers treat as an
+            ' existing booking.
             If resultString = "[]" Then
                 log.Trace($"No existing bookings found for Belegnummer {belegnummer}")
-                ' Nothing means either no bookings or a failed lookup, and callers then go on to
-                ' post. An empty list is a different result.
+                ' Nothing means no bookings, and callers then go on to post. A failed lookup
+                ' throws instead. An empty list is a different result.
                 Return Nothing
             End If
 
@@ -505,7 +506,7 @@ Public Class ProffixClient
 
         Catch ex As Exception
             log.Trace($"Error in GetExistingBookingNrAsync: {ex.Message}")
-            Return Nothing
+            Throw
         End Try
     End Function
 
@@ -1130,8 +1131,15 @@ Public Class ProffixClient
             log.Trace($" Deleting for - {itm.Belegnummer}")
             'Delete all Buchungne for a Belegnummer
 
-            Dim existingBookingNrList = Await GetExistingBookingNrAsync(itm.Belegnummer)
-            ' Documents whose lookup returns Nothing are skipped without any message.
+            Dim existingBookingNrList As List(Of String)
+            Try
+                existingBookingNrList = Await GetExistingBookingNrAsync(itm.Belegnummer)
+            Catch ex As Exception
+                log.ErrorFormat($"Unable to look up bookings of {itm.Belegnummer}: {ex.Message}")
+                Continue For
+            End Try
+            ' Documents whose lookup returns Nothing are skipped without any message; a failed
+            ' lookup is skipped with one.
             If existingBookingNrList IsNot Nothing Then
                 Dim failedDeletions = Await DeleteBookings(existingBookingNrList)
 

@@ -18,6 +18,7 @@ Public Class GallanixInterfaceProffixTests
         Public ReadOnly Property Requests As New List(Of String)
         Public ReadOnly Property Addresses As New List(Of JObject)
         Public ReadOnly Property Bookings As New List(Of JObject)
+        Public Property FailBookingLookup As Boolean
 
         Public Sub New()
             Dim tcp As New TcpListener(IPAddress.Loopback, 0)
@@ -58,6 +59,7 @@ Public Class GallanixInterfaceProffixTests
                     Case "POST ADR/Adresse"
                         status = 201 : Addresses.Add(JObject.Parse(body))
                     Case "GET DEB/Buchung"
+                        If FailBookingLookup Then status = 500 : Exit Select
                         status = 200 : answer = New JArray(Bookings.Where(Function(b) b("Belegnummer").ToString() = filterNr)).ToString(Newtonsoft.Json.Formatting.None)
                     Case "POST DEB/Buchung"
                         Dim booking As JObject = JObject.Parse(body)
@@ -149,6 +151,19 @@ Public Class GallanixInterfaceProffixTests
             Assert.Contains("""1001"" existiert bereits in Proffix", log.GetLogText())
         End Using
         Assert.True(GallanixInterfaceAbacusTests.IsDelivered("1001"))
+    End Function
+
+    <Fact>
+    Public Async Function BookingLookup_GivesNothingOrTheNumbers_AndAFailedLookupThrows() As Task
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "gx_px_" & Guid.NewGuid().ToString("N"))
+        Using server As New PxServer(), log = GallanixInterfaceAbacusTests.NewLog(dir), client As New ProffixClient(server.BaseUrl, log)
+            Assert.Null(Await client.GetExistingBookingNrAsync(1001))
+            server.Bookings.Add(JObject.Parse("{""BuchungNr"":57,""Belegnummer"":1001}"))
+            Assert.Equal({"57"}, Await client.GetExistingBookingNrAsync(1001))
+            ' A lookup answered with an error is no booking list, so it must not read as existing.
+            server.FailBookingLookup = True
+            Await Assert.ThrowsAnyAsync(Of Exception)(Function() client.GetExistingBookingNrAsync(1001))
+        End Using
     End Function
 
     <Fact>
