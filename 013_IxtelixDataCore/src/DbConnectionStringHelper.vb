@@ -70,6 +70,7 @@ Public Class DbConnectionStringHelper
         Get
             ' Returns the builder's rendering of its current keywords, including edits made
             ' through the other properties, not the raw string last assigned.
+            If _connectionStringBuilder Is Nothing Then Return ""
             Return _connectionStringBuilder.ConnectionString
         End Get
         Set(value As String)
@@ -77,6 +78,7 @@ Public Class DbConnectionStringHelper
             ' as a new Password, survive a repeated assignment of the original string.
             If Not Object.Equals(_connectionSring, value) Then
                 _connectionSring = value
+                If _connectionStringBuilder Is Nothing Then Return
                 ' Whitespace-only input clears the builder instead of being parsed.
                 If String.IsNullOrWhiteSpace(_connectionSring) Then
                     _connectionStringBuilder.ConnectionString = Nothing
