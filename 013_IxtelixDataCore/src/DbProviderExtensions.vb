@@ -159,13 +159,13 @@ Public Module DbProviderExtensions
         Try
             retConn = GetFactorySafe(provider).CreateConnection
             ' A connection string the provider rejects makes this setter throw. The error is
-            ' wrapped below, with the provider and connection string in the message.
+            ' wrapped below, with the provider in the message.
             retConn.ConnectionString = connectionString
         Catch ex As Exception
             If retConn IsNot Nothing Then
                 retConn = Nothing
             End If
-            Throw New InvalidOperationException(String.Format("CreateDbConnection - Fehler beim erstellen der Connection. ({0} - {1})", GetProviderName(provider), connectionString) & vbNewLine & ex.Message, ex)
+            Throw New InvalidOperationException(String.Format("CreateDbConnection - Fehler beim erstellen der Connection. ({0})", GetProviderName(provider)) & vbNewLine & ex.Message, ex)
         End Try
 
         Return retConn
@@ -376,11 +376,11 @@ Public Module DbProviderExtensions
         ' BeginTransaction needs an open connection, so this must follow the Open above. A
         ' caller's tx is never committed or rolled back here; only the local transaction is.
         Dim localTransaction As DbTransaction = tx
-        If localTransaction Is Nothing Then
-            localTransaction = conn.BeginTransaction()
-        End If
 
         Try
+            If localTransaction Is Nothing Then
+                localTransaction = conn.BeginTransaction()
+            End If
             ' CreateCommand requires a transaction, so the local transaction is what lets callers
             ' pass tx as Nothing.
             Dim retInt As Integer = CreateCommand(provider, sqlStr, conn, localTransaction, commandTimeout, parameters).ExecuteNonQuery()
@@ -389,7 +389,7 @@ Public Module DbProviderExtensions
             End If
             Return retInt
         Catch ex As Exception
-            If tx Is Nothing Then
+            If tx Is Nothing AndAlso localTransaction IsNot Nothing Then
                 localTransaction.Rollback()
             End If
             Throw
@@ -423,18 +423,18 @@ Public Module DbProviderExtensions
         End If
 
         Dim localTransaction As DbTransaction = tx
-        If localTransaction Is Nothing Then
-            localTransaction = conn.BeginTransaction()
-        End If
 
         Try
+            If localTransaction Is Nothing Then
+                localTransaction = conn.BeginTransaction()
+            End If
             Dim retObj As Object = CreateCommand(provider, sqlStr, conn, localTransaction, commandTimeout, parameters).ExecuteScalar()
             If tx Is Nothing Then
                 localTransaction.Commit()
             End If
             Return retObj
         Catch ex As Exception
-            If tx Is Nothing Then
+            If tx Is Nothing AndAlso localTransaction IsNot Nothing Then
                 localTransaction.Rollback()
             End If
             Throw
@@ -460,9 +460,9 @@ Public Module DbProviderExtensions
         If sqlStr Is Nothing OrElse String.IsNullOrWhiteSpace(sqlStr) Then Throw New ArgumentException("Es wurde keinen SQL-Statemant angegeben!", NameOf(sqlStr))
         If conn Is Nothing Then Throw New ArgumentNullException(NameOf(conn))
 
-        ' The connection is left open on return so the reader can be read, and closing reader and
-        ' connection is up to the caller. The lock is released once the reader is returned, not
-        ' when reading ends.
+        ' The connection is left open on return so the reader can be read. A connection the caller
+        ' opened stays the caller's to close; one opened here is closed with the reader. The lock
+        ' is released once the reader is returned, not when reading ends.
         Dim state As ConnectionState = conn.State
         If Not state.HasFlag(ConnectionState.Open) Then
             conn.Open()
@@ -471,8 +471,12 @@ Public Module DbProviderExtensions
         Try
             ' No local transaction is created here. tx is passed on as given, and CreateCommand
             ' throws ArgumentNullException when it is Nothing.
-            Return CreateCommand(provider, sqlStr, conn, tx, commandTimeout, parameters).ExecuteReader()
+            Dim behavior As CommandBehavior = If(state.HasFlag(ConnectionState.Open), CommandBehavior.Default, CommandBehavior.CloseConnection)
+            Return CreateCommand(provider, sqlStr, conn, tx, commandTimeout, parameters).ExecuteReader(behavior)
         Catch ex As Exception
+            If Not state.HasFlag(ConnectionState.Open) Then
+                conn.Close()
+            End If
             Throw
         End Try
     End Function
