@@ -245,14 +245,14 @@ Public Class WasteType
   End Function
 
   ''' <summary>
-  ''' A Nothing argument returns 1, which sorts Nothing before every item. Only this item's code
-  ''' picks the branch. A non-blank code is compared with the culture-aware String.CompareTo. A
-  ''' blank one falls back to the Keys, even when the other item has a code.
+  ''' A Nothing argument returns 1, which sorts Nothing before every item. If either item has a
+  ''' non-blank code, the codes are compared with the culture-aware String.CompareTo. Only when
+  ''' both codes are blank does it fall back to the Keys.
   ''' </summary>
   Public Overloads Function CompareTo(other As WasteType) As Integer Implements IComparable(Of WasteType).CompareTo
     If other Is Nothing Then
       Return 1
-    ElseIf Not String.IsNullOrWhiteSpace(WasteCode) Then
+    ElseIf Not String.IsNullOrWhiteSpace(WasteCode) OrElse Not String.IsNullOrWhiteSpace(other.WasteCode) Then
       Return WasteCode.CompareTo(other.WasteCode)
     Else
       Return Me.Key.CompareTo(other.Key)
