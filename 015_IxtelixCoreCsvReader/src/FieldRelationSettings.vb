@@ -136,6 +136,7 @@ Public NotInheritable Class FieldRelationSettings
         Try
             _xmlFileName = xmlFileName
             _ds = CreateFieldRelationsDataSet()
+            _fieldRels = New FieldRelations(_ds.Tables(constRelTblName))
             ' Save requires _ds, so it must be built before this call; the result is a file
             ' with the schema but no rows.
             Save(xmlFileName)
