@@ -85,11 +85,11 @@ Public Class SystemModuleWindow
 
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs) _
         Handles btnSave.Click
-        buttonClicked = True
         If Not DataUIHelper.CheckData(SystemModule, Title, True, True) Then
             txtModuleNbr.Focus()
             Return
         End If
+        buttonClicked = True
         DialogResult = True
         Close()
     End Sub
