@@ -132,7 +132,7 @@ Partial Public Class SystemParamControl
                 sPath = Param.Path
             End If
 
-            If String.IsNullOrWhiteSpace(sPath) OrElse Not System.IO.Directory.Exists(sPath) Then
+            If String.IsNullOrWhiteSpace(sPath) OrElse Not System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(sPath)) Then
                 sPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
                 oSfd.InitialDirectory = sPath
             Else
