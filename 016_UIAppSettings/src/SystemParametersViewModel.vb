@@ -227,7 +227,7 @@ Public Class SystemParametersViewModel
     ' (ParentModuleNbr 0) gets a child, and a deeper module gets a sibling under its parent.
     If selectedModule Is Nothing Then
       newModule = SettingsManager.RootSystemModules.AddNew
-    ElseIf selectedModule.ParentModuleNbr = 0 Then
+    ElseIf selectedModule.ParentModuleNbr.GetValueOrDefault = 0 Then
       newModule = selectedModule.SystemModules.AddNew
 
     Else
@@ -320,6 +320,7 @@ Public Class SystemParametersViewModel
     ' Selecting the new item attaches the PropertyChanged handler. IsNew keeps module changes of
     ' unsaved items out of the group logic.
     SelParameter = itm
+    success = True
 
     Return success
   End Function
@@ -356,6 +357,7 @@ Public Class SystemParametersViewModel
     If SelParameter Is Nothing Then Return False
 
     Dim success As Boolean = False
+    Dim paramModuleNbr = SelParameter.ModuleNbr
 
     'wenn Parameter irgendwo verwendet wird, dann frage nach, ob es wirklich gelöscht werden soll
     If SelParameter.IsUsed Then
@@ -367,18 +369,19 @@ Public Class SystemParametersViewModel
         If result2 = MessageBoxResult.Yes Then
           'das Item löschen:
           SelParameter.Delete()
-          ' After deleting, NewCountForSortNbr runs for the shown module and the whole
+          ' After deleting, NewCountForSortNbr runs for the parameter's module and the whole
           ' collection is saved.
-          SelParameter.NewCountForSortNbr(SelModuleNbr)
+          SelParameter.NewCountForSortNbr(paramModuleNbr)
           DirectCast(ItemsSource, Api.AppSettings.SystemParameters).Save(False)
           FilterCollectionView()
+          success = True
 
         End If
       End If
     Else
       success = DataUIHelper.DeleteWithMsg(SelParameter, AppSettingsStrings.MsgTitleSystemParameter)
       If success Then
-        SelParameter.NewCountForSortNbr(SelModuleNbr)
+        SelParameter.NewCountForSortNbr(paramModuleNbr)
         DirectCast(ItemsSource, Api.AppSettings.SystemParameters).Save(False)
         FilterCollectionView()
       End If
@@ -446,7 +449,7 @@ Public Class SystemParametersViewModel
                   .EnsurePathExists = True
                   }
 
-    If String.IsNullOrWhiteSpace(My.Settings.Default.LastImprtSysPrmFilePath) OrElse Not Directory.Exists(Path.GetDirectoryName(My.Settings.Default.LastImprtSysPrmFilePath)) Then
+    If String.IsNullOrWhiteSpace(My.Settings.Default.LastImprtSysPrmFilePath) OrElse Not Directory.Exists(My.Settings.Default.LastImprtSysPrmFilePath) Then
       dlg.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
     Else
       dlg.InitialDirectory = My.Settings.Default.LastImprtSysPrmFilePath
