@@ -21,6 +21,10 @@ Public Class EmployeeMainControl
     ''' </summary>
     Private Sub EmployeeMainControl_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
         If Not Equals(e.OldValue, e.NewValue) Then
+            Dim oldTmp As Employees = e.OldValue
+            If Not oldTmp Is Nothing Then
+                RemoveHandler oldTmp.BeforeSaving, AddressOf tmp_BeforeSaving
+            End If
             Dim tmp As Employees = e.NewValue
             If Not tmp Is Nothing Then
                 AddHandler tmp.BeforeSaving, AddressOf tmp_BeforeSaving
