@@ -248,8 +248,9 @@ Public Class ImportViewModel
 		InitCancelationSource()
 		' Both lists are emptied first, so a failed run leaves no records from an earlier
 		' file. They are filled only when loading succeeds.
-		ResultRecords.Clear()
-		ResultErrorRecors.Clear()
+		_ResultRecords = New List(Of ImpTempFileRecord)
+		_ResultErrorRecors = New List(Of ImpTempFileRecord)
+		OnPropertyChanged(NameOf(Records))
 		Dim exRes As InvalidOperationException = Nothing
 		Dim result As Boolean
 		Using importData As New ImportData(BalanceManager, Progress, Log, cts.Token)
@@ -261,8 +262,9 @@ Public Class ImportViewModel
 				' shows the dialogs and fills the lists.
 				result = Await Task.Run(Async Function() Await importData.StartImportAsync(FullPath, checkOnly))
 				If result Then
-					ResultRecords.AddRange(importData.TempFile.Records)
-					ResultErrorRecors.AddRange(importData.TempFile.ErrorRecors)
+					_ResultRecords = New List(Of ImpTempFileRecord)(importData.TempFile.Records)
+					_ResultErrorRecors = New List(Of ImpTempFileRecord)(importData.TempFile.ErrorRecors)
+					OnPropertyChanged(NameOf(Records))
 					Dim saveAdded As Boolean
 					If Not checkOnly Then
 						' No insertable records means only a notice is shown; saveAdded stays
