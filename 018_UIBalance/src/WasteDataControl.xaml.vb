@@ -68,7 +68,7 @@ Public Class WasteDataControl
         End If
 
         btnNew.IsEnabled = True
-        btnDelete.IsEnabled = True
+        btnDelete.IsEnabled = Not searchGrid.SelectedItem Is Nothing
         btnClose.IsEnabled = True
     End Sub
 
@@ -85,7 +85,7 @@ Public Class WasteDataControl
         WasteDataViewModel.FilteredWasteDatas.Requery()
         WasteDataViewModel.BalanceManager.WasteDatasDeleted.Requery()
 
-        btnDelete.IsEnabled = True
+        btnDelete.IsEnabled = Not searchGrid.SelectedItem Is Nothing
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As RoutedEventArgs) Handles btnClose.Click
@@ -115,7 +115,7 @@ Public Class WasteDataControl
 
         If tabGrids.SelectedIndex = 0 Then
             btnNew.IsEnabled = True
-            btnDelete.IsEnabled = True
+            btnDelete.IsEnabled = Not searchGrid.SelectedItem Is Nothing
         Else
             btnNew.IsEnabled = False
             btnDelete.IsEnabled = False
