@@ -50,6 +50,7 @@ Public Class WasteDataDetailControl
             UIHelper.GetWindow(Me).Close()
         End If
         If result = MessageBoxResult.No Then
+            btnClicked = False
             EdtBtn.CancelButtonIsEnabled = True
         End If
     End Sub
