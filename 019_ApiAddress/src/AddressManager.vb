@@ -19,14 +19,15 @@ Public Class AddressManager
     Private _DictMarketingCodes As Dictionary(Of Guid, String)
     Public ReadOnly Property DictContactFullNames As Dictionary(Of Guid, String)
         Get
-            ' The field is assigned before the loop. If Add throws, the partly filled dictionary
-            ' stays cached and is not rebuilt.
+            ' Built in a local and assigned only after the loop. If Add throws, the field stays
+            ' Nothing and the next access starts over.
             If _DictContactFullNames Is Nothing Then
-                _DictContactFullNames = New Dictionary(Of Guid, String)
+                Dim dict As New Dictionary(Of Guid, String)
                 For Each ict In Me.Contacts
                     ' Add throws if Contacts yields the same key twice.
-                    _DictContactFullNames.Add(ict.Key, ict.FullName)
+                    dict.Add(ict.Key, ict.FullName)
                 Next
+                _DictContactFullNames = dict
             End If
             Return _DictContactFullNames
         End Get
@@ -76,7 +77,7 @@ Public Class AddressManager
     Public ReadOnly Property DictContactAdrCompanyNames As Dictionary(Of Guid, String)
         Get
             If _DictContactAdrCompanyNames Is Nothing Then
-                _DictContactAdrCompanyNames = New Dictionary(Of Guid, String)
+                Dim dict As New Dictionary(Of Guid, String)
                 For Each ict In Me.Contacts
                     ' Contacts without an address, or whose company name is empty or only
                     ' whitespace, are left out. GetCompanyName is called once for the check and
@@ -84,9 +85,10 @@ Public Class AddressManager
                     If ict.Adr IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(ict.Adr.GetCompanyName) Then
                         ' Keyed by contact, not by address. Several contacts of the same address
                         ' each get their own entry with the same company name.
-                        _DictContactAdrCompanyNames.Add(ict.Key, ict.Adr.GetCompanyName)
+                        dict.Add(ict.Key, ict.Adr.GetCompanyName)
                     End If
                 Next
+                _DictContactAdrCompanyNames = dict
             End If
             Return _DictContactAdrCompanyNames
         End Get
@@ -125,8 +127,8 @@ Public Class AddressManager
     ''' </summary>
     Private Sub LoadAddressAndMarketingCodesDictionary()
         ' Both fields are assigned before the query runs. The getters treat any non-Nothing field
-        ' as loaded, so a failed read leaves whatever rows were added so far in place.
-        ' ResetMarketingAndCategoryCodes clears that state.
+        ' as loaded, so a failed read calls ResetMarketingAndCategoryCodes before the exception
+        ' is rethrown.
         _DictAddressCategoryCodes = New Dictionary(Of Guid, String)
         _DictMarketingCodes = New Dictionary(Of Guid, String)
         Try
@@ -155,6 +157,7 @@ Public Class AddressManager
                 mDbR.Close()
             End Using
         Catch ex As Exception
+            ResetMarketingAndCategoryCodes()
             ' Throw without an argument rethrows the same exception with its original stack trace.
             Throw
         End Try
