@@ -355,7 +355,7 @@ Public Class Zip
     ''' </summary>
     Public ReadOnly Property ZipZZWithZero As String
         Get
-            Return If(ZipZZ.Length < 2, "0" + ZipZZ, ZipZZ)
+            Return If(ZipZZ Is Nothing OrElse ZipZZ.Length < 2, "0" + ZipZZ, ZipZZ)
         End Get
     End Property
 
