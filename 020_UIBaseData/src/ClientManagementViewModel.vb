@@ -171,7 +171,7 @@ Public Class ClientManagementViewModel
         UIServices.SetBusyState()
         Dim result As MessageBoxResult = MessageBox.Show(
                                     MsgQuestionAreYouDelete & vbNewLine &
-                                    SelCompany.ToString, BaseDataStrings.MsgTiltleCompany,
+                                    SelFinYear.ToString, BaseDataStrings.MsgTiltleCompany,
                                     MessageBoxButton.YesNo, MessageBoxImage.Question)
         If result = MessageBoxResult.Yes Then
             ' The year is removed from the selected company's collection and saved at once.
