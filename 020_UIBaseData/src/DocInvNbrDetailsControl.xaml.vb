@@ -46,16 +46,31 @@ Public Class DocInvNbrDetailsControl
 
             StartNbrChange = True
 
+        Else
+
+            StartNbrChange = False
+
         End If
 
     End Sub
+
+
+    Private Shared Function IsNavigationKey(key As System.Windows.Input.Key) As Boolean
+        Select Case key
+            Case System.Windows.Input.Key.Tab, System.Windows.Input.Key.Left, System.Windows.Input.Key.Right,
+                 System.Windows.Input.Key.Up, System.Windows.Input.Key.Down,
+                 System.Windows.Input.Key.Home, System.Windows.Input.Key.End
+                Return True
+        End Select
+        Return False
+    End Function
 
 
     Private Sub txtDocInvStartNbr_PreviewKeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles txtDocInvStartNbr.PreviewKeyDown
 
         If DocInvNumbering IsNot Nothing Then
 
-            If StartNbrChange = False Then
+            If StartNbrChange = False AndAlso Not IsNavigationKey(e.Key) Then
 
                 Dim result As MessageBoxResult = MessageBox.Show("Achtung die Aktuelle Nbr wird auf den neuen Anfangswert zurückgesetzt!", "Error Title", MessageBoxButton.OKCancel, MessageBoxImage.Exclamation)
 
