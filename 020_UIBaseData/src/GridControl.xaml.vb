@@ -164,6 +164,7 @@ Public Class GridControl
     Private Sub InitDetailControl(itmSourceInfo As ItemsSourceInfo)
         bottom_panel.Children.Clear()
         Me.DetailsControl = Nothing
+        browser_control.AllowAdminMode = False
             ' With no editor type, admin mode is allowed only for a grid that is not editable. A
             ' source built with the editor constructor always has GridEditable False.
             If itmSourceInfo.DetailControlType Is Nothing Then
