@@ -17,7 +17,7 @@ Partial Public Class TextModuleControl
 
     Private ReadOnly Property SelectedItem As TextBlock
         Get
-            Return dgvTextBlocks.SelectedItem
+            Return TryCast(dgvTextBlocks.SelectedItem, TextBlock)
         End Get
     End Property
 
