@@ -34,13 +34,12 @@ Partial Public Class WeighingDeviceDetailsControl
   End Sub
 
   ''' <summary>
-  ''' Loads the stored password on every new DataContext. A blank or missing password leaves the
-  ''' box's current text untouched.
+  ''' Loads the stored password on every new DataContext. A missing password clears the box.
   ''' </summary>
   Private Sub WeighingDeviceDetailsControl_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
-    If WeighingDevice IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(WeighingDevice.SQLPassword) Then
+    If WeighingDevice IsNot Nothing Then
       ' Setting Password raises PasswordChanged, which writes the same value back.
-      pbxPassword.Password = WeighingDevice.SQLPassword
+      pbxPassword.Password = If(WeighingDevice.SQLPassword, String.Empty)
     End If
   End Sub
 
@@ -50,9 +49,9 @@ Partial Public Class WeighingDeviceDetailsControl
       ' An empty or whitespace message means the connection test succeeded.
       Dim msg = WeighingDevice.GetConectionError
       If Not String.IsNullOrWhiteSpace(msg) Then
-        MessageBox.Show($"{BaseDataStrings.MsgSqlConnWrong} {vbNewLine} {vbNewLine} {msg}", BaseDataStrings.TitleSQLConnection, MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show($"{BaseDataStrings.MsgSqlConnWrong} {vbNewLine} {vbNewLine} {msg}", BaseDataStrings.TitleSQLConnection, MessageBoxButton.OK, MessageBoxImage.Warning)
       Else
-        MessageBox.Show(BaseDataStrings.MsgSglConnOk, BaseDataStrings.TitleSQLConnection, MessageBoxButton.OK, MessageBoxImage.Warning)
+        MessageBox.Show(BaseDataStrings.MsgSglConnOk, BaseDataStrings.TitleSQLConnection, MessageBoxButton.OK, MessageBoxImage.Information)
       End If
     End If
   End Sub
