@@ -207,6 +207,10 @@ Module ParameterDetailExtensions
             End With
             If allIsEmpty = True Then
                 queryBuilder.Append(" AS DisplayMember")
+            Else
+                queryBuilder.Append("[")
+                queryBuilder.Append(parameterDetail.DetSelectionVal.Replace("]", "]]"))
+                queryBuilder.Append("] AS DisplayMember")
             End If
         End If
 
@@ -231,7 +235,7 @@ Module ParameterDetailExtensions
                 builder.Append("[")
                 builder.Append(colName)
                 builder.Append("]")
-                builder.Append(" AS varchar)")
+                builder.Append(" AS nvarchar(max))")
 
             Else
                 builder.Append("[")
@@ -243,7 +247,7 @@ Module ParameterDetailExtensions
             builder.Append("[")
             builder.Append(colName)
             builder.Append("]")
-            builder.Append(" AS varchar)")
+            builder.Append(" AS nvarchar(max))")
         End If
         Return builder.ToString
     End Function

@@ -148,4 +148,21 @@ Public Class IxtelixReportServerApiTests
         Assert.Equal("max", manager.Variables("@ActUser"))
     End Sub
 
+    <Fact>
+    Public Sub TableComboBox_WithoutDisplayFields_ListsTheValuesAsTheirText()
+        Dim manager = RepSrvTestDb.NewManager()
+        manager.RepDataProviderName = ProviderName.Odbc
+        manager.RepDataConnectionString = TestDb.ConnStr
+        Dim par = RepSrvTestDb.NewReport(manager, "Gruppen", ParType.TableComboBox).Parameters(0)
+        par.ParameterDetail.DetTable = "tblASReportTree"
+        par.ParameterDetail.DetSelectionVal = "NodeDescD"
+        par.ParameterDetail.Distinct = True
+        par.ParameterDetail.DetSortType = True
+
+        Dim items = par.GetItemsSource()
+
+        Assert.Equal({"Benutzer Reports", "Standard Reports"}, items.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("DisplayMember"))).ToArray())
+        Assert.Equal("Benutzer Reports", items.Rows(0)("ValueMember"))
+    End Sub
+
 End Class
