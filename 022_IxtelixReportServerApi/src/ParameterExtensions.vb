@@ -42,7 +42,7 @@ Friend Module ParameterExtensions
 
             ' The connection is not opened here. Fill opens a closed connection itself and
             ' closes it again afterwards.
-            Dim cmd As DbCommand = provider.CreateDbCommand(provider.CreateDbConnection(connStr))
+            Using conn As DbConnection = provider.CreateDbConnection(connStr), cmd As DbCommand = provider.CreateDbCommand(conn)
             cmd.CommandType = CommandType.Text
             cmd.CommandText = CreateSqlString(parameter)
             da.SelectCommand = cmd
@@ -58,6 +58,7 @@ Friend Module ParameterExtensions
             itemsSource = New DataTable With {.TableName = "ItemsSource", .Locale = Globalization.CultureInfo.InvariantCulture}
 
             da.Fill(itemsSource)
+            End Using
           End Using
       End Select
     Catch ex As Exception
@@ -246,9 +247,9 @@ Friend Module ParameterExtensions
         ' "2", fails. Non-numeric text goes to Boolean.TryParse, which accepts "True" and
         ' "False" in any case.
         If IsNumeric(strValue) Then
-          If CInt(strValue) = 1 OrElse CInt(strValue) = -1 Then
+          If CDbl(strValue) = 1 OrElse CDbl(strValue) = -1 Then
             boolValue = True
-          ElseIf CInt(strValue) = 0 Then
+          ElseIf CDbl(strValue) = 0 Then
             boolValue = False
           Else
             convertedValue = Nothing

@@ -165,4 +165,14 @@ Public Class IxtelixReportServerApiTests
         Assert.Equal("Benutzer Reports", items.Rows(0)("ValueMember"))
     End Sub
 
+    <Fact>
+    Public Sub BooleanParameter_TakesOnlyWholeOneOrZero()
+        Dim value As Boolean
+        Assert.True(ParameterExtensions.TryParseToParamType(ParCrType.Boolean, "1", value))
+        Assert.True(value)
+        Assert.False(ParameterExtensions.TryParseToParamType(ParCrType.Boolean, "0.5", value))
+        Assert.False(ParameterExtensions.TryParseToParamType(ParCrType.Boolean, "1.4", value))
+        Assert.False(ParameterExtensions.TryParseToParamType(ParCrType.Boolean, "3000000000", value))
+    End Sub
+
 End Class
