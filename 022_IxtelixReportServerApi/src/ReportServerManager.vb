@@ -462,8 +462,9 @@ Public Class ReportServerManager
         End Get
         Set(value As Boolean)
             If _IsStandAlone = value Then Exit Property
-            _IsStandAlone = value
             OnPropertyChanging(NameOf(IsStandAlone))
+            _IsStandAlone = value
+            OnPropertyChanged(NameOf(IsStandAlone))
         End Set
     End Property
 
@@ -474,8 +475,9 @@ Public Class ReportServerManager
         End Get
         Set(value As String)
             If Object.Equals(_DefaultReportsZipFilePath, value) Then Exit Property
-            _DefaultReportsZipFilePath = value
             OnPropertyChanging(NameOf(DefaultReportsZipFilePath))
+            _DefaultReportsZipFilePath = value
+            OnPropertyChanged(NameOf(DefaultReportsZipFilePath))
         End Set
     End Property
 
