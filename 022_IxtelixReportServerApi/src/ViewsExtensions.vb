@@ -38,16 +38,20 @@ Friend Module ViewsExtensions
     Dim dbInfo As DatabaseInfo = view.Manager.RepDataDBInfo
 
     'Ansichten erstellen/aktualisieren
-    If dbInfo.ExistsView(view.Name, True) Then
-      Dim sql As String = view.CreateViewStatement(True)
-      dbInfo.ExecuteSql(sql)
-    Else
-      Dim sql As String = view.CreateViewStatement(False)
-      dbInfo.ExecuteSql(sql)
-    End If
+    Try
+      If dbInfo.ExistsView(view.Name, True) Then
+        Dim sql As String = view.CreateViewStatement(True)
+        dbInfo.ExecuteSql(sql)
+      Else
+        Dim sql As String = view.CreateViewStatement(False)
+        dbInfo.ExecuteSql(sql)
+      End If
+    Catch ex As Exception
+      Return False
+    End Try
 
-    ' A True result only means the statement was sent. Errors inside ExecuteSql are rolled back
-    ' there and not reported, so False means only that the connection was invalid.
+    ' A True result means the statement ran and was committed. Errors inside ExecuteSql are rolled
+    ' back there and passed on, so False means the connection was invalid or the statement failed.
     Return True
   End Function
 
@@ -66,6 +70,7 @@ Friend Module ViewsExtensions
       dbInfo.CommitTransaction()
     Catch ex As Exception
       dbInfo.RollbackTransaction()
+      Throw
     End Try
 
   End Sub
@@ -88,9 +93,10 @@ Friend Module ViewsExtensions
     sb.Append(view.Statement)
 
     If Not view.Manager.RepDataDBInfo.DBAppVersion.TrimFunctionPresent Then
-      ' On older servers, every "TRIM" in the statement text is redirected to the dbo.TRIM
-      ' helper. The replacement is plain, case-sensitive text substitution.
+      ' On older servers, every "TRIM" in the statement text, except LTRIM and RTRIM, is redirected
+      ' to the dbo.TRIM helper. The replacement is plain, case-sensitive text substitution.
       sb.Replace("TRIM", "dbo.TRIM")
+      sb.Replace("Ldbo.TRIM", "LTRIM").Replace("Rdbo.TRIM", "RTRIM")
     End If
 
     Return sb.ToString

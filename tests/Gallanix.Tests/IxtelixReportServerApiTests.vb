@@ -175,4 +175,23 @@ Public Class IxtelixReportServerApiTests
         Assert.False(ParameterExtensions.TryParseToParamType(ParCrType.Boolean, "3000000000", value))
     End Sub
 
+    <Fact>
+    Public Sub View_WithLtrimIsCreated_AndAFailedStatementIsReported()
+        Dim manager = RepSrvTestDb.NewManager()
+        manager.RepDataProviderName = ProviderName.Odbc
+        manager.RepDataConnectionString = TestDb.ConnStr
+        Using conn = TestDb.Open(), cmd = conn.CreateCommand()
+            cmd.CommandText = "DROP VIEW IF EXISTS [vwGruppen]"
+            cmd.ExecuteNonQuery()
+        End Using
+        Dim view As View = manager.Views.AddNew()
+        view.Name = "vwGruppen"
+        view.Statement = "SELECT LTRIM(RTRIM(NodeDescD)) AS Gruppe FROM [tblASReportTree]"
+
+        Assert.True(view.CreateUpdateSqlView())
+        Assert.True(manager.RepDataDBInfo.ExistsView("vwGruppen", True))
+        view.Statement = "SELECT NoSuchColumn FROM [tblASReportTree]"
+        Assert.False(view.CreateUpdateSqlView())
+    End Sub
+
 End Class
