@@ -40,7 +40,9 @@ Partial Public Class AddressDefinitionControl
 
     Private Sub ctrlEditBtns_DeleteButtonClick(sender As Object, e As Ixtelix.Windows.Controls.Core.CancelRoutedEventArgs) Handles ctrlEditBtns.DeleteButtonClick
         Me.dgAdrDef.TrySetFocusCell()
-        FloorScaleVM.WeighingDevice.Save(False)
+        If FloorScaleVM IsNot Nothing Then
+            FloorScaleVM.WeighingDevice.Save(False)
+        End If
     End Sub
 
 #End Region
