@@ -61,6 +61,9 @@ Partial Public Class AuthorizeWindow
                 Me.Close()
                 Return
             End If
+            If sucess = False Then
+                userInfo = Nothing
+            End If
 
         Else
 
