@@ -159,6 +159,7 @@ Partial Public Class CashDeskViewModel
         End Get
         Set(ByVal value As Integer)
             If _tabSelectedIndex <> value Then
+                OnPropertyChanging(NameOf(TabSelectedIndex))
                 _tabSelectedIndex = value
                 OnPropertyChanged("TabSelectedIndex")
             End If
@@ -793,10 +794,12 @@ Partial Public Class CashDeskViewModel
                 ' Saving is refused when a preset part has no price. The first part priced at
                 ' zero is named, and all preset edits are discarded rather than kept.
                 If CashDevice.PreDefParts.HasErrors Then
-                    Dim wrongPart = CashDevice.PreDefParts.Where(Function(itm) itm.Part2.EndPriceExcl = 0).FirstOrDefault()
-                    MessageBox.Show(String.Format(CashDeskStrings.MsgTxtPartPriceNotDefined, wrongPart.Part2.PartToString), CashDeskStrings.CashDeskWindowTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
-                    CashDevice.PreDefParts.Cancel()
-                    Return
+                    Dim wrongPart = CashDevice.PreDefParts.Where(Function(itm) itm.Part2 IsNot Nothing AndAlso itm.Part2.EndPriceExcl = 0).FirstOrDefault()
+                    If wrongPart IsNot Nothing Then
+                        MessageBox.Show(String.Format(CashDeskStrings.MsgTxtPartPriceNotDefined, wrongPart.Part2.PartToString), CashDeskStrings.CashDeskWindowTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                        CashDevice.PreDefParts.Cancel()
+                        Return
+                    End If
                 End If
                 CashDevice.PreDefParts.Save(False)
 
@@ -1046,10 +1049,10 @@ Partial Public Class CashDeskViewModel
     ''' </summary>
     Friend Sub ModifyPartUnits()
 
-        ' ModifyPartUnits recalculates with VAT included, whatever IsVatIncluded is set to.
+        ' ModifyPartUnits recalculates in the current VAT mode.
         SelectedReceiptItem.Partunits = NewPartUnits
 
-        SelectedReceiptItem.CalculateHorizontal(SelectedReceiptItem, True)
+        SelectedReceiptItem.CalculateHorizontal(SelectedReceiptItem, IsVatIncluded)
 
         RefreshSum()
     End Sub
@@ -1828,9 +1831,9 @@ Partial Public Class CashDeskViewModel
 
         CashDevice.ReceiptNbrActual = newCashJournal.ReceiptNbr.GetValueOrDefault()
         CashDevice.LastTimeUsed = Date.Now
-        If CashDevice.CashBalanceActualDate = Date.MinValue Then CashDevice.CashBalanceActualDate.GetValueOrDefault().AddYears(2000)
-        If CashDevice.CashBalanceInitDate = Date.MinValue Then CashDevice.CashBalanceInitDate.GetValueOrDefault().AddYears(2000)
-        If CashDevice.CashBalanceLastDate = Date.MinValue Then CashDevice.CashBalanceLastDate.GetValueOrDefault().AddYears(2000)
+        If CashDevice.CashBalanceActualDate = Date.MinValue Then CashDevice.CashBalanceActualDate = CashDevice.CashBalanceActualDate.GetValueOrDefault().AddYears(2000)
+        If CashDevice.CashBalanceInitDate = Date.MinValue Then CashDevice.CashBalanceInitDate = CashDevice.CashBalanceInitDate.GetValueOrDefault().AddYears(2000)
+        If CashDevice.CashBalanceLastDate = Date.MinValue Then CashDevice.CashBalanceLastDate = CashDevice.CashBalanceLastDate.GetValueOrDefault().AddYears(2000)
 
         CashDevice.Save(False)
 
