@@ -16,7 +16,7 @@ Public Class CashDropWindow
         Ixtelix.Windows.Tools.WinStateSaver.Current.SetWindowSizeAndPosition(Me)
 
         'Closes Window when weighing is not OK or sets WeighingActive to true
-        CashDropViewModel.CloseCashDrop(e)
+        CashDropViewModel?.CloseCashDrop(e)
 
     End Sub
 
