@@ -28,7 +28,7 @@ Public Class CashDeskWindowSmall
         Ixtelix.Windows.Tools.WinStateSaver.Current.SetWindowSizeAndPosition(Me)
 
         'Closes Window when weighing is not OK or sets WeighingActive to true
-        CashDeskViewModel.CloseCashDesk(e)
+        CashDeskViewModel?.CloseCashDesk(e)
 
     End Sub
 
