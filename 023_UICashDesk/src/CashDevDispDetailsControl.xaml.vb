@@ -29,11 +29,15 @@ Public Class CashDevDispDetailsControl
         ' The question is asked only when a row is already selected and a balance is in progress.
         ' On Yes, the clicked row's item becomes the selection; No is the default answer.
         If targetRow IsNot Nothing AndAlso dgCashDevices.SelectedItem IsNot Nothing AndAlso
-            CashDropViewModel.BalanceOnProgress AndAlso MessageBox.Show(CashDeskStrings.MsgQstBalanceOnProgress,
-                                                                        "Changes Not Saved",
-                                                                        MessageBoxButton.YesNo, MessageBoxImage.Warning, MessageBoxResult.No) = MessageBoxResult.Yes Then
-            'Change selected items
-            dgCashDevices.SelectedItem = targetRow.Item
+            CashDropViewModel.BalanceOnProgress Then
+            If MessageBox.Show(CashDeskStrings.MsgQstBalanceOnProgress,
+                               "Changes Not Saved",
+                               MessageBoxButton.YesNo, MessageBoxImage.Warning, MessageBoxResult.No) = MessageBoxResult.Yes Then
+                'Change selected items
+                dgCashDevices.SelectedItem = targetRow.Item
+            Else
+                e.Handled = True
+            End If
         End If
     End Sub
 End Class
