@@ -122,8 +122,10 @@ Public Module CashDeviceHelper
     Public Function UpdateCashDevicePcName(ByVal newCashDev As CashDevice, ByVal oldCashDev As CashDevice) As Boolean
         If newCashDev Is Nothing Then Return False
         If Not CanChangePcForCashDevice(newCashDev) Then Return False
-        If oldCashDev IsNot Nothing AndAlso Not CancelProcessOnBusyDevice(oldCashDev) Then Return False
+        Dim oldBusy = oldCashDev IsNot Nothing AndAlso oldCashDev.IsBusy
+        If oldBusy AndAlso Not ConfirmAbortOnBusyDevice(oldCashDev) Then Return False
         If Not CancelProcessOnBusyDevice(newCashDev) Then Return False
+        If oldBusy Then oldCashDev.CancelProcess = True
 
 
         ' Frees every register tied to this machine name, so afterwards only newCashDev points
@@ -160,6 +162,11 @@ Public Module CashDeviceHelper
 
         Return True
 
+    End Function
+
+    Private Function ConfirmAbortOnBusyDevice(ByVal cashDevice As CashDevice) As Boolean
+        Dim dlgResult = MessageBox.Show(String.Format(CashDeskStrings.MsgQstNotFinishedProccess, cashDevice), CashDeskStrings.CashDeskWindowTitle, MessageBoxButton.YesNo, MessageBoxImage.Warning)
+        Return dlgResult = MessageBoxResult.Yes
     End Function
 
     Friend Function ByteToImgSource(ByVal imageData As Byte()) As ImageSource
