@@ -309,6 +309,7 @@ Public Class CashDropViewModel
                                                        MessageBoxImage.Question)
 
         If rslt = MessageBoxResult.Yes Then
+            SelectedJournal = newRow
             PrintJournal()
         End If
 
@@ -322,7 +323,7 @@ Public Class CashDropViewModel
         ' cash ops
         If CashDevice IsNot Nothing AndAlso CashDevice.HasChanges Then
             CashDevice.TrySave("Kassenabschluss")
-            Exit Sub
+            If Not BalanceOnProgress Then Exit Sub
         End If
 
         If BalanceOnProgress Then
@@ -417,7 +418,7 @@ Public Class CashDropViewModel
     Public ReadOnly Property SaveCommand As ICommand
         Get
             If _Save Is Nothing Then _
-                _Save = New UMRelayCommand(Me.GetType().Name, Sub() CashDevice.Save(), _
+                _Save = New UMRelayCommand(Me.GetType().Name, Sub() save(), _
                         Function() As Boolean
                             If CashDevice Is Nothing Then
                                 Return False
