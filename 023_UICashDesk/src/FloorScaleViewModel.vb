@@ -629,6 +629,7 @@ Public Class FloorScaleViewModel
 
     Private Sub CheckEthernetConn()
         Dim client As New Socket(IpAddress.AddressFamily, SocketType.Stream, ProtocolType.Tcp)
+        Try
         ' Connect throws when the scale refuses or does not answer, and CheckDeviceConn's
         ' catch then sets the error flag.
         client.Connect(IPEndPoint)
@@ -643,7 +644,9 @@ Public Class FloorScaleViewModel
 
         ' The probe connection is closed again; ReadThroughEthernet opens its own.
         client.Shutdown(SocketShutdown.Both)
-        client.Close()
+        Finally
+            client.Close()
+        End Try
     End Sub
 
     Private Sub CheckSerialConn()
@@ -705,6 +708,7 @@ Public Class FloorScaleViewModel
             End If
         Catch ex As Exception
             Log.Error("Error trying to create SerialPort obj.", ex)
+            Throw
         End Try
 
         Return serialPort
@@ -773,6 +777,7 @@ Public Class FloorScaleViewModel
         ' stays queued for the next Receive.
         Dim bytes(1024) As Byte
         Dim socket As New Socket(IpAddress.AddressFamily, SocketType.Stream, ProtocolType.Tcp)
+        Try
         socket.Connect(IPEndPoint)
         IsDeviceConnected = socket.Connected
         Dim timerValue As Long = 0
@@ -813,7 +818,7 @@ Public Class FloorScaleViewModel
                 ' value held before the loop adds nothing until the weight moves once. Any
                 ' change resets the accumulated time and restarts the stopwatch.
                 If sameWeight Then
-                    timerValue += timer.ElapsedMilliseconds
+                    timerValue = timer.ElapsedMilliseconds
                 Else
                     timerValue = 0
                     timer.Restart()
@@ -834,8 +839,10 @@ Public Class FloorScaleViewModel
 
         timer.Stop()
         socket.Shutdown(SocketShutdown.Both)
-        socket.Close()
-        IsDeviceConnected = socket.Connected
+        Finally
+            socket.Close()
+            IsDeviceConnected = socket.Connected
+        End Try
         Log.Trace("Reading data from the device is finished.")
     End Sub
 
@@ -846,6 +853,7 @@ Public Class FloorScaleViewModel
 
         Dim _command As String = CStr(e.Argument)
         Dim serialPort As SerialPort = GetSerialPort()
+        Try
         serialPort.Open()
         IsDeviceConnected = serialPort.IsOpen
         Dim timerValue As Long = 0
@@ -884,7 +892,7 @@ Public Class FloorScaleViewModel
                 ' As in ReadThroughEthernet: the stopwatch starts at the first change of
                 ' value, and any change resets the accumulated time.
                 If sameWeight Then
-                    timerValue += timer.ElapsedMilliseconds
+                    timerValue = timer.ElapsedMilliseconds
                 Else
                     timerValue = 0
                     timer.Restart()
@@ -903,8 +911,10 @@ Public Class FloorScaleViewModel
         Loop Until IsWeightFixed = True OrElse IsWeighingActive = False
 
         timer.Stop()
-        serialPort.Close()
-        IsDeviceConnected = serialPort.IsOpen
+        Finally
+            serialPort.Close()
+            IsDeviceConnected = serialPort.IsOpen
+        End Try
         Log.Trace("Reading data from the device is finished.")
     End Sub
 
@@ -1587,7 +1597,7 @@ Public Class FloorScaleViewModel
         IsWeightFixed = True
 
         ' In manual mode nothing is read and the typed weights stay as they are.
-        If IsWeighingActive Then
+        If IsWeighingActive AndAlso Not bgWorkerMotion.IsBusy Then
             RunBackgroundWorker(ReadSteadyWeightCommand)
         End If
     End Sub
@@ -2022,6 +2032,7 @@ Public Class FloorScaleViewModel
             End If
         Catch ex As Exception
             ' Print errors are shown to the user and not rethrown.
+            If withPopUp Then ShowPrintPopUp = False
             MessageBox.Show(ex.Message, "Print Weighing Slip", MessageBoxButton.OK)
         End Try
     End Sub
@@ -2312,6 +2323,10 @@ Public Class FloorScaleViewModel
     Private Sub BgWorkerMotion_Complete(sender As Object, e As RunWorkerCompletedEventArgs)
         RemoveHandler bgWorkerMotion.DoWork, AddressOf BgWorker_DoWork
         RemoveHandler bgWorkerMotion.RunWorkerCompleted, AddressOf BgWorkerMotion_Complete
+        If e.Error IsNot Nothing Then
+            IsDeviceConnected = False
+            IsErrorWithConnection = True
+        End If
         ' When reading stopped because manual mode was switched on, the displayed weights are
         ' blanked.
         If IsWeighingActive = False Then
@@ -2323,6 +2338,9 @@ Public Class FloorScaleViewModel
         ' once.
         If IsRestartNeeded Then
             StartMotionWeighing()
+        End If
+        If IsWeightFixed AndAlso IsWeighingActive Then
+            RunBackgroundWorker(ReadSteadyWeightCommand)
         End If
     End Sub
 
@@ -2425,6 +2443,9 @@ Public Class FloorScaleViewModel
                     WeightBrutto = "0.00"
                 End If
                 WeightNetto = "0.00"
+                If Not IsManualMode AndAlso Not IsRestartNeeded Then
+                    StartMotionWeighing()
+                End If
             Case NameOf(SinglePaymentType)
                 OnPropertyChanged(NameOf(PaymentType))
             Case NameOf(IsSecondWeighing)
