@@ -62,7 +62,7 @@ Implements INotifyPropertyChanged
     Dim tbtext As Single
     ' A box whose text parses as zero (e.g. "0") is replaced rather than appended to, so "0" then
     ' "5" gives "5", not "05". Empty text does not parse, so keys append.
-    If Single.TryParse(TextBox.Text, tbtext) AndAlso tbtext = 0 Then EnteredText = String.Empty
+    If Single.TryParse(TextBox.Text, tbtext) AndAlso tbtext = 0 Then EnteredText = String.Empty Else _enteredText = TextBox.Text
 
     ' Appends the button caption as is, so "00" adds two characters and "," adds a literal comma.
     EnteredText &= clickedButton.Content.ToString
@@ -76,7 +76,8 @@ Implements INotifyPropertyChanged
   Private Sub BackspaceKey_Click(sender As Object, e As RoutedEventArgs) Handles BackspaceKey.Click
     If TextBox Is Nothing Then Exit Sub
 
-    ' Removes the last character of EnteredText. An empty value is left unchanged.
+    ' Removes the last character of the box's text. An empty value is left unchanged.
+    _enteredText = TextBox.Text
     If Not String.IsNullOrEmpty(EnteredText) Then EnteredText = EnteredText.Substring(0, EnteredText.Length - 1)
   End Sub
 
