@@ -19,7 +19,7 @@ Public Class OpenWeighingsControl
 
     Private ReadOnly Property FloorScaleViewModel As FloorScaleViewModel
         Get
-            If _floorScaleViewModel Is Nothing Then _floorScaleViewModel = TryCast(DataContext, FloorScaleViewModel)
+            _floorScaleViewModel = TryCast(DataContext, FloorScaleViewModel)
             Return _floorScaleViewModel
         End Get
     End Property
