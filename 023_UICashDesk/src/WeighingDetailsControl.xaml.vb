@@ -50,26 +50,28 @@ Partial Public Class WeighingDetailsControl
         WpfRaiseEventHelper.SafeRaiseEventOnDispatcher(
             Sub()
                 ' Only one step per tick, taken from the first pressed button in this order.
+                ' Records that at least one tick fired during the current press.
                 If BruttoIncreaseBtn.IsPressed Then
                     FloorScaleViewModel.IncreaseBrutto()
+                    timeEventHandled = True
                     Exit Sub
                 End If
                 If BruttoDecreaseBtn.IsPressed Then
                     FloorScaleViewModel.DecreaseBrutto()
+                    timeEventHandled = True
                     Exit Sub
                 End If
                 If NettoIncreaseBtn.IsPressed Then
                     FloorScaleViewModel.IncreaseNetto()
+                    timeEventHandled = True
                     Exit Sub
                 End If
                 If NettoDecreaseBtn.IsPressed Then
                     FloorScaleViewModel.DecreaseNetto()
+                    timeEventHandled = True
                     Exit Sub
                 End If
             End Sub)
-
-        ' Records that at least one tick fired during the current press.
-        timeEventHandled = True
 
     End Sub
 
