@@ -22,9 +22,9 @@ Public Class DispoDocControl
         If ViewModel IsNot Nothing Then
             ViewModel.CurrentDispoDoc = TryCast(ctrlEditButtons.Current, Api.Disposition.DispoDoc)
             If ViewModel.CurrentDispoDoc IsNot Nothing Then
-                ViewModel.CurrentDispoDoc.WhichDateFrom = Date.Today
-                ViewModel.CurrentDispoDoc.WhichDateTo = Date.Today
                 ViewModel.CurrentDispoDoc.WhichTimeFrom = RoundToNearestTime(Date.Now)
+                ViewModel.CurrentDispoDoc.WhichDateFrom = ViewModel.CurrentDispoDoc.WhichTimeFrom.Value.Date
+                ViewModel.CurrentDispoDoc.WhichDateTo = ViewModel.CurrentDispoDoc.WhichTimeFrom.Value.Date
                 ' Adding an hour to a 23:xx start would cross midnight, so the end is held at
                 ' 23:59 on the same date.
                 If ViewModel.CurrentDispoDoc.WhichTimeFrom.Value.TimeOfDay.Hours = 23 Then

@@ -237,6 +237,7 @@ Public Class DispositionDashboardViewModel
         Dim newFromTime As DateTime
         If newDispoDoc Is Nothing AndAlso newTodoNote Is Nothing AndAlso newDispoShort Is Nothing Then Exit Sub
         If SelectedTime = Date.MinValue Then Exit Sub
+        Dim newDate As DateTime = SelectedTime.Date
         Select Case CurrentTimePeriod
             Case TimePeriod.Day
                 newFromTime = SelectedTime
@@ -247,6 +248,7 @@ Public Class DispositionDashboardViewModel
                 If SelectedTime.Date = Date.Today Then
                     If Date.Now.Hour >= SelectedTime.Hour Then
                         newFromTime = RoundToNearestTime(Date.Now)
+                        newDate = newFromTime.Date
                         Exit Select
                     End If
                 End If
@@ -268,24 +270,25 @@ Public Class DispositionDashboardViewModel
         Else
             newToTime = newFromTime.AddHours(1)
         End If
-        ' Date fields take the selected day, and time fields take the computed start and end.
+        ' Date fields take the selected day, or the next day when now rounds past midnight, and
+        ' time fields take the computed start and end.
         If newDispoDoc IsNot Nothing Then
-            newDispoDoc.WhichDateFrom = SelectedTime.Date
-            newDispoDoc.WhichDateTo = SelectedTime.Date
+            newDispoDoc.WhichDateFrom = newDate
+            newDispoDoc.WhichDateTo = newDate
             newDispoDoc.WhichTimeFrom = newFromTime
             newDispoDoc.WhichTimeTo = newToTime
         End If
         If newTodoNote IsNot Nothing Then
-            newTodoNote.ValidFrom = SelectedTime.Date
-            newTodoNote.ValidTo = SelectedTime.Date
+            newTodoNote.ValidFrom = newDate
+            newTodoNote.ValidTo = newDate
             newTodoNote.ValidFromTime = newFromTime
             newTodoNote.ValidToTime = newToTime
         End If
         If newDispoShort IsNot Nothing Then
             ' Short dispatches take the full SelectedTime, including its time of day, for
             ' PlaceDate and PickupDate.
-            newDispoShort.PlaceDate = SelectedTime
-            newDispoShort.PickupDate = SelectedTime
+            newDispoShort.PlaceDate = newDate.Add(SelectedTime.TimeOfDay)
+            newDispoShort.PickupDate = newDate.Add(SelectedTime.TimeOfDay)
             newDispoShort.PlaceTimeFrom = newFromTime
             newDispoShort.PlaceTimeTo = newToTime
         End If

@@ -654,9 +654,9 @@ Public Class ShortDispoCreationViewModel
         AddNewInProgress = True
         Dim newItem = shortDispositions.AddNew
 
-        newItem.PlaceDate = Date.Today
-        newItem.PickupDate = Date.Today
         newItem.PlaceTimeFrom = RoundToNearestTime(Date.Now)
+        newItem.PlaceDate = newItem.PlaceTimeFrom.Value.Date
+        newItem.PickupDate = newItem.PlaceTimeFrom.Value.Date
         ' An hour of 23 would put the end past midnight, so the end is capped at 23:59 of the same
         ' day. For example, a start of 23:20 ends at 23:59, while a start of 14:30 ends at 15:30.
         If newItem.PlaceTimeFrom.GetValueOrDefault().TimeOfDay.Hours = 23 Then
