@@ -48,16 +48,18 @@ Friend Module DispoDocMapHelper
 
     Private Function IsValidGoogleApiKey(apiKey As String) As Boolean
         Try
-            Dim client As New HttpClient()
-            Dim dummyRequestUri = New Uri($"https://maps.googleapis.com/maps/api/geocode/json?address=1600+CA&key={apiKey}")
-            Dim result = client.GetAsync(dummyRequestUri).Result
-            ' A failed HTTP status, unparsable body or any status other than "OK" returns False.
-            If result.IsSuccessStatusCode Then
-                Dim data = JObject.Parse(result.Content.ReadAsStringAsync().Result)
-                Dim status = data("status").ToString
-                If status = "OK" Then Return True
-                Return False
-            End If
+            Using client As New HttpClient()
+                Dim dummyRequestUri = New Uri($"https://maps.googleapis.com/maps/api/geocode/json?address=1600+CA&key={apiKey}")
+                Using result = client.GetAsync(dummyRequestUri).Result
+                    ' A failed HTTP status, unparsable body or any status other than "OK" returns False.
+                    If result.IsSuccessStatusCode Then
+                        Dim data = JObject.Parse(result.Content.ReadAsStringAsync().Result)
+                        Dim status = data("status").ToString
+                        If status = "OK" Then Return True
+                        Return False
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
             Return False
         End Try

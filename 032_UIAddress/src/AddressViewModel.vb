@@ -493,19 +493,21 @@ Public Class AddressViewModel
     ''' </summary>
     Public Function IsValidGoogleApiKey(apiKey As String) As Boolean
         Try
-            Dim httpClient As New HttpClient()
-            Dim uri As New Uri(String.Format("https://maps.googleapis.com/maps/api/geocode/json?address=1600+CA&key={0}", apiKey))
-            Dim response = httpClient.GetAsync(uri).Result
+            Using httpClient As New HttpClient()
+                Dim uri As New Uri(String.Format("https://maps.googleapis.com/maps/api/geocode/json?address=1600+CA&key={0}", apiKey))
+                Using response = httpClient.GetAsync(uri).Result
 
-            If response.IsSuccessStatusCode Then
-                Dim json = JObject.Parse(response.Content.ReadAsStringAsync().Result)
-                Dim status As String = json("status").ToString()
-                If status = "OK" Then
-                    Return True
-                Else
-                    Return False
-                End If
-            End If
+                    If response.IsSuccessStatusCode Then
+                        Dim json = JObject.Parse(response.Content.ReadAsStringAsync().Result)
+                        Dim status As String = json("status").ToString()
+                        If status = "OK" Then
+                            Return True
+                        Else
+                            Return False
+                        End If
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
             Return False
         End Try
