@@ -30,6 +30,7 @@ Partial Public Class DispositionDashboardControl
             ' DoDragDrop runs until the drop finishes, and Drop fires during it. The fields above
             ' must be set before this call.
             DragDrop.DoDragDrop(ctrlDashboard, ctrlDashboard.SelectedEvent, DragDropEffects.Move)
+            ItemToDrag = Nothing
         End If
     End Sub
 
