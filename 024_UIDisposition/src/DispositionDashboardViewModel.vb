@@ -260,6 +260,8 @@ Public Class DispositionDashboardViewModel
                 Else
                     newFromTime = SelectedTime
                 End If
+            Case Else
+                newFromTime = SelectedTime
         End Select
         Dim newToTime As DateTime
         ' The end is one hour after the start, except from 23:00 on, where it is 23:59 of the same
@@ -632,7 +634,6 @@ Public Class DispositionDashboardViewModel
 
         Catch ex As Exception
             Trace.WriteLine(ex.Message)
-            Throw New InvalidOperationException("Error - TimerCallback", ex)
         End Try
     End Sub
 
