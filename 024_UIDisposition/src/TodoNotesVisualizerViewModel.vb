@@ -148,6 +148,7 @@ Public Class TodoNotesVisualizerViewModel
     ''' searching "0001" also finds notes without dates.
     ''' </summary>
     Private Sub SearchNotes()
+        IsSearching = False
         SearchList.Clear()
 
         For Each tdo As Todo In DispositionManager.Todos
