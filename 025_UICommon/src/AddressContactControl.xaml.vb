@@ -282,6 +282,8 @@ Partial Public Class AddressContactControl
                 iscContacts.SearchText = adr.InvContactFullName
                 ContactFullName = adr.InvContactFullName
             End If
+        Else
+            UIHelper.RemoveWaitCursor()
         End If
     End Sub
 
