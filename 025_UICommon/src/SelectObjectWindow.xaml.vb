@@ -206,7 +206,7 @@ Public Class SelectObjectWindow
 
   '----------------------------------------------------------------
   Public Shared ReadOnly DescriptionChangedEvent As RoutedEvent =
-                        EventManager.RegisterRoutedEvent("DescriptionChangedEvent",
+                        EventManager.RegisterRoutedEvent("DescriptionChanged",
                                                          RoutingStrategy.Bubble,
                                                          GetType(RoutedEventHandler),
                                                          GetType(SelectObjectWindow))
