@@ -31,6 +31,10 @@ Public Module TextBoxValidations
         ) Then
             e.Handled = True
         End If
+        If (Keyboard.Modifiers And ModifierKeys.Shift) = ModifierKeys.Shift AndAlso
+        CInt(e.Key) >= 34 AndAlso CInt(e.Key) <= 43 Then
+            e.Handled = True
+        End If
 
         ' Only applies when the caret is inside the text. The separator key never types here. When
         ' the character before the caret is not ".", it moves the caret right instead.
@@ -78,6 +82,10 @@ Public Module TextBoxValidations
        e.Key <> Key.OemPeriod AndAlso
        e.Key <> Key.Decimal
        ) Then
+            e.Handled = True
+        End If
+        If (Keyboard.Modifiers And ModifierKeys.Shift) = ModifierKeys.Shift AndAlso
+       CInt(e.Key) >= 34 AndAlso CInt(e.Key) <= 43 Then
             e.Handled = True
         End If
 
