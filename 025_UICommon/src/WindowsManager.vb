@@ -149,6 +149,7 @@ Public Class WindowsManager
         Next
 
         For Each win As Window In listOfWinToClose
+            If Not ListOfOpenedWindows.Contains(win) Then Continue For
             win.Focus()
             win.Activate()
             win.Close()

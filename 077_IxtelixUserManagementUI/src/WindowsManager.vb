@@ -97,6 +97,7 @@ Public Class WindowsManager
         Next
 
         For Each Winitem In copyListOfOpenedWindows
+            If Not ListOfOpenedWindows.Contains(Winitem) Then Continue For
             Winitem.Focus()
             Winitem.Activate()
 
