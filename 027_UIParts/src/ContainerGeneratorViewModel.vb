@@ -184,11 +184,11 @@ Public Class ContainerGeneratorViewModel : Inherits ViewModelBase
         Dim sids As List(Of String) = PartsManager.ObjectItems.Where(
                                        Function(item) item.ObjectIDMan.StartsWith(
                                             SelWasteType.WasteCode & SelArea.AreaCode)
-                                        ).Select(Function(item) item.ObjectIDMan.Substring(3, 5)).ToList()
+                                        ).Select(Function(item) item.ObjectIDMan.Substring(3, Math.Min(5, item.ObjectIDMan.Length - 3))).ToList()
         ' The literal 0 is passed ByRef as a temporary, so only the success flag of TryParse
         ' is used. The same test splits IDs into numeric ones and the malformed list below.
-        Dim sids2 As List(Of Integer) = sids.Where(Function(s) (Integer.TryParse(s, 0))).Select(Function(s) Integer.Parse(s)).ToList()
-        Dim l = sids.Where(Function(s) Integer.TryParse(s, 0) = False).ToList()
+        Dim sids2 As List(Of Integer) = sids.Where(Function(s) s.Length = 5 AndAlso (Integer.TryParse(s, 0))).Select(Function(s) Integer.Parse(s)).ToList()
+        Dim l = sids.Where(Function(s) s.Length <> 5 OrElse Integer.TryParse(s, 0) = False).ToList()
         ' Up to five malformed IDs are shown, re-prefixed with iDMan because the prefix was
         ' cut off above.
         If l.Count > 0 Then
