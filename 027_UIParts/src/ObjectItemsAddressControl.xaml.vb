@@ -12,7 +12,7 @@ Public Class ObjectItemsAddressControl
   End Sub
 
   Private Sub iscPlaceAdrKey_SelectedItemChanged(sender As Object, e As RoutedEventArgs) Handles iscPlaceAdrKey.SelectedItemChanged
-    If ObjItmsViewModel IsNot Nothing Then
+    If ObjItmsViewModel IsNot Nothing AndAlso ObjItmsViewModel.CurrentObjectItm IsNot Nothing Then
       If ObjItmsViewModel.CurrentObjectItm.PlaceAdrKey <> Guid.Empty Then
         Dim con = From s In ObjItmsViewModel.App.AddressManager.Contacts Where s.IsLocationContact And s.AdrKey = ObjItmsViewModel.CurrentObjectItm.PlaceAdrKey
         If con.Any Then
@@ -27,7 +27,7 @@ Public Class ObjectItemsAddressControl
   End Sub
 
   Private Sub iscInvoiceAdrKey_SelectedItemChanged(sender As Object, e As RoutedEventArgs) Handles iscInvoiceAdrKey.SelectedItemChanged
-    If ObjItmsViewModel IsNot Nothing Then
+    If ObjItmsViewModel IsNot Nothing AndAlso ObjItmsViewModel.CurrentObjectItm IsNot Nothing Then
       If ObjItmsViewModel.CurrentObjectItm.InvoiceAdrKey <> Guid.Empty Then
         Dim con = From s In ObjItmsViewModel.App.AddressManager.Contacts Where s.IsInvoiceContact And s.AdrKey = ObjItmsViewModel.CurrentObjectItm.InvoiceAdrKey
         If con.Any Then
