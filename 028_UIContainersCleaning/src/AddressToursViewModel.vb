@@ -286,7 +286,7 @@ Public Class AddressToursViewModel : Inherits Ixtelix.Data.BaseManager(Of Gallan
 		ToursAdrs.UpdateItemsWithMirror(TryCast(sender, ContToAdrTour))
 		Select Case e.PropertyName
 			Case "ValidTo"
-				If SelectedContainer.ValidTo > Date.Today.AddDays(1) Then
+				If SelectedContainer.ValidTo <= Date.Today.AddDays(1) Then
 					If Not String.IsNullOrEmpty(SelectedContainer.ScanId) Then
 						MessageBox.Show("Achtung! Dieser Behälter befindet sich zurzeit noch am Stellplatz!",
 										ContainersCleaningStrings.MsgTitleTourManagement, MessageBoxButton.OK, MessageBoxImage.Exclamation)
@@ -553,11 +553,11 @@ Public Class AddressToursViewModel : Inherits Ixtelix.Data.BaseManager(Of Gallan
 
 		UIServices.SetBusyState()
 		SelectedToursAdr.Save()
-		If SelectedToursAdr.Tour.Locations.HasChanges Then
-			SelectedToursAdr.Tour.Locations.Save()
-		End If
-		SelectedToursAdr.Tour.Locations.Requery()
 		If Not SelectedToursAdr.Tour Is Nothing Then
+			If SelectedToursAdr.Tour.Locations.HasChanges Then
+				SelectedToursAdr.Tour.Locations.Save()
+			End If
+			SelectedToursAdr.Tour.Locations.Requery()
 			SelectedToursAdr.Tour.UpdateTourList()
 		End If
 		UpdateTourWinList(SelectedToursAdr)
