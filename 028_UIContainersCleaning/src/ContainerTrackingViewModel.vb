@@ -573,6 +573,7 @@ Public Class ContainerTrackingViewModel
 
         If updateOrAddNewInProgress Then Return Nothing
         updateOrAddNewInProgress = True
+        Try
 
         ' Date.MinValue means no date was set yet. Such a row takes the selected cleaning date.
         If trackingItem.CleanedDate = Date.MinValue Then
@@ -622,8 +623,10 @@ Public Class ContainerTrackingViewModel
             SelectedTour.Save()
         End If
 
-        updateOrAddNewInProgress = False
         Return curCleaned
+        Finally
+            updateOrAddNewInProgress = False
+        End Try
 
     End Function
 
