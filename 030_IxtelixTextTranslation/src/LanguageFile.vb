@@ -143,8 +143,8 @@ Public Class LanguageFile
         If File.Exists(path) Then
             Using sr As New StreamReader(path, enc1252)
                 Do Until sr.EndOfStream
-                    sr.Read(buffer, 0, 1024)
-                    readLine = New String(buffer)
+                    Dim count As Integer = sr.Read(buffer, 0, 1024)
+                    readLine = New String(buffer, 0, count)
 
                     If readLine.Length < 1024 Then
                         Throw New InvalidOperationException("Linie hat die falsche länge!")
