@@ -467,7 +467,7 @@ Public Class RecStatisticDevice
 	End Property
 
 	''' <summary>
-	''' Address key for button 11. OnPropertyChanged has no Case for this key.
+	''' Address key for button 11. Changing it refreshes DefCustBut11Name.
 	''' </summary>
 	<DisplayName("Adresse 11")>
 	<Description("Feld: DefCustBut11. key to adress 11 <caption=Adresse 11> <fielduse=hidden> <prompt=erste Adresse> <sort=26>")>
@@ -500,7 +500,7 @@ Public Class RecStatisticDevice
 	End Property
 
 	''' <summary>
-	''' Address key for button 12. OnPropertyChanged has no Case for this key.
+	''' Address key for button 12. Changing it refreshes DefCustBut12Name.
 	''' </summary>
 	<DisplayName("Adresse 12")>
 	<Description("Feld: DefCustBut12. key to adress 12 <caption=Adresse 12> <fielduse=hidden> <prompt=erste Adresse> <sort=28>")>
@@ -867,7 +867,7 @@ Public Class RecStatisticDevice
 #Region "Methods"
 
 	''' <summary>
-	''' Keeps each button's stored name in step with its address key. When a key from 1 to 10
+	''' Keeps each button's stored name in step with its address key. When a key from 1 to 12
 	''' changes, its name field is reloaded from the address list, so a name typed by hand is
 	''' overwritten on the next key change.
 	''' </summary>
@@ -966,6 +966,24 @@ Public Class RecStatisticDevice
 						DefCustBut10Name = String.Empty
 					Else
 						DefCustBut10Name = CutAddressName(adr.Name1)
+					End If
+				End With
+			Case "DefCustBut11"
+				With Addresses
+					Dim adr As Api.Address.Address = .Find(DefCustBut11.GetValueOrDefault)
+					If adr Is Nothing Then
+						DefCustBut11Name = String.Empty
+					Else
+						DefCustBut11Name = CutAddressName(adr.Name1)
+					End If
+				End With
+			Case "DefCustBut12"
+				With Addresses
+					Dim adr As Api.Address.Address = .Find(DefCustBut12.GetValueOrDefault)
+					If adr Is Nothing Then
+						DefCustBut12Name = String.Empty
+					Else
+						DefCustBut12Name = CutAddressName(adr.Name1)
 					End If
 				End With
 		End Select

@@ -84,6 +84,9 @@ Public Class ApiStatisticTests
         Assert.Equal("Einwohnergemein...", dev.DefCustBut2Name)
         dev.DefCustBut1 = Nothing
         Assert.Equal("", dev.DefCustBut1Name)
+        dev.DefCustBut11 = shortAdr.Key
+        dev.DefCustBut12 = longAdr.Key
+        Assert.Equal({"Gemeinde Au", "Einwohnergemein..."}, {dev.DefCustBut11Name, dev.DefCustBut12Name})
     End Sub
 
 End Class
