@@ -48,9 +48,9 @@ Public Class AddressDetailsControl
             CurrentAddress.CountryKey = CType(iscZip.SelectedItem, Api.Address.Zip).CountryKey
         End If
 
-        ' Reads iscPlace after the sync so both handlers pass the same Zip; TryCast gives
-        ' Nothing when nothing or a non-Zip is selected.
-        CurrentAddress.SetFullCountry(TryCast(iscPlace.SelectedItem, Api.Address.Zip))
+        ' Reads iscPlace after the sync so both handlers pass the same Zip; passes Nothing when
+        ' the postcode is cleared, and TryCast gives Nothing when a non-Zip is selected.
+        CurrentAddress.SetFullCountry(If(iscZip.SelectedItem Is Nothing, Nothing, TryCast(iscPlace.SelectedItem, Api.Address.Zip)))
         isInProgress = False
 
     End Sub
