@@ -334,8 +334,10 @@ Public Class AddressViewModel
                 If Not selInvc2 Is Nothing Then
                     Dim invc2 As DocHdr = TryCast(selInvc2.GetValue(obj), DocHdr)
 
-                    invc2.CopyAdrToDocHdr()
-                    invc2.Save(False)
+                    If Not invc2 Is Nothing Then
+                        invc2.CopyAdrToDocHdr()
+                        invc2.Save(False)
+                    End If
                 End If
             End If
         End If
@@ -446,7 +448,7 @@ Public Class AddressViewModel
         UIServices.SetBusyState()
         Dim vm = Me
 
-        If Not vm Is Nothing AndAlso Not Me.App.AppSettingsManager Is Nothing Then
+        If Not vm Is Nothing AndAlso Not Me.App.AppSettingsManager Is Nothing AndAlso Not Me.CurrentAddress Is Nothing Then
             Dim googleapiKey = AppSettingsHelper.GetGoogleApiKey(Me.App.AppSettingsManager)
             ' VB compares a Nothing string as equal to "", so this check holds for both cases
             ' and the non-short-circuit Or does not throw.
@@ -588,7 +590,7 @@ Public Class AddressViewModel
     End Property
 
     Private Sub AddAdrToGroup(ByVal dg As DataGrid)
-        If Not dg Is Nothing Then
+        If Not dg Is Nothing AndAlso Not Me.CurrentAddress Is Nothing Then
             DeleteEmptyEntries(dg)
             Dim adrToGroup = Me.CurrentAddress.AdrToGroups.AddNew()
             adrToGroup.AdrKey = CurrentAddress.Key
@@ -637,7 +639,7 @@ Public Class AddressViewModel
     End Property
 
     Private Sub AddAdrToMktg(ByVal dg As DataGrid)
-        If Not dg Is Nothing Then
+        If Not dg Is Nothing AndAlso Not Me.CurrentAddress Is Nothing Then
             DeleteEmptyEntries(dg)
             Dim adrToMktg = Me.CurrentAddress.AdrToMktgs.AddNew()
             adrToMktg.AdrKey = CurrentAddress.Key
@@ -743,7 +745,7 @@ Public Class AddressViewModel
     End Property
 
     Private Sub AddAdrToPreis(ByVal dg As DataGrid)
-        If Not dg Is Nothing Then
+        If Not dg Is Nothing AndAlso Not Me.CurrentAddress Is Nothing Then
             If Not Me.CurrentAddress.AdrToPriceLists Is Nothing Then
                 DeleteEmptyEntries(dg)
                 Dim adrToPriceList = Me.CurrentAddress.AdrToPriceLists.AddNew()
