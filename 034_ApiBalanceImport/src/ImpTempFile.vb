@@ -54,14 +54,22 @@ Public Class ImpTempFile
             End If
             ' In Read mode this reader stays open until Dispose.
             streamReader = New IO.StreamReader(filePath)
-            ReadFile()
+            Try
+                ReadFile()
+            Catch
+                CloseReader()
+                Throw
+            End Try
         Else
             ' Existing records are loaded so later Add calls can merge into them. The reader is
             ' released at once so the file can be opened for writing.
             If IO.File.Exists(filePath) Then
                 OpenReader()
-                ReadFile()
-                CloseReader()
+                Try
+                    ReadFile()
+                Finally
+                    CloseReader()
+                End Try
             End If
         End If
 
