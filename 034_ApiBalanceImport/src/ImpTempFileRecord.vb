@@ -23,8 +23,8 @@ Public Class ImpTempFileRecord
     ''' Shared column list: it sets which properties are written and read, and in what order.
     ''' TypeDescriptor returns only public properties, so the Friend SumCount and ContFound are
     ''' never written, and a record read back has SumCount 1 and ContFound False. ReadHeaderLine
-    ''' replaces this list, and the new list applies to every record and to later header lines in
-    ''' the process.
+    ''' replaces this list, and the new list applies to every record and to header lines written
+    ''' later in the process.
     ''' </summary>
     Private Shared prps As PropertyDescriptorCollection
 
@@ -390,7 +390,7 @@ Public Class ImpTempFileRecord
         ' TrimEnd drops the trailing delimiter so no empty column name is looked up. Every
         ' remaining name must match a public property, ignoring case, or an exception is thrown.
         ' The result replaces the shared columns.
-        prps = ConvertPrpName2PrpDescriptorCol(textLine.TrimEnd(delimiter).Split(delimiter), prps)
+        prps = ConvertPrpName2PrpDescriptorCol(textLine.TrimEnd(delimiter).Split(delimiter), TypeDescriptor.GetProperties(GetType(ImpTempFileRecord)))
         Return prps
     End Function
 

@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports System.Globalization
 Imports System.IO
 Imports System.Text
@@ -110,5 +111,30 @@ Public Class ApiBalanceImportTests
         Assert.Equal(300.0F, rowsAfter(1).NetWheightRnd)
         Assert.Equal(p1, rowsAfter(1).ObjectItemKey)
     End Function
+
+    <Fact>
+    Public Sub TempFile_ReadsAnyHeaderAfterANarrowerOne_AndAFileItCannotReadStaysFree()
+        Dim narrow = Path.Combine(dir, "narrow.txt"), wide = Path.Combine(dir, "wide.txt"), bad = Path.Combine(dir, "bad.txt")
+        File.WriteAllLines(narrow, {"ObjectNbrFull" & vbTab, "G1200345" & vbTab})
+        File.WriteAllLines(wide, {"ObjectNbrFull" & vbTab & "AreaCode" & vbTab, "P1300777" & vbTab & "13" & vbTab})
+        File.WriteAllLines(bad, {"ObjectNbrFull" & vbTab & "NoSuchColumn" & vbTab, "G1200345" & vbTab & "x" & vbTab})
+        Try
+            Using f As New ImpTempFile(TempFileMode.Read, narrow)
+                Assert.Equal("G1200345", f.Records.Single().ObjectNbrFull)
+            End Using
+            Using f As New ImpTempFile(TempFileMode.Read, wide)
+                Assert.Equal({"P1300777", "13"}, {f.Records.Single().ObjectNbrFull, f.Records.Single().AreaCode})
+            End Using
+            For Each mode In {TempFileMode.Write, TempFileMode.Read}
+                Assert.Throws(Of InvalidOperationException)(Function() New ImpTempFile(mode, bad))
+                File.Open(bad, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose()
+            Next
+        Finally
+            ' The columns are shared by every temp file: a header of all of them gives them back.
+            File.WriteAllLines(narrow, {String.Join(vbTab, TypeDescriptor.GetProperties(GetType(ImpTempFileRecord)).Cast(Of PropertyDescriptor)().Select(Function(p) p.Name))})
+            Using New ImpTempFile(TempFileMode.Read, narrow)
+            End Using
+        End Try
+    End Sub
 
 End Class
