@@ -362,7 +362,7 @@ Partial Public Module DatabaseInfoExtensions
                            Optional ShowWindow As Boolean = False,
                            Optional WaitForProcessComplete As Boolean = False,
                            Optional permanent As Boolean = False) As Integer
-        Dim _Proc As New Process
+        Using _Proc As New Process
         Dim _Startinfo As New ProcessStartInfo
         ' Parameterzuweisung bzw. Kommandoübergabe
         _Startinfo.Arguments = " " & If(ShowWindow AndAlso permanent, "/K", "/C") & " " & command
@@ -383,6 +383,7 @@ Partial Public Module DatabaseInfoExtensions
             While Not _Proc.HasExited : End While
             Return _Proc.ExitCode
         End If
+        End Using
         ' Without waiting, 0 is returned, which matches a successful exit code.
         Return 0
     End Function
