@@ -156,6 +156,10 @@ Public Module DelDataWithDependencies
     ''' when the expression matches no rows in tableName.
     ''' </summary>
     Public Function GetDelSqlStmnts(dbInfo As DatabaseInfo, tableName As String, whereExpression As String) As List(Of String)
+        Return GetDelSqlStmnts(dbInfo, tableName, whereExpression, New HashSet(Of String)(StringComparer.Ordinal))
+    End Function
+
+    Private Function GetDelSqlStmnts(dbInfo As DatabaseInfo, tableName As String, whereExpression As String, visited As HashSet(Of String)) As List(Of String)
         If dbInfo Is Nothing Then Throw New ArgumentNullException("dbInfo")
         If String.IsNullOrWhiteSpace(tableName) Then Throw New ArgumentNullException("tableName")
         If String.IsNullOrWhiteSpace(whereExpression) Then Throw New ArgumentNullException("whereExpression")
@@ -164,6 +168,9 @@ Public Module DelDataWithDependencies
         If dbInfo.ShemaTables.Find(tableName) Is Nothing Then Throw New InvalidOperationException(String.Format("Die Tabelle {0} konnte nicht gefunden werden.", tableName))
 
         Dim stmnts As New List(Of String)
+        ' A table and expression already visited add no statements again, so rows that reference
+        ' themselves or form a cycle do not recurse endlessly.
+        If Not visited.Add(String.Concat(tableName, vbNullChar, whereExpression)) Then Return stmnts
         ' This check ends the recursion. A child expression that matches no rows adds no
         ' statements, not even for its own children.
         If Not HasRows(dbInfo, tableName, whereExpression) Then Return stmnts
@@ -179,7 +186,7 @@ Public Module DelDataWithDependencies
             ' descendants first and each parent row is deleted only after the rows that reference
             ' it. Each child call gets a WHERE built from one parent row's key values, so
             ' recursion goes as deep as the relation chain.
-            stmnts.AddRange(GetDelSqlStmnts(dbInfo, fkData.FkTableName, fkData.DelWhereExpr))
+            stmnts.AddRange(GetDelSqlStmnts(dbInfo, fkData.FkTableName, fkData.DelWhereExpr, visited))
         Next
 
         stmnts.Add(CreateDelStmnt(tableName, whereExpression))
