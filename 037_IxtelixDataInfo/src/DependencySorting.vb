@@ -9,8 +9,8 @@ Public Module DependencySorting
 #Region "Private variables"
     Private iterationCount As Integer
     ''' <summary>
-    ''' Module-level state shared by every caller. iterationTables holds the names already expanded
-    ''' under the current root table and is cleared before each root is walked.
+    ''' Module-level state shared by every caller. iterationTables holds the names on the current
+    ''' path below the root table and is cleared before each root is walked.
     ''' </summary>
     Private iterationTables As New List(Of String)
 
@@ -212,7 +212,7 @@ Public Module DependencySorting
         iterationCount += 1
         Dim notFkTbls As List(Of ShemaTable)
 
-        ' A table already expanded under this root returns False at once. This is what stops a
+        ' A table already on the current path returns False at once. This is what stops a
         ' cycle of foreign keys from recursing forever.
         If iterationTables.Contains(tbl.Name) Then
             Return False
@@ -273,9 +273,11 @@ Public Module DependencySorting
             Next
 
             ' True only when tbl has at least one dependent table.
+            iterationTables.Remove(tbl.Name)
             Return True
         End If
 
+        iterationTables.Remove(tbl.Name)
         Return False
     End Function
 #End Region
