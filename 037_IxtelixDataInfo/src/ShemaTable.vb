@@ -144,12 +144,12 @@ Public Class ShemaTable
                     Return ret
                 End If
 
-                ret = a.Catalog.CompareTo(b.Catalog)
+                ret = String.Compare(a.Catalog, b.Catalog)
                 If ret <> 0 Then
                     Return ret
                 End If
 
-                ret = a.Schema.CompareTo(b.Schema)
+                ret = String.Compare(a.Schema, b.Schema)
                 If ret <> 0 Then
                     Return ret
                 End If
