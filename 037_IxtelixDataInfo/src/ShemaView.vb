@@ -105,17 +105,17 @@ Public Class ShemaView
             Else
                 Dim ret As Int32
 
-                ret = a.Catalog.CompareTo(b.Catalog)
+                ret = String.Compare(a.Catalog, b.Catalog)
                 If ret <> 0 Then
                     Return ret
                 End If
 
-                ret = a.Schema.CompareTo(b.Schema)
+                ret = String.Compare(a.Schema, b.Schema)
                 If ret <> 0 Then
                     Return ret
                 End If
 
-                ret = a.Name.CompareTo(b.Name)
+                ret = String.Compare(a.Name, b.Name)
                 Return ret
             End If
         End If
