@@ -41,6 +41,7 @@ Public Class Cleaneds
         ' The filter is built by a Shared function because the MyBase.New call must be the
         ' first statement, and only shared members can be used in its arguments.
         MyBase.New(parent, Nothing, CreateFilter(tour, cleanDate), "CleanDate DESC")
+        Me._SelectedCleanDate = cleanDate
 
     End Sub
     ''' <summary>
