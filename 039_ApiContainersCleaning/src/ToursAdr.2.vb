@@ -1029,14 +1029,14 @@ Public Class ToursAdr
         Dim ok As Boolean = True
 
         'Check mandatory properties
-        If Me.TourKey = Guid.Empty Then
+        If Me.TourKey.GetValueOrDefault() = Guid.Empty Then
             SetColumnError(ContainersCleaningStrings.ErrorMustSelectTour, "TourKey")
             ok = False
         End If
         ' Only a load location (type 3) must name its collection site. Types 1 and 2 may leave
         ' CollectionSiteKey empty.
         If Me.LocationType = 3 Then
-            If Me.CollectionSiteKey = Guid.Empty Then
+            If Me.CollectionSiteKey.GetValueOrDefault() = Guid.Empty Then
                 SetColumnError(ContainersCleaningStrings.ErrorMustSelectCollectionLocation, "CollectionSiteKey")
                 ok = False
             End If
