@@ -129,7 +129,7 @@ Public Class ToursAdrs
     ''' </summary>
     Friend Sub New(ByVal parent As ContainersCleaningManager, ByVal toursAdr As ToursAdr, ByVal getList As Func(Of IEnumerable(Of ToursAdr)), ByVal source As ToursAdrs)
         MyBase.New(parent, getList, "SortOrder", source)
-        Me.SetParentObj("ToursAdr", toursAdr)
+        Me.SetParentObj("CollectionSite", toursAdr)
 
         If Me.Count > 0 Then
             For Each itm As ToursAdr In Me
@@ -316,6 +316,7 @@ Public Class ToursAdrs
             ' Change events stay off while numbers are shifted, so intermediate duplicates are not
             ' reported one by one.
             Dim raiseChangeEventsSource = sourceItem.RaiseChangeEvents
+            Dim raiseChangeEventsTarget = targetItem.RaiseChangeEvents
             sourceItem.RaiseChangeEvents = False
             targetItem.RaiseChangeEvents = False
 
@@ -329,9 +330,10 @@ Public Class ToursAdrs
                 Dim updateList = locationList.Where(Function(itm) itm.SortOrder >= targetItem.SortOrder).OrderBy(Function(itm) itm.SortOrder).ToList()
                 If updateList.Count > 0 Then
                     For Each itm In updateList
+                        Dim raiseChangeEventsItem = itm.RaiseChangeEvents
                         itm.RaiseChangeEvents = False
                         itm.SortOrder += 1
-                        itm.RaiseChangeEvents = True
+                        itm.RaiseChangeEvents = raiseChangeEventsItem
                     Next
                     sourceItem.SortOrder = sortOrder
                 Else
@@ -346,9 +348,10 @@ Public Class ToursAdrs
                                                     And itm.SortOrder < sourceItem.SortOrder)).OrderBy(Function(itm) itm.SortOrder).ToList()
                 If updateList.Count > 0 Then
                     For Each itm In updateList
+                        Dim raiseChangeEventsItem = itm.RaiseChangeEvents
                         itm.RaiseChangeEvents = False
                         itm.SortOrder += 1
-                        itm.RaiseChangeEvents = True
+                        itm.RaiseChangeEvents = raiseChangeEventsItem
                     Next
                     sourceItem.SortOrder = sortOrder + 1
                 End If
@@ -358,16 +361,17 @@ Public Class ToursAdrs
                                                     And itm.SortOrder <= targetItem.SortOrder)).OrderBy(Function(itm) itm.SortOrder).ToList()
                 If updateList.Count > 0 Then
                     For Each itm In updateList
+                        Dim raiseChangeEventsItem = itm.RaiseChangeEvents
                         itm.RaiseChangeEvents = False
                         itm.SortOrder -= 1
-                        itm.RaiseChangeEvents = True
+                        itm.RaiseChangeEvents = raiseChangeEventsItem
                     Next
                     sourceItem.SortOrder = sortOrder
                 End If
             End If
 
             sourceItem.RaiseChangeEvents = raiseChangeEventsSource
-            targetItem.RaiseChangeEvents = raiseChangeEventsSource
+            targetItem.RaiseChangeEvents = raiseChangeEventsTarget
 
             ' The moved list is saved before the sort order check, and report numbering is rebuilt
             ' afterwards from the new order. When a collection site is the parent, the whole tour
@@ -464,6 +468,7 @@ Public Class ToursAdrs
                 ' Clearing the site key at a tour change forces a restart, even when the next tour
                 ' begins with the same site key.
                 currentCollectionKey = Guid.Empty
+                sortOrderCounter = 1
             End If
             If currentCollectionKey <> itm.CollectionSiteKey Then
                 currentCollectionKey = itm.CollectionSiteKey

@@ -178,6 +178,15 @@ Public Class ApiContainersCleaningTests
     End Sub
 
     <Fact>
+    Public Sub LoadLocations_OfACollectionSite_KnowTheSite_AndANewOneIsLinkedToIt()
+        Dim site = NewStop(NewTour("C1"), NewAddress("2500", "Seevorstadt"))
+        Dim loads = site.LoadLocations
+        Assert.Equal("Seevorstadt", loads.Street)
+        Dim load As ToursAdr = loads.AddNew()
+        Assert.Equal(site.Key, load.CollectionSiteKey)
+    End Sub
+
+    <Fact>
     Public Sub Mirror_IsTheContainerOnAnotherTour_AndFollowsIt()
         Dim adr = NewAddress("1000", "Rue du Lac")
         Dim master = NewContainer(NewStop(NewTour("M1"), adr), "M-9")
