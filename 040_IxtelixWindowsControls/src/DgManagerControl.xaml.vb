@@ -105,11 +105,11 @@ Partial Public Class DgManagerControl
                 If Not e.TargetItem Is Nothing Then
                     Dim targetDgColSetting As DgColSetting = TryCast(e.TargetItem.Item, DgColSetting)
                     If Not targetDgColSetting Is Nothing Then
-                        ' Move reorders the collection, so the selected index is saved first and
+                        ' Move reorders the collection, so the selected item is saved first and
                         ' put back afterwards.
-                        Dim index As Integer = DGColMngr.SelectedIndex
+                        Dim selectedItem As Object = DGColMngr.SelectedItem
                         DirectCast(Me.DataContext, DgSetting).Columns.Move(sourceDgColSetting, targetDgColSetting)
-                        DGColMngr.SelectedIndex = index
+                        DGColMngr.SelectedItem = selectedItem
 
                         If DGColMngr.SelectedItems.Count > 0 Then
                             ' Column 2 is the third, read-only Title column. Focusing it keeps the
@@ -275,12 +275,13 @@ Partial Public Class DgManagerControl
                     ' The click has already checked chkUser. This restores the previous radio
                     ' selection.
                     chkGlobal.IsChecked = True
+                    Exit Sub
             End Select
         Else
              Me.ChangeUserToGlobal()
         End If
 
-        ' This still runs when the prompt was cancelled. Reset stays disabled until chkUser is
+        ' This is skipped when the prompt was cancelled. Reset stays disabled until chkUser is
         ' clicked, and chkGlobal disables it again.
         BtnReset.IsEnabled = True
     End Sub
@@ -305,6 +306,7 @@ Partial Public Class DgManagerControl
                     ChangeGlobalToUser()
                 Case MessageBoxResult.Cancel
                     chkUser.IsChecked = True
+                    Exit Sub
             End Select
         Else
             ChangeGlobalToUser()
@@ -333,14 +335,15 @@ Partial Public Class DgManagerControl
     End Sub
 
     Private Sub ViewDefaultMenuItem_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        Dim previousContext As Object = Me.DataContext
         If DgManager.Current.ViewDefault Then
             ' Calling a click handler directly does not change IsChecked, so the radio is set
-            ' explicitly afterwards.
+            ' explicitly afterwards when the context was switched.
             ChkGlobal_Click(sender, e)
-            chkGlobal.IsChecked = True
+            If Not Object.Equals(Me.DataContext, previousContext) Then chkGlobal.IsChecked = True
         Else
             ChkUser_Click(sender, e)
-            chkUser.IsChecked = True
+            If Not Object.Equals(Me.DataContext, previousContext) Then chkUser.IsChecked = True
         End If
     End Sub
 
