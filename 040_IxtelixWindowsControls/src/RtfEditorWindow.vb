@@ -118,8 +118,10 @@ Partial Public Class RtfEditorWindow
 
                     ' The combo box lists point sizes, but FontSizeProperty takes pixels, so the
                     ' value is converted first.
-                    Dim value As Double = CDbl(rtbToolbar.fontSizeRtf.SelectedValue)
-                    ApplyOnSelection(TextElement.FontSizeProperty, HelpFunc.PointToPixel(value, Me))
+                    If rtbToolbar.fontSizeRtf.SelectedValue IsNot Nothing Then
+                        Dim value As Double = CDbl(rtbToolbar.fontSizeRtf.SelectedValue)
+                        ApplyOnSelection(TextElement.FontSizeProperty, HelpFunc.PointToPixel(value, Me))
+                    End If
 
             End Select
         End If
