@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports System.Windows.Markup
 Imports System.Windows.Documents
 Imports System.Windows.Media
@@ -10,7 +11,11 @@ Imports Ixtelix.Windows.Tools
 Partial Public Class RtfToolbarEditor
     Inherits UserControl
 
+    Private sizesLoaded As Boolean
+
     Private Sub RtbToolbarEditor_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        If Me.sizesLoaded Then Exit Sub
+        Me.sizesLoaded = True
 
         ' The list holds whole point sizes from 6 to 72, which is 67 entries.
         Dim i As Double = 1
@@ -56,7 +61,7 @@ Partial Public Class RtfToolbarEditor
     End Sub
 
     Private Sub SetTextDecoration(ByVal decoration As TextDecorationCollection)
-        Me.underline.IsChecked = decoration.Equals(TextDecorations.Underline)
+        Me.underline.IsChecked = decoration.Any(Function(d) d.Location = TextDecorationLocation.Underline)
 
     End Sub
 
