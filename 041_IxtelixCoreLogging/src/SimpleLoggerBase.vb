@@ -805,9 +805,7 @@ Public MustInherit Class SimpleLoggerBase
 
     ' The number is read after the increment, so the first entry after construction or DeleteLog
     ' gets 1.
-    Interlocked.Increment(Me.logCount)
-
-    logEntry.SetNumber(logCount)
+    logEntry.SetNumber(Interlocked.Increment(Me.logCount))
 
     ' Only entries logged while caching is on can appear in a later summary. Turning it on
     ' afterwards does not recover earlier entries.
@@ -928,6 +926,9 @@ Public MustInherit Class SimpleLoggerBase
   Protected Overridable Sub WriteEntryToLog(logEntry As LogEntry)
     ' Runs on a pool thread from SaveLog. An override must not block on writeFinishedEvent,
     ' because that event is set only after this call returns.
+    If String.IsNullOrWhiteSpace(Me.FullPath) Then
+      Return
+    End If
     Me.WriteLine(logEntry.GetFormattedText(False), Me.FullPath, True)
   End Sub
 
@@ -977,7 +978,12 @@ Public MustInherit Class SimpleLoggerBase
     End If
 
     ' warten bis alle Threads fertig sind
-    Me.WaitUntilFileIsWritten()
+    Try
+      Me.WaitUntilFileIsWritten()
+    Catch
+      Interlocked.Exchange(Me.writeSmryInProgress, 0)
+      Throw
+    End Try
 
     Try
 
@@ -1002,6 +1008,11 @@ Public MustInherit Class SimpleLoggerBase
       End If
 
 
+      Dim cachedEntries As List(Of LogEntry)
+      SyncLock Me.syncObject
+        cachedEntries = Me._logEntriesCache.ToList()
+      End SyncLock
+
       ' Zusammenfassungs-Inhalt erstellen
       Using smryWriter = New StreamWriter(Me.FullPathSummary, True, Encoding.UTF8)
 
@@ -1009,37 +1020,37 @@ Public MustInherit Class SimpleLoggerBase
 
         ' Fatal-Level?
         If smryLogLevel.HasFlag(LogLevel.FATAL) Then
-          Dim smryFatalList = Me.LogEntriesCache.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.FATAL)).ToList
+          Dim smryFatalList = cachedEntries.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.FATAL)).ToList
           Me.WriteSummary(smryWriter, LogLevel.FATAL, smryFatalList)
         End If
 
         ' Error-Level?
         If smryLogLevel.HasFlag(LogLevel.ERROR) Then
-          Dim smryErrorList = Me.LogEntriesCache.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.ERROR)).ToList
+          Dim smryErrorList = cachedEntries.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.ERROR)).ToList
           Me.WriteSummary(smryWriter, LogLevel.ERROR, smryErrorList)
         End If
 
         ' Warnings-Level?
         If smryLogLevel.HasFlag(LogLevel.WARNING) Then
-          Dim smryWarningList = Me.LogEntriesCache.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.WARNING)).ToList
+          Dim smryWarningList = cachedEntries.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.WARNING)).ToList
           Me.WriteSummary(smryWriter, LogLevel.WARNING, smryWarningList)
         End If
 
         ' Information-Level?
         If smryLogLevel.HasFlag(LogLevel.INFO) Then
-          Dim smryInfomationList = Me.LogEntriesCache.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.INFO)).ToList
+          Dim smryInfomationList = cachedEntries.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.INFO)).ToList
           Me.WriteSummary(smryWriter, LogLevel.INFO, smryInfomationList)
         End If
 
         ' Debug-Level?
         If smryLogLevel.HasFlag(LogLevel.DEBUG) Then
-          Dim smryDebugList = Me.LogEntriesCache.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.DEBUG)).ToList
+          Dim smryDebugList = cachedEntries.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.DEBUG)).ToList
           Me.WriteSummary(smryWriter, LogLevel.DEBUG, smryDebugList)
         End If
 
         ' Trace-Level?
         If smryLogLevel.HasFlag(LogLevel.TRACE) Then
-          Dim smryTraceList = Me.LogEntriesCache.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.TRACE)).ToList
+          Dim smryTraceList = cachedEntries.Where(Function(itm) (itm IsNot Nothing) AndAlso (itm.LogLevel = LogLevel.TRACE)).ToList
           Me.WriteSummary(smryWriter, LogLevel.TRACE, smryTraceList)
         End If
 
@@ -1051,7 +1062,11 @@ Public MustInherit Class SimpleLoggerBase
 
     Finally
       Interlocked.Exchange(Me.writeSmryInProgress, 0)
-      Me.writeFinishedEvent.Set() ' weiteren Write-Vorgang starten
+      SyncLock Me.writeSyncObject
+        If Me.writeInProgress = 0 Then
+          Me.writeFinishedEvent.Set() ' weiteren Write-Vorgang starten
+        End If
+      End SyncLock
     End Try
 
   End Function
