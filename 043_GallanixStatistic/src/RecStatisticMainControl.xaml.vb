@@ -256,6 +256,7 @@ Public Class RecStatisticMainControl
             If (RecStatisticDevice.TwoStepScreen) Then
 
                 If Not SecondScreenTimer Is Nothing Then
+                    SecondScreenTimer.Stop()
                     SecondScreenTimer.Start()
                 End If
 
