@@ -968,14 +968,14 @@ Public Class SystemParameter
           ' IsPassword is already False here, so the Value setter stores the decrypted text
           ' without encrypting it again.
           If Not Me.IsPassword Then
-            DefaultValue = Decrypt(DefaultValue)
+            If DefaultValue IsNot Nothing Then DefaultValue = Decrypt(DefaultValue)
             If CurrentSysParamData IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(CurrentSysParamData.Value) Then
               Value = Decrypt(CurrentSysParamData.Value)
             End If
           Else
             ' IsPassword is True here, so the Value setter passes the already encrypted text
             ' through Encrypt once more. The marker check returns it unchanged.
-            DefaultValue = Encrypt(DefaultValue)
+            If DefaultValue IsNot Nothing Then DefaultValue = Encrypt(DefaultValue)
             If CurrentSysParamData IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(CurrentSysParamData.Value) Then
               Value = Encrypt(CurrentSysParamData.Value)
             End If
