@@ -90,7 +90,7 @@ Friend Module WindowExtensions
         Dim rc = mi.rcWork
         ' Win32 rectangles give edges while Rect wants width and height. Edges 0,0,1920,1040
         ' give a 1920 by 1040 Rect at 0,0.
-        Return New Rect(rc.Left, rc.Top, rc.Right - rc.Left, rc.Bottom - rc.Top)
+        Return Rect.Transform(New Rect(rc.Left, rc.Top, rc.Right - rc.Left, rc.Bottom - rc.Top), source.CompositionTarget.TransformFromDevice)
     End Function
 
 End Module
