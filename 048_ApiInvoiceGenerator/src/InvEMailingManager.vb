@@ -116,6 +116,7 @@ Public Class InvEMailingManager
         Dim count As Integer = 0
         Dim NbOfEmailSent As Integer = 0
         For Each docHdr As DocHdr In docHdrList
+            If (cts IsNot Nothing AndAlso cts.IsCancellationRequested) Then Exit For
             count += 1
             Report(value:=count, progressText:=CreateProgressText(docHdr.InvNbr, count, docHdrList.Count, False))
             ' A document without an address is skipped and only logged. The progress bar has
@@ -205,6 +206,7 @@ Public Class InvEMailingManager
             Else
                 Log.Warning($"Could Not Send An email to {docHdr.InvoiceMailAdress} with the invoice number : {docHdr.InvNbr}{vbCrLf}" & emailManager.ErrorMsg)
             End If
+            Message.Dispose()
         Next
         ' The result is True as soon as one mail went out, even if others failed or were skipped.
         ' Only when none was sent does ErrMsg take the email manager's last error.
