@@ -113,9 +113,10 @@ Public Class InvoiceRunInfo
                 TotAmountVat = _docHdrsList.Sum(Function(itm) (itm.VatTotal))
                 TotalAmount = _docHdrsList.Sum(Function(itm) (itm.AmountIncl))
 
-                ' Min and Max compare the numbers as strings, so "100" comes before "99".
-                Dim first As String = _docHdrsList.Min(Function(itm) (itm.GetNumber()))
-                Dim last As String = _docHdrsList.Max(Function(itm) (itm.GetNumber()))
+                ' Numbers are ordered by length first and then as strings, so "99" comes before "100".
+                Dim byNumber = _docHdrsList.Where(Function(itm) itm.GetNumber() IsNot Nothing).OrderBy(Function(itm) itm.GetNumber().Length).ThenBy(Function(itm) itm.GetNumber()).ToList()
+                Dim first As String = If(byNumber.Count > 0, byNumber(0).GetNumber(), Nothing)
+                Dim last As String = If(byNumber.Count > 0, byNumber(byNumber.Count - 1).GetNumber(), Nothing)
 
                 Dim invNbrRange As New System.Text.StringBuilder()
 
