@@ -324,9 +324,11 @@ Public Class DBVersion
 
     ' Search order is groups, then each table followed by its columns, then methods. Groups are
     ' searched across the whole definition.
-    For Each grp As Group In Groups
-      result.AddRange(grp.Search(searchText))
-    Next
+    If Groups IsNot Nothing Then
+      For Each grp As Group In Groups
+        result.AddRange(grp.Search(searchText))
+      Next
+    End If
     For Each tbl As Table In Tables
       result.AddRange(tbl.Search(searchText))
       For Each col As Column In tbl.Columns
@@ -360,6 +362,7 @@ Public Class DBVersion
       loadingView = True
     End If
 
+    Try
     If IsView Then
       Throw New InvalidOperationException("Von einer Ansicht kann keine Ansicht aufgerufen werden!")
     End If
@@ -378,6 +381,7 @@ Public Class DBVersion
     DBDefinitionFile.NoRunChangedEvent = True
     DBVersions.DisableStrongVersionCheck = True
     EditableObjectExtended.NoRaiseAcceptChangesCommitted = True
+    Try
     ' The copy is made through an XML round trip, so only serialized members (Number, EditedBy,
     ' Modified, Tables, Methods) carry over, and the view flag has to be set on the copy
     ' afterwards.
@@ -435,13 +439,16 @@ Public Class DBVersion
     viewVersion.AcceptChanges()
     DBDefinitionFile.AddSorting(viewVersion)
 
+    Finally
     DBDefinitionFile.NoRunChangedEvent = logSoll
     DBVersions.DisableStrongVersionCheck = noStrongVersionCheck
     EditableObjectExtended.NoRaiseAcceptChangesCommitted = noAcceptChangesEvent
-
-    loadingView = False
+    End Try
 
     Return viewVersion
+    Finally
+    loadingView = False
+    End Try
   End Function
 
   Protected Overrides Function Validating() As Boolean
@@ -552,7 +559,7 @@ Public Class DBVersion
 
   Public Shared Operator <>(ByVal objA As DBVersion, ByVal objB As DBVersion) As Boolean
     If objA Is Nothing Then
-      Return False
+      Return objB IsNot Nothing
     Else
       Return Not objA.Equals(objB)
     End If
