@@ -62,10 +62,11 @@ Public Class Drivers
   End Function
   'Workaround for SerializeItemCollection bug.
   Protected Overloads Overrides Sub InsertItem(ByVal index As Integer, ByVal item As Driver)
-    ' Writing "Workaround" and then "" leaves Notes = "" on every inserted driver, replacing any
-    ' Notes set before the insert. Order matters: reversed, "Workaround" would be kept.
+    ' Writing "Workaround" and then the previous Notes (or "" if none) keeps any Notes set
+    ' before the insert. Order matters: reversed, "Workaround" would be kept.
+    Dim oldNotes As String = item.Notes
     item.Notes = "Workaround"
-    item.Notes = ""
+    item.Notes = If(oldNotes, "")
     MyBase.InsertItem(index, item)
   End Sub
 
