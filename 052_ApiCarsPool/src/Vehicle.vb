@@ -914,8 +914,8 @@ Public Class Vehicle
 
   ''' <summary>
   ''' Each change to a key also raises a notice for its related-object property. A control bound
-  ''' to CarType, Driver, Status, Acc, CostCenter or ProfitCenter then re-reads it after the key
-  ''' is set. Only the six keys listed here get that extra notice. A new key and relation pair
+  ''' to CarType, Driver, DriverQuali, Status, Acc, CostCenter, ProfitCenter or RelatedAddress then
+  ''' re-reads it after the key is set. Only the eight keys listed here get that extra notice. A new key and relation pair
   ''' needs its own Case to behave the same way.
   ''' </summary>
   Protected Overrides Sub OnPropertyChanged(propertyName As String)
@@ -932,6 +932,10 @@ Public Class Vehicle
         MyBase.OnPropertyChanged("CarType")
       Case "DriverKey"
         MyBase.OnPropertyChanged("Driver")
+      Case "DriverQualiKey"
+        MyBase.OnPropertyChanged("DriverQuali")
+      Case "RelatedAddressKey"
+        MyBase.OnPropertyChanged("RelatedAddress")
     End Select
     ' The notice for the property itself is always raised, including for the keys handled above.
     ' For those keys the related-object notice goes out first and the key's own notice second.
