@@ -465,6 +465,7 @@ Public Class PriceList
     Get
       ' Returns the first address link whose PriceListKey equals this Key, or Nothing if none
       ' matches or the item is not an AdrToPriceList. Every read repeats the search.
+      If Manager Is Nothing OrElse Manager.Application Is Nothing Then Return Nothing
       Return TryCast(Manager.Application.AddressManager.AdrToPriceLists.FindItem("PriceListKey", Key), AdrToPriceList)
     End Get
   End Property
