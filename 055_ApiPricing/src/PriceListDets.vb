@@ -143,6 +143,8 @@ Public Class PriceListDets
       ' register this handler, but it then does nothing.
       If Not Me.PriceList Is Nothing Then
          For Each pld In Me
+            RemoveHandler pld.PriceList.PropertyChanged, AddressOf Me.PList_PropertyChanged
+            RemoveHandler pld.PriceList.PropertyChanged, AddressOf pld.PList_PropertyChanged
             AddHandler pld.PriceList.PropertyChanged, AddressOf Me.PList_PropertyChanged
             AddHandler pld.PriceList.PropertyChanged, AddressOf pld.PList_PropertyChanged
          Next
