@@ -265,9 +265,9 @@ End Sub
 Private Function GetNextFinYearNr() As Integer
   Dim maxFinYearNr As Integer = 0
   Dim listStr As String = ""
-  ' When this list's underlying rows are empty the result is 1, without looking at other
-  ' companies' years.
-  If MyBase.OriginalList.Count = 0 Then Return 1
+  ' When this list's underlying rows are empty and there is no manager, the result is 1, without
+  ' looking at other companies' years.
+  If MyBase.OriginalList.Count = 0 AndAlso Manager Is Nothing Then Return 1
   ' Iterates every company's fiscal years through the manager, so those lists are read to find
   ' the maximum.
   For Each comp As Company In Manager.Companies
