@@ -28,8 +28,8 @@ Public Module ProgressWindowHelper
         ' Runs before any show, so these settings are in place before the window can appear.
         configure?.Invoke(infoWin)
 
-        ' Set only inside actionShowWindow on the window's dispatcher. The Finally block reads
-        ' it to decide whether a close is needed.
+        ' Set only inside actionShowWindow on the window's dispatcher. A continuation set up in
+        ' the Finally block reads it after the show task has ended to decide whether a close is needed.
         Dim actionShowWindowShown = False
         Dim actionShowWindow As Action = Sub()
                                              If Not actionShowWindowShown Then
@@ -76,16 +76,19 @@ Public Module ProgressWindowHelper
                 cts.Cancel()
                 ' stop waiting for window creation
                 ' Close end wait for parent task
-                If actionShowWindowShown Then
-                    ' Closing is marshalled to the window's dispatcher and only happens when
-                    ' the window was shown.
-                    closeProgressWindowAsync = infoWin.Dispatcher.InvokeAsync(
-                        Sub()
-                            infoWin.AllowAndClose()
-                        End Sub).Task
-                Else
-                    closeProgressWindowAsync = Task.CompletedTask
-                End If
+                closeProgressWindowAsync = taskShowWindow.ContinueWith(
+                    Function(t As Task) As Task
+                        If actionShowWindowShown Then
+                            ' Closing is marshalled to the window's dispatcher and only happens when
+                            ' the window was shown.
+                            Return infoWin.Dispatcher.InvokeAsync(
+                                Sub()
+                                    infoWin.AllowAndClose()
+                                End Sub).Task
+                        Else
+                            Return Task.CompletedTask
+                        End If
+                    End Function, TaskScheduler.Default).Unwrap()
             End Try
 
             ' Wait for the show task so nothing from it is still pending when the method
