@@ -48,6 +48,11 @@ Public Class CopyPriceListDetsWindow
     Private Sub CopyPriceListDetsWindow_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         WinStateSaver.Current.SetWindowSizeAndPosition(Me)
     End Sub
+    Private Sub CopyPriceListDetsWindow_Closed(sender As Object, e As EventArgs) Handles Me.Closed
+        If PriceListViewModel IsNot Nothing Then
+            RemoveHandler PriceListViewModel.PropertyChanged, AddressOf PricelistVM_PropertyChanged
+        End If
+    End Sub
 #End Region
 
     Private Sub cmdCancel_Click(sender As Object, e As RoutedEventArgs) Handles cmdCancel.Click
@@ -60,6 +65,11 @@ Public Class CopyPriceListDetsWindow
         ' A context set again to the same instance is skipped, so the handler is not attached
         ' twice.
         If Not Object.Equals(e.OldValue, e.NewValue) Then
+
+            Dim oldViewModel As PriceListViewModel = TryCast(e.OldValue, PriceListViewModel)
+            If oldViewModel IsNot Nothing Then
+                RemoveHandler oldViewModel.PropertyChanged, AddressOf PricelistVM_PropertyChanged
+            End If
 
             If PriceListViewModel IsNot Nothing Then
 
