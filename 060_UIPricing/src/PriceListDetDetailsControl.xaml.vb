@@ -46,6 +46,11 @@ Public Class PriceListDetDetailsControl
 
       If Not Equals(e.OldValue, e.NewValue) Then
 
+         Dim priceListDetOld = TryCast(e.OldValue, PriceListDet)
+         If priceListDetOld IsNot Nothing Then
+            RemoveHandler priceListDetOld.PropertyChanged, AddressOf tmp_PropertyChanged
+         End If
+
          Dim priceListDetChanged = TryCast(Me.DataContext, PriceListDet)
          If priceListDetChanged IsNot Nothing Then
 
@@ -161,6 +166,8 @@ Public Class PriceListDetDetailsControl
                iscObjectItems.Visibility = Visibility.Collapsed
                iscWasteType.Visibility = Visibility.Collapsed
                iscParts.Visibility = Visibility.Collapsed
+               txtObjectType.Visibility = Visibility.Collapsed
+               iscObjectType.Visibility = Visibility.Collapsed
 
          End Select
       End If
