@@ -61,6 +61,8 @@ Public Class PriceListDetWithGridView
     ' https://learn.microsoft.com/en-us/dotnet/framework/wpf/data/how-to-bind-to-data-when-the-data-is-a-collection
     Private Sub PriceListDetWithGridControl_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
         If (Object.Equals(e.OldValue, e.NewValue) = False) Then
+            Dim oldCollection = TryCast(e.OldValue, PriceListDets)
+            If oldCollection IsNot Nothing Then RemoveHandler oldCollection.PropertyChanged, AddressOf tmp_PropertyChanged
             Dim collection = TryCast(DataContext, PriceListDets)
 
             If collection Is Nothing = False Then
