@@ -256,8 +256,8 @@ Public Class PriceListViewModel
             Dim priceListDet = PriceListDets(i)
             ' Row numbers in the messages are 1-based.
             Dim rowNum = i + 1
-            If priceListDet.PartKey = Guid.Empty AndAlso priceListDet.ObjectItemKey = Guid.Empty AndAlso
-               priceListDet.WasteTypeKey = Guid.Empty AndAlso priceListDet.ObjectTypeKey = Guid.Empty Then
+            If priceListDet.PartKey.GetValueOrDefault() = Guid.Empty AndAlso priceListDet.ObjectItemKey.GetValueOrDefault() = Guid.Empty AndAlso
+               priceListDet.WasteTypeKey.GetValueOrDefault() = Guid.Empty AndAlso priceListDet.ObjectTypeKey.GetValueOrDefault() = Guid.Empty Then
 
                 priceListDet.HasValidationError = True
                 validationMessages.Add($"Zeile {rowNum}: {PricingStrings.MsgEmptyPLType}")
@@ -456,12 +456,12 @@ Public Class PriceListViewModel
         If CurrentPriceList Is Nothing Then Return False
         ' Date.MinValue counts as an unset date. All missing fields are listed together in one
         ' message.
-        If Not (CurrentPriceList.PListName <> "" AndAlso Not CurrentPriceList.PListTypeKey = Guid.Empty AndAlso Not CurrentPriceList.ValidFrom = Date.MinValue AndAlso Not CurrentPriceList.ValidTo = Date.MinValue) Then
+        If Not (CurrentPriceList.PListName <> "" AndAlso Not CurrentPriceList.PListTypeKey = Guid.Empty AndAlso Not CurrentPriceList.ValidFrom.GetValueOrDefault() = Date.MinValue AndAlso Not CurrentPriceList.ValidTo.GetValueOrDefault() = Date.MinValue) Then
             Dim msgString As String = "Die folgenden Elemente sind erforderlich oder ungültig:" & Environment.NewLine
             If CurrentPriceList.PListName = "" Then msgString &= "- Listenname" & Environment.NewLine
             If CurrentPriceList.PListTypeKey = Guid.Empty Then msgString &= "- Listentyp" & Environment.NewLine
-            If CurrentPriceList.ValidFrom = Date.MinValue Then msgString &= "- Gültig vom" & Environment.NewLine
-            If CurrentPriceList.ValidTo = Date.MinValue Then msgString &= "- Gültig bis" & Environment.NewLine
+            If CurrentPriceList.ValidFrom.GetValueOrDefault() = Date.MinValue Then msgString &= "- Gültig vom" & Environment.NewLine
+            If CurrentPriceList.ValidTo.GetValueOrDefault() = Date.MinValue Then msgString &= "- Gültig bis" & Environment.NewLine
             System.Windows.MessageBox.Show(msgString, "Fehler Fehlende oder ungültige Informationen", MessageBoxButton.OK, MessageBoxImage.Information)
             Return False
         End If
