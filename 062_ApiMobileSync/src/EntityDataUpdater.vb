@@ -95,7 +95,7 @@ Public Class EntityDataUpdater(Of TSrc As {New, INotifyPropertyChanged, ICollect
     Public Function UpdateData() As Boolean
 
         ' Every exception, including those from the validators, is rethrown wrapped in an
-        ' InvalidOperationException. False is returned only when Validate returns False.
+        ' InvalidOperationException. False is returned only when Validate returns False or the save fails.
         Try
             ' Test uns Protokollierung
             DBLog.InfoFormat(MobileSyncStrings.LogCopyDataUpdateDataFromTo, Source.GetType.Name, Destination.GetType.Name)
@@ -177,12 +177,13 @@ Public Class EntityDataUpdater(Of TSrc As {New, INotifyPropertyChanged, ICollect
 
             ' Speichern der Daten
             DBLog.Info(MobileSyncStrings.LogCopyDataSaveData)
-            ' Save runs even when no row changed. A failed save is only logged, and the method
-            ' still returns True.
+            ' Save runs even when no row changed. A failed save is logged, and the method
+            ' returns False.
             If Destination.Save(False) Then
                 DBLog.Info(MobileSyncStrings.LogCopyDataSuccessfully)
             Else
-                DBLog.Info(MobileSyncStrings.LogCopyDataFailed)
+                DBLog.Error(MobileSyncStrings.LogCopyDataFailed)
+                Return False
             End If
             Return True
 
