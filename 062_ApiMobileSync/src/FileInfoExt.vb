@@ -185,14 +185,14 @@ Public Class DirectoryInfoExt
         'формируем путь в темп
         Dim destinationFilePath = srcFilePath.Replace(MobileMonitorManager.RootDirPath, MobileMonitorManager.GetRootTemp())
 
+        If String.Equals(srcFilePath, destinationFilePath) Then
+            Return True
+        End If
+
         ' File.Copy without overwrite throws if the target exists, so the old copy is deleted
         ' first.
         If File.Exists(destinationFilePath) Then
             File.Delete(destinationFilePath)
-        End If
-
-        If String.Equals(srcFilePath, destinationFilePath) Then
-            Return True
         End If
 
         File.Copy(srcFilePath, destinationFilePath)
@@ -218,12 +218,12 @@ Public Class DirectoryInfoExt
         'формируем путь в темп
         Dim destinationFilePath = srcFilePath.Replace(MobileMonitorManager.GetRootTemp(), MobileMonitorManager.RootDirPath)
 
-        If File.Exists(destinationFilePath) Then
-            File.Delete(destinationFilePath)
-        End If
-
         If String.Equals(srcFilePath, destinationFilePath) Then
             Return True
+        End If
+
+        If File.Exists(destinationFilePath) Then
+            File.Delete(destinationFilePath)
         End If
 
         File.Copy(srcFilePath, destinationFilePath)
