@@ -112,6 +112,7 @@ Public Class MobileDbImport
     End If
     Dim erg = 0
     Dim userStop As Boolean = False
+    Try
     Using dbMan = SqLiteDbManager.CreateInstance
       dbMan.SqLiteDbPath = DbFilePath
       With dbMan.SQLiteDB
@@ -374,7 +375,9 @@ Public Class MobileDbImport
         End Try
       End With
     End Using
-    SqLiteDbManager.DestroyInstance()
+    Finally
+      SqLiteDbManager.DestroyInstance()
+    End Try
     ' Forces collection and finalization so objects left over from the tablet database are
     ' released before returning.
     GC.Collect()
