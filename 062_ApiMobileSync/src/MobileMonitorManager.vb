@@ -642,7 +642,7 @@ Public Class MobileMonitorManager
     End Function
 
     ''' <summary>
-    ''' The archive record is saved before the file bytes are written, so it exists even when this
+    ''' The archive record is saved before the file bytes are written and removed again when this
     ''' returns False. Only an IOException gets one retry after a further 100 ms; any other failure
     ''' returns False at once. Callers treat False as keeping the local file. The device must not be
     ''' Nothing, because device.Key is read without a check.
@@ -680,10 +680,14 @@ Public Class MobileMonitorManager
                 deviceDatas.FileDataWrite(File.ReadAllBytes(selectedFile.FileInfo.FullName))
             Catch ex2 As Exception
                 ' If retry fails, don't delete the file
+                deviceDatas.Delete()
+                TechDataMngr.DeviceDatas.Save()
                 Return False
             End Try
         Catch ex As Exception
             ' Don't delete if write failed
+            deviceDatas.Delete()
+            TechDataMngr.DeviceDatas.Save()
             Return False
         End Try
 
@@ -979,7 +983,14 @@ Public Class MobileMonitorManager
                 Await Task.Delay(1000)
                 selFile.Status = FileStatus.Сompleted
 
-                If DeleteFile(selFile, True) Then
+                Dim deleted As Boolean
+                Try
+                    deleted = DeleteFile(selFile, True)
+                Catch ex As Exception
+                    deleted = False
+                End Try
+
+                If deleted Then
                     Report(MobileStep.Step3, ProgressImage.Done, String.Format(MobileSyncStrings.MsgFileDeleted, selFile), "", dir.DeviceName)
                 Else
                     dir.CopyFileFromTemp(selFile.FileInfo.FullName)
