@@ -319,7 +319,7 @@ Friend Module Extensions
 
         If docHdr.InvAdd Is Nothing Then
             If docHdr.DocParam IsNot Nothing Then
-                If docHdr.DocParam.DefAddIncome IsNot Nothing Then
+                If docHdr.DocParam.DefAddDeducCostC IsNot Nothing Then
                     acc = TryCast(docHdr.DocParam.DefAddDeducCostC, Api.Financial.Account)
                 End If
             End If

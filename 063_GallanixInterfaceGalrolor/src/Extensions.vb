@@ -194,7 +194,7 @@ Friend Module Extensions
 
         ' When InvAdd is set this returns empty, and the credit line then falls back to the cost
         ' centre passed by the caller.
-        If docHdr.InvAdd Is Nothing AndAlso docHdr.DocParam IsNot Nothing AndAlso docHdr.DocParam.DefAddIncome IsNot Nothing Then
+        If docHdr.InvAdd Is Nothing AndAlso docHdr.DocParam IsNot Nothing AndAlso docHdr.DocParam.DefAddDeducCostC IsNot Nothing Then
             tmpAcc = TryCast(docHdr.DocParam.DefAddDeducCostC, Account)
         End If
 
@@ -286,7 +286,8 @@ Friend Module Extensions
 
     Friend Function CreateHeaderLine() As String
         ' Date and time come from the local clock of the machine that creates the file.
-        Return String.Join("|", New String() {"0", Date.Now.ToString("dd.MM.yy"), Date.Now.ToString("HHmm"), Environment.UserName})
+        Dim stamp As Date = Date.Now
+        Return String.Join("|", New String() {"0", stamp.ToString("dd.MM.yy"), stamp.ToString("HHmm"), Environment.UserName})
     End Function
 
     Friend Function ToNspAddressLine(adr As Address, useStreet As Boolean) As String
