@@ -227,6 +227,9 @@ Public Class CboItems
         If _bindingList IsNot Nothing Then
             Dim dependItems As CboItems = Nothing
             Dim cboItmm As IComboBoxSource
+            For Each oldItem As CboItem In Me
+                If oldItem.SubList IsNot Nothing Then oldItem.SubList._bindingChangeSource = Nothing
+            Next
             Me.Clear()
             If emptyText IsNot Nothing AndAlso Not String.IsNullOrEmpty(emptyText) Then
                 If _dependList IsNot Nothing Then
@@ -325,7 +328,7 @@ Public Class CboItems(Of T)
     Private Sub _list_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _list.CollectionChanged
         If CboItems.noRaiseEvents Then Exit Sub
         Select Case e.Action
-            Case Specialized.NotifyCollectionChangedAction.Add, Specialized.NotifyCollectionChangedAction.Remove, Specialized.NotifyCollectionChangedAction.Reset
+            Case Specialized.NotifyCollectionChangedAction.Add, Specialized.NotifyCollectionChangedAction.Remove, Specialized.NotifyCollectionChangedAction.Reset, Specialized.NotifyCollectionChangedAction.Replace, Specialized.NotifyCollectionChangedAction.Move
                 FillList()
         End Select
     End Sub
