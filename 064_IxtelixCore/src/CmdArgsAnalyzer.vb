@@ -49,6 +49,7 @@ Public Class CmdArgsAnalyzer
         ' the first.
         ArgValues.Clear()
         invalidArgList.Clear()
+        _InvalidArgs = Nothing
 
         If args IsNot Nothing AndAlso args.Count <> 0 Then
             Dim iNoKeyWordCtr As Integer
@@ -65,15 +66,15 @@ Public Class CmdArgsAnalyzer
                         ' keyword arguments do not advance the counter.
                         ArgValues.Add(strKeyWord & iNoKeyWordCtr.ToString, strArgValue)
                     Else
-                        ' The key keeps the spelling from the command line. Dictionary.Add throws
-                        ' when the same spelling appears twice, while "-X" and "-x" are both
+                        ' The key keeps the spelling from the command line. A repeated spelling
+                        ' replaces the earlier value, while "-X" and "-x" are both
                         ' stored and case-insensitive lookups match only one of them.
-                        ArgValues.Add(strKeyWord, strArgValue)
+                        ArgValues(strKeyWord) = strArgValue
                     End If
                 End If
             Next
             ' Only reassigned when at least one argument was passed; with Nothing or an empty
-            ' array the previous value remains.
+            ' array it stays Nothing.
             _InvalidArgs = invalidArgList.ToArray
         End If
     End Sub

@@ -25,6 +25,20 @@ Public Class IxtelixCoreTests
         Assert.Equal({"bogus"}, analyzer.InvalidArgs)
     End Sub
 
+    ''' <summary>
+    ''' A switch given twice keeps the later value, and a second analysis without arguments keeps
+    ''' no invalid arguments of the first.
+    ''' </summary>
+    <Fact>
+    Public Sub CmdArgsAnalyzer_TakesARepeatedSwitchAndForgetsTheLastRunsInvalidArgs()
+        Dim analyzer As New CmdArgsAnalyzer("mode")
+        analyzer.AnalyzeArgs({"-mode:a", "-mode:b", "-bogus"})
+        Assert.Equal("b", analyzer.ArgValues("mode"))
+        Assert.True(analyzer.HasInvalidArgs)
+        analyzer.AnalyzeArgs({})
+        Assert.False(analyzer.HasInvalidArgs)
+    End Sub
+
     <Fact>
     Public Sub SRDescription_ReadsTheTextFromTheResourceClassOfTheGivenType()
         ' A designer class (Friend, Shared ResourceManager) as the enum descriptions of 035 use it.
