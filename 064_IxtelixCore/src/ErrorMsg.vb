@@ -14,7 +14,6 @@ Public Class ErrorMsg
     <NonSerialized()>
     Private ReadOnly _propertyDescriptor As PropertyDescriptor
 
-    <NonSerialized()>
     Private ReadOnly _errMsg As String
 
     ''' <summary>
