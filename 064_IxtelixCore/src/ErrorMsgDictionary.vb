@@ -1,4 +1,5 @@
 Imports System.Text
+Imports System.Runtime.Serialization
 
 <Serializable()>
 Public Class ErrorMsgDictionary
@@ -6,6 +7,10 @@ Public Class ErrorMsgDictionary
 
     Public Sub New()
         MyBase.New()
+    End Sub
+
+    Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+        MyBase.New(info, context)
     End Sub
 
     ''' <summary>
