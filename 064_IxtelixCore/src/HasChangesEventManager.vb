@@ -33,7 +33,8 @@ Public NotInheritable Class HasChangesEventManager
         End If
         ' The first registration for a source creates its entry, which subscribes to the source
         ' once. Registering the same handler twice stores it twice, so it is called twice.
-        Sources.GetValue(source, Function(currentSource) New SourceEntry(currentSource)).Add(handler)
+        Do
+        Loop Until Sources.GetValue(source, Function(currentSource) New SourceEntry(currentSource)).Add(handler)
     End Sub
 
 
@@ -47,11 +48,9 @@ Public NotInheritable Class HasChangesEventManager
 
         Dim entry As SourceEntry = Nothing
         If Sources.TryGetValue(source, entry) Then
-            ' Dropping the emptied entry lets a later AddHandler create a new one that subscribes
+            ' The emptied entry drops itself, so a later AddHandler creates a new one that subscribes
             ' again.
-            If entry.Remove(source, handler) Then
-                Sources.Remove(source)
-            End If
+            entry.Remove(source, handler)
         End If
     End Sub
 
@@ -74,18 +73,26 @@ Public NotInheritable Class HasChangesEventManager
 
         Private ReadOnly _handlers As New List(Of WeakHandler)()
         Private ReadOnly _syncRoot As Object = New Object()
+        Private _detached As Boolean
 
 
-        Public Sub Add(ByVal handler As EventHandler(Of HasChangesEventArgs))
+        Public Function Add(ByVal handler As EventHandler(Of HasChangesEventArgs)) As Boolean
             SyncLock _syncRoot
+                If _detached Then
+                    Return False
+                End If
                 _handlers.Add(New WeakHandler(handler))
             End SyncLock
-        End Sub
+            Return True
+        End Function
 
 
         Public Function Remove(ByVal source As INotifyHasChanges, ByVal handler As EventHandler(Of HasChangesEventArgs)) _
             As Boolean
             SyncLock _syncRoot
+                If _detached Then
+                    Return False
+                End If
                 ' Runs backwards so RemoveAt does not shift indices still to be visited. Dead
                 ' handlers are pruned on the way.
                 For index As Integer = _handlers.Count - 1 To 0 Step -1
@@ -102,10 +109,11 @@ Public NotInheritable Class HasChangesEventManager
                         shouldRemove = True
                     End If
                 Next index
-                ' An empty entry unsubscribes and returns True, so the caller drops it from the
-                ' table.
+                ' An empty entry unsubscribes, drops itself from the table and returns True.
                 If _handlers.Count = 0 Then
                     RemoveHandler source.HasChangesChanged, AddressOf OnHasChangesChanged
+                    _detached = True
+                    Sources.Remove(source)
                     Return True
                 End If
             End SyncLock
@@ -130,9 +138,10 @@ Public NotInheritable Class HasChangesEventManager
                 _handlers.RemoveAll(Function(ByVal handler As WeakHandler) Not handler.IsAlive)
 
                 ' Once no live handler is left, the source is detached and forgotten.
-                If _handlers.Count = 0 AndAlso TypeOf sender Is INotifyHasChanges Then
+                If _handlers.Count = 0 AndAlso Not _detached AndAlso TypeOf sender Is INotifyHasChanges Then
                     Dim src As INotifyHasChanges = DirectCast(sender, INotifyHasChanges)
                     RemoveHandler src.HasChangesChanged, AddressOf OnHasChangesChanged
+                    _detached = True
                     Sources.Remove(src)
                 End If
 
