@@ -33,6 +33,7 @@ Public Module ObjectComparer
         For Each prop As PropertyInfo In props
             'nur Instanzeigenschaften, die lesbar sind
             If Not prop.CanRead Then Continue For
+            If prop.GetIndexParameters().Length > 0 Then Continue For
             If prop.GetCustomAttributes(GetType(IgnoreComparisonAttribute), False).Any Then Continue For
             Dim value1 = prop.GetValue(obj1)
             Dim value2 = prop.GetValue(obj2)

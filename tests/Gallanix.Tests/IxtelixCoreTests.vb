@@ -39,6 +39,21 @@ Public Class IxtelixCoreTests
         Assert.False(analyzer.HasInvalidArgs)
     End Sub
 
+    Private Class Row
+        Public Property Name As String
+        Default Public ReadOnly Property Cell(index As Integer) As String
+            Get
+                Return Name & index
+            End Get
+        End Property
+    End Class
+
+    <Fact>
+    Public Sub ObjectComparer_ComparesObjectsWithAnIndexer()
+        Dim diffs = ObjectComparer.GetDifferences(New Row With {.Name = "a"}, New Row With {.Name = "b"})
+        Assert.Equal("Name", Assert.Single(diffs).PropertyName)
+    End Sub
+
     <Fact>
     Public Sub SRDescription_ReadsTheTextFromTheResourceClassOfTheGivenType()
         ' A designer class (Friend, Shared ResourceManager) as the enum descriptions of 035 use it.
