@@ -28,7 +28,8 @@ Public Module Resolver
 
         For Each k In referredAssemblies
             If GetAssemblyFileName(k.FullName) = GetAssemblyFileName(args.Name) Then
-                resultAssembly = System.Reflection.Assembly.LoadFrom(Path.Combine(assemblyDir, GetAssemblyFileName(args.Name)))
+                Dim refPath As String = Path.Combine(assemblyDir, GetAssemblyFileName(args.Name))
+                If File.Exists(refPath) Then resultAssembly = System.Reflection.Assembly.LoadFrom(refPath)
                 Exit For
             End If
         Next
