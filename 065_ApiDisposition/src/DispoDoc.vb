@@ -82,12 +82,12 @@ Public Class DispoDoc
         ' The shift runs only when the row has changes, so values loaded from the database are not
         ' shifted.
         If propertyName = "WhichTimeFrom" AndAlso HasChanges Then
-          If WhichTimeTo.GetValueOrDefault.TimeOfDay = TimeSpan.Zero Then
-            WhichTimeTo.GetValueOrDefault.TimeOfDay.Add(TimeSpan.FromHours(1.0))
-          End If
           ' This is the old distance from start to end, measured by time of day only. For example,
           ' from 08:00 to 10:00 gives 2 h. Moving the start to 09:00 then sets the end to 11:00.
           Dim tsd = WhichTimeTo.GetValueOrDefault.TimeOfDay - _previousWhichTimeFrom.TimeOfDay
+          If WhichTimeTo.GetValueOrDefault.TimeOfDay = TimeSpan.Zero Then
+            tsd = TimeSpan.FromHours(1.0)
+          End If
           ' If WhichTimeFrom is Nothing, the sum is Nothing and the end time is cleared. This step
           ' never changes WhichDateTo.
           WhichTimeTo = WhichTimeFrom + tsd

@@ -86,6 +86,20 @@ Public Class ApiDispositionTests
     End Sub
 
     ''' <summary>
+    ''' An entry without an end time (00:00) ends one hour after its start once the start moves.
+    ''' </summary>
+    <Fact>
+    Public Sub SchedulerItems_MovingTheStartOfAnEntryWithoutEnd_EndsOneHourLater()
+        Dim dm As New DispositionManager(Nothing)
+        Dim order As DispoDoc = dm.DispoDocs.AddNew()
+        order.WhichTimeFrom = New Date(2026, 3, 3, 8, 0, 0)
+        order.WhichTimeTo = Nothing
+        order.WhichTimeFrom = New Date(2026, 3, 3, 9, 0, 0)
+        Assert.Equal(New Date?(New Date(2026, 3, 3, 10, 0, 0)), order.WhichTimeTo)
+
+    End Sub
+
+    ''' <summary>
     ''' A to-do without text is refused; saved with its text and times, it reads back with them,
     ''' not with the values its constructor sets (Todo.New: empty text, today).
     ''' </summary>
