@@ -95,7 +95,7 @@ Public Class DispoShort
                 ' PlaceTimeFrom outside that state leave PlaceTimeTo untouched.
                 If propertyName = NameOf(PlaceTimeFrom) AndAlso Me.HasChanges Then
                     If Me.PlaceTimeTo.GetValueOrDefault().TimeOfDay = TimeSpan.Zero Then
-                        Me.PlaceTimeTo.GetValueOrDefault.TimeOfDay.Add(TimeSpan.FromHours(1))
+                        Me.PlaceTimeTo = _previousPlaceTimeFrom.Add(TimeSpan.FromHours(1))
                     End If
                     ' The end time is moved so that the span between start and end stays the same.
                     ' It adds the old span (old PlaceTimeTo minus the start time captured before

@@ -97,6 +97,12 @@ Public Class ApiDispositionTests
         order.WhichTimeFrom = New Date(2026, 3, 3, 9, 0, 0)
         Assert.Equal(New Date?(New Date(2026, 3, 3, 10, 0, 0)), order.WhichTimeTo)
 
+        Dim shortDispo As DispoShort = dm.DispoShorts.AddNew()
+        shortDispo.PlaceTimeFrom = New Date(2026, 3, 3, 8, 0, 0)
+        shortDispo.PlaceTimeTo = Nothing
+        shortDispo.PlaceTimeFrom = New Date(2026, 3, 3, 9, 0, 0)
+        Assert.Equal(New Date?(New Date(2026, 3, 3, 10, 0, 0)), shortDispo.PlaceTimeTo)
+
     End Sub
 
     ''' <summary>
