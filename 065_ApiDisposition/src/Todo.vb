@@ -317,11 +317,11 @@ Public Class Todo
         MyBase.New()
         ' Starts with empty text, which Validating rejects until real text is entered.
         TodoText = String.Empty
-        ' New entries start today at the current time rounded to ten minutes and last one
+        ' New entries start at the current time rounded to ten minutes and last one
         ' hour.
-        ValidFrom = New Date?(Date.Today)
         ValidFromTime = New Date?(RoundToNearestTime(DateTime.Now))
-        ValidTo = New Date?(Date.Today)
+        ValidFrom = New Date?(ValidFromTime.GetValueOrDefault.Date)
+        ValidTo = New Date?(ValidFromTime.GetValueOrDefault.Date)
         ' From 23:00 on, adding one hour would run into the next day while ValidTo stays
         ' today. So the end is capped at 23:59 of the same day. Example: 23:20 ends at 23:59.
         If (ValidFromTime.GetValueOrDefault.TimeOfDay.Hours = 23) Then
@@ -368,7 +368,7 @@ Public Class Todo
     Public ReadOnly Property TodoColorPreviewBrush As System.Windows.Media.SolidColorBrush
         Get
             ' An empty type key shows a transparent brush.
-            If Equals(TodoTypeKey, Guid.Empty) Then
+            If TodoTypeKey.GetValueOrDefault = Guid.Empty Then
                 Return New System.Windows.Media.SolidColorBrush(System.Windows.Media.Colors.Transparent)
             End If
             Return TodoType.TodoColorPreviewBrush
@@ -402,7 +402,7 @@ Public Class Todo
 
                 If (propertyName = NameOf(ValidFromTime)) AndAlso HasChanges Then
                     If ValidToTime.GetValueOrDefault.TimeOfDay = TimeSpan.Zero Then
-                        ValidToTime?.TimeOfDay.Add(TimeSpan.FromHours(1))
+                        ValidToTime = _previousValidFromTime.Add(TimeSpan.FromHours(1))
                     End If
 
                     ' Moves the end time by as much as the start time moved, keeping the

@@ -103,6 +103,11 @@ Public Class ApiDispositionTests
         shortDispo.PlaceTimeFrom = New Date(2026, 3, 3, 9, 0, 0)
         Assert.Equal(New Date?(New Date(2026, 3, 3, 10, 0, 0)), shortDispo.PlaceTimeTo)
 
+        Dim todo As Todo = dm.Todos.AddNew()
+        todo.ValidFromTime = New Date(2026, 3, 3, 8, 0, 0)
+        todo.ValidToTime = Nothing
+        todo.ValidFromTime = New Date(2026, 3, 3, 9, 0, 0)
+        Assert.Equal(New Date?(New Date(2026, 3, 3, 10, 0, 0)), todo.ValidToTime)
     End Sub
 
     ''' <summary>
