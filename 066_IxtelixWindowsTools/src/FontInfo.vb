@@ -71,9 +71,10 @@ Public Class FontInfo
             If Not Object.Equals(Me._brushColor, value) Then
                 Me._brushColor = value
                 If Me._brushColor IsNot Nothing Then
-                    ' Freezing makes the brush immutable and usable across threads. It freezes the
-                    ' caller's own instance, which can no longer be changed afterwards.
-                    Me._brushColor.Freeze()
+                    ' Freezing makes the brush immutable and usable across threads. An unfrozen
+                    ' brush is copied first, so the caller's own instance stays changeable.
+                    If Not Me._brushColor.IsFrozen Then Me._brushColor = Me._brushColor.CloneCurrentValue()
+                    If Me._brushColor.CanFreeze Then Me._brushColor.Freeze()
                 End If
                 ' The string field is written directly and never through BrushColorString, so the
                 ' two setters do not call each other. A conversion error leaves the string Nothing
@@ -368,10 +369,10 @@ Public Class FontInfo
     ''' <param name="control">Un'istanza di <see cref="Control"/></param>
     ''' <param name="font">Un'istanza di <see cref="FontInfo"/></param>
     Public Shared Sub ApplyFont(control As Controls.Control, font As FontInfo)
-        ' Every value is copied as stored, including a Nothing family or brush left by a failed
-        ' conversion.
-        control.FontFamily = font.Family
-        control.FontSize = font.Size
+        ' Every value is copied as stored, including a Nothing brush left by a failed
+        ' conversion; a Nothing family or a size not above zero leaves the control's own value.
+        If font.Family IsNot Nothing Then control.FontFamily = font.Family
+        If font.Size > 0 Then control.FontSize = font.Size
         control.FontStyle = font.Style
         control.FontStretch = font.Stretch
         control.FontWeight = font.Weight
@@ -383,10 +384,10 @@ Public Class FontInfo
     ''' </summary>
     ''' <param name="control">Un'istanza di <see cref="Control"/></param>
     Public Shared Function GetControlFont(control As Controls.Control) As FontInfo
-        ' Foreground must be a SolidColorBrush or Nothing; any other brush makes the cast throw
-        ' InvalidCastException. The BrushColor setter freezes the control's brush instance.
+        ' A Foreground that is not a SolidColorBrush gives a Nothing BrushColor. The BrushColor
+        ' setter freezes a copy, not the control's brush instance.
         Dim nFont As New FontInfo With {.Family = control.FontFamily, .Size = control.FontSize, .Style = control.FontStyle,
-                                        .Stretch = control.FontStretch, .Weight = control.FontWeight, .BrushColor = CType(control.Foreground, SolidColorBrush)}
+                                        .Stretch = control.FontStretch, .Weight = control.FontWeight, .BrushColor = TryCast(control.Foreground, SolidColorBrush)}
         Return nFont
     End Function
 
