@@ -81,8 +81,8 @@ Public NotInheritable Class WinStateSaver
         If win Is Nothing Then Return
 
         ' The screen check runs only after rendering, because the monitor setup may have changed
-        ' since the position was saved. It is skipped when both Width and Height are still NaN.
-        If Not (Double.IsNaN(win.Width) AndAlso Double.IsNaN(win.Height)) Then
+        ' since the position was saved. It is skipped when Width or Height is still NaN.
+        If Not (Double.IsNaN(win.Width) OrElse Double.IsNaN(win.Height)) Then
             win.IsWindowOnAnyScreen(CShort(win.Width), CShort(win.Height), True)
         End If
         ' The handler is removed after the first render, so the check runs only once per
@@ -323,8 +323,9 @@ Public NotInheritable Class WinStateSaver
     End Sub
 
     Public Sub Save()
-        ' The file is fully overwritten on every save. The field is used directly, so the settings
-        ' must have been loaded before this call.
+        ' The file is fully overwritten on every save. The field is used directly, so nothing is
+        ' written when the settings have not been loaded.
+        If _windowsSettings Is Nothing Then Return
         Using writer = XmlWriter.Create(fp, GetXmlWriterSettings())
             _windowsSettings.Version = CurVersion
 
