@@ -7,6 +7,7 @@ Imports Ixtelix.Core.Logging
 Friend NotInheritable Class DbExpImpLogging
 
     Private Shared _Log As DbExpImpLogger
+    Private Shared ReadOnly _LogLock As New Object()
 
     Private Sub New()
 
@@ -26,9 +27,11 @@ Friend NotInheritable Class DbExpImpLogging
     End Function
 
     Friend Shared Sub InitLog()
-        If _Log Is Nothing Then
-            _Log = New DbExpImpLogger()
-        End If
+        SyncLock _LogLock
+            If _Log Is Nothing Then
+                _Log = New DbExpImpLogger()
+            End If
+        End SyncLock
     End Sub
 
 End Class
