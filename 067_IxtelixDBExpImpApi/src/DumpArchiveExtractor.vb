@@ -50,7 +50,7 @@ Friend NotInheritable Class DumpArchiveExtractor
         ' Entries ending in "/" are directory records. Folders are created from file paths
         ' instead, so empty folders are not recreated.
         Dim fileEntries = archive.Entries _
-        .Where(Function(entry) Not entry.FullName.EndsWith("/", StringComparison.Ordinal)) _
+        .Where(Function(entry) Not entry.FullName.Replace("\"c, "/"c).EndsWith("/", StringComparison.Ordinal)) _
         .ToList()
 
         Dim total = fileEntries.Count

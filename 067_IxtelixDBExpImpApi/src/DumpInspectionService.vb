@@ -261,7 +261,7 @@ Public NotInheritable Class DumpInspectionService
                 Continue For
             End If
 
-            result.Add(New DumpInfoAdditionalContent(normalizedPath.TrimEnd("/"c), entry.FullName.EndsWith("/", StringComparison.Ordinal)))
+            result.Add(New DumpInfoAdditionalContent(normalizedPath.TrimEnd("/"c), normalizedPath.EndsWith("/", StringComparison.Ordinal)))
         Next
 
         Return result
