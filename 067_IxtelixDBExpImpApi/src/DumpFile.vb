@@ -86,7 +86,7 @@ Friend Class DumpFile
 			If inputStream Is Nothing Then Throw New ArgumentException(String.Format(GlobalStrings.ErrDumpFileNotFound, dumpFilePath))
 			Return inputStream
 		End If
-		Return New FileStream(dumpFilePath, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
+		Return New FileStream(dumpFilePath, FileMode.Open, FileAccess.Read, FileShare.None)
 	End Function
 	Friend Function OpenTableInfos() As Stream
 		If IsArchive AndAlso
@@ -99,7 +99,7 @@ Friend Class DumpFile
 		Return New FileStream(Path.Combine(Path.GetDirectoryName(dumpFilePath),
 		                                         "table_names.txt"),
 		                      FileMode.OpenOrCreate,
-		                      FileAccess.ReadWrite,
+		                      FileAccess.Read,
 		                      FileShare.None)
 	End Function
 	''' <summary>

@@ -95,8 +95,8 @@ Friend Class DumpReader
     End If
 
     _FilePath = filePath
-    dataDmpFile = New FileStream(Me.FilePath, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
     Me.LoadTableSelections(filePathTableInfos)
+    dataDmpFile = New FileStream(Me.FilePath, FileMode.Open, FileAccess.Read, FileShare.None)
     _Document = Me.ReadDocument()
     _Tables = Me.Document.Tables
     Me.ValidateBinaryDataReferences()
@@ -199,7 +199,7 @@ Friend Class DumpReader
     ' reader is usable, so two readers from one DumpReader cannot be used at the same time.
     dataDmpFile?.Dispose()
     dataDmpFile = If(Me.DumpFile Is Nothing, _
-                     New FileStream(Me.FilePath, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None), _
+                     New FileStream(Me.FilePath, FileMode.Open, FileAccess.Read, FileShare.None), _
                      Me.DumpFile.OpenDataDump())
     ' During the first pass no header has been parsed yet, so UTF-8 is used. Later passes use
     ' the encoding of the parsed header.
