@@ -9,7 +9,7 @@ Friend Class DumpRowReader
 
   Private ReadOnly dumpRows As New List(Of DumpValueRow)
   Private ReadOnly cachingAllRows As Boolean
-  Private ReadOnly reader As StreamReader
+  Private reader As StreamReader
 
   Private readingInProgressValue As Boolean
   Private currentPosition As Integer
@@ -98,11 +98,15 @@ Friend Class DumpRowReader
   Public Sub ReadDataEnd()
     If Me.ReadingInProgress = False Then Throw New InvalidOperationException("Bevor Sie dies Methode ausführen können müssen Sie ReadDataStart aufrufen.")
     Me.readingInProgressValue = False
-    Me.dumpRows.Clear()
+    If Me.cachingAllRows = False Then Me.dumpRows.Clear()
     Me.currentPosition = 0
   End Sub
 
   Private Sub SkipToFirstDataLine()
+    If lineNumber > 0 Then
+      reader.Dispose()
+      reader = DumpReader.OpenForRead()
+    End If
     lineNumber = 0
     Do While Not reader.EndOfStream
       reader.ReadLine()
@@ -114,15 +118,15 @@ Friend Class DumpRowReader
   Private Function ReadStreamRows(count As Integer) As IReadOnlyList(Of DumpValueRow)
     dumpRows.Clear()
 
-    For index = 0 To count - 1
-      If reader.EndOfStream Then Exit For
+    Do While dumpRows.Count < count
+      If reader.EndOfStream Then Exit Do
 
       lineNumber += 1
       ' Stops the batch at ValueEndLine. On later calls the line is past the end, nothing is
       ' added and an empty batch is returned, which is how callers detect the end.
-      If LoadRowToList(reader.ReadLine(), lineNumber) Then Exit For
+      If LoadRowToList(reader.ReadLine(), lineNumber) Then Exit Do
 
-    Next
+    Loop
 
     ' Returns a copy, because dumpRows is cleared on the next call.
     Return dumpRows.ToList()
