@@ -37,12 +37,14 @@ Friend NotInheritable Class FileSystemHelper
         ' The source's ReadOnly flag is cleared before copying and restored afterwards.
         ' File.Copy carries attributes over, so the copy is not left read-only.
         SetFileReadAccess(sourceFileName, False)
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(destFileName))
-        IO.File.Copy(sourceFileName, destFileName, True)
-
-        If isReadOnly Then
-            SetFileReadAccess(sourceFileName, True)
-        End If
+        Try
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(destFileName))
+            IO.File.Copy(sourceFileName, destFileName, True)
+        Finally
+            If isReadOnly Then
+                SetFileReadAccess(sourceFileName, True)
+            End If
+        End Try
     End Sub
 
     Public Shared Sub CreateDirectory(path As String)
@@ -116,14 +118,14 @@ Friend NotInheritable Class FileSystemHelper
         ' Each path is mapped by replacing the source prefix. For example, source C:\a with
         ' the file C:\a\x\y.txt maps to D:\b\x\y.txt for destination D:\b.
         For Each dirPath As String In IO.Directory.GetDirectories(sourceDirectoryName, "*", IO.SearchOption.AllDirectories)
-            IO.Directory.CreateDirectory(dirPath.Replace(sourceDirectoryName, destinationDirectoryName))
+            IO.Directory.CreateDirectory(IO.Path.Combine(destinationDirectoryName, dirPath.Substring(sourceDirectoryName.Length).TrimStart(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar)))
         Next
 
         ' The destination root is created even when the source has no subfolders or files.
         IO.Directory.CreateDirectory(destinationDirectoryName)
 
         For Each newPath As String In IO.Directory.GetFiles(sourceDirectoryName, "*.*", IO.SearchOption.AllDirectories)
-            Dim destFileName As String = newPath.Replace(sourceDirectoryName, destinationDirectoryName)
+            Dim destFileName As String = IO.Path.Combine(destinationDirectoryName, newPath.Substring(sourceDirectoryName.Length).TrimStart(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar))
             IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(destFileName))
             IO.File.Copy(newPath, destFileName, True)
         Next
@@ -151,11 +153,12 @@ Friend NotInheritable Class FileSystemHelper
     ''' Gibt den Zielpfad für eine Datei unter Berücksichtigung des optionalen Stammquellpfads zurück.
     ''' </summary>
     Private Shared Function GetDestinationFilePath(sourceFileName As String, destinationPath As String, rootSourcePath As String) As String
-        ' The length check ensures a character follows the root. Substring skips that
-        ' separator, so root "C:\src" and file "C:\src\sub\a.txt" give "sub\a.txt" under
+        ' The root must end at a separator. Leading separators of the rest are trimmed, so
+        ' root "C:\src" and file "C:\src\sub\a.txt" give "sub\a.txt" under
         ' destinationPath. The comparison ignores case using the current culture.
-        If Not String.IsNullOrWhiteSpace(rootSourcePath) AndAlso sourceFileName.Length > rootSourcePath.Length AndAlso sourceFileName.StartsWith(rootSourcePath, StringComparison.CurrentCultureIgnoreCase) Then
-            Return IO.Path.Combine(destinationPath, sourceFileName.Substring(rootSourcePath.Length + 1))
+        Dim separators As Char() = {IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar}
+        If Not String.IsNullOrWhiteSpace(rootSourcePath) AndAlso sourceFileName.Length > rootSourcePath.Length AndAlso sourceFileName.StartsWith(rootSourcePath, StringComparison.CurrentCultureIgnoreCase) AndAlso (Array.IndexOf(separators, rootSourcePath(rootSourcePath.Length - 1)) >= 0 OrElse Array.IndexOf(separators, sourceFileName(rootSourcePath.Length)) >= 0) Then
+            Return IO.Path.Combine(destinationPath, sourceFileName.Substring(rootSourcePath.Length).TrimStart(separators))
         Else
             ' Files outside the root are placed flat, by file name only.
             Return IO.Path.Combine(destinationPath, IO.Path.GetFileName(sourceFileName))
