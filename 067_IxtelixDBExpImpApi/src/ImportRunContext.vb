@@ -254,12 +254,14 @@ Friend NotInheritable Class ImportRunContext
     Private Sub Dispose(disposing As Boolean)
         If Not disposedValue Then
             If disposing Then
-                If transactionStarted AndAlso Not transactionCompleted Then
-                    Rollback()
-                End If
-
-                DumpFile?.Dispose()
-                DatabaseContext?.Dispose()
+                Try
+                    If transactionStarted AndAlso Not transactionCompleted Then
+                        Rollback()
+                    End If
+                Finally
+                    DumpFile?.Dispose()
+                    DatabaseContext?.Dispose()
+                End Try
             End If
 
             disposedValue = True
