@@ -143,10 +143,10 @@ Friend NotInheritable Class ImportSqlBuilder
         commandTextBuilder.Append(" WHERE ")
         commandTextBuilder.Append(matchWhereText)
         commandTextBuilder.Append("; IF @matchCount = 1 BEGIN ")
-        ' With returnGeneratedIdentity, the update leaves the primary key out. The SELECT
-        ' below then returns the existing key, so both branches yield the key as one varchar
-        ' value.
-        commandTextBuilder.Append(CreateUpdateCommandText(impData, matchColumns, returnGeneratedIdentity))
+        ' With returnGeneratedIdentity, or when the table has an identity, the update leaves the
+        ' primary key out. The SELECT below then returns the existing key, so both branches
+        ' yield the key as one varchar value.
+        commandTextBuilder.Append(CreateUpdateCommandText(impData, matchColumns, returnGeneratedIdentity OrElse impData.HasIdentity))
 
         If returnGeneratedIdentity Then
             commandTextBuilder.Append("; ")
