@@ -109,8 +109,9 @@ Friend NotInheritable Class ImportWorkflow
           ' The extra content is copied only after a successful import. A cancel or failure
           ' inside CopyAdditionalContent leaves the database imported and the plans copied so
           ' far in place.
-          If dumpResult.IsSuccessful Then CopyAdditionalContent(request, dmpDirectoryName, callbacks, ct)
-          If dumpResult.IsSuccessful Then DbExpImpLogging.Log.Debug(String.Format(GlobalStrings.MsgImported, GlobalStrings.MsgImportSucceeded))
+          If Not dumpResult.IsSuccessful Then Throw New InvalidOperationException(GlobalStrings.MsgImportUnsuccessful)
+          CopyAdditionalContent(request, dmpDirectoryName, callbacks, ct)
+          DbExpImpLogging.Log.Debug(String.Format(GlobalStrings.MsgImported, GlobalStrings.MsgImportSucceeded))
           Return ImportWorkflowResult.Succeeded(dumpResult.ImportedTableCount,
                                                 dumpResult.ImportedRowCount,
                                                 dumpResult.SkippedTableCount,
@@ -297,7 +298,7 @@ Friend NotInheritable Class ImportWorkflow
         If copyPlan.HasExplicitFiles Then
           callbacks.ReportCopyDirectoryStart?.Invoke(copyPlan.SourceDirectoryName)
           ' The backup is taken before the first file reaches this destination. It is made at
-          ' most once per directory, and only for the roots chosen above.
+          ' most once per directory, and only for the root chosen above that holds it.
           CreateTargetDirectoryBackup(copyPlan.DestinationDirectoryName, backedUpDirectories, targetBackupRootDirectories)
           For Each sourceFileName As String In copyPlan.Files
             ct.ThrowIfCancellationRequested()
@@ -355,7 +356,11 @@ Friend NotInheritable Class ImportWorkflow
        Not IO.Directory.Exists(destinationDirectoryName) Then Return
 
     Dim normalizedDirectoryName As String = NormalizeDirectoryName(destinationDirectoryName)
-    If targetBackupRootDirectories IsNot Nothing AndAlso Not targetBackupRootDirectories.Contains(normalizedDirectoryName) Then Return
+    If targetBackupRootDirectories IsNot Nothing Then
+      Dim containingRootDirectory As String = targetBackupRootDirectories.FirstOrDefault(Function(backupRootDirectory As String) IsSameOrChildDirectory(normalizedDirectoryName, backupRootDirectory))
+      If containingRootDirectory Is Nothing Then Return
+      normalizedDirectoryName = containingRootDirectory
+    End If
     ' Add returns False for a directory already backed up in this run, so each directory is
     ' zipped at most once.
     If backedUpDirectories IsNot Nothing AndAlso Not backedUpDirectories.Add(normalizedDirectoryName) Then Return
