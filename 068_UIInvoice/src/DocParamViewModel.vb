@@ -78,6 +78,7 @@ Public Class DocParamViewModel
     Public Overrides Function CreateNew() As Boolean
         Dim doc As DocParam = DirectCast(ItemsSource, DocParams).AddNew
         CurrentDocParam = doc
+        Return True
     End Function
 
     ''' <summary>
