@@ -293,6 +293,9 @@ Public Module DocPreviewAndPrint
                 If Not printerSettingsF Is Nothing Then
                     CrRepHelpers.Print(report, printerSettingsF, printerSettingsF.FromPage, printerSettingsF.ToPage)
                 End If
+            ElseIf lastPageN = 1 Then
+                'Einseitiges Dokument nur einmal drucken: mit den Einstellungen für Einzelseite, sonst der ersten Seite
+                CrRepHelpers.Print(report, If(printerSettingsS, printerSettingsF), 1, 1)
             Else
                 If Not printerSettingsF Is Nothing Then
                     ' Example with lastPageN = 5 and all four set: F prints 1, M prints 2 to 3, L
