@@ -14,7 +14,7 @@ Public Class DocParamViewModel
     Inherits MainViewModel
 
     Sub New(app As Application)
-        MyBase.New(app.InvoiceManager.DocParams)
+        MyBase.New(app?.InvoiceManager.DocParams)
 
         If app Is Nothing Then Throw New ArgumentOutOfRangeException("app")
         _app = app

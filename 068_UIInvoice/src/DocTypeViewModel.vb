@@ -14,7 +14,7 @@ Public Class DocTypeViewModel
     Inherits MainViewModel
 
     Sub New(app As Application)
-        MyBase.New(app.InvoiceManager.DocTypes)
+        MyBase.New(app?.InvoiceManager.DocTypes)
 
         If app Is Nothing Then Throw New ArgumentNullException("app")
         _app = app
@@ -77,6 +77,7 @@ Public Class DocTypeViewModel
     Public Overrides Function CreateNew() As Boolean
         Dim docType As DocType = DirectCast(ItemsSource, DocTypes).AddNew
         CurrentDocType = docType
+        Return True
     End Function
 
     ''' <summary>

@@ -22,4 +22,25 @@ Public Class UIInvoiceTests
         Assert.DoesNotContain("CanSetPrice", search.SearchableProperties.Keys.Select(Function(p) p.Name))
     End Sub
 
+    ''' <summary>
+    ''' New in the document type and document parameter windows: CreateNew reports success (the
+    ''' window's New button cancels on False) and the new item is the current one.
+    ''' </summary>
+    <Fact>
+    Public Sub DocTypeAndDocParam_New_SucceedsAndTheNewItemIsCurrent()
+        TestDb.CreateTables("tblDocHdr", "tblDocDetail", "tblDocParams", "tblDocType")
+        Dim app As New Api.Application()
+        Assert.True(app.SetConnection(ProviderName.Odbc, TestDb.ConnStr, Nothing))
+
+        Dim types As New DocTypeViewModel(app)
+        Assert.True(types.CreateNew())
+        Assert.True(types.CurrentDocType.IsNew)
+        Assert.Same(types.CurrentDocType, types.Current)
+
+        Dim params As New DocParamViewModel(app)
+        Assert.True(params.CreateNew())
+        Assert.True(params.CurrentDocParam.IsNew)
+        Assert.Same(params.CurrentDocParam, params.Current)
+    End Sub
+
 End Class
