@@ -40,6 +40,7 @@ Public Class FooterHistoryControl
         Dim mainwin = UIHelper.GetWindow(Me)
         If (mainwin IsNot Nothing) Then
             ' Ties the history window to the host window, so it closes with the main window.
+            RemoveHandler mainwin.Closing, AddressOf win_Closing
             AddHandler mainwin.Closing, AddressOf win_Closing
         End If
     End Sub
