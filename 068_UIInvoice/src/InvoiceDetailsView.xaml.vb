@@ -28,6 +28,7 @@ Partial Public Class InvoiceDetailsView
 
         Dim win = UIHelper.GetWindow(Me)
         If win IsNot Nothing Then
+            RemoveHandler win.Closing, AddressOf Win_Closing
             AddHandler win.Closing, AddressOf Win_Closing
 
             ' The history window is recognised only by its title; its context menu is hidden
@@ -90,7 +91,7 @@ Partial Public Class InvoiceDetailsView
         End If
 
         Dim index = dgvDocDetails.CurrentColumn.DisplayIndex
-        Dim cell = TryCast(dgvDocDetails.SelectedCells(index).Column.GetCellContent(dgvDocDetails.SelectedItem), RichTextBoxWrapperControl)
+        Dim cell = TryCast(dgvDocDetails.ColumnFromDisplayIndex(index).GetCellContent(dgvDocDetails.CurrentItem), RichTextBoxWrapperControl)
         If cell Is Nothing Then
             Return
         End If
