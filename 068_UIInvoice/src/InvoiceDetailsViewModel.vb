@@ -396,7 +396,7 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
             DeletePosition(TryCast(dg, DataGrid))
           End Sub,
           Function(dg As Object)
-            If dg Is Nothing Then Return False
+            If Not TypeOf (dg) Is DataGrid Then Return False
             Return CanInsertLine()
           End Function, NameOf(DeletePositionCommand))
       End If
@@ -646,7 +646,7 @@ Public Class InvoiceDetailsViewModel : Implements INotifyPropertyChanged
           End Sub,
           Function(dg As Object)
             If Not TypeOf (dg) Is DataGrid Then Return False
-            Return CanInsertLine()
+            Return CanAttachLine()
           End Function, NameOf(AttachTextModuleCommand))
       End If
       Return _AttachTextModule
