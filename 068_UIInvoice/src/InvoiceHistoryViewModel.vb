@@ -353,6 +353,7 @@ Public Class InvoiceHistoryViewModel
     End Property
     Friend Sub PreviewRepDoc()
         ' Needs a selected version with a document type.
+        If SelDoc Is Nothing OrElse SelDoc.DocType Is Nothing Then Return
         Dim docName = DocPreviewAndPrint.FindFilePath(SelDoc.DocType.ReportOri)
         Dim report = SelDoc.Manager.Application.ReportServer.Reports.FindbyPath(docName)
         DocPreviewAndPrint.PreviewRepDoc(SelDoc, report)
