@@ -140,6 +140,7 @@ Public Module DocPreviewAndPrint
     ''' set. WithOutMsg is not passed to the pay slip.
     ''' </summary>
     Friend Sub StartPrinting(SelDoc As IDocHdr, PrintDefsUsers As PrintDefsUsers, Optional WithOutMsg As Boolean = False, Optional fallbackPrinterSettings As PrinterSettings = Nothing)
+        If SelDoc Is Nothing OrElse SelDoc.DocType Is Nothing Then Exit Sub
         _printDefsUsers = PrintDefsUsers
         _fallbackPrinterSettings = fallbackPrinterSettings
         _selDoc = SelDoc

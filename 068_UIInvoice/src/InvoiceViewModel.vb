@@ -589,22 +589,28 @@ Public Class InvoiceViewModel
             If newDoc.DocParam.DocNbrCentral And Not Object.Equals(newDoc.DocParam.DocNbrKey, Guid.Empty) Then
                 Dim number As DocInvNumbering = (From DocInvNbr As DocInvNumbering In Me.App.InvoiceManager.DocInvNumberings
                                                  Where DocInvNbr.Key = newDoc.DocParam.DocNbrKey.GetValueOrDefault).FirstOrDefault
-                number.CurrentNbr = CInt(newDoc.DocNr)
-                number.Save(False)
+                If number IsNot Nothing Then
+                    number.CurrentNbr = CInt(newDoc.DocNr)
+                    number.Save(False)
+                End If
             End If
 
             If newDoc.DocParam.InvNbrCentral And Not Object.Equals(newDoc.DocParam.InvNbrKey, Guid.Empty) Then
                 Dim number As DocInvNumbering = (From DocInvNbr As DocInvNumbering In Me.App.InvoiceManager.DocInvNumberings
                                                  Where DocInvNbr.Key = newDoc.DocParam.InvNbrKey.GetValueOrDefault).FirstOrDefault
-                number.CurrentNbr = CInt(newDoc.InvNbr)
-                number.Save(False)
+                If number IsNot Nothing Then
+                    number.CurrentNbr = CInt(newDoc.InvNbr)
+                    number.Save(False)
+                End If
             End If
 
             If newDoc.DocParam.AccNbrCentral AndAlso Not Object.Equals(newDoc.DocParam.AccNbrKey, Guid.Empty) Then
                 Dim number As DocInvNumbering = (From DocInvNbr As DocInvNumbering In Me.App.InvoiceManager.DocInvNumberings
                                                  Where DocInvNbr.Key = newDoc.DocParam.AccNbrKey.GetValueOrDefault).FirstOrDefault
-                number.CurrentNbr = CInt(newDoc.AccNbr)
-                number.Save(False)
+                If number IsNot Nothing Then
+                    number.CurrentNbr = CInt(newDoc.AccNbr)
+                    number.Save(False)
+                End If
             End If
 
             newDoc.DocSourceKey = newDoc.DocParam.DocSourceKey
@@ -627,7 +633,7 @@ Public Class InvoiceViewModel
 
 
         ' The parameter with its new actual numbers is saved before the document.
-        newDoc.DocParam.Save(False)
+        newDoc.DocParam?.Save(False)
         newDoc.Save(False)
         Me.SelDoc = newDoc
 
@@ -689,7 +695,7 @@ Public Class InvoiceViewModel
         newDoc.InvDate = DateTime.Today
         newDoc.DocTypeKey = Me.GetDefaultDocTypeKey()
         newDoc.DocParamKey = Me.GetDefaultDocParamKey()
-        If newDoc.DocParam.CheckAccRanges() = False Then
+        If newDoc.DocParam IsNot Nothing AndAlso newDoc.DocParam.CheckAccRanges() = False Then
             Dim errorMsg As String = $"Die Buchhaltungsbereiche für ""{newDoc.DocParam.Name}"" sind 0. Bitte ändern Sie die Bereiche, bevor Sie eine neue Rechnung erstellen."
             MessageBox.Show(errorMsg, "Keine gültigen Bereiche", MessageBoxButton.OK, MessageBoxImage.Error)
             AddNewInProgress = False
@@ -878,6 +884,7 @@ Public Class InvoiceViewModel
                     End If
                     showOneTime = True
                 End If
+                If objDoc.DocType Is Nothing Then Continue For
                 ' Without a print definition for the first page, the user picks printer
                 ' settings or the loop stops. Documents already printed stay printed.
                 If Me.PrintDefsUsers.Find(objDoc.DocType.PrintFPageKey.GetValueOrDefault) Is Nothing AndAlso Not show2Time Then
@@ -1105,6 +1112,8 @@ Public Class InvoiceViewModel
     Private Sub GetPdf()
         If Me.SelDoc Is Nothing Then
             Return
+        ElseIf Me.SelDoc.DocType Is Nothing Then
+            Return
         ElseIf Not Me.Save Then
             UIHelper.RemoveWaitCursor()
             Return
@@ -1124,7 +1133,7 @@ Public Class InvoiceViewModel
         ' followed by the eight-digit day. The file extension is not part of this name.
         Dim fileName As String = ""
         Dim fileExt As String = DateTime.Now.ToString("yyyyMMdd")
-        Dim adrName As String = Ixtelix.Core.FileExtensions.ValidateFilename(_invoiceAddress.GetFullName(False).Replace("-", "").Replace(".", ""), False, ChrW(0))
+        Dim adrName As String = Ixtelix.Core.FileExtensions.ValidateFilename(If(Me.InvoiceAddress?.GetFullName(False), "").Replace("-", "").Replace(".", ""), False, ChrW(0))
         fileName &= $"{adrName}_{Me.SelDoc.DocNr}_{fileExt}"
         CrRepHelpers.GetRptAsPdf(report, fileName)
         UIHelper.RemoveWaitCursor()
