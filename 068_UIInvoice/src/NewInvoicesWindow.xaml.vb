@@ -59,11 +59,11 @@ Public Class NewInvoicesWindow
     End Sub
 
     Private Sub BtnControls_SaveButtonClick(sender As Object, e As CancelRoutedEventArgs)
-        _buttonClicked = True
         If Not DataUIHelper.CheckData(NewDoc, Me.Title, True, True) Then
             e.Cancel = True
             Return
         End If
+        _buttonClicked = True
         ' Returns True to the ShowDialog caller.
         Me.DialogResult = True
         Me.Close()
