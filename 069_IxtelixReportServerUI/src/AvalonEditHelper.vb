@@ -2,7 +2,6 @@ Imports System.Windows
 Imports ICSharpCode.AvalonEdit
 
 Friend NotInheritable Class AvalonEditHelper
-    Private Shared ReadOnly _subscribedEditors As HashSet(Of TextEditor) = New HashSet(Of TextEditor)()
     Private Shared ReadOnly _updatingEditors As HashSet(Of TextEditor) = New HashSet(Of TextEditor)()
 
     Public Shared ReadOnly BoundTextProperty As DependencyProperty = DependencyProperty.RegisterAttached("BoundText", GetType(String), GetType(AvalonEditHelper), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, New PropertyChangedCallback(AddressOf OnBoundTextChanged)))
@@ -18,12 +17,10 @@ Friend NotInheritable Class AvalonEditHelper
     Private Shared Sub OnBoundTextChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim editor As TextEditor = TryCast(d, TextEditor)
         If editor Is Nothing Then Return
-        ' Attaches the TextChanged handler only once per editor, on its first BoundText
-        ' change; later changes skip this.
-        If Not _subscribedEditors.Contains(editor) Then
-            _subscribedEditors.Add(editor)
-            AddHandler editor.TextChanged, AddressOf EditorTextChanged
-        End If
+        ' Attaches the TextChanged handler once per editor: removing it first keeps a later
+        ' BoundText change from adding it twice, and no shared list holds the editor.
+        RemoveHandler editor.TextChanged, AddressOf EditorTextChanged
+        AddHandler editor.TextChanged, AddressOf EditorTextChanged
 
         ' Returns while either side is mid-write, so the editor's own TextChanged echo through
         ' SetBoundText ends here instead of looping.
