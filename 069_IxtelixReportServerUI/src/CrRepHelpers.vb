@@ -60,7 +60,11 @@ Public Module CrRepHelpers
 
         If Not String.IsNullOrWhiteSpace(crParamName) Then
             ' Stops quietly; SetRepParValues has already shown the missing-parameter warning.
-            If Not SetRepParValues(rep, crParamName, crParamValue) Then Exit Sub
+            If Not SetRepParValues(rep, crParamName, crParamValue) Then
+                rep.Close()
+                rep.Dispose()
+                Exit Sub
+            End If
         End If
 
         ' The report's own printer is kept unless the manager has valid printer settings.
@@ -84,6 +88,11 @@ Public Module CrRepHelpers
             rep.ExportToDisk(ExportFormatType.PortableDocFormat, fileName)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error exporting the document", MessageBoxButton.OK, MessageBoxImage.Error)
+        Finally
+            If rep IsNot Nothing Then
+                rep.Close()
+                rep.Dispose()
+            End If
         End Try
 
     End Sub
@@ -93,8 +102,9 @@ Public Module CrRepHelpers
 
         If Not File.Exists(report.ReportPath) Then Throw New FileNotFoundException(RptSrvUIStrings.ErrorFileWasNotFound, report.ReportPath)
 
+        Dim rep As ReportDocument = Nothing
         Try
-            Dim rep As ReportDocument = AutoSetParams(report)
+            rep = AutoSetParams(report)
 
             If rep Is Nothing Then Return
 
@@ -105,6 +115,11 @@ Public Module CrRepHelpers
                                                "PDF Datei (*.pdf)|*.pdf", filename)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error exporting the document", MessageBoxButton.OK, MessageBoxImage.Error)
+        Finally
+            If rep IsNot Nothing Then
+                rep.Close()
+                rep.Dispose()
+            End If
         End Try
 
     End Sub
@@ -121,6 +136,11 @@ Public Module CrRepHelpers
         Catch ex As Exception
             ' Callers get Nothing on any export failure, with no message.
             stream = Nothing
+        Finally
+            If rep IsNot Nothing Then
+                rep.Close()
+                rep.Dispose()
+            End If
         End Try
 
         Return stream
@@ -170,8 +190,8 @@ Public Module CrRepHelpers
                 ' A positive value on either side selects a range; 0 and 0 prints every page.
                 If startPageN > 0 OrElse endPageN > 0 Then
                     printSettings.PrintRange = PrintRange.SomePages
-                    printSettings.FromPage = startPageN
-                    printSettings.ToPage = endPageN
+                    printSettings.FromPage = Math.Max(1, startPageN)
+                    printSettings.ToPage = Math.Max(printSettings.FromPage, endPageN)
                 Else
                     printSettings.PrintRange = PrintRange.AllPages
                 End If
