@@ -37,7 +37,7 @@ Public Class ImportData
    End Property
 
    Public Function ImportAll() As Boolean
-     Return ImportAllAsync(Nothing).GetAwaiter().GetResult()
+     Return ImportData.WaitForResult(ImportAllAsync(Nothing))
    End Function
 
    Public Function ImportAllAsync(owner As Window) As Task(Of Boolean)
@@ -45,7 +45,7 @@ Public Class ImportData
    End Function
 
    Public Function Import(ByVal reportTree As Api.ReportTree) As Boolean
-     Return ImportAsync(reportTree, Nothing).GetAwaiter().GetResult()
+     Return ImportData.WaitForResult(ImportAsync(reportTree, Nothing))
    End Function
 
    Public Function ImportAsync(ByVal reportTree As Api.ReportTree, owner As Window) As Task(Of Boolean)
@@ -54,7 +54,7 @@ Public Class ImportData
    End Function
 
    Public Function Import(ByVal report As Api.Report) As Boolean
-     Return Me.ImportAsync(report, Nothing).GetAwaiter().GetResult()
+     Return ImportData.WaitForResult(Me.ImportAsync(report, Nothing))
    End Function
 
    Public Function ImportAsync(ByVal report As Api.Report, owner As Window) As Task(Of Boolean)
@@ -63,7 +63,14 @@ Public Class ImportData
    End Function
 
    Public Function ImportVariables() As Boolean
-     Return ImportVariablesAsync(Nothing).GetAwaiter().GetResult()
+     Return ImportData.WaitForResult(ImportVariablesAsync(Nothing))
+   End Function
+
+   Private Shared Function WaitForResult(ByVal pending As System.Threading.Tasks.Task(Of Boolean)) As Boolean
+     Dim frame As New System.Windows.Threading.DispatcherFrame()
+     pending.ContinueWith(Sub(t) frame.Continue = False, System.Threading.Tasks.TaskScheduler.Default)
+     System.Windows.Threading.Dispatcher.PushFrame(frame)
+     Return pending.GetAwaiter().GetResult()
    End Function
 
    Public Function ImportVariablesAsync(owner As Window) As Task(Of Boolean)
