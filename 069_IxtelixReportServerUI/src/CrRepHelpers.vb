@@ -312,6 +312,7 @@ Public Module CrRepHelpers
         For copyNumber As Integer = 1 To copies
             Dim printProcess = Process.Start(printStartInfo)
             If printProcess Is Nothing Then Throw New InvalidOperationException("Die registrierte PDF-Anwendung konnte nicht gestartet werden.")
+            printProcess.Dispose()
         Next
 
         ' The delay (120000 ms, two minutes) leaves the PDF application time to open the file

@@ -84,7 +84,7 @@ Friend Class ReportParameterControl
                 End If
 
                 Dim procInfo As ProcessStartInfo = New ProcessStartInfo() With {.FileName = Report.ExportOpenWith, .Arguments = cmdLine, .UseShellExecute = True, .WindowStyle = ProcessWindowStyle.Normal}
-                Dim proc = Process.Start(procInfo)
+                Using proc = Process.Start(procInfo)
                 ' Blocks the UI thread until the external program exits; the control stays
                 ' disabled with the wait cursor until then.
                 proc.WaitForExit()
@@ -94,6 +94,7 @@ Friend Class ReportParameterControl
                 Else
                     MessageBox.Show("Thre was an error in the external process.", UIHelper.GetWindowTitle(Me), MessageBoxButton.OK, MessageBoxImage.Error)
                 End If
+                End Using
             Catch ex As Exception
                 MessageBox.Show(ex.Message & vbCrLf & "StackTrace: " & ex.StackTrace, "Error - " & Report.DisplayName, MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Finally

@@ -218,9 +218,9 @@ Namespace Global.Ixtelix.ReportServer.Utility
             End With
             If settings IsNot Nothing AndAlso settings.ExportAutoOpen Then
                 If String.IsNullOrWhiteSpace(settings.ExportOpenWith) Then
-                    Process.Start(fileName)
+                    Process.Start(fileName)?.Dispose()
                 Else
-                    Process.Start(settings.ExportOpenWith, """" & fileName & """")
+                    Process.Start(settings.ExportOpenWith, """" & fileName & """")?.Dispose()
                 End If
             End If
         End Sub
