@@ -122,7 +122,9 @@ e As System.Windows.RoutedEventArgs) Handles Me.Loaded
             SelectedTabIndex = 1
             tbCtrlRptTrees.BorderBrush = Nothing
             FavReportTree.IsEnabled = False
-
+        Else
+            tbCtrlRptTrees.ClearValue(Control.BorderBrushProperty)
+            FavReportTree.IsEnabled = True
         End If
 
         ' Raised after the tabs are updated, so handlers see the new layout.
