@@ -16,14 +16,19 @@ Partial Class SqlStatementControl
             ' The SQL text is set before the query runs, so it stays visible when the query fails.
             Dim sqlstring = param.CreateSqlString(True)
             txtSqlStatement.Text = sqlstring
+            tbErrorInfo.Text = ""
+            tbErrorInfo.Visibility = Visibility.Collapsed
             Try
                 dgSqlResult.ItemsSource = param.GetItemsSource.DefaultView
             Catch ex As Exception
+                dgSqlResult.ItemsSource = Nothing
                 tbErrorInfo.Visibility = Visibility.Visible
-                ' Only the inner exception's message is shown as the SQL error.
+                ' The inner exception's message is shown as the SQL error when present.
                 If ex.InnerException IsNot Nothing Then
                     tbErrorInfo.Text &= "Es ist folgender SQL Fehler aufgetreten:" & vbNewLine
                     tbErrorInfo.Text &= ex.InnerException.Message
+                Else
+                    tbErrorInfo.Text &= ex.Message
                 End If
             End Try
 
