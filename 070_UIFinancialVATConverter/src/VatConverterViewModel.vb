@@ -530,7 +530,7 @@ Public Class VatConverterViewModel : Inherits ViewModelBase
 
         ' Search always starts from an empty selection, so items picked before a new search
         ' cannot be converted unseen.
-        For Each itm In ConvertionItemsFiltered
+        For Each itm In ConvertionItemsFull
             If itm.IsSelectedForConvertion Then itm.IsSelectedForConvertion = False
         Next
         IsAllSelected = False
