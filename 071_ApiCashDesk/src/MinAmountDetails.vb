@@ -95,6 +95,7 @@ Public Class MinAmountDetails
 
     Public ReadOnly Property MinAmtDiffExcl() As Decimal
         Get
+            If Tax Is Nothing Then Return MinAmtDiffIncl
             Return (MinAmtDiffIncl / (1 + (CDec(VatPct) / 100))).SwissCommercialRound
         End Get
     End Property
