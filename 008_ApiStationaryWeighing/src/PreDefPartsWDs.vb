@@ -89,7 +89,7 @@ Public Class PreDefPartsWDs
 
     ''' <summary>
     ''' Moves one item from oldSortNbr to newSortNbr. Its neighbours are shifted first within its
-    ''' group, then across the device, and finally every number on the device is rebuilt by
+    ''' group, then the rest of the device, and finally every number on the device is rebuilt by
     ''' NewCountForSortNbr.
     ''' </summary>
     Friend Sub RefreshSortNbrs(preDefPartsWD As PreDefPartsWD, newSortNbr As Integer, oldSortNbr As Integer)
@@ -106,7 +106,9 @@ Public Class PreDefPartsWDs
             SetSortNbr(preDefPartsWD, groupList, newSortNbr, oldSortNbr)
         End If
         'after that we can sort the main list of the device
-        mainList = (From itm In Me Where itm.WeighingDeviceKey = preDefPartsWD.WeighingDeviceKey Order By itm.SortNbr).ToList
+        mainList = (From itm In Me Where itm.WeighingDeviceKey = preDefPartsWD.WeighingDeviceKey AndAlso
+                                         (String.IsNullOrWhiteSpace(preDefPartsWD.PartGrpName) OrElse Not String.Equals(itm.PartGrpName, preDefPartsWD.PartGrpName))
+                    Order By itm.SortNbr).ToList
         SetSortNbr(preDefPartsWD, mainList, newSortNbr, oldSortNbr)
         ' The flag must be cleared before NewCountForSortNbr, which exits at once while it is set.
         _sortingInProgress = False

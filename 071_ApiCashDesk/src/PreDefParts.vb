@@ -108,15 +108,18 @@ Public Class PreDefParts
                                           AndAlso
                                         itm.CashDeviceKey = preDefPart.CashDeviceKey) _
                    .OrderBy(Function(itm) itm.SortNbr).ToList
-      ' Named groups are shifted inside the group first. The device-wide pass follows for every
-      ' part.
+      ' Named groups are shifted inside the group first. The device-wide pass follows for all
+      ' other parts.
       If Not String.IsNullOrWhiteSpace(preDefPart.PartGrpName) Then
         Dim grpList = list.Where(Function(grp) String.Equals(grp.PartGrpName, preDefPart.PartGrpName)) _
                        .OrderBy(Function(grp) grp.SortNbr).ToList
         SetSortNbr(preDefPart, grpList, newSortNbr, oldSortNbr)
       End If
       '----------------------------------------------------------------
-      list = Me.Where(Function(itm) itm.CashDeviceKey = preDefPart.CashDeviceKey) _
+      list = Me.Where(Function(itm) itm.CashDeviceKey = preDefPart.CashDeviceKey _
+                                      AndAlso
+                                    (String.IsNullOrWhiteSpace(preDefPart.PartGrpName) _
+                                      OrElse Not String.Equals(itm.PartGrpName, preDefPart.PartGrpName))) _
               .OrderBy(Function(itm) itm.SortNbr).ToList
       SetSortNbr(preDefPart, list, newSortNbr, oldSortNbr)
       '------------------------------------------
