@@ -82,8 +82,8 @@ Public Class ReceiptDataDetails : Implements INotifyPropertyChanged
     Private _tax As Financial.Tax
     Public ReadOnly Property Tax As Financial.Tax
         Get
-            ' The part's tax is looked up once by TaxCodeER and cached. Changing Part does not
-            ' clear the cache; only a Tax notification does.
+            ' The part's tax is looked up once by TaxCodeER and cached. Changing Part raises a Tax
+            ' notification, which clears the cache.
             If (_tax Is Nothing AndAlso Part IsNot Nothing) Then _tax = CashDeskManager.Application.FinancialManager.Taxes.Find(Part.TaxCodeER)
             ' On a minimum-amount line a non-null surcharge tax replaces the cached part tax on
             ' every read. The surcharge tax then stays in the cache.
@@ -319,7 +319,7 @@ Public Class ReceiptDataDetails : Implements INotifyPropertyChanged
             ' With a VAT percentage, total VAT is taken from the discounted total; for example,
             ' 5.40 at 8.1% gives 0.4374 before rounding. Otherwise the per-unit VAT is multiplied
             ' by the units.
-            If .VatPct AndAlso VatAmt = 0 Then
+            If .VatPct AndAlso .VatAmt = 0 Then
                 .VatAmtTot = ((itemTotAfterDisc / 100) * CDec(.VatPct)).SwissCommercialRound
                 .VatAmt = CDec(.RetailPriceIncl - .RetailPrice)
             Else
@@ -351,6 +351,7 @@ Public Class ReceiptDataDetails : Implements INotifyPropertyChanged
     Public Overridable Sub OnPropertyChanged(ByVal propertyName As String)
         Select Case propertyName
             Case NameOf(Part)
+                OnPropertyChanged(NameOf(Tax))
                 OnPropertyChanged(NameOf(RetailPrice))
                 OnPropertyChanged(NameOf(RetailPriceIncl))
                 OnPropertyChanged(NameOf(RetailPriceTot))
