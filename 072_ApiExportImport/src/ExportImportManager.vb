@@ -128,7 +128,9 @@ Public Module ExportImportManager
             Return True
         Catch ex As Exception
             ' This overload turns every failure into False, including a product mismatch or a
-            ' rejected schema. The caller gets no message and no exception.
+            ' rejected schema. The caller gets no message and no exception; the cause is
+            ' written to the trace output.
+            System.Diagnostics.Trace.TraceError($"ImportData - Error: {ex}")
             Return False
         End Try
     End Function
