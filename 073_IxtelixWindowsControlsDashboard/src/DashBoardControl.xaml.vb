@@ -540,11 +540,10 @@ Public Class DashBoardControl
     End Sub
     Private Sub OnGroupsSourceCollectionChanged(ByVal sender As Object, ByVal e As NotifyCollectionChangedEventArgs)
         Select Case e.Action
-            ' Only Add, Remove and Reset cause a rebuild. Replace and Move leave the timelines as
+            ' Only Add, Remove, Replace and Reset cause a rebuild. Move leaves the timelines as
             ' they are. A group swapped in place, for example through an ObservableCollection
-            ' indexer, is not shown until one of those three actions happens or GroupsSource is
-            ' set again.
-            Case NotifyCollectionChangedAction.Add, NotifyCollectionChangedAction.Remove, NotifyCollectionChangedAction.Reset
+            ' indexer, causes a rebuild like an Add or Remove.
+            Case NotifyCollectionChangedAction.Add, NotifyCollectionChangedAction.Remove, NotifyCollectionChangedAction.Replace, NotifyCollectionChangedAction.Reset
 
                 ' Timelines are rebuilt before the events are grouped. GenerateTimelines creates a
                 ' fresh ungrouped timeline with no events, and GroupEvents then fills it.
@@ -567,9 +566,9 @@ Public Class DashBoardControl
     Private Sub OnItemsSourceCollectionChanged(ByVal sender As Object, ByVal e As NotifyCollectionChangedEventArgs)
         Select Case e.Action
             ' A change of items leaves the timelines as they are and refills only the ungrouped
-            ' timeline's events. Replace and Move are ignored, so an event replaced in place stays
-            ' as the old one until the next Add, Remove or Reset.
-            Case NotifyCollectionChangedAction.Add, NotifyCollectionChangedAction.Remove, NotifyCollectionChangedAction.Reset
+            ' timeline's events. Move is ignored. An event replaced in place is regrouped like an
+            ' Add or Remove.
+            Case NotifyCollectionChangedAction.Add, NotifyCollectionChangedAction.Remove, NotifyCollectionChangedAction.Replace, NotifyCollectionChangedAction.Reset
 
                 GroupEvents()
 
