@@ -22,8 +22,8 @@ Public Class FilterSettingsViewModel
         InvoiceRunNr = My.Settings.LastInvoiceRunNr
         DocNr = My.Settings.LastDocNr
         InvNr = My.Settings.LastInvNr
-        DateFrom = My.Settings.LastDateFrom
-        DateTo = My.Settings.LastDateTo
+        DateFrom = If(My.Settings.LastDateFrom = Date.MinValue, New Date?(), My.Settings.LastDateFrom)
+        DateTo = If(My.Settings.LastDateTo = Date.MinValue, New Date?(), My.Settings.LastDateTo)
         OnlyNotExported = My.Settings.LastOnlyNotExported
     End Sub
 
@@ -131,8 +131,7 @@ Public Class FilterSettingsViewModel
                         My.Settings.LastDateFrom = DateFrom.Value
                     Else
                         ' The setting is a plain Date, so Nothing stores Date.MinValue, and on
-                        ' the next start the constructor restores that value rather than an
-                        ' empty date.
+                        ' the next start the constructor restores that value as an empty date.
                         My.Settings.LastDateFrom = Nothing
                     End If
                     My.Settings.Save()
