@@ -30,6 +30,8 @@ Public Class InvoiceExportViewModel
     Private ReadOnly _GalrolorSettingsVM As New GalrolorSettingsViewModel
     Private _StartExport As ICommand
     Private _Close As ICommand
+    Private _CancelProcess As ICommand
+    Private _Cts As CancellationTokenSource
 
 #End Region 'Fields
 
@@ -141,6 +143,8 @@ Public Class InvoiceExportViewModel
                     OnPropertyChanged(NameOf(IsAbacusVisible))
                     OnPropertyChanged(NameOf(IsProffixVisible))
                     OnPropertyChanged(NameOf(IsGalrolorVisible))
+                Case NameOf(IsCanceling)
+                    If IsCanceling AndAlso IsInProgress Then _Cts?.Cancel()
             End Select
 
             MyBase.OnPropertyChanged(propertyName)
@@ -203,6 +207,19 @@ Public Class InvoiceExportViewModel
         End Get
     End Property
 
+    ''' <summary>
+    ''' The progress window's cancel button; IsCanceling cancels the running export.
+    ''' </summary>
+    Public ReadOnly Property CancelProcessCommand As ICommand
+        Get
+            If _CancelProcess Is Nothing Then
+                _CancelProcess = New RelayCommand(Sub() IsCanceling = True, Function() IsInProgress AndAlso Not IsCanceling)
+            End If
+
+            Return _CancelProcess
+        End Get
+    End Property
+
     Private Sub Close(win As Window)
         If win IsNot Nothing Then
             ' Closing resets the filter to only not yet exported invoices.
@@ -221,6 +238,7 @@ Public Class InvoiceExportViewModel
     ''' </summary>
     Private Async Function StartExport() As Task
         Using cts As New CancellationTokenSource()
+            _Cts = cts
             If Me.SelectedInterface = 1 Then
                 Dim expTask = Task.Run(Sub()
                                            Dim tsk As New AbaInvExportTask(Me.App, Me.Progress, Me.Log, cts.Token) With {
@@ -317,6 +335,7 @@ Public Class InvoiceExportViewModel
         Catch ex As Exception
             Log.Fatal(ex)
         Finally
+            _Cts = Nothing
             Me.IsInProgress = False
             Me.IsFinished = True
             progWin.AllowAndClose()
