@@ -97,15 +97,16 @@ Class ProtocolPrintHelper
       ' The text starts one line of the 14-point font below the "Protokolltext:" heading.
       dy = getFontHeight(MidHeadlineFont, args.Graphics)
       y += dy
-      args.Graphics.DrawString(protocolText, NormalFont, Brushes.Black, New PointF(x, y))
+      args.Graphics.DrawString(protocolText, NormalFont, Brushes.Black, New RectangleF(x, y, args.MarginBounds.Width, args.MarginBounds.Height - y), StringFormat.GenericTypographic)
       counter += 1
     End If
 
     Dim length As Integer
-    ' charactersOnPage and linesPerPage are filled ByRef with what fits into the size of the
-    ' margin box.
-    args.Graphics.MeasureString(protocolText, NormalFont, args.MarginBounds.Size, StringFormat.GenericTypographic, charactersOnPage, linesPerPage)
-    args.Graphics.DrawString(protocolText, NormalFont, Brushes.Black, New PointF(x, y))
+    ' charactersOnPage and linesPerPage are filled ByRef with what fits into the margin width
+    ' and the height left below y.
+    Dim layoutSize As New SizeF(args.MarginBounds.Width, args.MarginBounds.Height - y)
+    args.Graphics.MeasureString(protocolText, NormalFont, layoutSize, StringFormat.GenericTypographic, charactersOnPage, linesPerPage)
+    args.Graphics.DrawString(protocolText, NormalFont, Brushes.Black, New RectangleF(New PointF(x, y), layoutSize), StringFormat.GenericTypographic)
     length = protocolText.Length
 
     ' Drops the characters already printed, so the next PrintPage starts where this page ended.
@@ -113,6 +114,9 @@ Class ProtocolPrintHelper
     length = protocolText.Length
     ' soll weiter gedruckt werden 
     args.HasMorePages = (length > 0)
+    HeadlineFont.Dispose()
+    MidHeadlineFont.Dispose()
+    NormalFont.Dispose()
   End Sub
 
 
