@@ -120,4 +120,10 @@ Public Class CommandDefinitionMainControl
 
     End Sub
 
+    Private Sub chkAdminMode_UnChecked(sender As Object, e As RoutedEventArgs)
+        If Me.CommandDefinitionViewModel IsNot Nothing Then
+            Me.CommandDefinitionViewModel.AdminMode = False
+        End If
+    End Sub
+
 End Class

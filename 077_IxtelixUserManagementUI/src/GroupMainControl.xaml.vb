@@ -32,6 +32,9 @@ Public Class GroupMainControl
   End Sub
 
   Private Sub chkAdminMode_UnChecked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+    If GroupViewModel IsNot Nothing Then
+      GroupViewModel.AdminMode = False
+    End If
     ChangeIsEnableControls()
   End Sub
 

@@ -42,9 +42,12 @@ Public Class LicensingAdminWindow
     End Sub
 
     Private Sub chkAdminMode_Checked(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        ' Runs only on Checked, so unchecking never resets AdminMode. The value comes from
-        ' AdminModeHelper, not from the check box.
+        ' The value comes from AdminModeHelper, not from the check box.
         If LicensingViewModel IsNot Nothing Then LicensingViewModel.AdminMode = AdminModeHelper.AdminMode
+    End Sub
+
+    Private Sub chkAdminMode_UnChecked(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        If LicensingViewModel IsNot Nothing Then LicensingViewModel.AdminMode = False
     End Sub
 
     Private Sub tabControl_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs) Handles tabControl.SelectionChanged
