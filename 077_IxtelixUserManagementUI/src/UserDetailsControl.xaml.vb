@@ -172,8 +172,9 @@ Public Class UserDetailsControl
                     Me.UserViewModel.CurrentUser.IsADLogin = True
                 Else
                     Me.UserViewModel.CurrentUser.Password = Me.UserViewModel.CurrentUserPassword
-                    Me.pbConfirmPassword.Visibility = Visibility.Collapsed
+                    Me.pbConfirmPassword.Visibility = Visibility.Visible
                     Me.UserViewModel.CurrentUser.IsADLogin = False
+                    e.Handled = True
                 End If
             End If
         End If
