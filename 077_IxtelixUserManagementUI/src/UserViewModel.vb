@@ -475,6 +475,7 @@ Public Class UserViewModel
         Else
             CurrentUser.GroupKey = SearchDefaultGroup()
         End If
+        Return True
     End Function
 
     Public Overrides Function Save() As Boolean
