@@ -59,7 +59,7 @@ Public Class WindowsManager
                     ' A reused window always takes the new DataContext, even when it is Nothing.
                     win.DataContext = dataContext
                     win.Activate()
-                    win.WindowState = WindowState.Normal
+                    If win.WindowState = WindowState.Minimized Then win.WindowState = WindowState.Normal
                     win.Focus()
                     UIHelper.RemoveWaitCursor()
 

@@ -34,8 +34,8 @@ Public Class WindowsManager
                 If win IsNot Nothing Then
                     'если такое окно уже открыто - активируем
                     win.Activate()
-                    ' This restores a minimized window, but it also un-maximizes a maximized one.
-                    win.WindowState = WindowState.Normal
+                    ' This restores a minimized window and leaves a maximized one as it is.
+                    If win.WindowState = WindowState.Minimized Then win.WindowState = WindowState.Normal
                     win.Focus()
                     ' The early return must reset the cursor itself.
                     UIHelper.RemoveWaitCursor()
