@@ -30,7 +30,7 @@ Friend Module Main
 
         If Not ReadArguments(args) Then
 
-          ' This key wait runs even when -silent was given.
+          ' The key wait is skipped when -silent was given.
           Win32.ShowConsole()
           Console.WriteLine("Ein oder mehrere Parameter sind ungültig:")
           If Not String.IsNullOrWhiteSpace(_ParameterErrorMsg) Then Console.WriteLine(_ParameterErrorMsg)
@@ -38,7 +38,7 @@ Friend Module Main
             Console.WriteLine(String.Format("{0}: {1}", errMsg.Value.GetDisplayName, errMsg.Value.Message))
           Next
           Console.WriteLine("Drücke eine belibige Taste zum Beenden")
-          Console.ReadKey()
+          If Not _Parameters.Silent Then Console.ReadKey()
           Return -1
         End If
       Else
@@ -106,7 +106,7 @@ Friend Module Main
 
           ' Test and script runs leave the stored version unchanged, so the next run sees the same
           ' old version and migrates again.
-          If Not _Parameters.IsTest AndAlso Not _Parameters.CreateScript Then
+          If Not _Parameters.IsTest AndAlso Not _Parameters.CreateScript AndAlso Not _Parameters.CheckOnly Then
             sysDBInfo.SetDBVersion(appId, newShemaVersion.ToString)
           End If
 
@@ -187,7 +187,9 @@ Friend Module Main
       exitCode = -1
 
       Dim msg As String = CreateErrorReport("Main", ex)
-      MessageBox.Show(msg, "Error - Main", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+      If _Parameters Is Nothing OrElse Not _Parameters.Silent Then
+        MessageBox.Show(msg, "Error - Main", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+      End If
       Console.WriteLine(msg)
       LogFileWriter.Instance.Write(_Parameters.LogFilePath, msg)
 
@@ -392,10 +394,10 @@ Friend Module Main
           _Parameters.UserName = arg.Substring("uid:".Length + 1)
         ElseIf arg.IndexOf("pwd:", 1, StringComparison.OrdinalIgnoreCase) > -1 Then
           _Parameters.Password = arg.Substring("pwd:".Length + 1)
-        ElseIf arg.IndexOf("trust", 1, StringComparison.OrdinalIgnoreCase) > -1 Then
-          _Parameters.Trusted = True
         ElseIf arg.IndexOf("conn:", 1, StringComparison.OrdinalIgnoreCase) > -1 Then
           _Parameters.ConnectionString = arg.Substring("conn:".Length + 1)
+        ElseIf arg.IndexOf("trust", 1, StringComparison.OrdinalIgnoreCase) > -1 Then
+          _Parameters.Trusted = True
         ElseIf arg.IndexOf("provider:", 1, StringComparison.OrdinalIgnoreCase) > -1 Then
           _Parameters.Provider = arg.Substring("provider:".Length + 1)
         ElseIf arg.IndexOf("log:", 1, StringComparison.OrdinalIgnoreCase) > -1 Then
