@@ -254,9 +254,9 @@ Public Class DocDetail
           detCalcInProgress = True
           ' Set DiscountPct property and get DiscountPct value
           Dim baseAmt As Decimal = Convert.ToDecimal(Me.PartUnits) * Me.RetailPrice
-          ' A nonzero DiscountAmt needs a nonzero base (PartUnits times RetailPrice). Decimal
-          ' division by zero raises a DivideByZeroException.
-          If Me.DiscountAmt <> 0D Then
+          ' A percent is derived only from a nonzero base (PartUnits times RetailPrice). With a
+          ' zero base the percent is set to zero.
+          If Me.DiscountAmt <> 0D AndAlso baseAmt <> 0D Then
             Me.DiscountPct =
             Convert.ToSingle(Me.DiscountAmt / baseAmt * 100D)
           Else
@@ -327,21 +327,22 @@ Public Class DocDetail
 
 
   ''' <summary>
-  ''' Only Article and ObjectItem lines need a selected key. Text, summing, title and page lines
+  ''' Only Article and ObjectItem lines need a selected key; an Article line may hold a container
+  ''' instead of a part, as the invoice run writes it. Text, summing, title and page lines
   ''' always pass. The error is attached to ObjectNbr, the column where the number is typed.
   ''' </summary>
   Protected Overrides Function Validating() As Boolean
     Dim result As Boolean = True ' assume ok
 
     If LineType = LineType.Article Then
-      If PartKey = Guid.Empty Then
+      If PartKey.GetValueOrDefault() = Guid.Empty AndAlso ObjectItemKey.GetValueOrDefault() = Guid.Empty Then
         ' container column, because of cell.edit!
         SetColumnError("Ein Artikel muss ausgewählt werden!", NameOf(ObjectNbr))
         result = False
       End If
 
     ElseIf LineType = LineType.ObjectItem Then
-      If ObjectItemKey = Guid.Empty Then
+      If ObjectItemKey.GetValueOrDefault() = Guid.Empty Then
         ' container column, because of cell.edit!
         SetColumnError("Ein Behälter muss ausgewählt werden!", NameOf(ObjectNbr))
         result = False

@@ -254,6 +254,19 @@ Public Class ApiInvoiceTests
         Assert.False(Ixtelix.EMailUtility.StringValidation.IsEMailStringValid("a b@x.ch"))
     End Sub
 
+    <Fact>
+    Public Sub ArticleLine_TakesADiscountAmountWithoutUnits_AndIsSavedOnlyWithAnArticleOrContainer()
+        Dim doc = NewInvoice(Connected())
+        Dim line = doc.DocDetails.AddNew()
+        line.LineType = LineType.Article
+        line.DiscountAmt = 5D
+        Assert.Equal(0.0F, line.DiscountPct)
+        Assert.False(doc.Save())
+        ' An invoice run writes article lines that hold a container only.
+        line.ObjectItemKey = ObjKey
+        Assert.True(doc.Save())
+    End Sub
+
     Private Shared Function Count(sql As String) As Long
         Return Convert.ToInt64(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar(sql))
     End Function
