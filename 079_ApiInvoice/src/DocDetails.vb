@@ -174,9 +174,9 @@ Public Class DocDetails
                 item.PosiNbr = GetNextPosiNbr()
             End If
 #Disable Warning CS0618 ' Type or member is obsolete
-            ' This wires the line to the header's OnDocDetPropChanged, so a non-null item
-            ' needs a linked DocHdr when it is inserted.
-            AddHandler item.PropertyChanged, AddressOf Me.DocHdr.OnDocDetPropChanged
+            ' This wires the line to the header's OnDocDetPropChanged when the list has a
+            ' linked DocHdr.
+            If Me.DocHdr IsNot Nothing Then AddHandler item.PropertyChanged, AddressOf Me.DocHdr.OnDocDetPropChanged
 #Enable Warning CS0618 ' Type or member is obsolete
         End If
         MyBase.InsertItem(index, item)
