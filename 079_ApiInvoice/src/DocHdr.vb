@@ -539,7 +539,7 @@ Partial Public Class DocHdr
                 firstSepUsed = True
                 sb.Append(firstSep)
             End If
-            If firstSepUsed AndAlso sb.Length > 0 Then sb.Append(" ")
+            If String.IsNullOrWhiteSpace(Me.InvAdrZip) = False Then sb.Append(" ")
             sb.Append(Me.InvAdrPlace)
         End If
         Return sb.ToString()
@@ -615,7 +615,7 @@ Partial Public Class DocHdr
                 firstSepUsed = True
                 sb.Append(firstSep)
             End If
-            If firstSepUsed AndAlso sb.Length > 0 Then sb.Append(" ")
+            If String.IsNullOrWhiteSpace(Me.DeliveryAdrZip) = False Then sb.Append(" ")
             sb.Append(Me.DeliveryAdrPlace)
         End If
         Return sb.ToString()
@@ -681,7 +681,7 @@ Partial Public Class DocHdr
                 firstSepUsed = True
                 sb.Append(firstSep)
             End If
-            If firstSepUsed AndAlso sb.Length > 0 Then sb.Append(" ")
+            If String.IsNullOrWhiteSpace(Me.OwnerAdrZIP) = False Then sb.Append(" ")
             sb.Append(Me.OwnerAdrPlace)
         End If
         Return sb.ToString()

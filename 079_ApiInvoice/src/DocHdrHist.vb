@@ -344,14 +344,14 @@ Partial Public Class DocHdrHist
 		End If
 		'Place
 		If Not String.IsNullOrWhiteSpace(InvAdrPlace) Then
-			' If the zip was written, addedPart is still True from that block, so the place
-			' follows it after one space on the same line. Example with oneLine: names "N1 N2",
-			' street "Street 1", zip "1234", place "Town" give "N1 N2, Street 1, 1234 Town".
+			' If the zip was written, the place follows it after one space on the same line.
+			' Example with oneLine: names "N1 N2", street "Street 1", zip "1234", place "Town"
+			' give "N1 N2, Street 1, 1234 Town".
 			If Not addedPart AndAlso result.Length > 0 Then
 				addedPart = True
 				result.Append(sep)
 			End If
-			If addedPart AndAlso result.Length > 0 Then
+			If Not String.IsNullOrWhiteSpace(InvAdrZip) Then
 				result.Append(" ")
 			End If
 			result.Append(InvAdrPlace)
@@ -424,7 +424,7 @@ Partial Public Class DocHdrHist
 				addedPart = True
 				result.Append(sep)
 			End If
-			If addedPart AndAlso result.Length > 0 Then
+			If Not String.IsNullOrWhiteSpace(InvDelAdrZip) Then
 				result.Append(" ")
 			End If
 			result.Append(InvDelAdrPlace)
@@ -499,7 +499,7 @@ Partial Public Class DocHdrHist
 				addedPart = True
 				result.Append(sep)
 			End If
-			If addedPart AndAlso result.Length > 0 Then
+			If Not String.IsNullOrWhiteSpace(DeliveryAdrZip) Then
 				result.Append(" ")
 			End If
 			result.Append(DeliveryAdrPlace)
@@ -574,7 +574,7 @@ Partial Public Class DocHdrHist
 				addedPart = True
 				result.Append(sep)
 			End If
-			If addedPart AndAlso result.Length > 0 Then
+			If Not String.IsNullOrWhiteSpace(OwnerAdrZIP) Then
 				result.Append(" ")
 			End If
 			result.Append(OwnerAdrPlace)
