@@ -281,6 +281,7 @@ Module DocHdrExtensions
 		' calculation is running returns without recalculating anything.
 		If Not (CalcInProgress) Then
 			CalcInProgress = True
+			Try
 			Dim groupTotals As New Dictionary(Of Integer, Decimal)
 			Dim groupTotalsUnits As New Dictionary(Of Integer, Decimal)
 			Dim docTotals As New DocTotals
@@ -318,8 +319,8 @@ Module DocHdrExtensions
 			Next
 			' Level 0 is never reset, so it holds the sum of all article lines regardless of
 			' titles and totals. If the document has no article lines, the dictionary stays
-			' empty and AmountExcl keeps its previous value.
-			If (groupTotals.Count > 0) Then docHdr.AmountExcl = groupTotals(0)
+			' empty and AmountExcl is set to 0.
+			docHdr.AmountExcl = If(groupTotals.Count > 0, groupTotals(0), Decimal.Zero)
 
 			' Deduction and addition both take AmountExcl as their base, so they must run
 			' after it is set. The addition is computed on the amount before the deduction,
@@ -359,7 +360,9 @@ Module DocHdrExtensions
 			' AmountIncl is built from the header's own total properties, not from docTotals.
 			docHdr.AmountIncl = (docHdr.AmountExclTot + docHdr.VatTotal).SwissCommercialRound()
 
+			Finally
 			CalcInProgress = False
+			End Try
 		End If
 	End Sub
 

@@ -267,6 +267,18 @@ Public Class ApiInvoiceTests
         Assert.True(doc.Save())
     End Sub
 
+    ''' <summary>
+    ''' The article and container lines are deleted, a title line is left.
+    ''' </summary>
+    <Fact>
+    Public Sub CalculateSum_WithNoArticleLineLeft_ZeroesTheAmounts()
+        Dim doc = NewInvoice(Connected())
+        doc.DocDetails.AddNew().LineType = LineType.Title
+        doc.DocDetails.Remove(doc.DocDetails(1))
+        doc.DocDetails.Remove(doc.DocDetails(0))
+        Assert.Equal({0D, 0D}, {doc.AmountExcl, doc.AmountIncl})
+    End Sub
+
     Private Shared Function Count(sql As String) As Long
         Return Convert.ToInt64(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar(sql))
     End Function
