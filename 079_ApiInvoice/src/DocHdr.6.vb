@@ -484,9 +484,9 @@ Partial Public Class DocHdr
         End Set
     End Property
 
-    <DisplayName("Manuelle Strasse")>
-    <Description("Feld: DeliveryMAdrPObox. Manual Adress 1 <caption=Manuelle Strasse> <fielduse=edit> <prompt=Manuelle Strasse> <sort=109>")>
-    <Display(Name:="Manuelle Strasse", Description:="Manual Adress 1", ShortName:="Manuelle Strasse", Prompt:="Manuelle Strasse",
+    <DisplayName("Manuelles Postfach")>
+    <Description("Feld: DeliveryMAdrPObox. Manual Adress 1 <caption=Manuelles Postfach> <fielduse=edit> <prompt=Manuelles Postfach> <sort=109>")>
+    <Display(Name:="Manuelles Postfach", Description:="Manual Adress 1", ShortName:="Manuelles Postfach", Prompt:="Manuelles Postfach",
         AutoGenerateField:=True, AutoGenerateFilter:=True, Order:=109)>
     <EntityMemberMetadata(FieldName:="DeliveryMAdrPObox", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>

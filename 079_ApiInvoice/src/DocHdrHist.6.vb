@@ -187,10 +187,10 @@ Partial Public Class DocHdrHist
     ''' Manual Address POBox for invoicing
     ''' </summary>
     ''' <returns>Invoice Address POBox</returns>
-    <DisplayName("Manuelle Strasse")>
-    <Description("Feld: DeliveryMAdrPObox. Manual Adress 1 <caption=Manuelle Strasse> <fielduse=edit> <prompt=Manuelle Strasse> <sort=109>")>
-    <Display(Name:="Manuelle Strasse", Description:="Manual Adress 1",
-             ShortName:="Manuelle Strasse", Prompt:="Manuelle Strasse", Order:=109,
+    <DisplayName("Manuelles Postfach")>
+    <Description("Feld: DeliveryMAdrPObox. Manual Adress 1 <caption=Manuelles Postfach> <fielduse=edit> <prompt=Manuelles Postfach> <sort=109>")>
+    <Display(Name:="Manuelles Postfach", Description:="Manual Adress 1",
+             ShortName:="Manuelles Postfach", Prompt:="Manuelles Postfach", Order:=109,
              AutoGenerateField:=True, AutoGenerateFilter:=True)>
     <EntityMemberMetadata(FieldName:="DeliveryMAdrPObox", Usage:=Usage.Edit, MaxLength:=50)>
     <Editable(True)>
