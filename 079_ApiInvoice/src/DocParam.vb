@@ -184,6 +184,7 @@ LookNotExists:
                 Me.AddNumber2UsedExists(searchBy, nextNbr)
                 Me.AddNumber2UsedGaps(searchBy, nextNbr)
                 nextNbr += 1
+                GoTo LookNotExists
             End If
         End If
 

@@ -279,6 +279,17 @@ Public Class ApiInvoiceTests
         Assert.Equal({0D, 0D}, {doc.AmountExcl, doc.AmountIncl})
     End Sub
 
+    ''' <summary>
+    ''' Another workstation takes the next two numbers after this one has read the numbers used.
+    ''' </summary>
+    <Fact>
+    Public Sub GetNextNumber_SkipsEveryNumberTakenOnTheServerMeanwhile()
+        Dim docParam = Connected().InvoiceManager.DocParams.ItemByPk(ParamKey)
+        Assert.Equal("1001", docParam.GetNextNumber(DocSearchBy.DocNbr, False, True))
+        TestDb.Execute($"INSERT INTO [tblDocHdr] ([Key], [DocNr], [CreationDate]) VALUES ('{Guid.NewGuid()}', '1001', CURRENT_TIMESTAMP), ('{Guid.NewGuid()}', '1002', CURRENT_TIMESTAMP)")
+        Assert.Equal("1003", docParam.GetNextNumber(DocSearchBy.DocNbr, False, True))
+    End Sub
+
     Private Shared Function Count(sql As String) As Long
         Return Convert.ToInt64(Gallanix.Dal.GallanixDataSet.GetInstance.ExecuteScalar(sql))
     End Function
