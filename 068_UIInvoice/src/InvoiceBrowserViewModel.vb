@@ -389,10 +389,14 @@ Public Class InvoiceBrowserViewModel
             ' this key.
             Dim selDocPk = selDoc.Key
             ' Number validation is suspended only around this reopen and save. It is switched back
-            ' on at the end.
+            ' on right after the save, even when the save fails.
             selDoc.DoNotValidateNumbers = True
             selDoc.InvCompleted = False
-            selDoc.Save(False)
+            Try
+                selDoc.Save(False)
+            Finally
+                selDoc.DoNotValidateNumbers = False
+            End Try
             ' Switches to the open-documents tab (index 1), or to index 0 when the browser was
             ' built with a single filter tab.
             Me.SelectedTab = Me.TabList(If(Me.TabList.Count = 1, 0, 1))

@@ -773,11 +773,15 @@ Public Class InvoiceViewModel
 
         Me.SelDoc.DoNotValidateNumbers = True
         Dim docParam As DocParam = Me.SelDoc.DocParam
-        Dim result As Boolean = DataUIHelper.DeleteWithMsg(Me.SelDoc, InvoiceStrings.InvoiceWindowTitle)
+        Dim result As Boolean
+        Try
+            result = DataUIHelper.DeleteWithMsg(Me.SelDoc, InvoiceStrings.InvoiceWindowTitle)
+        Finally
+            Me.SelDoc.DoNotValidateNumbers = False
+        End Try
         If result Then
             docParam?.CheckActualNumbers(True)
         End If
-        Me.SelDoc.DoNotValidateNumbers = False
         Return result
     End Function
 

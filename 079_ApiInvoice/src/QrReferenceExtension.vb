@@ -16,9 +16,12 @@ Module QrReferenceExtension
 
         ' Aufhebung der Validierung
         docHdr.DoNotValidateNumbers = True
-        UpdateQrReference = docHdr.Save(False)
-        ' Reaktivieren der Validierung
-        docHdr.DoNotValidateNumbers = False
+        Try
+            UpdateQrReference = docHdr.Save(False)
+        Finally
+            ' Reaktivieren der Validierung
+            docHdr.DoNotValidateNumbers = False
+        End Try
 
     End Function
 
