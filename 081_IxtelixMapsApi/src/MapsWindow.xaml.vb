@@ -214,7 +214,7 @@ Public Class MapsWindow : Inherits Window
         ' The first tick comes after 100 ms. Later retries run every 200 ms until the stopwatch
         ' passes 5 seconds.
         MyTimer.Interval = New TimeSpan(0, 0, 0, 0, Constant.INTERVAL_VALUE)
-        stopwatch.Start()
+        stopwatch.Restart()
         MyTimer.Start()
     End Sub
 
