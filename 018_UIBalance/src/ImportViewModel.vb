@@ -370,6 +370,7 @@ Public Class ImportViewModel
 		Finally
 			ResetProgressInfo()
 			IsFinished = True
+			IsInProgress = False
 			UIHelper.RemoveWaitCursor()
 		End Try
 	End Sub
@@ -401,6 +402,7 @@ Public Class ImportViewModel
 		Finally
 			ResetProgressInfo()
 			IsFinished = True
+			IsInProgress = False
 			UIHelper.RemoveWaitCursor()
 		End Try
 	End Sub

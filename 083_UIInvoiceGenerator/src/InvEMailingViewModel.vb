@@ -100,11 +100,11 @@ Public Class InvEMailingViewModel
             Dim sb As New Text.StringBuilder("Zusammenfassung:")
             sb.AppendLine()
             ' Counts only selected invoices with a non-blank address. The document count below
-            ' counts every listed invoice, selected or not. Example: 5 listed, 3 selected, 1
-            ' of them without an address gives 2 recipients and 5 documents.
+            ' counts every selected invoice. Example: 5 listed, 3 selected, 1
+            ' of them without an address gives 2 recipients and 3 documents.
             sb.Append($" • Versand on {Me.DocHdrsInfoList.Where(Function(itm As DocHdr) Not String.IsNullOrWhiteSpace(itm.InvoiceMailAdress) AndAlso itm.IsEmailSendSelected).Count} Empfänger")
             sb.AppendLine()
-            sb.Append($" • Anzahl zu versendende Dokumente : {DocHdrsInfoList.Count}")
+            sb.Append($" • Anzahl zu versendende Dokumente : {DocHdrsInfoList.Where(Function(itm As DocHdr) itm.IsEmailSendSelected).Count}")
             Return sb.ToString
         End Get
     End Property
@@ -150,10 +150,10 @@ Public Class InvEMailingViewModel
             MessageBox.Show(InvoiceGeneratorStrings.SenderAddressIsNotSet, InvoiceGeneratorStrings.InvEMailingWindowTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Return False
         Else
-            ' Accepts a local part of letters, digits, "_", "-" and ".", then either a
-            ' bracketed IPv4-style host or dotted labels, ending in 2 to 4 letters or 1 to 3
+            ' Accepts a local part of letters, digits, "_", "-", "+" and ".", then either a
+            ' bracketed IPv4-style host or dotted labels, ending in at least 2 letters or 1 to 3
             ' digits.
-            Dim regexMail As New Text.RegularExpressions.Regex("^([a-zA-Z0-9_\-\.]+)@((\[[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.)|(([a-zA-Z0-9\-]+\.)+))([a-zA-Z]{2,4}|[0-9]{1,3})(\]?)$")
+            Dim regexMail As New Text.RegularExpressions.Regex("^([a-zA-Z0-9_\-\.\+]+)@((\[[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.)|(([a-zA-Z0-9\-]+\.)+))([a-zA-Z]{2,}|[0-9]{1,3})(\]?)$")
             If Not regexMail.IsMatch(Api.AppSettings.AppSettingsHelper.GetEMailSenderAddress(App.AppSettingsManager)) Then
                 MessageBox.Show(InvoiceGeneratorStrings.IncorrectEmailFormat, InvoiceGeneratorStrings.InvEMailingWindowTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                 Return False
@@ -382,6 +382,7 @@ Public Class InvEMailingViewModel
         Finally
             ResetProgressInfo()
             IsFinished = True
+            IsInProgress = False
             UIHelper.RemoveWaitCursor()
         End Try
     End Sub

@@ -789,6 +789,7 @@ Public Class InvoiceRunStartViewModel
             ResetProgressInfo()
             ResetInvoiceList()
             IsFinished = True
+            IsInProgress = False
             ResetDocParam()
             DisplayProtocol(win)
         End Try
@@ -831,6 +832,7 @@ Public Class InvoiceRunStartViewModel
                 ResetProgressInfo()
                 ResetInvoiceList()
                 IsFinished = True
+                IsInProgress = False
                 ResetDocParam()
             End Try
         End If
@@ -864,6 +866,7 @@ Public Class InvoiceRunStartViewModel
                 ResetProgressInfo()
                 ResetInvoiceList()
                 IsFinished = True
+                IsInProgress = False
                 ResetDocParam()
             End Try
         End If
@@ -897,6 +900,7 @@ Public Class InvoiceRunStartViewModel
                 ResetProgressInfo()
                 ResetInvoiceList()
                 IsFinished = True
+                IsInProgress = False
                 ResetDocParam()
             End Try
         End If
