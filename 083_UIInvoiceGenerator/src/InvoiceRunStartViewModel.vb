@@ -359,7 +359,7 @@ Public Class InvoiceRunStartViewModel
         If DocParam Is Nothing Then
             Return False
         End If
-        If Not DateFrom.HasValue OrElse Not DateTo.HasValue Then
+        If Not DateFrom.HasValue OrElse Not DateTo.HasValue OrElse Not ValueDate.HasValue Then
             Return False
         End If
         If InvoiceRunType = InvoiceRunType.SingleInvoiceRun AndAlso (String.IsNullOrWhiteSpace(SelAreaCode) And
@@ -586,7 +586,9 @@ Public Class InvoiceRunStartViewModel
             If Not DateFrom.HasValue Then
                 SetDate()
             End If
-            SetDate(DateFrom.Value, True)
+            If DateFrom.HasValue Then
+                SetDate(DateFrom.Value, True)
+            End If
         End If
     End Sub
 
@@ -613,7 +615,9 @@ Public Class InvoiceRunStartViewModel
             If Not DateFrom.HasValue Then
                 SetDate()
             End If
-            SetDate(DateFrom.Value)
+            If DateFrom.HasValue Then
+                SetDate(DateFrom.Value)
+            End If
         End If
     End Sub
 
@@ -909,7 +913,7 @@ Public Class InvoiceRunStartViewModel
     ''' <summary>
     ''' A new manager is created for every run, and all filter values are copied into it before the
     ''' Await. Edits made on screen while the run is going do not reach it. ValueDate must have a
-    ''' value at this point, because CanStartProcess checks only DateFrom and DateTo.
+    ''' value at this point; CanStartProcess checks it along with DateFrom and DateTo.
     ''' </summary>
     Public Async Function StartProcess() As Task(Of Boolean)
         If InvoiceRunType = InvoiceRunType.None Then
