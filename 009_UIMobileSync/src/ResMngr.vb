@@ -34,9 +34,8 @@ Friend Module ResMngr
     Public Function Format(ByVal resourceName As String, ByVal ParamArray args() As Object) As String
         Dim result As String
         Dim text As String = [Get](resourceName)
-        ' Only an explicit Nothing skips formatting; calling without arguments passes an empty
-        ' array.
-        If args Is Nothing Then
+        ' Without arguments (Nothing or an empty array) formatting is skipped.
+        If args Is Nothing OrElse args.Length = 0 Then
             result = text
         Else
             'keep dates within the range of the current calendar

@@ -29,8 +29,8 @@ Friend Module ResMngr
 
 	Public Function Format(resourceName As String, ParamArray args() As Object) As String
 		Dim tmp As String = [Get](resourceName)
-		' With args Nothing the resource text is returned as is, without formatting.
-		If args Is Nothing Then
+		' Without args the resource text is returned as is, without formatting.
+		If args Is Nothing OrElse args.Length = 0 Then
 			Return tmp
 		End If
 

@@ -30,7 +30,7 @@ Friend Module ResMngr
   Public Function Format(ByVal resourceName As String, ByVal ParamArray args() As Object) As String
     Dim s As String = [Get](resourceName)
 
-    If (args Is Nothing) Then Return s
+    If (args Is Nothing OrElse args.Length = 0) Then Return s
 
     'fix for dates - accept only calendar's chamber (bug - allow date like 28/05/0021 for Hungarian)
     For i As Integer = 0 To args.Length - 1

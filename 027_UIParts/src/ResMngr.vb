@@ -54,9 +54,8 @@ Friend Module ResMngr
   ''' <param name="args">Additional arguments</param>
   Public Function Format(ByVal resourceName As String, ByVal ParamArray args As Object()) As String
     Dim sourceText As String = [Get](resourceName)
-    ' Only an explicit Nothing array skips formatting; a call with no arguments still goes through
-    ' String.Format.
-    If args Is Nothing Then
+    ' Without arguments (Nothing or an empty array) the text is returned unformatted.
+    If args Is Nothing OrElse args.Length = 0 Then
       Return sourceText
     Else
       ' Clamping writes back into args, so an array passed by the caller is changed.

@@ -31,7 +31,7 @@ Friend Module ResMngr
     Public Function Format(ByVal resourceName As String, ByVal ParamArray args() As Object) As String
         Dim str As String = [Get](resourceName)
 
-        If args Is Nothing Then
+        If args Is Nothing OrElse args.Length = 0 Then
             Return str
         End If
 

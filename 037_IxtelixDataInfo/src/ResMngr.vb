@@ -72,8 +72,8 @@ Friend Module ResMngr
     Public Function Format(resourceName As String, ParamArray args As Object()) As String
         ' Text is looked up by UI culture but formatted with CurrentCulture.
         Dim msg As String = [Get](resourceName)
-        ' With args Nothing, the placeholders are returned unformatted.
-        If args Is Nothing Then
+        ' Without args, the placeholders are returned unformatted.
+        If args Is Nothing OrElse args.Length = 0 Then
             Return msg
         End If
         For i As Integer = 0 To args.Length - 1

@@ -28,8 +28,8 @@ Module ResMngr
     Public Function Format(ByVal resourceName As String, ByVal ParamArray args() As Object) As String
         Dim str As String = [Get](resourceName)
 
-        ' Only an explicit Nothing lands here. The text comes back unformatted, braces and all.
-        If (args Is Nothing) Then
+        ' Without arguments the text comes back unformatted, braces and all.
+        If (args Is Nothing OrElse args.Length = 0) Then
             Format = str
         Else
             For i As Integer = 0 To args.Length - 1

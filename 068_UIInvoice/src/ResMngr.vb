@@ -30,9 +30,9 @@ Friend Module ResMngr
     Public Function Format(resourceName As String, ParamArray args As Object()) As String
         Dim result As String
         Dim text As String = [Get](resourceName)
-        ' Only an explicit Nothing array skips formatting, so the text comes back with its braces
+        ' Without arguments formatting is skipped, so the text comes back with its braces
         ' untouched.
-        If args Is Nothing Then
+        If args Is Nothing OrElse args.Length = 0 Then
             result = text
         Else
             ' Dates outside the current calendar's range are clamped so String.Format does not

@@ -39,7 +39,7 @@ Module ResMngr
   Public Function Format(resourceName As String, ParamArray args As Object()) As String
     Dim result As String
     Dim text As String = [Get](resourceName)
-    If args Is Nothing Then
+    If args Is Nothing OrElse args.Length = 0 Then
       result = text
     Else
       For i As Integer = 0 To args.Length - 1

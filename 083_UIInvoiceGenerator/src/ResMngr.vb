@@ -55,7 +55,7 @@ Friend Module ResMngr
     Public Function Format(resourceName As String, ParamArray args() As Object) As String
         Dim res = [Get](resourceName)
         ' Without arguments the text is returned unformatted, so braces stay as written.
-        If args Is Nothing Then Return res
+        If args Is Nothing OrElse args.Length = 0 Then Return res
 
         For i = 0 To args.Length - 1
             If TypeOf args(i) Is Date Then
