@@ -518,9 +518,9 @@ Partial Public Class DocParam : Inherits DataRowObject(Of InvoiceManager) : Impl
         Set(value As Object)
             ' TryCast turns any value that is not a Tax into Nothing instead of throwing.
             ' Strings, numbers and Nothing all end up on the Guid.Empty branch.
-            Dim ff As Tax = TryCast(value, Tax)
+            Dim selectedTax As Tax = TryCast(value, Tax)
             ' A non-Tax value stores Guid.Empty, never a null key.
-            AdditionsVatKey = If(ff Is Nothing, Guid.Empty, ff.Key)
+            AdditionsVatKey = If(selectedTax Is Nothing, Guid.Empty, selectedTax.Key)
 
 
         End Set
@@ -532,10 +532,10 @@ Partial Public Class DocParam : Inherits DataRowObject(Of InvoiceManager) : Impl
             Return DeductionsVat
         End Get
         Set(value As Object)
-            Dim ff As Tax = TryCast(value, Tax)
+            Dim selectedTax As Tax = TryCast(value, Tax)
             ' Any value that is not a Tax, including Nothing, is stored as Guid.Empty, not as
             ' a null key.
-            DeductionsVatKey = If(ff Is Nothing, Guid.Empty, ff.Key)
+            DeductionsVatKey = If(selectedTax Is Nothing, Guid.Empty, selectedTax.Key)
         End Set
     End Property
 
