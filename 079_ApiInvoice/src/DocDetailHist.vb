@@ -135,7 +135,7 @@ Imports System.ComponentModel.DataAnnotations
       ' Rows load ordered by this value, because the class metadata names PosiSort as
       ' DefaultSort. A missing value reads as 0. PosiNbr is kept separately, so renumbering one
       ' field leaves the other unchanged.
-      Return GetRowValue("PosiSort", CType(0, Int32))
+      Return GetRowValue("PosiSort", 0)
     End Get
     Set(ByVal value As Int32)
       SetRowValue("PosiSort", value)

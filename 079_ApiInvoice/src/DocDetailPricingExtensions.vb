@@ -177,7 +177,7 @@ Friend Module DocDetailPricingExtensions
         docDetail.RetailPrice = objItm.ObjectPrice
 
         If objItm.ObjectTax IsNot Nothing Then
-            docDetail.VatCode = DirectCast(objItm.ObjectTax, Tax).TaxCode
+            docDetail.VatCode = objItm.ObjectTax.TaxCode
         End If
     End Sub
 
@@ -333,7 +333,7 @@ Friend Module DocDetailPricingExtensions
         ' VAT precedence is the entry's Price1VAT, then the object item's ObjectTax, then
         ' DocParam.DefTax. When none is set, VatCode keeps its previous value.
         If vatCode Is Nothing AndAlso docDetail.ObjectItem IsNot Nothing AndAlso TypeOf docDetail.ObjectItem Is ObjectItem Then
-            vatCode = TryCast(CType(docDetail.ObjectItem, ObjectItem).ObjectTax, Tax)
+            vatCode = CType(docDetail.ObjectItem, ObjectItem).ObjectTax
         End If
 
         If vatCode IsNot Nothing Then

@@ -185,7 +185,7 @@ Partial Public Class DocHdrHist
     <System.ComponentModel.ReadOnly(True)>
     Public ReadOnly Property InvoiceManager() As InvoiceManager
         Get
-            Return CType(Manager, InvoiceManager)
+            Return Manager
         End Get
     End Property
 
@@ -384,7 +384,7 @@ Public Class DocHdrHists
     <System.ComponentModel.ReadOnly(True)>
     Public ReadOnly Property InvoiceManager() As InvoiceManager
         Get
-            Return CType(Manager, InvoiceManager)
+            Return Manager
         End Get
     End Property
 

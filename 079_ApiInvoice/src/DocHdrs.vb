@@ -251,7 +251,7 @@ Public Class DocHdrs
     <System.ComponentModel.ReadOnly(True)>
     Public ReadOnly Property InvoiceManager() As InvoiceManager
         Get
-            Return CType(Manager, InvoiceManager)
+            Return Manager
         End Get
     End Property
 
