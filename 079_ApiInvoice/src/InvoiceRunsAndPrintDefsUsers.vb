@@ -164,9 +164,7 @@ Public Class PrintDefsUsers
     ''' </summary>
     Friend ReadOnly Property PtrDefName As PrinterDefName
         Get
-            Dim printerDefName As PrinterDefName
-            printerDefName = GetParentObj(Of PrinterDefName)("PtrDefName")
-            Return printerDefName
+            Return GetParentObj(Of PrinterDefName)("PtrDefName")
         End Get
     End Property
 
