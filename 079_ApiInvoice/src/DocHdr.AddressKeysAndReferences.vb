@@ -18,7 +18,7 @@ Partial Public Class DocHdr
   <DisplayName("Lieferadresse")> _
   <Description("Feld: DeliveryAddressKey. Key to Ddelivery adress <caption=Lieferadresse> <fielduse=hidden> <prompt=Lieferadresse> <sort=19>")> _
   <Display(Name:="Lieferadresse", Description:="Key to Ddelivery adress", ShortName:="Lieferadresse", Prompt:="Lieferadresse", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="DeliveryAddressKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="DeliveryAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
   <Editable(False)> _
   <Browsable(False)> _
   Public Property DeliveryAddressKey() As Guid?
@@ -41,7 +41,7 @@ Partial Public Class DocHdr
   <DisplayName("Lieferadresse")> _
   <Description("Feld: DeliveryAddressKey. Key to Ddelivery adress <caption=Lieferadresse> <fielduse=hidden> <prompt=Lieferadresse> <sort=19>")> _
   <Display(Name:="Lieferadresse", Description:="Key to Ddelivery adress", ShortName:="Lieferadresse", Prompt:="Lieferadresse", Order:=19, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="DeliveryAddressKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="DeliveryAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property DeliveryAddress() As DataRowObject
@@ -64,7 +64,7 @@ Partial Public Class DocHdr
   <DisplayName("Eigentümeradresse")> _
   <Description("Feld: OwnerAddressKey. Key to owner adress <caption=Eigentümeradresse> <fielduse=hidden> <prompt=Eigentümeradresse> <sort=20>")> _
   <Display(Name:="Eigentümeradresse", Description:="Key to owner adress", ShortName:="Eigentümeradresse", Prompt:="Eigentümeradresse", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="OwnerAddressKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="OwnerAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
   <Editable(False)> _
   <Browsable(False)> _
   Public Property OwnerAddressKey() As Guid?
@@ -81,7 +81,7 @@ Partial Public Class DocHdr
   <DisplayName("Eigentümeradresse")> _
   <Description("Feld: OwnerAddressKey. Key to owner adress <caption=Eigentümeradresse> <fielduse=hidden> <prompt=Eigentümeradresse> <sort=20>")> _
   <Display(Name:="Eigentümeradresse", Description:="Key to owner adress", ShortName:="Eigentümeradresse", Prompt:="Eigentümeradresse", Order:=20, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="OwnerAddressKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="OwnerAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property OwnerAddress() As DataRowObject
@@ -102,7 +102,7 @@ Partial Public Class DocHdr
   <DisplayName("Rechnungssteller")> _
   <Description("Feld: BillerAddressKey. Key to biller adress <caption=Rechnungssteller> <fielduse=hidden> <prompt=Adresse des Rechnungsstellers> <sort=21>")> _
   <Display(Name:="Rechnungssteller", Description:="Key to biller adress", ShortName:="Rechnungssteller", Prompt:="Adresse des Rechnungsstellers", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="BillerAddressKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="BillerAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
   <Editable(False)> _
   <Browsable(False)> _
   Public Property BillerAddressKey() As Guid?
@@ -119,7 +119,7 @@ Partial Public Class DocHdr
   <DisplayName("Rechnungssteller")> _
   <Description("Feld: BillerAddressKey. Key to biller adress <caption=Rechnungssteller> <fielduse=hidden> <prompt=Adresse des Rechnungsstellers> <sort=21>")> _
   <Display(Name:="Rechnungssteller", Description:="Key to biller adress", ShortName:="Rechnungssteller", Prompt:="Adresse des Rechnungsstellers", Order:=21, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="BillerAddressKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="BillerAddressKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblAddresses", PkFieldName:="Key")> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property BillerAddress() As DataRowObject
@@ -139,7 +139,7 @@ Partial Public Class DocHdr
   <DisplayName("Angestelltenkey")> _
   <Description("Feld: OurRefKey. Key to Employee table for ref to copy in OurRef <caption=Angestelltenkey> <fielduse=hidden> <prompt=Key zu Angestellten> <sort13=> <sort=22>")> _
   <Display(Name:="Angestelltenkey", Description:="Key to Employee table for ref to copy in OurRef", ShortName:="Angestelltenkey", Prompt:="Key zu Angestellten", AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="OurRefKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblEmployees", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="OurRefKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblEmployees", PkFieldName:="Key")> _
   <Editable(False)> _
   <Browsable(False)> _
   Public Property OurRefKey() As Guid?
@@ -157,7 +157,7 @@ Partial Public Class DocHdr
   <DisplayName("Angestelltenkey")> _
   <Description("Feld: OurRefKey. Key to Employee table for ref to copy in OurRef <caption=Angestelltenkey> <fielduse=hidden> <prompt=Key zu Angestellten> <sort13=> <sort=22>")> _
   <Display(Name:="Angestelltenkey", Description:="Key to Employee table for ref to copy in OurRef", ShortName:="Angestelltenkey", Prompt:="Key zu Angestellten", Order:=22, AutoGenerateField:=False, AutoGenerateFilter:=False)> _
-  <EntityMemberMetadata(FieldName:="OurRefKey", Usage:=CType(3, Usage), NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblEmployees", PkFieldName:="Key")> _
+  <EntityMemberMetadata(FieldName:="OurRefKey", Usage:=Usage.Hidden, NoSearch:=True, NoFilter:=True, IsForeignKey:=True, PkTableName:="tblEmployees", PkFieldName:="Key")> _
   <Editable(True)> _
   <Browsable(True)> _
   Public ReadOnly Property OurRefObj() As DataRowObject
