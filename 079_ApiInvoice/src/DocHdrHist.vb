@@ -222,7 +222,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	''' <param name="sender"></param>
 	''' <param name="e"></param>
-	Private Sub DocHdr_BeforeCancelling(sender As Object, e As SavingCancelEventArgs) Handles MyBase.BeforeCancelling
+	Private Sub DocHdrHist_BeforeCancelling(sender As Object, e As SavingCancelEventArgs) Handles MyBase.BeforeCancelling
 		' IsCancelling stays True from BeforeCancelling until AfterCancelling runs.
 		_IsCancelling = True
 	End Sub
@@ -231,7 +231,7 @@ Partial Public Class DocHdrHist
 	''' </summary>
 	''' <param name="sender"></param>
 	''' <param name="e"></param>
-	Private Sub DocHdr_AfterCancelling(sender As Object, e As SavingEventArgs) Handles MyBase.AfterCancelling
+	Private Sub DocHdrHist_AfterCancelling(sender As Object, e As SavingEventArgs) Handles MyBase.AfterCancelling
 		_IsCancelling = False
 	End Sub
 
