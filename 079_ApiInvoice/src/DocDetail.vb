@@ -415,7 +415,7 @@ Public Class DocDetail
       If GetRelObject(Of DocHdr)(NameOf(DocDetail.DocHdr)) Is Nothing Then
         If Manager Is Nothing Then Return Nothing
 
-        SetRelObject(NameOf(DocDetail.DocHdr), If(MyList?.DocHdr, CType(Manager.DocHdrs, DataTableObject(Of DocHdr)).FindItem("Key", DocHdrKey)))
+        SetRelObject(NameOf(DocDetail.DocHdr), If(MyList?.DocHdr, Manager.DocHdrs.FindItem("Key", DocHdrKey)))
       End If
       Return GetRelObject(Of DocHdr)(NameOf(DocDetail.DocHdr))
     End Get
