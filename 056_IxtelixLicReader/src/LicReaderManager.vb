@@ -1,4 +1,4 @@
-' STAND-IN: plain replacement for the missing licence reader (DESIGN section 6). The licence
+' STAND-IN: plain replacement for the missing licence reader. The licence
 ' file format and its key are not in this code base, so this reader accepts no licence file:
 ' every file reads as InvalidLicenseFile, License stays Nothing and ValidModules stays empty.
 ' No key, file or setting makes a licence pass it.
