@@ -216,7 +216,7 @@ Public Class SystemParameter
   <Browsable(True)> _
   Public Property ValueType() As Integer
     Get
-      Return GetRowValue(Of Integer)("ValueType", 6)
+      Return GetRowValue(Of Integer)("ValueType", ValueTypes.Text)
     End Get
     Set(ByVal Value As Integer)
       SetRowValue(Of Integer)("ValueType", Value)
@@ -778,7 +778,7 @@ Public Class SystemParameter
       ' Grouped boolean parameters share a name built from the module and group numbers. For
       ' example, ModuleNbr 1002 with GroupingNbr 3 gives "10023". Every other parameter uses its
       ' own Key, so it stands alone.
-      If HasGroupingNbr And (ValueType = 5) Then
+      If HasGroupingNbr And (ValueType = ValueTypes.Bool) Then
         Return ModuleNbr.ToString() + GroupingNbr.ToString()
       Else
         Return Key.ToString()
@@ -879,7 +879,7 @@ Public Class SystemParameter
       result = False
     End If
     '
-    If Me.GroupingNbr <> 0 AndAlso Not Me.ValueType = 5 Then
+    If Me.GroupingNbr <> 0 AndAlso Not Me.ValueType = ValueTypes.Bool Then
       SetColumnError(AppSettingsStrings.ErrorValueTypeForGroups, "ValueType")
       result = False
     End If
@@ -957,14 +957,14 @@ Public Class SystemParameter
         MyBase.OnPropertyChanged("FontText")
       Case "ValueType"
         ' Only ValueType 6 can be a password; any other type clears the flag.
-        If Not ValueType = 6 Then
+        If Not ValueType = ValueTypes.Text Then
           IsPassword = False
         End If
       ' Toggling IsPassword rewrites both the default and the active scope's stored value so
       ' they match the new flag. It only acts for ValueType 6, the only type whose conversions
       ' encrypt and decrypt.
       Case "IsPassword"
-        If ValueType = 6 Then
+        If ValueType = ValueTypes.Text Then
           ' IsPassword is already False here, so the Value setter stores the decrypted text
           ' without encrypting it again.
           If Not Me.IsPassword Then
@@ -1123,7 +1123,7 @@ Public Class SystemParameter
   Private Function ConvertValue(ByVal value As String) As Object
     'wird für get Value benutzt
     Select Case ValueType
-      Case 1, ValueTypes.Color
+      Case ValueTypes.Int, ValueTypes.Color
         Dim ValueTemp As Integer
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
         If Integer.TryParse(value, ValueTemp) Then
@@ -1131,7 +1131,7 @@ Public Class SystemParameter
         Else
           Return Nothing
         End If
-      Case 2
+      Case ValueTypes.Dec
         Dim ValueTemp As Double
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
         If Double.TryParse(value, ValueTemp) Then
@@ -1139,7 +1139,7 @@ Public Class SystemParameter
         Else
           Return Nothing
         End If
-      Case 3, 4, ValueTypes.MonthYear, ValueTypes.FullDate
+      Case ValueTypes.Datum, ValueTypes.DateTime, ValueTypes.MonthYear, ValueTypes.FullDate
         Dim ValueTemp As DateTime
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
         If DateTime.TryParse(value, DateTimeFormatInfo.InvariantInfo, DateTimeStyles.AllowWhiteSpaces, ValueTemp) Then
@@ -1147,7 +1147,7 @@ Public Class SystemParameter
         Else
           Return Nothing
         End If
-      Case 5
+      Case ValueTypes.Bool
         Return ConvertToBoolean(value)
       Case Else
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
@@ -1171,7 +1171,7 @@ Public Class SystemParameter
   Private Function ConvertValue(ByVal value As Object) As String
     'Umwandeln in einen String. Kann je nach Type unterschiedlich gehandelt werden.
     Select Case ValueType
-      Case 1, ValueTypes.Color
+      Case ValueTypes.Int, ValueTypes.Color
         Dim valTemp As Integer
         If value Is Nothing Then
           Return ""
@@ -1182,7 +1182,7 @@ Public Class SystemParameter
         End If
       ' Written with the current culture's number format, matching the current-culture parse in
       ' the read direction.
-      Case 2
+      Case ValueTypes.Dec
         Dim valTemp As Double
         If value Is Nothing Then
           Return ""
@@ -1194,7 +1194,7 @@ Public Class SystemParameter
       ' Written in the invariant culture's general pattern (month/day/year, 24-hour time). The
       ' reader parses with InvariantInfo, so the text reads back regardless of the user's
       ' culture.
-      Case 3, 4, ValueTypes.MonthYear, ValueTypes.FullDate
+      Case ValueTypes.Datum, ValueTypes.DateTime, ValueTypes.MonthYear, ValueTypes.FullDate
         Dim valTemp As DateTime
         If value Is Nothing Then
           Return ""
@@ -1205,7 +1205,7 @@ Public Class SystemParameter
         End If
       ' Only a Boolean or the text "True"/"False" is stored as true. Any other input, including
       ' "1", is stored as "0".
-      Case 5
+      Case ValueTypes.Bool
         Dim valTemp As Boolean
         If value Is Nothing Then
           Return ConvertToBoolean(False)
