@@ -101,7 +101,7 @@ Friend Module ObjectItemExtensions
     If objectItem.GetLocation IsNot Nothing Then
       Return objectItem.GetLocation.InvCollectiveRubbish
     End If
-    Return CType(0, Address.InvCollective)
+    Return Address.InvCollective.None
   End Function
 
   <System.Runtime.CompilerServices.Extension()>
