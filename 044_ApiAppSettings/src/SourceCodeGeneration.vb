@@ -328,9 +328,7 @@ Friend Module SourceCodeGeneration
         If sysParam Is Nothing Then Throw New ArgumentNullException(NameOf(sysParam))
 
         Dim readMet = New CodeMethodReferenceExpression(New CodeVariableReferenceExpression(ExtParamName), "GetSysParamValue")
-        Dim readExpr As New CodeMethodInvokeExpression(readMet, New CodePrimitiveExpression(sysParam.InternalCode))
-
-        Return readExpr
+        Return New CodeMethodInvokeExpression(readMet, New CodePrimitiveExpression(sysParam.InternalCode))
 
     End Function
 
@@ -339,9 +337,7 @@ Friend Module SourceCodeGeneration
         If sysParam Is Nothing Then Throw New ArgumentNullException(NameOf(sysParam))
 
         Dim existsMet = New CodeMethodReferenceExpression(New CodeVariableReferenceExpression(ExtParamName), "IsExistsSysParam")
-        Dim existsExpr As New CodeMethodInvokeExpression(existsMet, New CodePrimitiveExpression(sysParam.InternalCode), GetNotFoundTextRef(sysParam))
-
-        Return existsExpr
+        Return New CodeMethodInvokeExpression(existsMet, New CodePrimitiveExpression(sysParam.InternalCode), GetNotFoundTextRef(sysParam))
 
     End Function
 

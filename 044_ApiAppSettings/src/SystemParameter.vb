@@ -1264,8 +1264,7 @@ Public Class SystemParameter
 
     If DecryptedString.Contains("Enc:") Then Return DecryptedString
     Dim encrypted() As Byte = TripleDES.Encrypt(DecryptedString)
-    Dim encryptedstring As String = "Enc:" & Convert.ToBase64String(encrypted)
-    Return encryptedstring
+    Return "Enc:" & Convert.ToBase64String(encrypted)
 
   End Function
 
@@ -1279,8 +1278,7 @@ Public Class SystemParameter
     If Not EncryptedString.Contains("Enc:") Then Return EncryptedString
     EncryptedString = EncryptedString.Replace("Enc:", "")
     Dim encrypted() As Byte = Convert.FromBase64String(EncryptedString)
-    Dim decryptedstring As String = TripleDES.Decrypt(encrypted)
-    Return decryptedstring
+    Return TripleDES.Decrypt(encrypted)
 
   End Function
 

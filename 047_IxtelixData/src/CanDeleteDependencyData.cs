@@ -306,9 +306,7 @@ namespace Ixtelix.Data
 			if (values == null)
                 throw new ArgumentNullException(nameof(values));
 
-			var dt = dataset.LoadFromTable(null, CreateSqlStmnt(rel, values, SqlStmntResultType.Select), MissingSchemaAction.Add, true);
-
-			return dt;
+			return dataset.LoadFromTable(null, CreateSqlStmnt(rel, values, SqlStmntResultType.Select), MissingSchemaAction.Add, true);
 		}
 
 		private enum SqlStmntResultType

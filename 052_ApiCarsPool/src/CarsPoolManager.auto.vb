@@ -92,9 +92,7 @@ Partial Public Class DriverGroup
 	''' </summary>
 	Protected Overrides Function Validating() As Boolean
 		' Driver groups have no validation rules, so any group passes.
-		Dim Result As Boolean = True
-
-		Return Result
+		Return True
 
 	End Function
 
