@@ -1237,7 +1237,7 @@ Public Class SystemParameter
   ''' </summary>
   Private Function ConvertToBoolean(ByVal value As String) As Boolean
     If IsNumeric(value) Then
-      Return CInt(If(CInt(value) = -1 OrElse CInt(value) = 1, -1, 0)) <> 0
+      Return If(CInt(value) = -1 OrElse CInt(value) = 1, -1, 0) <> 0
     Else
       Dim ret As Boolean
       If Not Boolean.TryParse(value, ret) Then Return False
