@@ -303,14 +303,12 @@ Public Class ReceiptData
         Get
             ' Lines are grouped by percentage here but by code in SumRetailPriceIncl1. Lines
             ' whose VatAmt is 0 are left out of both.
-            Dim tmp = Me.ReceiptDataDetails.Where(Function(itm) itm.VatPct = Me.VatPct1 AndAlso itm.VatAmt <> 0).Sum(Function(itm) itm.RetailPriceTot)
-            Return tmp
+            Return Me.ReceiptDataDetails.Where(Function(itm) itm.VatPct = Me.VatPct1 AndAlso itm.VatAmt <> 0).Sum(Function(itm) itm.RetailPriceTot)
         End Get
     End Property
     Public ReadOnly Property SumRetailPrice2 As Decimal
         Get
-            Dim tmp = Me.ReceiptDataDetails.Where(Function(itm) itm.VatPct = Me.VatPct2 AndAlso itm.VatAmt <> 0).Sum(Function(itm) itm.RetailPriceTot)
-            Return tmp
+            Return Me.ReceiptDataDetails.Where(Function(itm) itm.VatPct = Me.VatPct2 AndAlso itm.VatAmt <> 0).Sum(Function(itm) itm.RetailPriceTot)
         End Get
     End Property
     Public ReadOnly Property SumRetailPrice3 As Decimal
