@@ -472,7 +472,7 @@ Public Class GroupViewModel
 
         For Each item In GrpToCmds
             If item IsNot Nothing Then
-                Dim mNewGrpToCmd = DirectCast(Me.Manager.UMGroupsToCommands, UMGroupsToCommands).AddNew
+                Dim mNewGrpToCmd = Me.Manager.UMGroupsToCommands.AddNew
 
                 mNewGrpToCmd.CommandKey = item.CommandKey
                 mNewGrpToCmd.GroupKey = NewGrp.Key
@@ -486,7 +486,7 @@ Public Class GroupViewModel
 
         For Each item In winToGrps
             If item IsNot Nothing Then
-                Dim mNewWinToGrp = DirectCast(Me.Manager.UMWindowsToGroups, UMWindowsToGroups).AddNew
+                Dim mNewWinToGrp = Me.Manager.UMWindowsToGroups.AddNew
 
                 mNewWinToGrp.GroupKey = NewGrp.Key
                 mNewWinToGrp.WindowKey = item.WindowKey
