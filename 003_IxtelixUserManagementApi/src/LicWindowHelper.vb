@@ -317,9 +317,9 @@ Public Module LicWindowHelper
             rVal.Add(UserCtrl.ContextMenu)
         End If
         If UserCtrl.Resources IsNot Nothing Then
-            For Each ssss As Object In UserCtrl.Resources.Values
-                If TypeOf ssss Is ContextMenu Then rVal.Add(ssss)
-                If TypeOf ssss Is Style Then ExploreStyleSetters(ssss, rVal)
+            For Each resource As Object In UserCtrl.Resources.Values
+                If TypeOf resource Is ContextMenu Then rVal.Add(resource)
+                If TypeOf resource Is Style Then ExploreStyleSetters(resource, rVal)
             Next
         End If
         Return rVal
@@ -331,8 +331,8 @@ Public Module LicWindowHelper
     Public Function EntityDGGetChilderen(entityDataGrid As EntityDataGridWithDgMngr) As List(Of Object)
         Dim rVal As New List(Of Object)
         If DirectCast(entityDataGrid, FrameworkElement).Resources IsNot Nothing Then
-            For Each ssss As Object In DirectCast(entityDataGrid, FrameworkElement).Resources.Values
-                If TypeOf ssss Is ContextMenu Then rVal.Add(ssss)
+            For Each resource As Object In DirectCast(entityDataGrid, FrameworkElement).Resources.Values
+                If TypeOf resource Is ContextMenu Then rVal.Add(resource)
             Next
         End If
         Return rVal
