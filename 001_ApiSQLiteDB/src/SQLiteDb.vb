@@ -419,7 +419,7 @@ Public Class SQLiteDb
 
   Private Function GetSettingValue(internalId As InternalId) As String
     ' Id 0 is never looked up or written; the caller gets Nothing.
-    If internalId = 0 Then
+    If internalId = InternalId.None Then
       Return Nothing
     End If
     ' Without a database the default is returned as text, and nothing is stored.

@@ -497,17 +497,17 @@ Public Class ScanedObjectItem
     Public ReadOnly Property ProcessIdName As String
         Get
             Select Case Me.ProcessId
-                Case 1
+                Case ScanProcess.LoadEmpty
                     Return "Leere Einladen"
-                Case 2
+                Case ScanProcess.UnloadEmpty
                     Return "Leere Ausladen"
-                Case 3
+                Case ScanProcess.LoadFull
                     Return "Volle Einladen"
-                Case 4
+                Case ScanProcess.Location
                     Return "Standort Scan"
-                Case 5
+                Case ScanProcess.UnloadFull
                     Return "Volle Ausladen"
-                Case 6
+                Case ScanProcess.CleaningOnly
                     Return "Nur Reinigen"
                 Case Else
                     Return ""
@@ -522,19 +522,19 @@ Public Class ScanedObjectItem
     Public ReadOnly Property ActionName As String
         Get
             Select Case Me.Action
-                Case 1
+                Case ScanAction.Replaced
                     Return "Ersetzt"
-                Case 2
+                Case ScanAction.Removed
                     Return "Entfernt"
-                Case 3
+                Case ScanAction.Added
                     Return "Hinzugefügt"
-                Case 4
-                    If Me.ProcessId = 3 OrElse Me.ProcessId = 6 Then
+                Case ScanAction.NotFound
+                    If Me.ProcessId = ScanProcess.LoadFull OrElse Me.ProcessId = ScanProcess.CleaningOnly Then
                         Return "Nicht gefunden"
                     End If
-                Case 5
+                Case ScanAction.Cleaned
                     Return "Gereinigt"
-                Case 6
+                Case ScanAction.EmptiedOut
                     Return "Geleert"
                 Case Else
                     Return ""
