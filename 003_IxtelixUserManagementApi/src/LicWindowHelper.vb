@@ -330,8 +330,8 @@ Public Module LicWindowHelper
     ''' </summary>
     Public Function EntityDGGetChilderen(entityDataGrid As EntityDataGridWithDgMngr) As List(Of Object)
         Dim rVal As New List(Of Object)
-        If DirectCast(entityDataGrid, FrameworkElement).Resources IsNot Nothing Then
-            For Each resource As Object In DirectCast(entityDataGrid, FrameworkElement).Resources.Values
+        If entityDataGrid.Resources IsNot Nothing Then
+            For Each resource As Object In entityDataGrid.Resources.Values
                 If TypeOf resource Is ContextMenu Then rVal.Add(resource)
             Next
         End If

@@ -34,10 +34,10 @@ Public Class UIObject
             ' A text or header that is an Image gives its type name from ToString, so that text
             ' counts as no label and Name becomes Nothing.
             _Name = If(String.IsNullOrEmpty(oImageButton.Text) OrElse oImageButton.Text = "System.Windows.Controls.Image", Nothing, oImageButton.Text)
-            _ObjName = CType(oImageButton, FrameworkElement).Name
+            _ObjName = oImageButton.Name
             _ObjType = UIObjType.Button
             _ParentControl = LicWindowHelper.ParentControl(oImageButton)
-            Dim oBinding As BindingExpression = CType(oImageButton, FrameworkElement).GetBindingExpression(ButtonBase.CommandProperty)
+            Dim oBinding As BindingExpression = oImageButton.GetBindingExpression(ButtonBase.CommandProperty)
             If oBinding IsNot Nothing Then
                 ' Only the last segment of the binding path is kept, e.g.
                 ' "DataContext.SaveCommand" becomes "SaveCommand", which is then matched against

@@ -107,7 +107,7 @@ namespace Api.Security
 		{
 			get
 			{
-				return (Ixtelix.Data.IDataTableObject)UserMenuFavorites;
+				return UserMenuFavorites;
 			}
 		}
 
@@ -143,10 +143,10 @@ namespace Api.Security
 		{
 		}
 
-		internal UserMenuFavorites(SecurityManager manager, Func<IEnumerable<UserMenuFavorite>> getList, string sort, UserMenuFavorites sourceList) : base(manager, getList, sort, ((DataTableObject<UserMenuFavorite>)sourceList))
+		internal UserMenuFavorites(SecurityManager manager, Func<IEnumerable<UserMenuFavorite>> getList, string sort, UserMenuFavorites sourceList) : base(manager, getList, sort, sourceList)
 		{
 		}
-		internal UserMenuFavorites(SecurityManager manager, Func<IEnumerable<UserMenuFavorite>> getList, UserMenuFavorites sourceList) : base(manager, getList, "", ((DataTableObject<UserMenuFavorite>)sourceList))
+		internal UserMenuFavorites(SecurityManager manager, Func<IEnumerable<UserMenuFavorite>> getList, UserMenuFavorites sourceList) : base(manager, getList, "", sourceList)
 		{
 		}
 
@@ -164,7 +164,7 @@ namespace Api.Security
 		{
 			// This returns null when the collection is empty or no row matches. Both Guids are
 			// boxed, and Object.Equals compares them by value, not by reference.
-			return (Count > 0 ? this.Where(itm => Object.Equals((object)itm.Key, (object)key)).FirstOrDefault() : null);
+			return (Count > 0 ? this.Where(itm => Object.Equals(itm.Key, key)).FirstOrDefault() : null);
 		}
         
 		public UserMenuFavorite FindItem(string menuItemKey)

@@ -1499,9 +1499,9 @@ Public Class WeighingDevice
     ' Actual 0 searches from 1000. Actual 1042 searches from 1042, and 1042 itself is returned
     ' if it is still free.
     If WeighingNbrActual = 0 Then
-      Return GetNextWeighingNbr(CInt(WeighingNbrStart))
+      Return GetNextWeighingNbr(WeighingNbrStart)
     Else
-      Return GetNextWeighingNbr(CInt(WeighingNbrActual))
+      Return GetNextWeighingNbr(WeighingNbrActual)
     End If
   End Function
 

@@ -99,7 +99,7 @@ namespace Api {
                 if ((((i % 50)
                             == 0)))
                 {
-                    ((Ixtelix.Data.DataRowObject)item).Save(false);
+                    item.Save(false);
                 }
             }
             app.InvoiceManager.DocDetailHists.Save(false);
