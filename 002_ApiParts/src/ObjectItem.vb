@@ -320,9 +320,7 @@ Public Class ObjectItem
   ''' No related rows are written here. Returning True lets the save continue.
   ''' </summary>
   Protected Overrides Function SaveReferenceData() As Boolean
-    Dim res As Boolean = True
-
-    Return res
+    Return True
   End Function
 
 #End Region

@@ -717,9 +717,7 @@ Public Class UMCompaniesToUser
     ''' No field is checked, so every row passes; Userkey and Companykey may both be Guid.Empty.
     ''' </summary>
     Protected Overrides Function validating() As Boolean
-        Dim bRc = True
-
-        Return bRc
+        Return True
     End Function
 #End Region
 
