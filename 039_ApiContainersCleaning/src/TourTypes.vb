@@ -145,7 +145,7 @@ Public Class TourType
 #End Region
 
 	''' <summary>
-	''' The property is named ex but maps to the column "TourType", limited to 25 characters.
+	''' The property maps to the column "TourType", limited to 25 characters.
 	''' The listed types are only a description; no code here enforces them.
 	''' </summary>
 	<DisplayName("Tourtyp"),
@@ -154,7 +154,7 @@ Public Class TourType
 		EntityMemberMetadata(FieldName:="TourType", Usage:=Usage.Edit, MaxLength:=25),
 		Editable(True),
 		Browsable(True)>
-	Public Property ex() As String
+	Public Property TourType() As String
 		Get
 			' No fallback value is passed here, unlike Name. ToString returns this value
 			' unchanged.
@@ -222,9 +222,9 @@ Public Class TourType
 		End Get
 	End Property
 
-	''' <summary>Gets the value of <see cref="ex"/></summary>
+	''' <summary>Gets the value of <see cref="TourType"/></summary>
 	Public Overrides Function ToString() As String
-		Return Me.ex
+		Return Me.TourType
 	End Function
 
 	''' <summary>Is called when validating is invoked. Override this function to add/remove validation criterias.</summary>
