@@ -138,7 +138,7 @@ Public Class Cleaneds
                          ByVal cleanDate As Date,
                          ByVal scanId As String) As Cleaned
         If Me.Count = 0 Then Return Nothing
-        Return Me.Where(Function(itm) itm.TourKey = tourKey AndAlso itm.AdrKey = adrKey AndAlso itm.ObjectTypeKey = objectTypeKey AndAlso itm.CleanDate.Date.Equals(cleanDate.Date) AndAlso String.Equals(CStr(itm.CleanID), scanId, StringComparison.CurrentCultureIgnoreCase)).FirstOrDefault
+        Return Me.Where(Function(itm) itm.TourKey = tourKey AndAlso itm.AdrKey = adrKey AndAlso itm.ObjectTypeKey = objectTypeKey AndAlso itm.CleanDate.Date.Equals(cleanDate.Date) AndAlso String.Equals(itm.CleanID, scanId, StringComparison.CurrentCultureIgnoreCase)).FirstOrDefault
     End Function
 
     ''' <summary>
@@ -158,7 +158,7 @@ Public Class Cleaneds
         ' Pass the key of the record being edited as excludeKey so it does not count as its
         ' own duplicate. The scan ID is compared with CurrentCultureIgnoreCase, and the date
         ' is compared by calendar day only.
-        If Me.Where(Function(itm) String.Equals(CStr(itm.CleanID), scanId, StringComparison.CurrentCultureIgnoreCase) AndAlso itm.CleanDate.Date.Equals(cleanDate.Date) AndAlso itm.Key <> excludeKey).Count > 0 Then Return True
+        If Me.Where(Function(itm) String.Equals(itm.CleanID, scanId, StringComparison.CurrentCultureIgnoreCase) AndAlso itm.CleanDate.Date.Equals(cleanDate.Date) AndAlso itm.Key <> excludeKey).Count > 0 Then Return True
         Return False
     End Function
 
@@ -174,7 +174,7 @@ Public Class Cleaneds
                    Optional ByVal excludeKey As Guid = Nothing) As Cleaned
         If String.IsNullOrWhiteSpace(scanId) Then Return Nothing
         If Me.Count = 0 Then Return Nothing
-        Return Me.Where(Function(itm) String.Equals(CStr(itm.CleanID), scanId, StringComparison.CurrentCultureIgnoreCase) AndAlso itm.CleanDate.Date.Equals(cleanDate.Date) AndAlso itm.Key <> excludeKey).FirstOrDefault
+        Return Me.Where(Function(itm) String.Equals(itm.CleanID, scanId, StringComparison.CurrentCultureIgnoreCase) AndAlso itm.CleanDate.Date.Equals(cleanDate.Date) AndAlso itm.Key <> excludeKey).FirstOrDefault
     End Function
 
 #End Region   'Methods
