@@ -564,7 +564,7 @@ Public Module DbProviderExtensions
             Else
                 ' GetString does not convert, so a column that is not a string fails and is
                 ' reported as InvalidOperationException.
-                Return CType(reader.GetString(ordinal), String)
+                Return reader.GetString(ordinal)
             End If
         Catch ex As Exception
             Throw New InvalidOperationException($"GetSqlString - Error: {ex.Message}", ex)

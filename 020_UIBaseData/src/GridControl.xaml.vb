@@ -87,7 +87,7 @@ Public Class GridControl
     ''' </summary>
     Public Shared ReadOnly IsAdminModeOnProperty As DependencyProperty =
         DependencyProperty.Register("IsAdminModeOn", GetType(Boolean), GetType(GridControl),
-            New FrameworkPropertyMetadata(CBool(False), FrameworkPropertyMetadataOptions.None,
+            New FrameworkPropertyMetadata(False, FrameworkPropertyMetadataOptions.None,
                 New PropertyChangedCallback(AddressOf OnIsAdminModeOnChanged)))
 
     Public Property ItemsSourceInfo As ItemsSourceInfo

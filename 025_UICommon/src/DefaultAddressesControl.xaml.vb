@@ -120,15 +120,15 @@ Partial Public Class DefaultAddressesControl
 
     Public Custom Event ButtonsOrientationChanged As RoutedEventHandler
         AddHandler(Value As RoutedEventHandler)
-            CType(Me, DefaultAddressesControl).AddHandler(ButtonsOrientationChangedEvent, Value)
+            Me.AddHandler(ButtonsOrientationChangedEvent, Value)
         End AddHandler
         RemoveHandler(Value As RoutedEventHandler)
-            CType(Me, DefaultAddressesControl).RemoveHandler(ButtonsOrientationChangedEvent, Value)
+            Me.RemoveHandler(ButtonsOrientationChangedEvent, Value)
         End RemoveHandler
         RaiseEvent(sender As Object, e As RoutedEventArgs)
             ' The sender argument is unused. UIElement.RaiseEvent sets the event's Source to this
             ' control.
-            CType(Me, DefaultAddressesControl).RaiseEvent(e)
+            Me.RaiseEvent(e)
         End RaiseEvent
     End Event
 
@@ -142,13 +142,13 @@ Partial Public Class DefaultAddressesControl
 
     Public Custom Event ButtonsStyleChanged As RoutedEventHandler
         AddHandler(Value As RoutedEventHandler)
-            CType(Me, DefaultAddressesControl).AddHandler(ButtonsStyleChangedEvent, Value)
+            Me.AddHandler(ButtonsStyleChangedEvent, Value)
         End AddHandler
         RemoveHandler(Value As RoutedEventHandler)
-            CType(Me, DefaultAddressesControl).RemoveHandler(ButtonsStyleChangedEvent, Value)
+            Me.RemoveHandler(ButtonsStyleChangedEvent, Value)
         End RemoveHandler
         RaiseEvent(sender As Object, e As RoutedEventArgs)
-            CType(Me, DefaultAddressesControl).RaiseEvent(e)
+            Me.RaiseEvent(e)
         End RaiseEvent
     End Event
 
@@ -162,13 +162,13 @@ Partial Public Class DefaultAddressesControl
 
     Public Custom Event SecondPartVisibilityChanged As RoutedEventHandler
         AddHandler(Value As RoutedEventHandler)
-            CType(Me, DefaultAddressesControl).AddHandler(SecondPartVisibilityChangedEvent, Value)
+            Me.AddHandler(SecondPartVisibilityChangedEvent, Value)
         End AddHandler
         RemoveHandler(Value As RoutedEventHandler)
-            CType(Me, DefaultAddressesControl).RemoveHandler(SecondPartVisibilityChangedEvent, Value)
+            Me.RemoveHandler(SecondPartVisibilityChangedEvent, Value)
         End RemoveHandler
         RaiseEvent(sender As Object, e As RoutedEventArgs)
-            CType(Me, DefaultAddressesControl).RaiseEvent(e)
+            Me.RaiseEvent(e)
         End RaiseEvent
     End Event
 
