@@ -1311,8 +1311,7 @@ Partial Public Class CashDeskViewModel
                                                  ' Otherwise it needs a non-zero total (Nothing
                                                  ' compares as zero), a non-zero received amount, and
                                                  ' change that is not negative.
-                                                 Dim result = If(Me.ReceiptData.AmountIncl <> Nothing AndAlso Me.ReceiptData.CashReceived <> Nothing AndAlso Me.ReceiptData.CashBack >= 0, True, False)
-                                                 Return result
+                                                 Return If(Me.ReceiptData.AmountIncl <> Nothing AndAlso Me.ReceiptData.CashReceived <> Nothing AndAlso Me.ReceiptData.CashBack >= 0, True, False)
                                              End Function, NameOf(FinishCommand))
             End If
             Return _Finish
@@ -1403,8 +1402,7 @@ Partial Public Class CashDeskViewModel
                                                    Sub() PrintReceipt(True),
                                                    Function()
                                                        If IsStorno Then Return False
-                                                       Dim result = If(Me.ReceiptData.AmountIncl <> Nothing AndAlso Me.ReceiptData.CashReceived <> Nothing AndAlso Me.ReceiptData.CashBack >= 0, True, False)
-                                                       Return result
+                                                       Return If(Me.ReceiptData.AmountIncl <> Nothing AndAlso Me.ReceiptData.CashReceived <> Nothing AndAlso Me.ReceiptData.CashBack >= 0, True, False)
                                                    End Function, NameOf(PrintReceiptCommand))
             End If
             Return _PrintReceipt

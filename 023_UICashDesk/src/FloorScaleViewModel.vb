@@ -1150,8 +1150,7 @@ Public Class FloorScaleViewModel
         Dim brutto As Single
         Dim netto As Single
         If Single.TryParse(WeightBrutto, brutto) AndAlso Single.TryParse(WeightNetto, netto) Then
-            Dim diff As Single = brutto - netto
-            Return diff
+            Return brutto - netto
         End If
         Return 0
     End Function
