@@ -483,7 +483,7 @@ Public Class DispositionDashboardViewModel
         Dim lstEvents As New List(Of ISchedulableEvent)()
 
         ' If no specific category selected, show all events
-        If SelectedDispoGroupSubcategory Is Nothing OrElse SelectedDispoGroupSubcategory.DispoGroupType = 0 Then
+        If SelectedDispoGroupSubcategory Is Nothing OrElse SelectedDispoGroupSubcategory.DispoGroupType = DispoGroupType.None Then
             lstEvents.AddRange(DispositionManager.DispoDocs)
             lstEvents.AddRange(DispositionManager.DispoShorts)
             lstEvents.AddRange(DispositionManager.Todos.Where(Function(note) note.UsedForDispo))
@@ -558,9 +558,9 @@ Public Class DispositionDashboardViewModel
             Return Nothing
         Else
             Dim lst = New List(Of DispoGroupSubcategory)
-            lst.Add(New DispoGroupSubcategory(0, "Alle"))
+            lst.Add(New DispoGroupSubcategory(DispoGroupType.None, "Alle"))
             Select Case SelectedDispoGroup.InternalGroupCode
-                Case 100
+                Case DispoGroupType.Vehicles
                     Dim strFilter = "[Activ] = 1"
                     lst.Add(New DispoGroupSubcategory(DispoGroupType.VehicleGroups, "Nicht zugeordnet"))
                     Dim vehs = New Vehicles(App.CarsPoolManager, True, Nothing)
@@ -569,7 +569,7 @@ Public Class DispositionDashboardViewModel
                         lst.Add(New DispoGroupSubcategory(veh))
                     Next
 
-                Case 200
+                Case DispoGroupType.Drivers
                     Dim strFilter = "[Activ] = 1"
                     lst.Add(New DispoGroupSubcategory(DispoGroupType.DriverGroups, "Nicht zugeordnet"))
                     Dim driverList = New Drivers(App.CarsPoolManager, True, Nothing)
@@ -578,7 +578,7 @@ Public Class DispositionDashboardViewModel
                         lst.Add(New DispoGroupSubcategory(drv))
                     Next
 
-                Case 300
+                Case DispoGroupType.DispoOrderTypes
 
                     lst.Add(New DispoGroupSubcategory(DispoGroupType.DispoOrderTypes, "Nicht zugeordnet"))
                     For Each ordertype In DispositionManager.DispoOrderTypes

@@ -322,12 +322,12 @@ Public Class ShortDispoCreationViewModel
         For Each detail In CurrentShortDisposition.DispoShortDetails
             Select Case lineType
                 Case Api.Disposition.EntryType.ObjectItem
-                    If detail.EntryTypeKey = 1 AndAlso detail.DispoShortObjectKey = Guid.Empty Then
+                    If detail.EntryTypeKey = Api.Disposition.EntryType.ObjectItem AndAlso detail.DispoShortObjectKey = Guid.Empty Then
                         detail.EntryText = text
                         Return
                     End If
                 Case Api.Disposition.EntryType.Article
-                    If detail.EntryTypeKey = 2 AndAlso detail.DispoShortPartKey = Guid.Empty Then
+                    If detail.EntryTypeKey = Api.Disposition.EntryType.Article AndAlso detail.DispoShortPartKey = Guid.Empty Then
                         detail.EntryText = text
                         Return
                     End If
@@ -347,12 +347,12 @@ Public Class ShortDispoCreationViewModel
         For Each detail In CurrentShortDisposition.DispoShortDetails
             Select Case lineType
                 Case Api.Disposition.EntryType.ObjectItem
-                    If detail.EntryTypeKey = 1 AndAlso detail.DispoShortObjectKey = Guid.Empty Then
+                    If detail.EntryTypeKey = Api.Disposition.EntryType.ObjectItem AndAlso detail.DispoShortObjectKey = Guid.Empty Then
                         detail.Amount = amount
                         Return
                     End If
                 Case Api.Disposition.EntryType.Article
-                    If detail.EntryTypeKey = 2 AndAlso detail.DispoShortPartKey = Guid.Empty Then
+                    If detail.EntryTypeKey = Api.Disposition.EntryType.Article AndAlso detail.DispoShortPartKey = Guid.Empty Then
                         detail.Amount = amount
                         Return
                     End If
@@ -592,7 +592,7 @@ Public Class ShortDispoCreationViewModel
             Case "ItemAmount"
                 If part.IsItemSelected Then
                     For Each detail In CurrentShortDisposition.DispoShortDetails
-                        If detail.EntryTypeKey = 2 AndAlso detail.DispoShortPartKey = part.Key Then
+                        If detail.EntryTypeKey = Api.Disposition.EntryType.Article AndAlso detail.DispoShortPartKey = part.Key Then
                             If part IsNot Nothing Then
                                 detail.Amount = part.ItemAmount
                             End If
@@ -622,7 +622,7 @@ Public Class ShortDispoCreationViewModel
             Case "ItemAmount"
                 If obj.IsItemSelected Then
                     For Each detail In CurrentShortDisposition.DispoShortDetails
-                        If detail.EntryTypeKey = 1 AndAlso detail.DispoShortObjectKey = obj.Key Then
+                        If detail.EntryTypeKey = Api.Disposition.EntryType.ObjectItem AndAlso detail.DispoShortObjectKey = obj.Key Then
                             If obj IsNot Nothing Then
                                 detail.Amount = obj.ItemAmount
                             End If
