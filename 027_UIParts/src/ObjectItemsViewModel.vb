@@ -304,11 +304,11 @@ Public Class ObjectItemsViewModel
 
 		' An existing row without a part is reused, so repeated clicks never add a second
 		' blank row.
-		Dim gg = (From itm In CurrentObjectItm.ObjectItemsToParts Where itm.Part Is Nothing).FirstOrDefault
-		If gg Is Nothing Then
+		Dim blankRow = (From itm In CurrentObjectItm.ObjectItemsToParts Where itm.Part Is Nothing).FirstOrDefault
+		If blankRow Is Nothing Then
 			SelObjectItmsToPart = CurrentObjectItm.ObjectItemsToParts.AddNew
 		Else
-			SelObjectItmsToPart = gg
+			SelObjectItmsToPart = blankRow
 		End If
 		DataGridExtensions.TrySetFocusAndSelectCell(dg)
 
