@@ -209,9 +209,9 @@ Public Class ContainerGeneratorViewModel : Inherits ViewModelBase
         End If
 
         sids2.Sort()
-        Dim testa As Integer
+        Dim highestNbr As Integer
         If sids2.Count > 0 Then
-            testa = sids2.Last
+            highestNbr = sids2.Last
         End If
 
 
