@@ -80,11 +80,11 @@ Public Class DisplayControl
                 If dispAttrs.DisplayName.IndexOf("tbl") = 0 Then 'Attribut.DisplayName Lesen und durchsuchen "tbl"
                     tab.Header = Replace(dispAttrs.DisplayName, "tbl", "", 1, 1, CompareMethod.Binary).ToUpper
                 Else
-                    Dim PrinceAlberto As String = dispAttrs.DisplayName.ToUpper
-                    If String.IsNullOrWhiteSpace(PrinceAlberto) Then
+                    Dim headerText As String = dispAttrs.DisplayName.ToUpper
+                    If String.IsNullOrWhiteSpace(headerText) Then
                         tab.Header = "Header " + No.ToString
                     Else
-                        tab.Header = PrinceAlberto
+                        tab.Header = headerText
                     End If
                 End If
             Else
