@@ -1,271 +1,471 @@
-Imports System.ComponentModel
-Imports System.ComponentModel.DataAnnotations
-Imports System.Windows.Media
+Option Explicit On
+Option Infer Off
 Imports Ixtelix.Data
-Imports Ixtelix.Windows.Tools.TypeConversion
-Imports Gallanix.Dal
+Imports Api.Common
 
 ''' <summary>
-''' One row of tblDispoGroupsDef holding the display colour for the dispo group named by
-''' DispoGroupKey. Server-side filtering is on, and on save conflicts this row overwrites the
-''' stored one.
+''' Holds one lazily built wrapper per table for the lifetime of this manager. Each wrapper is
+''' cached by name through GetCollection and SetCollection, so repeated property reads return the
+''' same instance together with the rows and pending changes it holds. Each table has two cache
+''' entries, the plain name and the name with Nld appended, so the parameterized variant never
+''' replaces the plain one.
 ''' </summary>
-<DisplayName("Dispo Group definition like type, colors, etc.")>
-<Description("Tabelle: tblDispoGroupsDef. <caption=Dispo Group definition like type, colors, etc.> <grid=0> <tableuse=edit>")>
-<GridEditable(False)>
-<EntityClassMetadata(TableName:="tblDispoGroupsDef", DataTableName:="DispoGroupsDef", ConflictOption:=ConflictOption.OverwriteChanges, FilteringOnServer:=True)>
-Public Class DispoGroupsDef
-    Inherits DataRowObject(Of DispositionManager)
-#Region "Properties"
-    ' Custom properties go here
-    Public ReadOnly Property GroupColorPreviewBrush As SolidColorBrush
-        Get
-            ' GroupColor holds a signed 32-bit ARGB integer as text. For example, "-16776961"
-            ' is 0xFF0000FF, which gives A=255, R=0, G=0, B=255 (opaque blue). Text that CInt
-            ' cannot convert throws instead of returning Nothing.
-            If Not String.IsNullOrWhiteSpace(GroupColor) Then
-                ' Values above Int32.MaxValue, such as an unsigned "4278190335", overflow in
-                ' CInt rather than wrapping.
-                Dim drawingColor As System.Drawing.Color = System.Drawing.Color.FromArgb(CInt(GroupColor))
-                ' System.Drawing.Color and the WPF Color are different types, so the channels
-                ' are copied one by one. Each read returns a new brush.
-                Return New SolidColorBrush() With {.Color = System.Windows.Media.Color.FromArgb(drawingColor.A, drawingColor.R, drawingColor.G, drawingColor.B)}
-            Else
-                ' Empty or whitespace text means no colour, and bindings get Nothing instead
-                ' of a transparent brush.
-                Return Nothing
-            End If
-        End Get
-    End Property
+<System.ComponentModel.DisplayName("DispositionManager")>
+<System.ComponentModel.Description("Lädt die Daten aus der Danbank und ermöglicht den Zugriff auf die Entitätsklassen.")>
+Public Class DispositionManager
+  Inherits Ixtelix.Data.BaseManager(Of Gallanix.Dal.GallanixDataSet)
+  Implements IDispositionManager
+
+#Region "public properties"
+
+  Public ReadOnly Property Application() As IApplication Implements IDispositionManager.Application
+    Get
+      Return _application
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Not stored on the manager. The getter and setter go straight to DS, so a value set here is
+  ''' what DS reports, and a change made on DS directly shows up here too.
+  ''' </summary>
+  Public Property CurrentUser() As String Implements IDispositionManager.CurrentUser
+    Get
+      Return DS.CurrentUser
+    End Get
+    Set(Value As String)
+      DS.CurrentUser = Value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Read and written through DS like CurrentUser, so the manager keeps no copy that could drift
+  ''' from it.
+  ''' </summary>
+  Public Property CompanyNr() As Integer Implements IDispositionManager.CompanyNr
+    Get
+      Return DS.CompanyNr
+    End Get
+    Set(Value As Integer)
+      DS.CompanyNr = Value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Read and written through DS like CurrentUser and CompanyNr.
+  ''' </summary>
+  Public Property FinYearNr() As Integer Implements IDispositionManager.FinYearNr
+    Get
+      Return DS.FinYearNr
+    End Get
+    Set(Value As Integer)
+      DS.FinYearNr = Value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Created on first read with the loading constructor and cached under DispoDocs, so later
+  ''' reads skip construction. The result comes back through GetCollection rather than from the
+  ''' new object, so callers always get whatever SetCollection stored.
+  ''' </summary>
+  Public ReadOnly Property DispoDocs() As DispoDocs
+    Get
+      If GetCollection(NameOf(DispoDocs)) Is Nothing Then SetCollection(NameOf(DispoDocs), New DispoDocs(Me))
+      Return GetCollection(NameOf(DispoDocs))
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' This is the Default property, so it can be called as manager(flag). The cache key is
+  ''' DispoDocsNld whatever the flag. The first call builds the table with its noLoadData, and
+  ''' every later call returns that same instance, whichever flag it passes.
+  ''' </summary>
+  Default Public ReadOnly Property DispoDocsNld(noLoadData As Boolean) As DispoDocs
+    Get
+      ' The flag is only read while the cache entry is still empty.
+      If GetCollection(NameOf(DispoDocs) & "Nld") Is Nothing Then SetCollection(NameOf(DispoDocs) & "Nld", New DispoDocs(Me, noLoadData))
+      Return GetCollection(NameOf(DispoDocs) & "Nld")
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Every plain table property below follows the DispoDocs pattern: one cached instance under
+  ''' the table name, built with the loading constructor on first read.
+  ''' </summary>
+  Public ReadOnly Property DispoDocDetails() As DispoDocDetails
+    Get
+      If GetCollection(NameOf(DispoDocDetails)) Is Nothing Then SetCollection(NameOf(DispoDocDetails), New DispoDocDetails(Me))
+      Return GetCollection(NameOf(DispoDocDetails))
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Every Nld property below behaves like DispoDocsNld: only the noLoadData of the first call
+  ''' takes effect for that table.
+  ''' </summary>
+  Public ReadOnly Property DispoDocDetailsNld(noLoadData As Boolean) As DispoDocDetails
+    Get
+      If GetCollection(NameOf(DispoDocDetails) & "Nld") Is Nothing Then SetCollection(NameOf(DispoDocDetails) & "Nld", New DispoDocDetails(Me, noLoadData))
+      Return GetCollection(NameOf(DispoDocDetails) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoOrderTypes() As DispoOrderTypes
+    Get
+      If GetCollection(NameOf(DispoOrderTypes)) Is Nothing Then SetCollection(NameOf(DispoOrderTypes), New DispoOrderTypes(Me))
+      Return GetCollection(NameOf(DispoOrderTypes))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoOrderTypesNld(noLoadData As Boolean) As DispoOrderTypes
+    Get
+      If GetCollection(NameOf(DispoOrderTypes) & "Nld") Is Nothing Then SetCollection(NameOf(DispoOrderTypes) & "Nld", New DispoOrderTypes(Me, noLoadData))
+      Return GetCollection(NameOf(DispoOrderTypes) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoPrios() As DispoPrios
+    Get
+      If GetCollection(NameOf(DispoPrios)) Is Nothing Then SetCollection(NameOf(DispoPrios), New DispoPrios(Me))
+      Return GetCollection(NameOf(DispoPrios))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoPriosNld(noLoadData As Boolean) As DispoPrios
+    Get
+      If GetCollection(NameOf(DispoPrios) & "Nld") Is Nothing Then SetCollection(NameOf(DispoPrios) & "Nld", New DispoPrios(Me, noLoadData))
+      Return GetCollection(NameOf(DispoPrios) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShorts() As DispoShorts
+    Get
+      If GetCollection(NameOf(DispoShorts)) Is Nothing Then SetCollection(NameOf(DispoShorts), New DispoShorts(Me))
+      Return GetCollection(NameOf(DispoShorts))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortsNld(noLoadData As Boolean) As DispoShorts
+    Get
+      If GetCollection(NameOf(DispoShorts) & "Nld") Is Nothing Then SetCollection(NameOf(DispoShorts) & "Nld", New DispoShorts(Me, noLoadData))
+      Return GetCollection(NameOf(DispoShorts) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortDetails() As DispoShortDetails
+    Get
+      If GetCollection(NameOf(DispoShortDetails)) Is Nothing Then SetCollection(NameOf(DispoShortDetails), New DispoShortDetails(Me))
+      Return GetCollection(NameOf(DispoShortDetails))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortDetailsNld(noLoadData As Boolean) As DispoShortDetails
+    Get
+      If GetCollection(NameOf(DispoShortDetails) & "Nld") Is Nothing Then SetCollection(NameOf(DispoShortDetails) & "Nld", New DispoShortDetails(Me, noLoadData))
+      Return GetCollection(NameOf(DispoShortDetails) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortObjects() As DispoShortObjects
+    Get
+      If GetCollection(NameOf(DispoShortObjects)) Is Nothing Then SetCollection(NameOf(DispoShortObjects), New DispoShortObjects(Me))
+      Return GetCollection(NameOf(DispoShortObjects))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortObjectsNld(noLoadData As Boolean) As DispoShortObjects
+    Get
+      If GetCollection(NameOf(DispoShortObjects) & "Nld") Is Nothing Then SetCollection(NameOf(DispoShortObjects) & "Nld", New DispoShortObjects(Me, noLoadData))
+      Return GetCollection(NameOf(DispoShortObjects) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortParts() As DispoShortParts
+    Get
+      If GetCollection(NameOf(DispoShortParts)) Is Nothing Then SetCollection(NameOf(DispoShortParts), New DispoShortParts(Me))
+      Return GetCollection(NameOf(DispoShortParts))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortPartsNld(noLoadData As Boolean) As DispoShortParts
+    Get
+      If GetCollection(NameOf(DispoShortParts) & "Nld") Is Nothing Then SetCollection(NameOf(DispoShortParts) & "Nld", New DispoShortParts(Me, noLoadData))
+      Return GetCollection(NameOf(DispoShortParts) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortRelations() As DispoShortRelations
+    Get
+      If GetCollection(NameOf(DispoShortRelations)) Is Nothing Then SetCollection(NameOf(DispoShortRelations), New DispoShortRelations(Me))
+      Return GetCollection(NameOf(DispoShortRelations))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoShortRelationsNld(noLoadData As Boolean) As DispoShortRelations
+    Get
+      If GetCollection(NameOf(DispoShortRelations) & "Nld") Is Nothing Then SetCollection(NameOf(DispoShortRelations) & "Nld", New DispoShortRelations(Me, noLoadData))
+      Return GetCollection(NameOf(DispoShortRelations) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property Todos() As Todos
+    Get
+      If GetCollection(NameOf(Todos)) Is Nothing Then SetCollection(NameOf(Todos), New Todos(Me))
+      Return GetCollection(NameOf(Todos))
+    End Get
+  End Property
+
+  Public ReadOnly Property TodosNld(noLoadData As Boolean) As Todos
+    Get
+      If GetCollection(NameOf(Todos) & "Nld") Is Nothing Then SetCollection(NameOf(Todos) & "Nld", New Todos(Me, noLoadData))
+      Return GetCollection(NameOf(Todos) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property TodoTypes() As TodoTypes
+    Get
+      If GetCollection(NameOf(TodoTypes)) Is Nothing Then SetCollection(NameOf(TodoTypes), New TodoTypes(Me))
+      Return GetCollection(NameOf(TodoTypes))
+    End Get
+  End Property
+
+  Public ReadOnly Property TodoTypesNld(noLoadData As Boolean) As TodoTypes
+    Get
+      If GetCollection(NameOf(TodoTypes) & "Nld") Is Nothing Then SetCollection(NameOf(TodoTypes) & "Nld", New TodoTypes(Me, noLoadData))
+      Return GetCollection(NameOf(TodoTypes) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DashboardParams() As DashboardParams
+    Get
+      If GetCollection(NameOf(DashboardParams)) Is Nothing Then SetCollection(NameOf(DashboardParams), New DashboardParams(Me))
+      Return GetCollection(NameOf(DashboardParams))
+    End Get
+  End Property
+
+  Public ReadOnly Property DashboardParamsNld(noLoadData As Boolean) As DashboardParams
+    Get
+      If GetCollection(NameOf(DashboardParams) & "Nld") Is Nothing Then SetCollection(NameOf(DashboardParams) & "Nld", New DashboardParams(Me, noLoadData))
+      Return GetCollection(NameOf(DashboardParams) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoGroups() As DispoGroups
+    Get
+      If GetCollection(NameOf(DispoGroups)) Is Nothing Then SetCollection(NameOf(DispoGroups), New DispoGroups(Me))
+      Return GetCollection(NameOf(DispoGroups))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoGroupsNld(noLoadData As Boolean) As DispoGroups
+    Get
+      If GetCollection(NameOf(DispoGroups) & "Nld") Is Nothing Then SetCollection(NameOf(DispoGroups) & "Nld", New DispoGroups(Me, noLoadData))
+      Return GetCollection(NameOf(DispoGroups) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoGroupsDefs() As DispoGroupsDefs
+    Get
+      If GetCollection(NameOf(DispoGroupsDefs)) Is Nothing Then SetCollection(NameOf(DispoGroupsDefs), New DispoGroupsDefs(Me))
+      Return GetCollection(NameOf(DispoGroupsDefs))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoGroupsDefsNld(noLoadData As Boolean) As DispoGroupsDefs
+    Get
+      If GetCollection(NameOf(DispoGroupsDefs) & "Nld") Is Nothing Then SetCollection(NameOf(DispoGroupsDefs) & "Nld", New DispoGroupsDefs(Me, noLoadData))
+      Return GetCollection(NameOf(DispoGroupsDefs) & "Nld")
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoOrderTypesDefs() As DispoOrderTypesDefs
+    Get
+      If GetCollection(NameOf(DispoOrderTypesDefs)) Is Nothing Then SetCollection(NameOf(DispoOrderTypesDefs), New DispoOrderTypesDefs(Me))
+      Return GetCollection(NameOf(DispoOrderTypesDefs))
+    End Get
+  End Property
+
+  Public ReadOnly Property DispoOrderTypesDefsNld(noLoadData As Boolean) As DispoOrderTypesDefs
+    Get
+      If GetCollection(NameOf(DispoOrderTypesDefs) & "Nld") Is Nothing Then SetCollection(NameOf(DispoOrderTypesDefs) & "Nld", New DispoOrderTypesDefs(Me, noLoadData))
+      Return GetCollection(NameOf(DispoOrderTypesDefs) & "Nld")
+    End Get
+  End Property
 
 #End Region
-#Region "Overrides"
-    ''' <summary>
-    ''' The preview brush has no setter and no stored value. Its change notice has to follow
-    ''' GroupColor, or bound previews would keep the old colour.
-    ''' </summary>
-    Protected Overrides Sub OnPropertyChanged(propertyName As String)
-        Select Case propertyName
-            Case NameOf(GroupColor)
-                MyBase.OnPropertyChanged(NameOf(GroupColorPreviewBrush))
-        End Select
-        ' The notice for the property that actually changed is still raised, after the
-        ' dependent one.
-        MyBase.OnPropertyChanged(propertyName)
-    End Sub
-    ''' <summary>
-    ''' This returns the raw colour text, not the group name, and is "" when unset.
-    ''' </summary>
-    Public Overrides Function ToString() As String
-        Return Me.GroupColor
-    End Function
-    Protected Overrides Function Validating() As Boolean
-        Return True
-    End Function
-    Protected Overrides Function DeleteReferenceData() As Boolean
-        ' nothing to do ???
-        Return True
-    End Function
-    Protected Overrides Function SaveReferenceData() As Boolean
-        ' nothing to do ???
-        Return True
-    End Function
-#End Region
-#Region "Columns"
-    <DisplayName("Key")>
-    <Description("Feld: Key. <caption=Key> <fielduse=hidden> <prompt=Key> <nosearch> <nofilter> <sort=1>")>
-    <Display(Name:="Key", ShortName:="Key", Prompt:="Key", Order:=1, AutoGenerateField:=False, AutoGenerateFilter:=False)>
-    <EntityMemberMetadata(FieldName:="Key", Usage:=Usage.Hidden, NoFilter:=True, NoSearch:=True, IsPrimaryKey:=True)>
-    <Editable(True)>
-    <Browsable(False)>
-    Public ReadOnly Property Key As Guid
-        Get
-            Return GetRowValue(Of Guid)("Key")
-        End Get
-    End Property
-    <DisplayName("Gruppenname")>
-    <Description("Feld: DispoGroupKey. name of the group <caption=Gruppenname> <fielduse=mand> <prompt=Bezeichnung der Gruppe> <sort=2>")>
-    <Display(Name:="Gruppenname", Description:="name of the group", ShortName:="Gruppenname", AutoGenerateField:=False, AutoGenerateFilter:=False, Prompt:="Bezeichnung der Gruppe")>
-    <EntityMemberMetadata(FieldName:="DispoGroupKey", Usage:=Usage.Mandatory, NoFilter:=True, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoGroups", PkFieldName:="Key")>
-    <Editable(False)>
-    <[Required]>
-    <Browsable(False)>
-    Public Property DispoGroupKey As Guid?
-        Get
-            Return GetRowValue(Of Guid?)("DispoGroupKey")
-        End Get
-        Set(value As Guid?)
-            ' The third argument names the DispoGroup relation that depends on this key.
-            SetRowValue(Of Guid?)("DispoGroupKey", value, NameOf(DispoGroup))
-        End Set
-    End Property
-    <DisplayName("Gruppenname")>
-    <Description("Feld: DispoGroupKey. name of the group <caption=Gruppenname> <fielduse=mand> <prompt=Bezeichnung der Gruppe> <sort=2>")>
-    <Display(Name:="Gruppenname", Description:="name of the group", ShortName:="Gruppenname", AutoGenerateField:=True, AutoGenerateFilter:=True, Prompt:="Bezeichnung der Gruppe", Order:=2)>
-    <EntityMemberMetadata(FieldName:="DispoGroupKey", Usage:=Usage.Mandatory, NoSearch:=True, IsForeignKey:=True, PkTableName:="tblDispoGroups", PkFieldName:="Key")>
-    <Editable(True)>
-    <[Required]>
-    <Browsable(True)>
-    Public ReadOnly Property DispoGroup As DispoGroup
-        Get
-            ' The group is looked up once and cached. Without a Manager nothing is cached, so
-            ' a later read tries again. A key that finds no group is looked up again on every
-            ' read.
-            If GetRelObject(Of DispoGroup)(NameOf(DispoGroup)) Is Nothing Then
-                If Manager Is Nothing Then Return Nothing
-                SetRelObject(NameOf(DispoGroup), Manager.DispoGroups.FindItem(NameOf(DispoGroup.Key), DispoGroupKey))
-            End If
-            Return GetRelObject(Of DispoGroup)(NameOf(DispoGroup))
-        End Get
-    End Property
-    <DisplayName("Gruppenfarbe")>
-    <Description("Feld: GroupColor. <caption=Gruppenfarbe> <fielduse=edit> <prompt=Farbe der Gruppe> <nosearch> <nofilter> <sort=3>")>
-    <Display(Name:="Gruppenfarbe", ShortName:="Gruppenfarbe", AutoGenerateField:=True, AutoGenerateFilter:=False, Prompt:="Farbe der Gruppe", Order:=3)>
-    <EntityMemberMetadata(FieldName:="GroupColor", Usage:=Usage.Edit, MaxLength:=2000, NoFilter:=True, NoSearch:=True)>
-    <Editable(True)>
-    <Browsable(True)>
-    Public Property GroupColor As String
-        Get
-            Return GetRowValue(Of String)("GroupColor")
-        End Get
-        Set(value As String)
-            SetRowValue(Of String)("GroupColor", value)
-        End Set
-    End Property
-    <DisplayName("Aenderungsdatum")>
-    <Description("Feld: DateEdited. <caption=Aenderungsdatum> <fielduse=view> <prompt=Aenderungsdatum> <nosearch> <nofilter> <format=g> <sort=5>")>
-    <Display(Name:="Aenderungsdatum", ShortName:="Aenderungsdatum", AutoGenerateField:=True, AutoGenerateFilter:=False, Prompt:="Aenderungsdatum", Order:=5)>
-    <EntityMemberMetadata(FieldName:="DateEdited", Usage:=Usage.View, NoFilter:=True, NoSearch:=True, Format:="g")>
-    <Editable(False)>
-    <Browsable(True)>
-    Public ReadOnly Property DateEdited As DateTime
-        Get
-            ' A missing date reads as 1900-01-01, not as an error.
-            Return GetRowValue(Of DateTime)("DateEdited", New DateTime(1900, 1, 1))
-        End Get
-    End Property
-    <DisplayName("Erfasser")>
-    <Description("Feld: UserEdited. <caption=Erfasser> <fielduse=view> <prompt=Erfasser> <nosearch> <nofilter> <sort=6>")>
-    <Display(Name:="Erfasser", ShortName:="Erfasser", AutoGenerateField:=True, AutoGenerateFilter:=False, Prompt:="Erfasser", Order:=6)>
-    <EntityMemberMetadata(FieldName:="UserEdited", Usage:=Usage.View, MaxLength:=25, NoFilter:=True, NoSearch:=True)>
-    <Editable(False)>
-    <Browsable(True)>
-    Public ReadOnly Property UserEdited As String
-        Get
-            ' A missing editor name reads as "sys".
-            Return GetRowValue(Of String)("UserEdited", "sys")
-        End Get
-    End Property
-#End Region
-#Region "Relations"
-#End Region
-#Region "Deprecated"
-    <Obsolete("Bitte verwenden Sie ab sofort das Property ""Manager""!" & vbCrLf & "Please use the ""Manager"" property from now on!", False)>
-    <Browsable(False)>
-    <[ReadOnly](True)>
-    Public ReadOnly Property DispositionManager As DispositionManager
-        Get
-            Return Manager
-        End Get
-    End Property
-#End Region
-#Region "Convenience"
-    ' nothing here, only for relations in base class
-#End Region
-#Region "Convenience"
-    ' Properties to be shown in end user GUI collection editors
-    <Browsable(True)>
-    <[ReadOnly](True)>
-    Public ReadOnly Property Myself As DispoGroupsDef
-        Get
-            ' This returns the row itself, so collection editors can bind the whole object as
-            ' one column.
-            Return Me
-        End Get
-    End Property
-#End Region
-End Class
-''' <summary>
-''' List of DispoGroupsDef rows, either the full table or the rows of one parent group.
-''' </summary>
-<DisplayName("Dispo Group definition like type, colors, etc.")>
-<Description("Tabelle: tblDispoGroupsDef. <caption=Dispo Group definition like type, colors, etc.> <grid=0> <tableuse=edit>")>
-<GridEditable(False)>
-<EntityClassMetadata(TableName:="tblDispoGroupsDef", DataTableName:="DispoGroupsDef", ConflictOption:=ConflictOption.OverwriteChanges, FilteringOnServer:=True)>
-Public Class DispoGroupsDefs
-    Inherits Table(Of DispoGroupsDef, DispositionManager)
-#Region "Constructors"
-    Friend Sub New(manager As DispositionManager)
-        MyBase.New(manager)
-    End Sub
 
-    Friend Sub New(manager As DispositionManager, noLoadData As Boolean)
-        MyBase.New(manager, noLoadData)
-    End Sub
+  ''' <summary>
+  ''' MyBase.New must come first in a VB constructor. It is given the GallanixDataSet instance.
+  ''' _application is assigned only after the base
+  ''' constructor returns, so any read of Application during base construction sees Nothing.
+  ''' </summary>
+  Public Sub New(application As IApplication)
+    MyBase.New(Gallanix.Dal.GallanixDataSet.GetInstance)
+    _application = application
+  End Sub
 
-    Friend Sub New(manager As DispositionManager, filterExpression As String, sort As String)
-        MyBase.New(manager, Nothing, filterExpression, sort)
-    End Sub
+#Region "explicit interface implementations"
+  ''' <summary>
+  ''' The interface exposes each table as IDataTableObject. These private members return the same
+  ''' cached instances as the public properties, so code using the interface and code using the
+  ''' class share one object per table and see the same rows.
+  ''' </summary>
+  Private ReadOnly Property IDispositionManager_DispoDocs() As IDataTableObject Implements IDispositionManager.DispoDocs
+    Get
+      Return DispoDocs
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoDocDetails() As IDataTableObject Implements IDispositionManager.DispoDocDetails
+    Get
+      Return DispoDocDetails
+    End Get
+  End Property
+  ''' <summary>
+  ''' The interface overloads that take noLoadData route to the Nld cache, so the first flag
+  ''' passed through either path decides how that table was created.
+  ''' </summary>
+  Private ReadOnly Property IDispositionManager_DispoDocDetails(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoDocDetails
+    Get
+      Return DispoDocDetailsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoOrderTypes() As IDataTableObject Implements IDispositionManager.DispoOrderTypes
+    Get
+      Return DispoOrderTypes
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoOrderTypes(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoOrderTypes
+    Get
+      Return DispoOrderTypesNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoPrios() As IDataTableObject Implements IDispositionManager.DispoPrios
+    Get
+      Return DispoPrios
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoPrios(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoPrios
+    Get
+      Return DispoPriosNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShorts() As IDataTableObject Implements IDispositionManager.DispoShorts
+    Get
+      Return DispoShorts
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShorts(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoShorts
+    Get
+      Return DispoShortsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortDetails() As IDataTableObject Implements IDispositionManager.DispoShortDetails
+    Get
+      Return DispoShortDetails
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortDetails(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoShortDetails
+    Get
+      Return DispoShortDetailsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortObjects() As IDataTableObject Implements IDispositionManager.DispoShortObjects
+    Get
+      Return DispoShortObjects
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortObjects(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoShortObjects
+    Get
+      Return DispoShortObjectsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortParts() As IDataTableObject Implements IDispositionManager.DispoShortParts
+    Get
+      Return DispoShortParts
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortParts(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoShortParts
+    Get
+      Return DispoShortPartsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortRelations() As IDataTableObject Implements IDispositionManager.DispoShortRelations
+    Get
+      Return DispoShortRelations
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoShortRelations(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoShortRelations
+    Get
+      Return DispoShortRelationsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_Todos() As IDataTableObject Implements IDispositionManager.Todos
+    Get
+      Return Todos
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_Todos(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.Todos
+    Get
+      Return TodosNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_TodoTypes() As IDataTableObject Implements IDispositionManager.TodoTypes
+    Get
+      Return TodoTypes
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_TodoTypes(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.TodoTypes
+    Get
+      Return TodoTypesNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DashboardParams() As IDataTableObject Implements IDispositionManager.DashboardParams
+    Get
+      Return DashboardParams
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DashboardParams(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DashboardParams
+    Get
+      Return DashboardParamsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoGroups() As IDataTableObject Implements IDispositionManager.DispoGroups
+    Get
+      Return DispoGroups
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoGroups(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoGroups
+    Get
+      Return DispoGroupsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoGroupsDefs() As IDataTableObject Implements IDispositionManager.DispoGroupsDefs
+    Get
+      Return DispoGroupsDefs
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoGroupsDefs(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoGroupsDefs
+    Get
+      Return DispoGroupsDefsNld(noLoadData)
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoOrderTypesDefs() As IDataTableObject Implements IDispositionManager.DispoOrderTypesDefs
+    Get
+      Return DispoOrderTypesDefs
+    End Get
+  End Property
+  Private ReadOnly Property IDispositionManager_DispoOrderTypesDefs(noLoadData As Boolean) As IDataTableObject Implements IDispositionManager.DispoOrderTypesDefs
+    Get
+      Return DispoOrderTypesDefsNld(noLoadData)
+    End Get
+  End Property
+#End Region
 
-    Friend Sub New(manager As DispositionManager, filterExpression As String)
-        MyBase.New(manager, Nothing, filterExpression, "")
-    End Sub
+#Region "private variables"
+  ''' <summary>
+  ''' Assigned once in the constructor and never reassigned in this class. Application returns it
+  ''' as given, including Nothing.
+  ''' </summary>
+  Private _application As IApplication
 
-    Friend Sub New(manager As DispositionManager, getList As Func(Of IEnumerable(Of DispoGroupsDef)), sort As String, sourceList As DispoGroupsDefs)
-        MyBase.New(manager, getList, sort, sourceList)
-    End Sub
-
-    Friend Sub New(manager As DispositionManager, getList As Func(Of IEnumerable(Of DispoGroupsDef)), sourceList As DispoGroupsDefs)
-        MyBase.New(manager, getList, "", sourceList)
-    End Sub
-    ''' <summary>
-    ''' Guid.ToString yields only hex digits and hyphens, so quoting it inside the filter is
-    ''' enough. A Nothing parentGroup throws here.
-    ''' </summary>
-    Friend Sub New(manager As DispositionManager, parentGroup As DispoGroup)
-        MyBase.New(manager, Nothing, $"([DispoGroupKey] = '{parentGroup.Key.ToString()}')", "")
-        ' The stored parent lets InsertItemCore stamp new rows with the parent's key.
-        SetParentObj(NameOf(DispoGroup), parentGroup)
-    End Sub
-    Friend ReadOnly Property DispoGroup As DispoGroup
-        Get
-            Return GetParentObj(Of DispoGroup)(NameOf(DispoGroup))
-        End Get
-    End Property
-#End Region
-#Region "Properties"
-    ' Custom properties go here
-#End Region
-#Region "Deprecated"
-    <Obsolete("Bitte verwenden Sie ab sofort das Property ""Manager""!" & vbCrLf & "Please use the ""Manager"" property from now on!", False)>
-    <Browsable(False)>
-    <[ReadOnly](True)>
-    Public ReadOnly Property DispositionManager As DispositionManager
-        Get
-            Return Manager
-        End Get
-    End Property
-#End Region
-#Region "Relations"
-    ' nothing here, only for relations in base class
-#End Region
-#Region "Convenience"
-    Public Function ItemByPk(key As Guid) As DispoGroupsDef
-        ' This searches only the items already in this list and returns Nothing when the list
-        ' is empty or has no match.
-        Return If(Count <= 0, Nothing, Where(Function(itm) Equals(itm.Key, key)).FirstOrDefault())
-    End Function
-#End Region
-#Region "Overrides"
-    Protected Overrides Sub InsertItemCore(index As Integer, item As DispoGroupsDef)
-        ' Only lists created for a parent group set the key. Items added to other lists keep
-        ' whatever DispoGroupKey they already had.
-        If item IsNot Nothing AndAlso DispoGroup IsNot Nothing Then
-            item.DispoGroupKey = DispoGroup.Key
-        End If
-        ' The key is set before the base insert, so the row already belongs to the parent when
-        ' it enters the list.
-        MyBase.InsertItemCore(index, item)
-    End Sub
 #End Region
 End Class
