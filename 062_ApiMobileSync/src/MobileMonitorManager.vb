@@ -116,8 +116,7 @@ Public Class MobileMonitorManager
 #Region "Funktionen"
 
     Friend Shared Function GetRootTemp() As String
-        Dim temp As String = Path.Combine(Path.GetTempPath(), DeviceExtension.TempRootFolderName)
-        Return temp
+        Return Path.Combine(Path.GetTempPath(), DeviceExtension.TempRootFolderName)
     End Function
 
     ''' <summary>

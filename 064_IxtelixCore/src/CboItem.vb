@@ -53,8 +53,7 @@ Public Class CboItem
     End Property
 
     Public Overrides Function ToString() As String
-        Dim result As String = If(Name Is Nothing, "", Name)
-        Return result
+        Return If(Name Is Nothing, "", Name)
     End Function
 End Class
 

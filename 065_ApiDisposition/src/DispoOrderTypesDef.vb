@@ -276,8 +276,7 @@ Public Class DispoOrderTypesDefs
   Public Shadows Function ItemByPk(ByVal key As Guid) As DispoOrderTypesDef
     If MyBase.Count <= 0 Then Return Nothing
     ' Object.Equals boxes both Guids and compares their values.
-    Dim res = (From itm In Me Where Object.Equals(itm.Key, key)).FirstOrDefault
-    Return res
+    Return (From itm In Me Where Object.Equals(itm.Key, key)).FirstOrDefault
   End Function
 
   Protected Overrides Sub InsertItemCore(ByVal index As Integer, ByVal item As DispoOrderTypesDef)

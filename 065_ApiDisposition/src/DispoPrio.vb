@@ -291,8 +291,7 @@ Public Class DispoPrios
   Public Shadows Function ItemByPk(ByVal key As Guid) As DispoPrio
     If MyBase.Count <= 0 Then Return Nothing
     ' Object.Equals boxes both Guids and compares their values.
-    Dim res = (From itm In Me Where Object.Equals(itm.Key, key)).FirstOrDefault
-    Return res
+    Return (From itm In Me Where Object.Equals(itm.Key, key)).FirstOrDefault
   End Function
 
 End Class
