@@ -202,7 +202,7 @@ Public Class PriceListViewModel
                     End If
                 End If
                 ' Excludes the row itself by reference, not by value.
-                Dim itemsLst = PriceListDets.Where(Function(c) CType(c, PriceListDet) IsNot itm AndAlso HasSameObject(itm, c))
+                Dim itemsLst = PriceListDets.Where(Function(c) c IsNot itm AndAlso HasSameObject(itm, c))
                 If itemsLst.Count Then
                     For Each nbrItm In itemsLst
                         If CurrentPriceList.PLType = PLType.Article Then

@@ -561,7 +561,7 @@ Public Class TodoTypes
         ' Returns Nothing for an empty list. Otherwise the first type with a matching key is
         ' returned, or Nothing if none matches.
         If Me.Count <= 0 Then Return Nothing
-        Return Me.Where(Function(itm) CBool(Equals(itm.Key, key))).FirstOrDefault
+        Return Me.Where(Function(itm) Equals(itm.Key, key)).FirstOrDefault
     End Function
 
 End Class

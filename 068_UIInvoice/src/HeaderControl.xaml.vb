@@ -32,7 +32,7 @@ Public Class HeaderControl
         ' The equality check matches Ctrl alone, so Ctrl+Shift+T is not caught. The key is marked
         ' handled even when no module matches, so the box never processes it.
         If (Keyboard.Modifiers = ModifierKeys.Control AndAlso e.Key = Key.T) Then
-            Dim selectedExpression = CType(HeaderText1, RichTextBox).Selection.Text
+            Dim selectedExpression = HeaderText1.Selection.Text
             Dim expandedModule = Me.InvoiceViewModel.InvoiceDetailsViewModel.GetTextModule(selectedExpression)
             If Not String.IsNullOrWhiteSpace(expandedModule) Then
                 ' Replaces the whole text, not just the selected shortcut.
@@ -51,7 +51,7 @@ Public Class HeaderControl
         End If
 
         If (Keyboard.Modifiers = ModifierKeys.Control AndAlso e.Key = Key.T) Then
-            Dim selectedExpression = CType(HeaderText2, RichTextBox).Selection.Text
+            Dim selectedExpression = HeaderText2.Selection.Text
             Dim expandedModule = Me.InvoiceViewModel.InvoiceDetailsViewModel.GetTextModule(selectedExpression)
             If Not String.IsNullOrWhiteSpace(expandedModule) Then
                 HeaderText2.RtfText = expandedModule

@@ -191,7 +191,7 @@ Public Class InvoiceBrowserViewModel
     ''' </summary>
     Public Sub SetFilter()
         If Me.InvoiceViewModel IsNot Nothing AndAlso Me.SelectedTab IsNot Nothing Then
-            Me.InvoiceViewModel.FilterInfo = SelectedTab.TabName & If(CType(TryCast(Me.SelectedTab.BrowserControl.ItemsSource, DocHdrs).Filter, String).Contains("[InvCompleted] = 1") AndAlso SelectedTab.TabName <> "Historie", " / Historie", "")
+            Me.InvoiceViewModel.FilterInfo = SelectedTab.TabName & If(TryCast(Me.SelectedTab.BrowserControl.ItemsSource, DocHdrs).Filter.Contains("[InvCompleted] = 1") AndAlso SelectedTab.TabName <> "Historie", " / Historie", "")
             Me.InvoiceViewModel.ChangeItemsSource(Me.SelectedTab.BrowserControl.ItemsSource)
         End If
     End Sub

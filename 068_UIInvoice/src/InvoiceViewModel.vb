@@ -385,7 +385,7 @@ Public Class InvoiceViewModel
         ' Setting Current raises CurrentChanged, which assigns SelDoc again with the same
         ' document. The equality check in the SelDoc setter stops that from running this
         ' method a second time.
-        Me.Current = CType(Me._selDoc, IDataRowObject)
+        Me.Current = Me._selDoc
         Me.OnPropertyChanged(NameOf(Me.SelDoc))
 
         ' Reset delivery and invoice addresses
