@@ -13,7 +13,7 @@ Public Module WpfRaiseEventHelper
     ''' PresentationFramework.
     ''' </summary>
     Private ReadOnly _currentAppProperty As PropertyInfo =
-        If(Type.GetType("System.Windows.Application, PresentationFramework, Version=4.0.0.0, Culture=neutral, PublicKeyToken=31bf3856ad364e35", False)?.GetProperty("Current"), Nothing)
+        Type.GetType("System.Windows.Application, PresentationFramework, Version=4.0.0.0, Culture=neutral, PublicKeyToken=31bf3856ad364e35", False)?.GetProperty("Current")
 
     ''' <summary>
     ''' Runs the action synchronously: directly on the UI thread or without an application, else
