@@ -742,23 +742,23 @@ Public Class MobileMonitorManager
             If drive Is Nothing Then
                 Log.Trace(MobileSyncStrings.ErrExternalDriveNotFound)
                 Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.ErrExternalDriveNotFound, "", selFile.DeviceName)
-                Return 1
+                Return CopyToDev.NoDevFound
             End If
 
             Dim destFolder = TryFindMobileFolder(drive)
             If destFolder Is Nothing Then
                 Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.ErrDestFolderNotFound, "", selFile.DeviceName)
-                Return 2
+                Return CopyToDev.IncorrectDestFolder
             End If
 
             Log.Trace($"Dest folder path - {destFolder.full_path}")
             Dim count As Integer = destFolder.files.Count()
-            If count <> 0 Then Return 3
+            If count <> 0 Then Return CopyToDev.CheckOtherFiles
 
             Dim srcFile As interfaces.IFile = drive_root.inst.parse_file(selFile.FileInfo.FullName)
             If srcFile Is Nothing Then
                 Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.ErrSrcFileNotFound, "", selFile.DeviceName)
-                Return 4
+                Return CopyToDev.NoSrcFile
             End If
 
             Await CopyToDeviceAsync(srcFile, destFolder.full_path, maxRetryFirstTime, False)
@@ -766,11 +766,11 @@ Public Class MobileMonitorManager
             ' Verify the file was actually copied
             If drive_root.inst.try_parse_folder(destFolder.full_path).files.Count() = 0 Then
                 Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.ErrFileNotCopied, "", selFile.DeviceName)
-                Return 5
+                Return CopyToDev.ErrorOnCopy
             End If
 
             Report(MobileStep.Step2, ProgressImage.Done, String.Format(MobileSyncStrings.MsgSuccessCopyToDev, selFile.FileInfo.Name), "", selFile.DeviceName)
-            Return 0
+            Return CopyToDev.Copied
         Catch ex As Exception
             Throw New InvalidOperationException("Es ist ein Fehler in der Funktion CopyToDeviceAsync aufgetreten.", ex)
         End Try
@@ -789,7 +789,7 @@ Public Class MobileMonitorManager
 
         If Not String.Equals(selFile.FileInfo.Extension, ".db3") Then
             Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.MsgSelectDb3File, "", selFile.DeviceName)
-            Return 1
+            Return MobileFileImportResult.FileNotDb3
         End If
 
         ' Store original dialog setting and temporarily disable to prevent blocking
@@ -805,7 +805,7 @@ Public Class MobileMonitorManager
 
             If importMngr.GetDevice() Is Nothing Then
                 Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.MsgNoDevNameInImportFile, "", selFile.DeviceName)
-                Return 2
+                Return MobileFileImportResult.NoDataName
             End If
 
             Dim importedItems As Integer = Await importMngr.ImportAsync(progressInfo)
@@ -814,14 +814,14 @@ Public Class MobileMonitorManager
                 selFile.Status = FileStatus.Imported
                 selFile.ImportedDate = Now
                 Report(MobileStep.Step2, ProgressImage.Done, String.Format(MobileSyncStrings.MsgFileImported, selFile.FileName), "", selFile.DeviceName)
-                Return 0
+                Return MobileFileImportResult.Imported
             Else
                 selFile.Status = FileStatus.Error
                 Report(MobileStep.Step2, ProgressImage.Fail, MobileSyncStrings.ErrFileNotImported, "", selFile.DeviceName)
                 If importedItems = 1 Then
-                    Return 3
+                    Return MobileFileImportResult.NoDataFound
                 End If
-                Return 4
+                Return MobileFileImportResult.ErrorOnImport
             End If
 
         Finally
@@ -867,9 +867,9 @@ Public Class MobileMonitorManager
 
                 Dim result = Await ImportMobileFileAsync(file)
 
-                If result <> 0 Then
+                If result <> MobileFileImportResult.Imported Then
                     Report(MobileStep.Step3, ProgressImage.Skip)
-                    If result <> 3 Then
+                    If result <> MobileFileImportResult.NoDataFound Then
                         dir.CopyFileFromTemp(file.FileInfo.FullName)
                     Else
                         file.Status = FileStatus.Сompleted
@@ -970,7 +970,7 @@ Public Class MobileMonitorManager
                 ' Retry with longer timeout - external devices (phones/tablets) need more time
                 Dim result = Await CopyToDeviceAsync(selFile, 200)
 
-                If result <> 0 Then
+                If result <> CopyToDev.Copied Then
                     ' Copy failed - don't delete, preserve file
                     lstDic.Add(dir, selFile)
                     selFile.Status = FileStatus.Error
@@ -1019,7 +1019,7 @@ Public Class MobileMonitorManager
             For Each keyValuePair In list
                 Dim result = Await CopyToDeviceAsync(keyValuePair.Value, 100)
 
-                If result <> 0 Then
+                If result <> CopyToDev.Copied Then
                     keyValuePair.Value.Status = FileStatus.Error
                     keyValuePair.Key.CopyFileFromTemp(keyValuePair.Value.FileInfo.FullName)
                 Else
