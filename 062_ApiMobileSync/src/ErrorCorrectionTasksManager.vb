@@ -28,7 +28,7 @@ Public Class ErrorCorrectionTasksManager
 
         Dim protokol = techDataMngr.Protocols.ItemByPk(protokolKey)
         Dim protDetailsCol As IEnumerable(Of ProtocolDetail) = protokol.ProtocolDetails
-        Dim errCorrDetails As IEnumerable(Of ProtocolDetail) = protDetailsCol.Where(Function(itm) itm.ScanedObjItm IsNot Nothing AndAlso itm.LogLevel = 4)
+        Dim errCorrDetails As IEnumerable(Of ProtocolDetail) = protDetailsCol.Where(Function(itm) itm.ScanedObjItm IsNot Nothing AndAlso itm.LogLevel = DBLogLevel.Error)
 
         ' This order decides which detail of an item creates its task first and which Sort number
         ' each new task gets.

@@ -403,7 +403,7 @@ Public Module CrRepHelpers
             Else
                 Select Case repPar.ParCrType
                     Case CrystalDecisions.Shared.ParameterValueKind.NumberParameter, CrystalDecisions.Shared.ParameterValueKind.CurrencyParameter
-                        value2Set = 2147483647
+                        value2Set = Integer.MaxValue
                     Case CrystalDecisions.Shared.ParameterValueKind.DateParameter,
                          CrystalDecisions.Shared.ParameterValueKind.DateTimeParameter,
                          CrystalDecisions.Shared.ParameterValueKind.TimeParameter

@@ -43,7 +43,7 @@ Friend Partial Class RptParamTypeDetailsControl
     ''' </summary>
     Private Sub DisableEnableCoboAppType()
         If Not ParameterType Is Nothing Then
-            If ParameterType.ParType = 1 Then
+            If ParameterType.ParType = ParType.Variable Then
                 cboAppType.IsEnabled = True
             Else
                 cboAppType.IsEnabled = False
