@@ -48,7 +48,7 @@ Public Class PriceListDetDetailsControl
 
          Dim priceListDetOld = TryCast(e.OldValue, PriceListDet)
          If priceListDetOld IsNot Nothing Then
-            RemoveHandler priceListDetOld.PropertyChanged, AddressOf tmp_PropertyChanged
+            RemoveHandler priceListDetOld.PropertyChanged, AddressOf PriceListDet_PropertyChanged
          End If
 
          Dim priceListDetChanged = TryCast(Me.DataContext, PriceListDet)
@@ -56,7 +56,7 @@ Public Class PriceListDetDetailsControl
 
             ' Every property change on the line reapplies the field layout, so a change of
             ' PriceList or of the selected part or object item is reflected at once.
-            AddHandler priceListDetChanged.PropertyChanged, AddressOf tmp_PropertyChanged
+            AddHandler priceListDetChanged.PropertyChanged, AddressOf PriceListDet_PropertyChanged
 
             If PriceListDet IsNot Nothing AndAlso PriceListDet.PriceList IsNot Nothing Then
                Call ManageActiveInputFields(PriceListDet.PriceList.PLType)
@@ -65,7 +65,7 @@ Public Class PriceListDetDetailsControl
       End If
    End Sub
 
-   Private Sub tmp_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+   Private Sub PriceListDet_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
 
       If PriceListDet IsNot Nothing AndAlso PriceListDet.PriceList IsNot Nothing Then
          Call ManageActiveInputFields(PriceListDet.PriceList.PLType)

@@ -62,13 +62,13 @@ Public Class PriceListDetWithGridView
     Private Sub PriceListDetWithGridControl_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
         If (Object.Equals(e.OldValue, e.NewValue) = False) Then
             Dim oldCollection = TryCast(e.OldValue, PriceListDets)
-            If oldCollection IsNot Nothing Then RemoveHandler oldCollection.PropertyChanged, AddressOf tmp_PropertyChanged
+            If oldCollection IsNot Nothing Then RemoveHandler oldCollection.PropertyChanged, AddressOf PriceListDets_PropertyChanged
             Dim collection = TryCast(DataContext, PriceListDets)
 
             If collection Is Nothing = False Then
                 ' Any property change on the line collection re-applies the column layout, so a
                 ' change of list type updates the grid.
-                AddHandler collection.PropertyChanged, AddressOf tmp_PropertyChanged
+                AddHandler collection.PropertyChanged, AddressOf PriceListDets_PropertyChanged
 
                 If PriceListDets IsNot Nothing Then
                     ManageActiveDataGridColumns(PriceListDets.PLType)
@@ -78,7 +78,7 @@ Public Class PriceListDetWithGridView
         End If
     End Sub
 
-    Private Sub tmp_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+    Private Sub PriceListDets_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
         If PriceListDets IsNot Nothing Then
             ManageActiveDataGridColumns(PriceListDets.PLType)
         End If
