@@ -269,7 +269,7 @@ Public Class DmsStore
     ''' Any change to the list re-announces FirstFileName, so bindings to that name reread it
     ''' after inserts, removals and resets.
     ''' </summary>
-    Private Sub DmsStore_ListChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles Me.CollectionChanged
+    Private Sub DmsStore_CollectionChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles Me.CollectionChanged
         Me.OnPropertyChanged("FirstFileName")
     End Sub
 

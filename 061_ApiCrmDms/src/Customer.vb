@@ -203,7 +203,7 @@ Public Class CustomerNote
         Return True
     End Function
 
-    Private Sub _DmsStore_ListChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _dmsStore.CollectionChanged
+    Private Sub _DmsStore_CollectionChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _dmsStore.CollectionChanged
         ' Raised on any change to the attachment list, so bound views re-read the file name.
         OnPropertyChanged("DmsFileName")
     End Sub
