@@ -396,12 +396,12 @@ Public Class Address
     ''' </summary>
     Protected Overrides Sub OnBeforeSaving(ByVal savingCancelEventArgs As SavingCancelEventArgs)
         If IsNew Then
-            ' The next number is the highest AutoAdressNbr among the addresses held in
-            ' Manager.Addresses plus one. Example: if the highest loaded number is 1041, the
-            ' new address gets 1042. Rows not held in that collection are not considered.
-            ' Enumerable.Max throws InvalidOperationException on an empty sequence, so at
-            ' least one address must be present in the collection.
-            AutoAdressNbr = Manager.Addresses.Max(Function(s) s.AutoAdressNbr) + 1
+            ' The next number is the highest AutoAdressNbr stored in tblAddresses or held in
+            ' Manager.Addresses, plus one. Example: if the highest number is 1041, the new
+            ' address gets 1042. The stored rows count even where a server filter loaded only
+            ' some of them; the held ones number several new addresses saved together.
+            AutoAdressNbr = Math.Max(CInt(GallanixDataSet.GetInstance.ExecuteScalar("SELECT COALESCE(MAX([AutoAdressNbr]), 0) FROM [tblAddresses]")),
+                                     Manager.Addresses.Select(Function(s) s.AutoAdressNbr).DefaultIfEmpty(0).Max()) + 1
         End If
         MyBase.OnBeforeSaving(savingCancelEventArgs)
     End Sub

@@ -72,6 +72,14 @@ Public Class ApiAddressTests
     End Sub
 
     <Fact>
+    Public Sub NewAddress_UnderAServerFilter_GetsTheHighestStoredNumberPlusOne()
+        Dim old = NewAddress(New AddressManager(Nothing), "Alt")
+        Dim mgr As New AddressManager(Nothing)
+        mgr.Addresses.Filter = "[Name1] = 'Gefiltert'"
+        Assert.Equal(old.AutoAdressNbr + 1, NewAddress(mgr, "Gefiltert").AutoAdressNbr)
+    End Sub
+
+    <Fact>
     Public Sub MarketingAndCategoryCodes_ComeFromTheDatabasePerAddress_UntilReset()
         Dim mgr As New AddressManager(Nothing)
         Dim mkt As MarketingCode = mgr.MarketingCodes.AddNew()
