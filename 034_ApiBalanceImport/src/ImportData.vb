@@ -1341,10 +1341,11 @@ Public Class ImportData : Inherits LongRunningTaskWithLog(Of DBLogger)
                                 'ObjectItem.IsActive -> ReadOnly-Property --> leads to AUtil error (Balancemanager.ProcessWdata)
                                 'ObjectItem.Active   -> Property            --> no error
                                 If Not wdCont.IsActiv Then
-                                    ' Inactive containers skip the rest of this pass, so the row
-                                    ' gets no ErrorCode or CheckSum and is not counted as new.
+                                    ' Inactive containers skip the rest of this pass: the new row
+                                    ' is taken out again and counted as skipped, not as new.
                                     Log.WarningFormat(BalanceImpStrings.SkippedContainerNotActiveWasteData,
                                                       wDataNew.ObjectNbrFull)
+                                    wDataNew.Cancel()
                                     countSkipped += 1
                                     Continue For
                                 Else

@@ -113,6 +113,14 @@ Public Class ApiBalanceImportTests
     End Function
 
     <Fact>
+    Public Async Function WeighingOfAnInactiveContainer_IsNotStored() As Task
+        TestDb.Execute($"INSERT INTO [tblObjectItems] ([Key], [ObjectIDMan], [WigaNbr], [IsActiv]) VALUES ('{Guid.NewGuid()}', 'G1200999', '000000004321', 0)")
+        Await Import("Export.txt", {"sep=", ";Export von Waagendaten [2024-05-06]",
+                                    String.Join(vbTab, {"0100000000004321", "C", "1500", "300", "1200", "300", "", "06.05.2024", "14:27:47", "", "GA+GU 999"})}, False)
+        Assert.Empty(Rows())
+    End Function
+
+    <Fact>
     Public Sub TempFile_ReadsAnyHeaderAfterANarrowerOne_AndAFileItCannotReadStaysFree()
         Dim narrow = Path.Combine(dir, "narrow.txt"), wide = Path.Combine(dir, "wide.txt"), bad = Path.Combine(dir, "bad.txt")
         File.WriteAllLines(narrow, {"ObjectNbrFull" & vbTab, "G1200345" & vbTab})
