@@ -10,9 +10,9 @@ Public Class InvoiceRunInfo
     Private ReadOnly _InvRun As InvoiceRun
     Private _docHdrsList As DocHdrs
     Private _InvoiceCount As Int32
-    Private _TotNetAmount As Single
-    Private _TotAmountVat As Single
-    Private _TotalAmount As Single
+    Private _TotNetAmount As Decimal
+    Private _TotAmountVat As Decimal
+    Private _TotalAmount As Decimal
     Private _InvNumberRange As String
 
     Public Sub New(invRun As InvoiceRun)
@@ -47,29 +47,29 @@ Public Class InvoiceRunInfo
         End Set
     End Property
 
-    Public Property TotNetAmount As Single
+    Public Property TotNetAmount As Decimal
         Get
             Return _TotNetAmount
         End Get
-        Set(value As Single)
+        Set(value As Decimal)
             _TotNetAmount = value
         End Set
     End Property
 
-    Public Property TotAmountVat As Single
+    Public Property TotAmountVat As Decimal
         Get
             Return _TotAmountVat
         End Get
-        Set(value As Single)
+        Set(value As Decimal)
             _TotAmountVat = value
         End Set
     End Property
 
-    Public Property TotalAmount As Single
+    Public Property TotalAmount As Decimal
         Get
             Return _TotalAmount
         End Get
-        Set(value As Single)
+        Set(value As Decimal)
             _TotalAmount = value
         End Set
     End Property

@@ -84,14 +84,18 @@ Public Class ApiInvoiceGeneratorTests
         Dim info = New InvoiceRunInfo(Connected().InvoiceManager.InvoiceRuns.ItemByUk(7))
 
         Assert.Equal(2, info.InvoiceCount)
-        Assert.Equal(150.0F, info.TotNetAmount)          ' 6 at 25.00
-        Assert.Equal(12.15F, info.TotAmountVat, 2)       ' 8.1 % of 50.00 and of 100.00
+        Assert.Equal(150D, info.TotNetAmount)            ' 6 at 25.00
+        Assert.Equal(12.15D, info.TotAmountVat, 2)       ' 8.1 % of 50.00 and of 100.00
         Assert.Equal("5001 - 5002", info.InvNumberRange)
 
         ' The range runs from the lowest to the highest number, not in text order.
         TestDb.Execute("UPDATE [tblDocHdr] SET [InvNbr] = '998' WHERE [InvNbr] = '5001'")
         TestDb.Execute("UPDATE [tblDocHdr] SET [InvNbr] = '1002' WHERE [InvNbr] = '5002'")
         Assert.Equal("998 - 1002", New InvoiceRunInfo(Connected().InvoiceManager.InvoiceRuns.ItemByUk(7)).InvNumberRange)
+
+        ' The totals keep their cents at several hundred thousand: 162.15 and 20000 at 25.00 with 8.1 % VAT.
+        NewRunInvoice(app, 7, 20000)
+        Assert.Equal("540,662.15", New InvoiceRunInfo(Connected().InvoiceManager.InvoiceRuns.ItemByUk(7)).TotalAmount.ToString("N2", Globalization.CultureInfo.InvariantCulture))
     End Sub
 
     <Fact>
