@@ -52,13 +52,18 @@ Friend Module DocHdrExtensions
                 ' again.
                 For Each igr In tmp
 
+                    ' An install fee marking already saved with this invoice's number is taken back.
+                    If igr.ObjectItem IsNot Nothing AndAlso igr.ObjectItem.IdentDocHdrNbr = GetNumber(curDocHdr) Then
+                        igr.ObjectItem.IdentPriceCharged = False
+                        igr.ObjectItem.IdentDocHdrNbr = Nothing
+                        igr.ObjectItem.Save()
+                    End If
                     igr.InvoiceRunNbr = Nothing
                     igr.InvoiceNbr = Nothing
                     igr.Invoiced = False
                 Next igr
 
-                ' Discards the unsaved changes on the previous record's object item. The
-                ' price-charged marking is then not stored for an invoice that is dropped.
+                ' Discards the unsaved changes on the previous record's object item.
                 If prevItm IsNot Nothing Then
                     prevItm.ObjectItem.Cancel()
                 End If

@@ -170,6 +170,37 @@ Public Class ApiInvoiceGeneratorTests
     End Sub
 
     <Fact>
+    Public Sub InstallFee_OfAnInvoiceBelowTheMinimumAmount_IsNotLeftChargedOnTheContainer()
+        Dim m1 = Guid.NewGuid(), types = {Guid.NewGuid(), Guid.NewGuid(), Guid.NewGuid()}
+        TestDb.Execute($"INSERT INTO [tblObjectTypes] ([Key], [DesType]) VALUES ('{types(0)}', 'Mulde')")
+        TestDb.Execute($"INSERT INTO [tblObjectItemTypes] ([Key], [ObItemDesc]) VALUES ('{types(1)}', 'Einzelbehälter')")
+        TestDb.Execute($"INSERT INTO [tblObjectIdentifiers] ([Key], [Desc]) VALUES ('{types(2)}', 'RFID')")
+        TestDb.Execute("INSERT INTO [tblObjectItems] ([Key], [ObjectIDMan], [IsActiv], [PlaceAdrKey], [IdentPriceCharged], [ObjectTypeKey], [ObjectItemTypeKey], [ObjectIdentifierKey]) " &
+                       $"VALUES ('{m1}', 'M1', 1, '{AdrKey}', 0, '{types(0)}', '{types(1)}', '{types(2)}')")
+        TestDb.Execute("INSERT INTO [tblWasteData] ([Key], [ObjectItemKey], [AreaCode], [WasteType], [Date], [NetWheightRnd], [Invoiced], [Closed], [Deleted]) " &
+                       $"VALUES ('{Guid.NewGuid()}', '{m1}', 'A1', 'KE', '2024-02-01', 120, 0, 0, 0)")
+        Dim app = Connected()
+        Dim source = New InvGenSource(New Api.Balance.WasteDatas(DirectCast(app.BalanceManager, Api.Balance.BalanceManager), "[Invoiced] = 0", ""), Nothing, Nothing, Nothing, Guid.Empty)
+        Dim docParam = app.InvoiceManager.DocParams.ItemByPk(ParamKey)
+        docParam.InvoiceMinAmount = 50D
+        Dim doc = app.InvoiceManager.CreateInvoice(docParam, #2024-03-01#, InvoiceRunType.Trash, AdrKey, Nothing, True)
+        Dim line = doc.DocDetails.AddNew()
+        line.LineType = LineType.Article
+        line.PartKey = PartKey
+        line.PartUnits = 1
+        source(0).InvoiceNbr = doc.GetNumber()
+        source(0).Invoiced = True
+        ' As the install fee line leaves the container: charged with the invoice's number and saved.
+        source(0).ObjectItem.IdentPriceCharged = True
+        source(0).ObjectItem.IdentDocHdrNbr = doc.GetNumber()
+        Assert.True(source(0).ObjectItem.Save())
+
+        Assert.False(doc.TrySaveDocHdr(docParam, source, source(0)))
+
+        Assert.Equal(0L, Count("SELECT COUNT(*) FROM [tblObjectItems] WHERE [IdentPriceCharged] = 1"))
+    End Sub
+
+    <Fact>
     Public Sub PriceLists_OfTheInvoiceAddress_AreItsActiveListsOfTheTypeValidOnTheDay()
         ' Price list type codes of articles, containers, waste and container types.
         For Each param In {({14, "ART"}), ({15, "OBJ"}), ({16, "WST"}), ({149, "OTY"})}
