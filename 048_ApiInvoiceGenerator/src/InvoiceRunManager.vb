@@ -646,7 +646,10 @@ Public Class InvoiceRunManager
 
             'Save InvoiceRun to database
             curInvRun.RunEndTime = DateTime.Now
-            If Not curInvRun.Save(False) Then Return result
+            If Not curInvRun.Save(False) Then
+                ds.RollbackTransaction()
+                Return result
+            End If
 
             'Reset the InvNr to 0
             Me.InvoiceRunNr = 0
