@@ -382,7 +382,7 @@ Public Class DBLogger
             ' this one.
             curProtocol = Nothing
          End If
-      End Sub)
+      End Sub).ConfigureAwait(False)
    End Function
 
    ''' <summary>

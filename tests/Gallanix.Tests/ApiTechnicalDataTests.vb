@@ -64,6 +64,27 @@ Public Class ApiTechnicalDataTests
         Assert.Equal("1", Scalar("SELECT COUNT(*) FROM [tblProtocols]"))
     End Sub
 
+    <Fact>
+    Public Sub DBLogger_SaveProtocolReturnsOnAUiThread()
+        DBLogger.Log.InitNewProtocol(Manager, ProtcolTypeCode.InvoiceRun, "Lauf 8")
+        Assert.True(FinishesOnUiThread(Sub() DBLogger.Log.SaveProtocol()))
+    End Sub
+
+    ''' <summary>Runs the call on a thread whose context, like a busy UI thread's, runs nothing posted to it while the call blocks.</summary>
+    Private Shared Function FinishesOnUiThread(action As Action) As Boolean
+        Dim t As New Threading.Thread(Sub()
+                                          Threading.SynchronizationContext.SetSynchronizationContext(New BusyUiContext())
+                                          action()
+                                      End Sub) With {.IsBackground = True}
+        t.Start()
+        Return t.Join(10000)
+    End Function
+
+    Private Class BusyUiContext : Inherits Threading.SynchronizationContext
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+        End Sub
+    End Class
+
     Private Shared Function Scalar(sql As String) As String
         Using conn = TestDb.Open(), cmd As New System.Data.Odbc.OdbcCommand(sql, conn)
             Return Convert.ToString(cmd.ExecuteScalar())
