@@ -410,7 +410,7 @@ Public Class DBLogger
             End If
             curProtocol = Nothing
          End If
-      End Sub)
+      End Sub).ConfigureAwait(False)
    End Function
 
 

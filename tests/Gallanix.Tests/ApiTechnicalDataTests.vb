@@ -70,6 +70,12 @@ Public Class ApiTechnicalDataTests
         Assert.True(FinishesOnUiThread(Sub() DBLogger.Log.SaveProtocol()))
     End Sub
 
+    <Fact>
+    Public Sub DBLogger_CancelProtocolReturnsOnAUiThread()
+        DBLogger.Log.InitNewProtocol(Manager, ProtcolTypeCode.InvoiceRun, "Lauf 9")
+        Assert.True(FinishesOnUiThread(Sub() DBLogger.Log.CancelProtocol()))
+    End Sub
+
     ''' <summary>Runs the call on a thread whose context, like a busy UI thread's, runs nothing posted to it while the call blocks.</summary>
     Private Shared Function FinishesOnUiThread(action As Action) As Boolean
         Dim t As New Threading.Thread(Sub()
