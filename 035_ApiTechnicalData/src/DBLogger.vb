@@ -65,7 +65,7 @@ Public Class DBLogger
    ''' <value>The cur protocol key.</value>
    Public ReadOnly Property CurProtocolKey As Guid
       Get
-         Return curProtocol?.Key
+         Return If(curProtocol?.Key, Guid.Empty)
       End Get
    End Property
 

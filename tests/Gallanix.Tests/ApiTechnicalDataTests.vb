@@ -62,6 +62,7 @@ Public Class ApiTechnicalDataTests
         log.CancelProtocol()
         Assert.Equal("0", Scalar($"SELECT COUNT(*) FROM [tblProtocols] WHERE [Key] = '{dropped.Key}'"))
         Assert.Equal("1", Scalar("SELECT COUNT(*) FROM [tblProtocols]"))
+        Assert.Equal(Guid.Empty, log.CurProtocolKey)
     End Sub
 
     <Fact>
