@@ -154,9 +154,10 @@ Public NotInheritable Class GetLabelsMessages
             ' spaces, and the check below reports it as not found. Record n starts at byte 1024*n,
             ' so record 0 is the first one.
             GetPutStrings.GetString(dateiname, iostr, recordNumber)
-            ' A blank record throws InvalidOperationException, which propagates in both modes.
-            ' defaultValue does not cover a missing record.
+            ' A blank record gives defaultValue outside design mode. In design mode it throws
+            ' InvalidOperationException, which propagates.
             If String.IsNullOrWhiteSpace(iostr.Trim()) Then
+                If Not designMode Then Return defaultValue
                 Throw New InvalidOperationException(String.Format("Label mit der Nummer ""{0}/{1}"" konnte in der Datei ""{2}"" nicht gefunden werden.",
                                                                   recordNumber, index, dateiname))
             End If
@@ -182,8 +183,8 @@ Public NotInheritable Class GetLabelsMessages
             If labels(index) Is Nothing OrElse String.IsNullOrEmpty(labels(index)) Then Return defaultValue
             ast_label = labels(index)
         Catch ex As InvalidOperationException
-            ' Both kinds of InvalidOperationException raised above (unknown product, missing
-            ' record) pass through unchanged in both modes.
+            ' The InvalidOperationExceptions raised above (unknown product in both modes, missing
+            ' record in design mode) pass through unchanged.
             Throw ex
         Catch ex As Exception
             ' Other errors, such as a non-numeric count, an index out of range or an IO error, are
