@@ -11,7 +11,8 @@ Imports System.ComponentModel
 #Region "Internal Fields"
     ''' <summary>
     ''' Set on the first structural change or when an item reports changes; cleared by
-    ''' AcceptChanges, by RejectChanges, or when no item reports changes any more.
+    ''' AcceptChanges, by RejectChanges, or when no item reports changes any more and no item
+    ''' was added or removed.
     ''' </summary>
     Private _hasChanges As Boolean = False
 
@@ -220,10 +221,12 @@ Imports System.ComponentModel
     End Sub
 
     ''' <summary>
-    ''' An empty collection counts as unchanged; otherwise the flag is cleared only when no item
-    ''' reports changes.
+    ''' Added or removed items keep the flag; otherwise an empty collection counts as unchanged,
+    ''' and the flag is cleared only when no item reports changes.
     ''' </summary>
     Private Sub TrySetNoHaschanges()
+        If unchangedList IsNot Nothing AndAlso (Not unchangedList.Count = OriginalListCount) Then Exit Sub
+
         If (Me.Count = 0) Then
             SetNoHasChanges()
             Exit Sub

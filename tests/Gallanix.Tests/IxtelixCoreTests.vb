@@ -98,4 +98,18 @@ Public Class IxtelixCoreTests
         Assert.False(list.HasChanges)
     End Sub
 
+    <Fact>
+    Public Sub EditableObjectsExtended_KeepsAnAddedItemWhenAnItemsOwnChangeIsRejected()
+        Dim first As New Item With {.Name = "A"}
+        Dim list As New Items()
+        list.Add(first)
+        list.AcceptChanges()
+        list.Add(New Item With {.Name = "B"})
+        first.SetHasChanges()
+        first.RejectChanges()
+        Assert.True(list.HasChanges)
+        list.RejectChanges()
+        Assert.Same(first, Assert.Single(list))
+    End Sub
+
 End Class
