@@ -222,26 +222,29 @@ Public Module DelDataWithDependencies
                 Using rdr As Common.DbDataReader = dbCommand.ExecuteReader
                     While rdr.Read
                         For Each fkTbl As String In fkTbls
-                            ' All relations from one child table are ANDed into a single
-                            ' expression, so a composite key matches as one unit. Example: 3
-                            ' selected parent rows and 2 child tables give 6 entries in delCmds,
+                            ' The columns of one relation are ANDed into a single expression,
+                            ' so a composite key matches as one unit; each relation of a child
+                            ' table gets its own expression. Example: 3 selected parent rows and
+                            ' 2 child tables with one relation each give 6 entries in delCmds,
                             ' each recursed separately.
-                            Dim fkRels As List(Of ForeignKey) = relList.Where(Function(itm) String.Equals(itm.FKTableName, fkTbl, StringComparison.CurrentCultureIgnoreCase)).ToList
-                            Dim colVals As New Dictionary(Of ShemaColumn, Object)
-                            For Each fkRel As ForeignKey In fkRels
-                                ' The SELECT lists pkCols in this same order, so a pkCols index is
-                                ' also the reader ordinal.
-                                Dim pkColIdx As Integer = pkCols.IndexOf(fkRel.PKColumnName)
-                                If pkColIdx < 0 Then Throw New InvalidOperationException("PK Column index nicht gefunden.")
-                                Dim pkval As Object = rdr.GetValue(pkColIdx)
+                            For Each fkName As String In relList.Where(Function(itm) String.Equals(itm.FKTableName, fkTbl, StringComparison.CurrentCultureIgnoreCase)).Select(Function(itm) itm.Name).Distinct
+                                Dim fkRels As List(Of ForeignKey) = relList.Where(Function(itm) String.Equals(itm.FKTableName, fkTbl, StringComparison.CurrentCultureIgnoreCase) AndAlso itm.Name = fkName).ToList
+                                Dim colVals As New Dictionary(Of ShemaColumn, Object)
+                                For Each fkRel As ForeignKey In fkRels
+                                    ' The SELECT lists pkCols in this same order, so a pkCols index
+                                    ' is also the reader ordinal.
+                                    Dim pkColIdx As Integer = pkCols.IndexOf(fkRel.PKColumnName)
+                                    If pkColIdx < 0 Then Throw New InvalidOperationException("PK Column index nicht gefunden.")
+                                    Dim pkval As Object = rdr.GetValue(pkColIdx)
 
-                                ' Dictionary.Add throws if a key comparing equal is already
-                                ' present for this child table.
-                                colVals.Add(dbInfo.GetColumn(fkTbl, fkRel.FKColumnName), pkval)
+                                    ' Dictionary.Add throws if a key comparing equal is already
+                                    ' present for this relation.
+                                    colVals.Add(dbInfo.GetColumn(fkTbl, fkRel.FKColumnName), pkval)
+                                Next
+
+                                Dim delWhereExpr As String = CreateDelWhereExpression(dbInfo, colVals)
+                                delCmds.Add(New FkTblDelWhereExpr(fkTbl, delWhereExpr))
                             Next
-
-                            Dim delWhereExpr As String = CreateDelWhereExpression(dbInfo, colVals)
-                            delCmds.Add(New FkTblDelWhereExpr(fkTbl, delWhereExpr))
                         Next
                     End While
                     rdr.Close()
