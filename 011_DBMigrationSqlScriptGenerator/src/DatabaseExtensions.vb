@@ -12,7 +12,7 @@ Public Module DatabaseExtensions
         End If
 
         If dbInfo Is Nothing Then
-            Return RelationExtensions.SqlDropRelations(relations, dbInfo.DBAppType)
+            Return RelationExtensions.SqlDropRelations(relations, DBAppType.MSSql)
         Else
             ' Foreign keys are read from the live database for every table in the definition file;
             ' none found gives an empty script.

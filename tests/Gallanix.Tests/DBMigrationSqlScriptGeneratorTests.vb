@@ -94,4 +94,10 @@ Public Class DBMigrationSqlScriptGeneratorTests
         Assert.Equal(DiffStatus.None, diff.PrimaryKeyStatus.DiffStatus)
     End Sub
 
+    <Fact>
+    Public Sub SqlDropRelations_WithoutDatabaseInfoDropsTheGivenRelations()
+        Dim sql As String = DatabaseExtensions.SqlDropRelations(TestDb.Schema.Tables.Find("tblFinYears").Relations, Nothing)
+        Assert.Contains("DROP CONSTRAINT [FK_tblFinYears_CompanyNr]", sql)
+    End Sub
+
 End Class
