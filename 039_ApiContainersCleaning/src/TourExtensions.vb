@@ -105,8 +105,11 @@ Module TourExtensions
         ' Module-level flag: while one move runs, any other MoveToursAdr call returns without
         ' moving.
         movingInProgress = True
-        MoveToursAdr(tour.AllLocations, sourceItem, oldSortOrder)
-        movingInProgress = False
+        Try
+            MoveToursAdr(tour.AllLocations, sourceItem, oldSortOrder)
+        Finally
+            movingInProgress = False
+        End Try
     End Sub
 
     <System.Runtime.CompilerServices.Extension>
@@ -116,9 +119,12 @@ Module TourExtensions
             Return
         End If
         movingInProgress = True
-        MoveToursAdr(toursAdr.ToursAdrs, sourceItem, oldSortOrder)
-        toursAdr.ResetLoadLocations()
-        movingInProgress = False
+        Try
+            MoveToursAdr(toursAdr.ToursAdrs, sourceItem, oldSortOrder)
+            toursAdr.ResetLoadLocations()
+        Finally
+            movingInProgress = False
+        End Try
     End Sub
 
     Private Sub MoveToursAdr(toursAdrs As ToursAdrs, sourceItem As ToursAdr, oldSortOrder As Integer)

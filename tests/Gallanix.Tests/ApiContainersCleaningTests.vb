@@ -177,6 +177,21 @@ Public Class ApiContainersCleaningTests
         Assert.Equal({1, 2}, stops.Select(Function(s) s.SortOrder).ToArray())
     End Sub
 
+    ' A stop given another tour (the address tab's tour choice) is not yet in that tour's list.
+    <Fact>
+    Public Sub AStopMissingFromTheTourList_LeavesLaterMovesWorking()
+        Dim tour = NewTour("X1")
+        Dim a = NewStop(tour, NewAddress("3900", "Furkaweg"))
+        Dim b = NewStop(tour, NewAddress("3901", "Grimselweg"))
+        tour.UpdateTourList()
+        Dim other = NewStop(NewTour("X2"), NewAddress("3902", "Sustenweg"))
+        other.TourKey = tour.Key
+        Record.Exception(Sub() other.SortOrder = 2)
+
+        a.SortOrder = 2
+        Assert.Equal(1, b.SortOrder)
+    End Sub
+
     <Fact>
     Public Sub LoadLocations_OfACollectionSite_KnowTheSite_AndANewOneIsLinkedToIt()
         Dim site = NewStop(NewTour("C1"), NewAddress("2500", "Seevorstadt"))
