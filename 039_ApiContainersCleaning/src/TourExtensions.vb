@@ -140,6 +140,7 @@ Module TourExtensions
             oldItem.SortOrder = sourceItem.SortOrder
         End If
         Try
+            If oldItem Is Nothing Then Return
             Dim sortOrder As Integer = oldItem.SortOrder
             ' The entry gets its old number back before Move, so Move works from the original
             ' position.

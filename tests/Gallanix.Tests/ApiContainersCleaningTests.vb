@@ -186,7 +186,7 @@ Public Class ApiContainersCleaningTests
         tour.UpdateTourList()
         Dim other = NewStop(NewTour("X2"), NewAddress("3902", "Sustenweg"))
         other.TourKey = tour.Key
-        Record.Exception(Sub() other.SortOrder = 2)
+        other.SortOrder = 2
 
         a.SortOrder = 2
         Assert.Equal(1, b.SortOrder)
