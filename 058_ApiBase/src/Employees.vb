@@ -44,12 +44,12 @@ End Function
 
 
   ''' <summary>
-  ''' Every inserted employee gets the exit date 2100-01-01 minus one day, that is 2099-12-31,
-  ''' replacing any value the caller set. The item must not be Nothing, because its property is
-  ''' written before the base call.
+  ''' An inserted employee without an exit date gets 2100-01-01 minus one day, that is 2099-12-31;
+  ''' an exit date the caller set stays. The item must not be Nothing, because its property is
+  ''' read before the base call.
   ''' </summary>
   Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As Employee)
-  item.ExitDate = New Date(2100, 1, 1).AddDays(-1)
+  If Not item.ExitDate.HasValue Then item.ExitDate = New Date(2100, 1, 1).AddDays(-1)
   MyBase.InsertItem(index, item)
 End Sub
 

@@ -8,7 +8,7 @@ Public Class ApiBaseTests
 
     Public Sub New()
         If Not tablesCreated Then
-            TestDb.CreateTables("tblCompanies", "tblFinYears")
+            TestDb.CreateTables("tblCompanies", "tblFinYears", "tblEmployees")
             tablesCreated = True
         End If
         Dim ds = Gallanix.Dal.GallanixDataSet.GetInstance
@@ -28,6 +28,15 @@ Public Class ApiBaseTests
         Dim secondYear As New FinYear()
         second.FinYears.Add(secondYear)
         Assert.Equal(firstYear.FinYearNr + 1, secondYear.FinYearNr)
+    End Sub
+
+    <Fact>
+    Public Sub Employee_KeepsItsExitDate_AndANewOneIsOpenEnded()
+        Dim bm As New BaseDataManager(Nothing)
+        Dim left As New Employee() With {.ExitDate = New Date(2024, 6, 30)}
+        bm.Employees.Add(left)
+        Assert.Equal(New Date(2024, 6, 30), left.ExitDate.Value)
+        Assert.Equal(New Date(2099, 12, 31), bm.Employees.AddNew().ExitDate.Value)
     End Sub
 
 End Class
