@@ -597,7 +597,6 @@ Public Class AddressToursViewModel : Inherits Ixtelix.Data.BaseManager(Of Gallan
 			_selToursAdr.Dispose()
 			Return True
 		Else
-			_selToursAdr.Dispose()
 			Return False
 		End If
 	End Function
