@@ -12,7 +12,9 @@ Public Class ConnectionSettingsViewModel
         BaseUrl = My.Settings.BaseUrl
         Database = My.Settings.Database
         Username = My.Settings.Username
-        Password = My.Settings.Password
+        ' The password is kept encrypted; a value without the marker was stored in clear text
+        ' before and is read as it is.
+        Password = If(My.Settings.Password.StartsWith("Enc:"), Ixtelix.Core.TripleDES.Decrypt(Convert.FromBase64String(My.Settings.Password.Substring(4))), My.Settings.Password)
         PxModule = My.Settings.PxModule
         DebtorAccount = My.Settings.DeptorAccount
         Me.log = log
@@ -133,7 +135,7 @@ Public Class ConnectionSettingsViewModel
                     My.Settings.Username = Username
                     My.Settings.Save()
                 Case NameOf(Password)
-                    My.Settings.Password = Password
+                    My.Settings.Password = "Enc:" & Convert.ToBase64String(Ixtelix.Core.TripleDES.Encrypt(Password))
                     My.Settings.Save()
                 Case NameOf(PxModule)
                     My.Settings.PxModule = PxModule

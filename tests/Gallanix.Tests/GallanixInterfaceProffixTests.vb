@@ -167,6 +167,14 @@ Public Class GallanixInterfaceProffixTests
     End Function
 
     <Fact>
+    Public Sub Password_IsSavedEncrypted_AndReadBackAsTyped()
+        Dim unused As New ConnectionSettingsViewModel(Nothing) With {.Password = "geheim"}
+        Dim saved = CType(GetType(ConnectionSettingsViewModel).Assembly.GetType("Gallanix.Interface.Proffix.My.MySettings").GetProperty("Default").GetValue(Nothing), Global.System.Configuration.ApplicationSettingsBase)
+        Assert.DoesNotContain("geheim", CStr(saved("Password")))
+        Assert.Equal("geheim", New ConnectionSettingsViewModel(Nothing).Password)
+    End Sub
+
+    <Fact>
     Public Sub AutoBalance_CountsALineWithBothAccountsOnBothSides_AndBooksOnlyTheRoundingGap()
         Dim line = Function(soll As String, haben As String, amount As Decimal) New BookingLine With {
             .SollKonto = If(soll Is Nothing, Nothing, New Konto With {.KontoNr = soll}),
