@@ -26,9 +26,9 @@ Public Module ConnStrExtensions
 				toReturnKey = CStr(keyRecStat.GetValue(constConnStrValueName, ""))
 				If keyGallanix IsNot Nothing Then
 					toReturnGallanix = CStr(keyGallanix.GetValue(constConnStrValueName, ""))
-					' The Gallanix value wins whenever it differs, even when it is missing there and
-					' the result becomes empty.
-					If Not String.Equals(toReturnKey, toReturnGallanix) Then
+					' The Gallanix value wins whenever it is set and differs; a missing one keeps
+					' this app's value.
+					If toReturnGallanix <> "" AndAlso Not String.Equals(toReturnKey, toReturnGallanix) Then
                         toReturnKey = toReturnGallanix
                     End If
 				End If

@@ -10,7 +10,7 @@ Public Class GallanixStatisticTests
         Try
             ConnStrExtensions.SetConnStrToRegistry("Server=kiosk")
             Microsoft.Win32.Registry.CurrentUser.CreateSubKey(mainKey).DeleteValue("ConnectionString", False)
-            Assert.Equal("", ConnStrExtensions.GetConnStrFromRegistry())
+            Assert.Equal("Server=kiosk", ConnStrExtensions.GetConnStrFromRegistry())
             Microsoft.Win32.Registry.CurrentUser.CreateSubKey(mainKey).SetValue("ConnectionString", "Server=main")
             Assert.Equal("Server=main", ConnStrExtensions.GetConnStrFromRegistry())
             ConnStrExtensions.SetConnStrToRegistry("Server=main")
