@@ -48,7 +48,7 @@ Public Module ConnStrExtensions
         Using key = Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
             If key IsNot Nothing Then
                 If String.IsNullOrWhiteSpace(connStr) Then
-                    key.DeleteValue(constConnStrValueName)
+                    key.DeleteValue(constConnStrValueName, False)
                 Else
                     key.SetValue(constConnStrValueName, connStr)
                 End If

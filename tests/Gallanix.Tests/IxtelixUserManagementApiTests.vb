@@ -99,4 +99,14 @@ Public Class IxtelixUserManagementApiTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClearingRegistryValuesThatWereNeverStored_DoesNothing()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(ConnStrExtensions.constAppRegKeyPath, False)
+        Try
+            ConnStrExtensions.SetConnStrToRegistry("")
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(ConnStrExtensions.constAppRegKeyPath, False)
+        End Try
+    End Sub
+
 End Class
