@@ -88,7 +88,7 @@ Public Module ConnStrExtensions
         Using key = Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
             If key IsNot Nothing Then
                 If provider = Nothing Then
-                    key.DeleteValue(constProviderValueName)
+                    key.DeleteValue(constProviderValueName, False)
                 Else
                     key.SetValue(constProviderValueName, provider.ToString)
                 End If
@@ -165,7 +165,7 @@ Public Module ConnStrExtensions
         Using key = Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
             If key IsNot Nothing Then
                 If provider = Nothing Then
-                    key.DeleteValue(constRepSrvProviderValueName)
+                    key.DeleteValue(constRepSrvProviderValueName, False)
                 Else
                     key.SetValue(constRepSrvProviderValueName, provider.ToString)
                 End If

@@ -104,6 +104,8 @@ Public Class IxtelixUserManagementApiTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(ConnStrExtensions.constAppRegKeyPath, False)
         Try
             ConnStrExtensions.SetConnStrToRegistry("")
+            ConnStrExtensions.SetProviderToRegistry(ProviderName.None)
+            ConnStrExtensions.SetRepSrvProviderToRegistry(ProviderName.None)
         Finally
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(ConnStrExtensions.constAppRegKeyPath, False)
         End Try
