@@ -126,7 +126,7 @@ Public Module ConnStrExtensions
         Using key = Registry.CurrentUser.CreateSubKey(constAppRegKeyPath, RegistryKeyPermissionCheck.Default)
             If key IsNot Nothing Then
                 If String.IsNullOrWhiteSpace(connStr) Then
-                    key.DeleteValue(constRepSrvConnStrValueName)
+                    key.DeleteValue(constRepSrvConnStrValueName, False)
                 Else
                     key.SetValue(constRepSrvConnStrValueName, connStr)
                 End If

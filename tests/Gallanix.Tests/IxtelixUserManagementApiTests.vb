@@ -106,6 +106,7 @@ Public Class IxtelixUserManagementApiTests
             ConnStrExtensions.SetConnStrToRegistry("")
             ConnStrExtensions.SetProviderToRegistry(ProviderName.None)
             ConnStrExtensions.SetRepSrvProviderToRegistry(ProviderName.None)
+            ConnStrExtensions.SetRepSrvConnStrToRegistry("")
         Finally
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(ConnStrExtensions.constAppRegKeyPath, False)
         End Try
