@@ -25,7 +25,8 @@ Public Module ConnStrExtensions
 			If keyRecStat IsNot Nothing Then
 				toReturnKey = CStr(keyRecStat.GetValue(constConnStrValueName, ""))
 				If keyGallanix IsNot Nothing Then
-					toReturnGallanix = CStr(keyGallanix.GetValue(constConnStrValueName, ""))
+					' The main program stores the password encrypted; its own reader decrypts it.
+					toReturnGallanix = Gallanix.Dal.ConnStrExtensions.GetConnStrFromRegistry()
 					' The Gallanix value wins whenever it is set and differs; a missing one keeps
 					' this app's value.
 					If toReturnGallanix <> "" AndAlso Not String.Equals(toReturnKey, toReturnGallanix) Then

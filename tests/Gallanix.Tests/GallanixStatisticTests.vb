@@ -11,10 +11,12 @@ Public Class GallanixStatisticTests
             ConnStrExtensions.SetConnStrToRegistry("Server=kiosk")
             Microsoft.Win32.Registry.CurrentUser.CreateSubKey(mainKey).DeleteValue("ConnectionString", False)
             Assert.Equal("Server=kiosk", ConnStrExtensions.GetConnStrFromRegistry())
-            Microsoft.Win32.Registry.CurrentUser.CreateSubKey(mainKey).SetValue("ConnectionString", "Server=main")
-            Assert.Equal("Server=main", ConnStrExtensions.GetConnStrFromRegistry())
-            ConnStrExtensions.SetConnStrToRegistry("Server=main")
-            Assert.Equal("Server=main", ConnStrExtensions.GetConnStrFromRegistry())
+            Gallanix.Dal.ConnStrExtensions.SetProviderToRegistry(Ixtelix.Data.Core.ProviderName.Odbc)
+            Gallanix.Dal.ConnStrExtensions.SetConnStrToRegistry("Server=main;Uid=u;Pwd=secret")
+            Dim mainConnStr As String = ConnStrExtensions.GetConnStrFromRegistry()
+            Assert.Contains("pwd=secret", mainConnStr.ToLowerInvariant())
+            ConnStrExtensions.SetConnStrToRegistry(mainConnStr)
+            Assert.Equal(mainConnStr, ConnStrExtensions.GetConnStrFromRegistry())
         Finally
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(ownKey, False)
             If mainBefore Is Nothing Then
