@@ -137,8 +137,7 @@ Imports System.ComponentModel
         'Restore List and remove Handlers (but only if Collection was changed)
         If (Not (unchangedList.Count = OriginalListCount)) Then
             ' Handlers come off the old snapshot items first, so items in both lists are not
-            ' subscribed twice. Snapshot items keep their handlers even after removal from the
-            ' collection.
+            ' subscribed twice.
             For Each itm As T In unchangedList
                 RemoveHandlerInternal(itm)
             Next
@@ -180,6 +179,8 @@ Imports System.ComponentModel
 
     Private Sub AddHandlerInternal(ByVal item As T)
         If (Not item Is Nothing) Then
+            ' An item already subscribed, e.g. through InsertItem, keeps one subscription.
+            RemoveHandlerInternal(item)
             AddHandler item.HasChangesChanged, AddressOf OnHasChangesChanged
             AddHandler item.AcceptChangesCommitted, AddressOf OnAcceptChangesCommitted
             AddHandler item.RejectChangesCommitted, AddressOf OnRejectChangesCommitted

@@ -112,4 +112,27 @@ Public Class IxtelixCoreTests
         Assert.Same(first, Assert.Single(list))
     End Sub
 
+    ''' <summary>
+    ''' An item's own accept reaches the collection's listeners once, after the collection was
+    ''' accepted and after it was restored by RejectChanges.
+    ''' </summary>
+    <Fact>
+    Public Sub EditableObjectsExtended_ForwardsAnItemsAcceptOnce()
+        Dim first As New Item With {.Name = "A"}
+        Dim list As New Items()
+        list.Add(first)
+        list.AcceptChanges()
+        Dim accepts As Integer = 0
+        AddHandler list.AcceptChangesCommitted, Sub(sender, e) accepts += 1
+        first.SetHasChanges()
+        first.AcceptChanges()
+        Assert.Equal(1, accepts)
+
+        list.Add(New Item With {.Name = "B"})
+        list.RejectChanges()
+        first.SetHasChanges()
+        first.AcceptChanges()
+        Assert.Equal(2, accepts)
+    End Sub
+
 End Class
