@@ -2327,9 +2327,11 @@ Public Class FloorScaleViewModel
             IsErrorWithConnection = True
         End If
         ' When reading stopped because manual mode was switched on, the displayed weights are
-        ' blanked.
+        ' blanked, except the gross weight of a loaded record.
         If IsWeighingActive = False Then
-            WeightBrutto = String.Empty
+            If WeighingData Is Nothing Then
+                WeightBrutto = String.Empty
+            End If
             WeightNetto = String.Empty
         End If
         ' RestartWeighning sets IsRestartNeeded before cancelling, so a cancelled run starts a
@@ -2434,12 +2436,15 @@ Public Class FloorScaleViewModel
                 End Select
             Case NameOf(DisplayAll)
                 OnPropertyChanged(NameOf(FinishedWeighingDatas))
-            ' Manual mode stops live reading. Brutto is kept when a record is loaded; netto is
-            ' always reset.
+            ' Manual mode stops live reading. Brutto is kept when a record is loaded, as the
+            ' plain number that manual input uses (without the live "kg"); netto is always
+            ' reset.
             Case NameOf(IsManualMode)
                 IsWeighingActive = Not IsManualMode
                 If WeighingData Is Nothing Then
                     WeightBrutto = "0.00"
+                ElseIf IsManualMode Then
+                    WeightBrutto = WeighingData.GrossWeight1.ToString
                 End If
                 WeightNetto = "0.00"
                 If Not IsManualMode AndAlso Not IsRestartNeeded Then
